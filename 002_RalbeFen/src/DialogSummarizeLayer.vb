@@ -1,0 +1,212 @@
+Option Compare Text
+Public Class DialogSummarizeLayer
+
+    Private _SrcMap As MapDisplayControl
+    Public Property SrcMap() As MapDisplayControl
+        Get
+            Return _SrcMap
+        End Get
+        Set(value As MapDisplayControl)
+            _SrcMap = value
+        End Set
+    End Property
+
+    Private _SrcGeoLayer As GK_DrawingLayer
+    Public Property SrcGeoLayer() As GK_DrawingLayer
+        Get
+            Return _SrcGeoLayer
+        End Get
+        Set(value As GK_DrawingLayer)
+            _SrcGeoLayer = value
+            TextBoxSrcLayer.Text = IO.Path.GetFileNameWithoutExtension(value.LayerName)
+        End Set
+    End Property
+
+    Private _DrawingList As List(Of String)
+    Public Property DrawingList() As List(Of String)
+        Get
+            Return _DrawingList
+        End Get
+        Set(value As List(Of String))
+            _DrawingList = value
+            For Each layer As String In _DrawingList
+                ' Option Compare Text makes this comparison ignore case. SrcGeoLayer must be set
+                ' before this list, or this line fails. The source layer is left out, so combo
+                ' positions do not match _DrawingList indexes.
+                If layer <> _SrcGeoLayer.LayerName Then
+                    ComboBoxDrawings.Items.Add(IO.Path.GetFileName(layer))
+                End If
+            Next
+        End Set
+    End Property
+
+    Private _RasterList As List(Of String)
+    Public Property RasterList() As List(Of String)
+        Get
+            Return _RasterList
+        End Get
+        Set(value As List(Of String))
+            _RasterList = value
+            For Each layer As String In _RasterList
+                ComboBoxRasters.Items.Add(IO.Path.GetFileName(layer))
+            Next
+        End Set
+    End Property
+
+    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
+        ' Longer prefixes are refused here rather than cut, because the output names add three
+        ' more characters.
+        If TextBoxPrefix.Text.Length > 8 Then
+            MessageBox.Show("The Prefix Selected is Greater than 8 Characters.")
+            Exit Sub
+        End If
+
+        Dim Verify As Boolean = CheckOutputColumnsDontExist()
+        If Verify Then
+
+            If RadioButtonDrawing.Checked Then
+                SummarizeDrawingLayer()
+            Else
+                SummarizeRasterLayer()
+            End If
+
+        Else
+            MessageBox.Show("One of the columns to create already exists in this table.")
+        End If
+
+    End Sub
+
+    Private Function CheckOutputColumnsDontExist() As Boolean
+        Dim outVal As Boolean = True
+
+        Dim DoingMin As Boolean = CheckBoxMin.Checked
+        Dim DoingMean As Boolean = CheckBoxMean.Checked
+        Dim DoingMax As Boolean = CheckBoxMax.Checked
+        Dim DoingCount As Boolean = CheckBoxCount.Checked
+
+        ' All four names are checked whether or not their statistic is ticked, so any existing one
+        ' blocks the run. For example, prefix "ELEV" tests ELEVCNT, ELEVMIN, ELEVAVG and ELEVMAX.
+        If SrcGeoLayer.LayerDataTable.Columns.Contains(TextBoxPrefix.Text & "CNT") Then
+            outVal = False
+        End If
+
+        If SrcGeoLayer.LayerDataTable.Columns.Contains(TextBoxPrefix.Text & "MIN") Then
+            outVal = False
+        End If
+
+        If SrcGeoLayer.LayerDataTable.Columns.Contains(TextBoxPrefix.Text & "AVG") Then
+            outVal = False
+        End If
+
+        If SrcGeoLayer.LayerDataTable.Columns.Contains(TextBoxPrefix.Text & "MAX") Then
+            outVal = False
+        End If
+
+        Return outVal
+    End Function
+
+    Private Sub Cancel_Button_Click(sender As Object, e As EventArgs) Handles Cancel_Button.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+    Private Sub ComboBoxRasters_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxRasters.SelectedIndexChanged
+        If ComboBoxRasters.SelectedIndex >= 0 Then
+
+            ' Every raster is added in list order with nothing skipped, so the combo index is also
+            ' the _RasterList index.
+            Dim RasterFilePath As String = _RasterList(ComboBoxRasters.SelectedIndex)
+            Dim rasterLayer As GK_RasterLayer = _SrcMap.GetAccessToRaster(RasterFilePath)
+
+            Dim prefix As String
+            ' The prefix is the file name cut to its first 8 characters, so "elevation_2m.tif"
+            ' gives "elevatio".
+            If IO.Path.GetFileNameWithoutExtension(rasterLayer.LayerName).Length >= 8 Then
+                prefix = IO.Path.GetFileNameWithoutExtension(rasterLayer.LayerName).Substring(0, 8)
+            Else
+                prefix = IO.Path.GetFileNameWithoutExtension(rasterLayer.LayerName)
+            End If
+
+            TextBoxPrefix.Text = prefix
+        End If
+    End Sub
+
+    Private Sub ComboBoxDrawings_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxDrawings.SelectedIndexChanged
+
+        Dim FilePathIndex, i As Integer
+        ' Combo positions can be shifted by the skipped source layer, so the path is found by
+        ' matching the file name against the end of each entry. The first matching entry wins.
+        For Each DrawingPath As String In _DrawingList
+            If DrawingPath.EndsWith(ComboBoxDrawings.Text) Then
+                FilePathIndex = i
+                Exit For
+            End If
+            i += 1
+        Next
+
+        'Fill in data column names 
+        Dim DrawingLayer As GK_DrawingLayer = SrcMap.GetAccessToDrawing(_DrawingList.Item(FilePathIndex))
+
+        Dim ColumnList As New List(Of String)
+
+        For Each col As DataColumn In DrawingLayer.LayerDataTable.Columns
+            ' Only numeric columns are offered, because each value is later converted with CDbl.
+            If (col.DataType = Type.GetType("System.Single")) Or
+                (col.DataType = Type.GetType("System.Double")) Or
+                (col.DataType = Type.GetType("System.Int32")) Then
+
+                ColumnList.Add(col.ColumnName)
+
+            End If
+        Next
+
+        ComboBoxDBFields.DataSource = ColumnList
+
+    End Sub
+
+    Private Function SummarizePointSHP(CurrPoly As GK_Polygon, SourceLayer As GK_DrawingLayer, SourceDBField As String) As Stats
+
+        Dim SummaryStats As New Stats
+        SummaryStats.IgnoreZeros = True
+
+        For Each CurrDrawing As GK_DrawingObject In SourceLayer
+
+            ' Only the first vertex is tested, so each drawing counts as a single point.
+            If CurrPoly.IsPointInPolygon(CurrDrawing.Vertices(0).X, CurrDrawing.Vertices(0).Y) Then
+                ' The drawing's Index is used as its row number in the layer data table.
+                Dim Val As Double = CDbl(SourceLayer.LayerDataTable.Rows.Item(CurrDrawing.Index).Item(SourceDBField))
+                SummaryStats.AddValue(Val, 1.0)
+            End If
+        Next
+
+        Return SummaryStats
+    End Function
+
+    Private Sub RadioButtonDrawing_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButtonDrawing.CheckedChanged
+        PanelDrawing.Visible = True
+        PanelRaster.Visible = False
+    End Sub
+
+    Private Sub RadioButtonRaster_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButtonRaster.CheckedChanged
+        PanelDrawing.Visible = False
+        PanelRaster.Visible = True
+    End Sub
+
+    Private Sub ComboBoxDBFields_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxDBFields.SelectedIndexChanged
+        Dim SelectedField = ComboBoxDBFields.Text
+
+
+        Dim prefix As String
+        ' The field name is cut to 8 characters the same way, and it replaces any prefix taken
+        ' from a raster.
+        If SelectedField.Length >= 8 Then
+            prefix = SelectedField.Substring(0, 8)
+        Else
+            prefix = SelectedField
+        End If
+
+
+        TextBoxPrefix.Text = prefix
+    End Sub
+
+End Class

@@ -1,0 +1,51 @@
+Partial Class UcNewDataTree
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsbRefresh As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbExplore As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolStripSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbCreateSHP As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents tsbNewFolder As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbNewSHP As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbUnlockTree As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SFD1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents ImageFileType As System.Windows.Forms.ImageList
+    Friend WithEvents FBD1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents ContextMenuMBRaster As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuUnloadMBRaster As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MBRasterBringToFront As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMBRasToFront As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMBRasToBack As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMBZoom2Layer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuExpBMP As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuExpJPG As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuExpTIF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ReProjectToThisUTMZoneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItem9 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMBRasterAttributes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBandSel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExtractCurrView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExtractFromTIF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRecycleMBRaster As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStripRaster As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents UnloadRasterMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZoomToThisLayerMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BringToFrontMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SendToBackMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Filt3x3ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Filt5x5ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MedianToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrimEndValsMenuItem11 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InsertNullValsMenuItem7 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CreateContoursMenuItem9 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PerformMathOperationToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ReProjectToNewUTMZoneToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DecimateToolStripMenuItem As ToolStripMenuItem
+End Class

@@ -1,0 +1,94 @@
+using System;
+using System.Runtime.InteropServices;
+
+namespace msclr.interop
+{
+	internal class NativeBuffer : context_node_base, IDisposable
+	{
+		unsafe private sbyte* _ptr;
+
+		~NativeBuffer()
+		{
+			this.Dispose(false);
+		}
+
+		private void DisposeManaged()
+		{
+			this.Release();
+		}
+
+		unsafe private void Release()
+		{
+			if (this._ptr != null)
+			{
+				Module1.DeleteArray((void*)this._ptr);
+			}
+		}
+
+		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
+		{
+			if (disposing)
+			{
+				this.DisposeManaged();
+			}
+			else
+			{
+				this.Release();
+			}
+		}
+
+		public void Dispose()
+		{
+			Dispose(true);
+			GC.SuppressFinalize(this);
+		}
+	}
+
+	internal class NativeUnicodeString : context_node_base, IDisposable
+	{
+		private IntPtr _ip;
+
+		unsafe public NativeUnicodeString(char** target, string source)
+		{
+			IntPtr ip = Marshal.StringToHGlobalUni(source);
+			this._ip = ip;
+			*target = (char*)this._ip.ToPointer();
+		}
+
+		~NativeUnicodeString()
+		{
+			this.Dispose(false);
+		}
+
+		private void DisposeManaged()
+		{
+			this.Release();
+		}
+
+		private void Release()
+		{
+			if (this._ip != IntPtr.Zero)
+			{
+				Marshal.FreeHGlobal(this._ip);
+			}
+		}
+
+		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
+		{
+			if (disposing)
+			{
+				this.DisposeManaged();
+			}
+			else
+			{
+				this.Release();
+			}
+		}
+
+		public void Dispose()
+		{
+			Dispose(true);
+			GC.SuppressFinalize(this);
+		}
+	}
+}
