@@ -43,11 +43,12 @@ Public NotInheritable Class GdalHelper
                 ' PATH entries.
                 Environment.SetEnvironmentVariable(
                     "PATH",
-                    path & ";" & env)
+                    path & IO.Path.PathSeparator & env)
             End If
             ' Set before AllRegister, which loads plugin drivers from this folder.
             Gdal.SetConfigOption("GDAL_DRIVER_PATH", IO.Path.Combine(path, "gdal", "plugins"))
-            Gdal.SetConfigOption("GDAL_DATA", IO.Path.Combine(path, "gdal-data"))
+            ' Where the folder holds no gdal-data, GDAL's data comes from the system's (Debian's gdal-data).
+            Gdal.SetConfigOption("GDAL_DATA", If(Directory.Exists(IO.Path.Combine(path, "gdal-data")), IO.Path.Combine(path, "gdal-data"), "/usr/share/gdal"))
             Gdal.AllRegister()
         Catch ex As Exception
             ' just throw the exception, to provide more info

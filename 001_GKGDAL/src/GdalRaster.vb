@@ -434,6 +434,8 @@ Public Class GdalRaster
 
         ds.FlushCache()
 
+        ' The band's data type is kept before closing: closing the dataset frees band1 too.
+        Dim band1DataType As DataType = band1.DataType
         ds.Dispose()
 
         ' The source is deleted before the new file exists; if the delete fails the method stops
@@ -450,7 +452,7 @@ Public Class GdalRaster
         End If
 
         Dim driver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(name)))
-        Dim ds2 As Dataset = driver.Create(name, newxSizeOrig, newySizeOrig, 1, band1.DataType, New String() {})
+        Dim ds2 As Dataset = driver.Create(name, newxSizeOrig, newySizeOrig, 1, band1DataType, New String() {})
         Dim b1 As Band = ds2.GetRasterBand(1)
         Dim rasterAffine() As Double
         ' The new origin is the padded top-left corner; cell size and rotation are copied from the
@@ -461,7 +463,7 @@ Public Class GdalRaster
         Dim handle As GCHandle = GCHandle.Alloc(newraster, GCHandleType.Pinned)
         Try
             Dim ptr As IntPtr = handle.AddrOfPinnedObject()
-            b1.WriteRaster(0, 0, newxSizeOrig, newySizeOrig, ptr, newxSizeOrig, newySizeOrig, band1.DataType, 0, 0)
+            b1.WriteRaster(0, 0, newxSizeOrig, newySizeOrig, ptr, newxSizeOrig, newySizeOrig, band1DataType, 0, 0)
         Finally
             If handle.IsAllocated Then
                 handle.Free()
@@ -852,9 +854,9 @@ Public Class GdalRaster
 
                 bandR.ReadRaster(0, 0, width, height, Scan0, width, height,
                                  dType, Pix, stride)
-                bandG.ReadRaster(0, 0, width, height, New System.IntPtr(Scan0.ToInt32 + 2), width, height,
+                bandG.ReadRaster(0, 0, width, height, IntPtr.Add(Scan0, 2), width, height,
                                  dType, Pix, stride)
-                bandB.ReadRaster(0, 0, width, height, New System.IntPtr(Scan0.ToInt32 + 4), width, height,
+                bandB.ReadRaster(0, 0, width, height, IntPtr.Add(Scan0, 4), width, height,
                                  dType, Pix, stride)
             Finally
                 bm.UnlockBits(bmdata)
@@ -880,9 +882,9 @@ Public Class GdalRaster
                 ' bandMap(0) byte 2. In Format24bppRgb memory the byte order is blue, green, red.
                 bandR.ReadRaster(0, 0, width, height, Scan0, width, height,
                                  dType, Pix, stride)
-                bandG.ReadRaster(0, 0, width, height, New System.IntPtr(Scan0.ToInt32 + 1), width, height,
+                bandG.ReadRaster(0, 0, width, height, IntPtr.Add(Scan0, 1), width, height,
                                  dType, Pix, stride)
-                bandB.ReadRaster(0, 0, width, height, New System.IntPtr(Scan0.ToInt32 + 2), width, height,
+                bandB.ReadRaster(0, 0, width, height, IntPtr.Add(Scan0, 2), width, height,
                                  dType, Pix, stride)
             Finally
                 bm.UnlockBits(bmdata)

@@ -1,0 +1,131 @@
+Imports System.IO
+Imports System.Drawing.Imaging
+Imports Xunit
+Imports GKCompressedImage
+
+''' <summary>
+''' The Extractor over small JPEG 2000 files made by gdal_translate: 16 x 16 pixels of 2 units from (1000, 2000),
+''' each quarter one colour per band.
+''' </summary>
+Public Class ExtractorTests
+    Implements IDisposable
+
+    ' Band values (1 to 4) of the upper left, upper right, lower left and lower right quarter.
+    Private Shared ReadOnly BandValues As Integer()() = {
+        New Integer() {200, 10, 40, 120},
+        New Integer() {30, 220, 70, 160},
+        New Integer() {60, 90, 250, 20},
+        New Integer() {250, 5, 100, 180}}
+
+    Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "ExtractorTests_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(TempFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(TempFolder, True)
+    End Sub
+
+    ' Writes the bands as raw bytes with an ESRI .hdr and has gdal_translate make a lossless JPEG 2000 of them.
+    Private Function MakeJP2(ByVal BandCount As Integer) As String
+        Dim RawFile As String = Path.Combine(TempFolder, "img" & BandCount & ".bsq")
+        Dim JP2File As String = Path.ChangeExtension(RawFile, ".jp2")
+        Dim Data As New List(Of Byte)
+        For Band As Integer = 0 To BandCount - 1
+            For Row As Integer = 0 To 15
+                For Col As Integer = 0 To 15
+                    Data.Add(CByte(BandValues(Band)(If(Row >= 8, 2, 0) + If(Col >= 8, 1, 0))))
+                Next
+            Next
+        Next
+        File.WriteAllBytes(RawFile, Data.ToArray())
+        File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "NROWS 16" & vbLf & "NCOLS 16" & vbLf & "NBANDS " & BandCount & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        Dim Info As New ProcessStartInfo("gdal_translate", "-q -of JP2OpenJPEG -co REVERSIBLE=YES -co QUALITY=100 -a_ullr 1000 2000 1032 1968 """ & RawFile & """ """ & JP2File & """")
+        Info.UseShellExecute = False
+        Using P As Process = Process.Start(Info)
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+        Return JP2File
+    End Function
+
+    Private Shared Function QuarterColor(ByVal Quarter As Integer, ByVal R As Integer, ByVal G As Integer, ByVal B As Integer) As Color
+        Return Color.FromArgb(BandValues(R - 1)(Quarter), BandValues(G - 1)(Quarter), BandValues(B - 1)(Quarter))
+    End Function
+
+    Private Shared Sub AssertPixel(ByVal Expected As Color, ByVal Bmp As Bitmap, ByVal X As Integer, ByVal Y As Integer)
+        Assert.Equal(Expected.ToArgb(), Bmp.GetPixel(X, Y).ToArgb())
+    End Sub
+
+    <Theory>
+    <InlineData(3)>
+    <InlineData(4)>
+    Public Sub ExtractsWholeImageAndQuarterAtMagnification(ByVal BandCount As Integer)
+        Using Ext As New Extractor
+            Ext.OpenJP2(MakeJP2(BandCount))
+            Assert.Equal(BandCount, Ext.BandsCount)
+            Assert.Equal(16.0, Ext.Width)
+            Assert.Equal(16.0, Ext.Height)
+            Assert.Equal(1000.0, Ext.XUL)
+            Assert.Equal(2000.0, Ext.YUL)
+            Assert.Equal(2.0, Ext.XRes)
+            Assert.Equal(-2.0, Ext.YRes)
+            For Each Mag As Double In {1.0, 0.5}
+                Dim Size As Integer = CInt(16 * Mag)
+                ' The whole image: each quarter keeps its colour.
+                Ext.Extract(1000, 2000, 1032, 1968, Mag)
+                Assert.Equal(New Size(Size, Size), Ext.Bitmap.Size)
+                AssertPixel(QuarterColor(0, 1, 2, 3), Ext.Bitmap, Size \ 4, Size \ 4)
+                AssertPixel(QuarterColor(1, 1, 2, 3), Ext.Bitmap, Size * 3 \ 4, Size \ 4)
+                AssertPixel(QuarterColor(3, 1, 2, 3), Ext.Bitmap, Size * 3 \ 4, Size * 3 \ 4)
+                ' The lower right quarter alone.
+                Ext.Extract(1016, 1984, 1032, 1968, Mag)
+                Assert.Equal(New Size(Size \ 2, Size \ 2), Ext.Bitmap.Size)
+                AssertPixel(QuarterColor(3, 1, 2, 3), Ext.Bitmap, Size \ 4, Size \ 4)
+            Next
+            Ext.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NIRRedShowsBand4AsRed()
+        Using Ext As New Extractor
+            Ext.OpenJP2(MakeJP2(4))
+            Ext.DisplayType = DisplayTypeEnum.NIRRed
+            Ext.Extract(1000, 2000, 1032, 1968, 1)
+            AssertPixel(QuarterColor(0, 4, 2, 3), Ext.Bitmap, 4, 4)
+            AssertPixel(QuarterColor(2, 4, 2, 3), Ext.Bitmap, 4, 12)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AreaBeyondImageStaysBlack()
+        ' A map view wider than the image: 8 units (4 pixels) left of it and above it.
+        Using Ext As New Extractor
+            Ext.OpenJP2(MakeJP2(3))
+            Ext.Extract(992, 2008, 1032, 1968, 1)
+            Assert.Equal(New Size(20, 20), Ext.Bitmap.Size)
+            AssertPixel(Color.Black, Ext.Bitmap, 2, 2)
+            AssertPixel(QuarterColor(0, 1, 2, 3), Ext.Bitmap, 6, 6)
+            AssertPixel(QuarterColor(3, 1, 2, 3), Ext.Bitmap, 16, 16)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningSIDFileRaisesExtractorError()
+        Dim SIDFile As String = Path.Combine(TempFolder, "img.sid")
+        File.WriteAllBytes(SIDFile, New Byte() {&H6D, &H73, &H69, &H64, 0, 0, 0, 0})
+        Using Ext As New Extractor
+            Dim Ex = Assert.Throws(Of ExtractorErrorsException)(Sub() Ext.OpenSID(SIDFile))
+            Assert.Contains(".sid", Ex.Message)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningMissingFileRaisesExtractorError()
+        Using Ext As New Extractor
+            Assert.Throws(Of ExtractorErrorsException)(Sub() Ext.OpenJP2(Path.Combine(TempFolder, "missing.jp2")))
+        End Using
+    End Sub
+End Class
