@@ -41,7 +41,7 @@ Public Module CommonFunctions
     Public TempString As String
     Public TempPtOffsetData As PointOffSetData
     Public mUTMZone As Integer
-    Public FieldInfoDoc As Reflection.FieldInfo
+    Public FieldInfoDoc As FieldInfo
     Public mField As String
     Public mDefaultUnitsNewLayer As String = "Feet" 'new layers will be created with these units by default
     Public mDefColorTable As String = "Rainbow.COL_TAB"
@@ -375,7 +375,7 @@ Public Module CommonFunctions
             gcbearing = (3 - Math.Sin(Lat1)) * PI / 2
         Else
             ' Modcrs folds the raw angle into (0, 2*pi].
-            Return Modcrs(Atn2(Math.Sin(Lon1 - Lon2) * Math.Cos(Lat2), Math.Cos(Lat1) * Math.Sin(Lat2) - Math.Sin(Lat1) * Math.Cos(Lat2) * Math.Cos(Lon1 - Lon2)))
+            Return Modcrs(ATan2(Math.Sin(Lon1 - Lon2) * Math.Cos(Lat2), Math.Cos(Lat1) * Math.Sin(Lat2) - Math.Sin(Lat1) * Math.Cos(Lat2) * Math.Cos(Lon1 - Lon2)))
         End If
     End Function
 
@@ -386,7 +386,7 @@ Public Module CommonFunctions
 
     Private Function gcdirectlon(ByRef Lat1 As Double, ByRef Lon1 As Double, ByRef d As Double, ByRef Tc As Double) As Double
         Dim Lat2 As Double = gcdirectlat(Lat1, Lon1, d, Tc)
-        Dim Dlon As Double = Atn2(Math.Sin(Tc) * Math.Sin(d) * Math.Cos(Lat1), Math.Cos(d) - Math.Sin(Lat1) * Math.Sin(Lat2))
+        Dim Dlon As Double = ATan2(Math.Sin(Tc) * Math.Sin(d) * Math.Cos(Lat1), Math.Cos(d) - Math.Sin(Lat1) * Math.Sin(Lat2))
         Return Modlon(Lon1 - Dlon)
     End Function
 
@@ -566,16 +566,66 @@ Public Module CommonFunctions
     End Function
 
     Private Function vtolat(ByRef v() As Double) As Double
-        Return Atn2(v(3), Math.Sqrt(v(1) ^ 2 + v(2) ^ 2))
+        Return ATan2(v(3), Math.Sqrt(v(1) ^ 2 + v(2) ^ 2))
     End Function
 
     Private Function vtolon(ByRef v() As Double) As Double
-        Return Atn2(-v(2), v(1))
+        Return ATan2(-v(2), v(1))
     End Function
 
     Private Function vf(ByRef v() As Double) As Double
-        Return Atn2(-v(2), v(1))
+        Return ATan2(-v(2), v(1))
     End Function
+
+    ''' <summary>
+    ''' True when the pair lies in the range of geographic degrees (latitude within 90, longitude
+    ''' within 180 of zero); projected coordinates (UTM, feet) fall outside it.
+    ''' </summary>
+    Public Function IsLatLon(ByVal Latitude As Double, ByVal Longitude As Double) As Boolean
+        Return Math.Abs(Latitude) <= 90 And Math.Abs(Longitude) <= 180
+    End Function
+
+    ''' <summary>
+    ''' Bearing in degrees (0 to 360, clockwise from the +Y axis) from point 0 to point 1 on a plane
+    ''' grid. Equal points give 0.
+    ''' </summary>
+    Public Function CalcBearingGridCoord(ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double) As Double
+        If x0 = x1 And y0 = y1 Then Return 0
+        Dim Bearing As Double = Math.Atan2(x1 - x0, y1 - y0) * 180 / PI
+        If Bearing < 0 Then Bearing += 360
+        Return Bearing
+    End Function
+
+    ''' <summary>
+    ''' Bearing in degrees from north (clockwise) from point 1 to point 2 in UTM (easting X, northing Y).
+    ''' </summary>
+    Public Function CalcBearingUTMCoord(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double
+        Return CalcBearingGridCoord(x1, y1, x2, y2)
+    End Function
+
+    ''' <summary>
+    ''' Point at Distance (grid units) from StartY, StartX in the direction Heading + OffsetAngle
+    ''' (degrees, clockwise from +Y, as CalcBearingGridCoord gives). Y comes before X.
+    ''' </summary>
+    Public Sub CalcOffsetPosGrid(ByVal StartY As Double, ByVal StartX As Double, ByVal Distance As Double, ByVal OffsetAngle As Double, ByVal Heading As Double, ByRef OutY As Double, ByRef OutX As Double)
+        Dim Rads As Double = (Heading + OffsetAngle) / 180 * PI
+        OutX = StartX + Math.Sin(Rads) * Distance
+        OutY = StartY + Math.Cos(Rads) * Distance
+    End Sub
+
+    ''' <summary>
+    ''' Point OffsetFeet (US survey feet) from a UTM position in metres, in the direction Bearing +
+    ''' OffsetBearing (degrees from north; 90 is to the right of the heading).
+    ''' </summary>
+    Public Sub CalcOffsetPosUTM(ByVal StartNorth As Double, StartEast As Double, ByVal OffsetFeet As Double, ByVal OffsetBearing As Double, ByVal Bearing As Double, ByRef OutNorth As Double, ByRef OutEast As Double)
+        Bearing = Bearing + 90 + OffsetBearing
+        If Bearing > 360 Then Bearing = Bearing - 360
+        Dim RadFromVehCtr As Double
+        Dim OffsetRads As Double = Bearing / 180 * Math.PI
+        RadFromVehCtr = CDbl(UOMConvert.ConvertLinear(OffsetFeet, UOM.LinearMeasureUnit.US_SurveyFoot, UOM.LinearMeasureUnit.Meter))
+        OutNorth = StartNorth + (Math.Sin(OffsetRads) * RadFromVehCtr)
+        OutEast = StartEast - (Math.Cos(OffsetRads) * RadFromVehCtr)
+    End Sub
 
     Public Sub CalcOffsetPosLatLon(ByVal StartPointX As Double, ByVal StartPointY As Double, ByVal DistanceIn As Double, ByVal BearingIn As Double, ByRef OutLat As Double, ByRef OutLon As Double)
         ' StartPointX is longitude and StartPointY latitude in degrees. DistanceIn is in feet and
@@ -1868,8 +1918,23 @@ Public Module CommonFunctions
         End Enum
 
 
-        ' Playsound API function         
-        Declare Function PlaySound Lib "winmm.dll" Alias "PlaySoundA" (ByVal szSound As String, ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
+        ' Playsound API function, managed (winmm is not there under Mono): a .wav file through
+        ' SoundPlayer, the default beep when the file is missing. Returns 0 when nothing played.
+        Private Shared Function PlaySound(ByVal szSound As String, ByVal hMod As IntPtr, ByVal fdwSound As Integer) As Integer
+            Try
+                If (fdwSound And Flags.SND_FILENAME) <> 0 AndAlso System.IO.File.Exists(szSound) Then
+                    Dim Player As New System.Media.SoundPlayer(szSound)
+                    If (fdwSound And Flags.SND_ASYNC) <> 0 Then Player.Play() Else Player.PlaySync()
+                ElseIf (fdwSound And Flags.SND_NODEFAULT) = 0 Then
+                    System.Media.SystemSounds.Beep.Play()
+                Else
+                    Return 0
+                End If
+                Return 1
+            Catch ex As Exception
+                Return 0
+            End Try
+        End Function
 
         ' Byte array containing the wav file         
         Dim m_soundBytes() As Byte

@@ -29,10 +29,11 @@ Public Class DataAccWrapper
     Private FileDir As String
     Private SelString As String = ""
 
-    <DllImport("kernel32.dll", SetLastError:=True, CharSet:=CharSet.Auto)> _
+    ' kernel32 is not there under Mono: WinAPI's managed GetShortPathName does the job.
     Public Shared Function GetShortPathName(ByVal lpszLongPath As String, _
         ByVal lpszShortPath As System.Text.StringBuilder, _
         ByVal cchBuffer As Integer) As Integer
+        Return WinAPI.GetShortPathName(lpszLongPath, lpszShortPath, cchBuffer)
     End Function
 
     ''' <summary>

@@ -370,8 +370,8 @@ Public Class DialogCreateNewSHP
         Dim shpPath As String
         Dim FI As FileInfo
         Dim VA As DrawingAttributes
-        Dim lFillColor As Integer
-        Dim lLnColor As Integer
+        Dim lFillColor As Structures.RGBQuad
+        Dim lLnColor As Structures.RGBQuad
         Dim llnWidth As Integer
 
         If txtNewLayerName.Text = "" Then

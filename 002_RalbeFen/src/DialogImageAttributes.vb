@@ -104,10 +104,11 @@ Public Class DialogImageAttributes
 
             ' If the prompt is cancelled, PCSType stays 0 and the zone number alone is passed.
             If _RasterLayer.PCSType = 0 Then
-                Dim f1 As New DialogGetUTMZone
+                Dim f1 As New DialogInputBox
+                f1.SetCaptions("Enter the UTM Zone of the Image", "UTM Zone", mUTMZone.ToString, True, False)
                 If f1.ShowDialog = DialogResult.OK Then
                     _RasterLayer.PCSType = 32600
-                    _RasterLayer.ImgUTMZone = f1.SelectedUTMZone
+                    _RasterLayer.ImgUTMZone = Convert.ToInt32(f1.Value)
                 End If
             End If
 

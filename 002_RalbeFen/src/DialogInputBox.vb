@@ -15,7 +15,7 @@ Public Class DialogInputBox
         ' Hide rather than Close, so the caller can still read Value afterwards.
         Me.Hide()
     End Sub
-    Private Sub txtOut_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtOut_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtOut.KeyPress
         If NumOnly Then
             NumbersOnly(txtOut, e)
         End If

@@ -209,4 +209,117 @@ Public Class DialogSummarizeLayer
         TextBoxPrefix.Text = prefix
     End Sub
 
+    ''' <summary>
+    ''' Summarises the picked field of the picked point layer under each polygon of SrcGeoLayer,
+    ''' through SummarizePointSHP, into the prefix's CNT, MIN, AVG and MAX columns.
+    ''' </summary>
+    Private Sub SummarizeDrawingLayer()
+        If ComboBoxDrawings.Text = "" Or ComboBoxDBFields.Text = "" Then
+            MessageBox.Show("Select a Layer and a Field to Summarize.")
+            Exit Sub
+        End If
+        Dim SourcePath As String = ""
+        For Each DrawingPath As String In _DrawingList
+            If DrawingPath.EndsWith(ComboBoxDrawings.Text) Then
+                SourcePath = DrawingPath
+                Exit For
+            End If
+        Next
+        Dim SourceLayer As GK_DrawingLayer = SrcMap.GetAccessToDrawing(SourcePath)
+        If SourceLayer Is Nothing Then Exit Sub
+        Dim SourceDBField As String = ComboBoxDBFields.Text
+
+        Dim Polys As List(Of GK_Polygon) = GetSourcePolygons()
+        For i As Integer = 0 To Polys.Count - 1
+            ShowProgress("Summarizing " & IO.Path.GetFileName(SourcePath), i, Polys.Count)
+            WriteStats(Polys(i), SummarizePointSHP(Polys(i), SourceLayer, SourceDBField))
+        Next
+        FinishSummary()
+    End Sub
+
+    ''' <summary>
+    ''' Summarises the cells of the picked raster whose centres fall inside each polygon of
+    ''' SrcGeoLayer. No-data cells (1.70141E+38) and, as for points, zero cells are left out.
+    ''' </summary>
+    Private Sub SummarizeRasterLayer()
+        If ComboBoxRasters.SelectedIndex < 0 Then
+            MessageBox.Show("Select a Raster to Summarize.")
+            Exit Sub
+        End If
+        Dim RasterFilePath As String = _RasterList(ComboBoxRasters.SelectedIndex)
+        Dim Ras As GK_RasterLayer = _SrcMap.GetAccessToRaster(RasterFilePath)
+        If Ras Is Nothing OrElse Ras.RasterVals Is Nothing Then Exit Sub
+        Dim Vals(,) As Single = Ras.RasterVals
+
+        Dim Polys As List(Of GK_Polygon) = GetSourcePolygons()
+        For i As Integer = 0 To Polys.Count - 1
+            ShowProgress("Summarizing " & IO.Path.GetFileName(RasterFilePath), i, Polys.Count)
+            Dim Poly As GK_Polygon = Polys(i)
+            Dim SummaryStats As New Stats
+            SummaryStats.IgnoreZeros = True
+            ' Only the columns and lines under the polygon's bounds are visited.
+            Dim FirstCol As Integer = Math.Max(0, CInt(Math.Floor((Poly.UpperLeftX - Ras.UpperLeftX) / Ras.XResolution)))
+            Dim LastCol As Integer = Math.Min(Vals.GetUpperBound(0), CInt(Math.Floor((Poly.LowerRightX - Ras.UpperLeftX) / Ras.XResolution)))
+            Dim FirstLine As Integer = Math.Max(0, CInt(Math.Floor((Ras.UpperLeftY - Poly.UpperLeftY) / Ras.YResolution)))
+            Dim LastLine As Integer = Math.Min(Vals.GetUpperBound(1), CInt(Math.Floor((Ras.UpperLeftY - Poly.LowerRightY) / Ras.YResolution)))
+            For Col As Integer = FirstCol To LastCol
+                Dim X As Double = Ras.UpperLeftX + (Col + 0.5) * Ras.XResolution
+                For Line As Integer = FirstLine To LastLine
+                    Dim Y As Double = Ras.UpperLeftY - (Line + 0.5) * Ras.YResolution
+                    If Vals(Col, Line) <> 1.70141E+38F AndAlso Poly.IsPointInPolygon(X, Y) Then
+                        SummaryStats.AddValue(Vals(Col, Line), 1.0)
+                    End If
+                Next
+            Next
+            WriteStats(Poly, SummaryStats)
+        Next
+        FinishSummary()
+    End Sub
+
+    Private Function GetSourcePolygons() As List(Of GK_Polygon)
+        Dim Polys As New List(Of GK_Polygon)
+        For Each CurrDrawing As GK_DrawingObject In _SrcGeoLayer
+            Dim Poly As GK_Polygon = TryCast(CurrDrawing, GK_Polygon)
+            If Poly IsNot Nothing Then
+                Poly.CalcDrawingObjectExtents()
+                Polys.Add(Poly)
+            End If
+        Next
+        Return Polys
+    End Function
+
+    ''' <summary>
+    ''' Writes the ticked statistics to the polygon's row (its Index, as SummarizePointSHP reads
+    ''' rows), adding each output column on first use. Every value is added with a weight of 1, so
+    ''' Area is the count; a polygon with no values gets 0 in each column.
+    ''' </summary>
+    Private Sub WriteStats(ByVal Poly As GK_Polygon, ByVal SummaryStats As Stats)
+        Dim DT As DataTable = _SrcGeoLayer.LayerDataTable
+        Dim Prefix As String = TextBoxPrefix.Text
+        Dim Row As DataRow = DT.Rows(Poly.Index)
+        Dim HasVals As Boolean = SummaryStats.Area > 0
+        If CheckBoxCount.Checked Then SetValue(DT, Row, Prefix & "CNT", SummaryStats.Area)
+        If CheckBoxMin.Checked Then SetValue(DT, Row, Prefix & "MIN", If(HasVals, SummaryStats.MinimumValue, 0))
+        If CheckBoxMean.Checked Then SetValue(DT, Row, Prefix & "AVG", If(HasVals, SummaryStats.Mean, 0))
+        If CheckBoxMax.Checked Then SetValue(DT, Row, Prefix & "MAX", If(HasVals, SummaryStats.MaximumValue, 0))
+    End Sub
+
+    Private Sub SetValue(ByVal DT As DataTable, ByVal Row As DataRow, ByVal ColumnName As String, ByVal Value As Double)
+        If Not DT.Columns.Contains(ColumnName) Then DT.Columns.Add(ColumnName, GetType(Double))
+        Row.Item(ColumnName) = Math.Round(Value, 4)
+    End Sub
+
+    Private Sub ShowProgress(ByVal Task As String, ByVal Done As Integer, ByVal Total As Integer)
+        LabelProgress.Text = Task
+        ProgressBar1.Value = CInt(100 * Done / Math.Max(1, Total))
+        Application.DoEvents()
+    End Sub
+
+    Private Sub FinishSummary()
+        ProgressBar1.Value = 100
+        _SrcGeoLayer.IsDirty = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
 End Class

@@ -135,7 +135,7 @@ Imports NetTopologySuite
     ''' </summary>
     Public ReadOnly Property IsReadOnly As Boolean
         Get
-            Dim FInfo As New IO.FileInfo(Me._LayerName)
+            Dim FInfo As New System.IO.FileInfo(Me._LayerName)
 
             Return FInfo.IsReadOnly
         End Get
@@ -780,5 +780,14 @@ Imports NetTopologySuite
             Return False
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' True when the layer's bounds overlap the view of DrawParams. A layer whose bounds were never
+    ''' set is left to its objects' own test.
+    ''' </summary>
+    Public Function IsInViewPort(ByVal DrawParams As drawParameters) As Boolean
+        If _UpperLeftX = System.Double.MaxValue Then Return True
+        Return Not (_LowerRightX < DrawParams.grScaleLeft Or _UpperLeftX > DrawParams.grScaleRight Or _UpperLeftY < DrawParams.grScaleBottom Or _LowerRightY > DrawParams.grScaleTop)
     End Function
 End Class

@@ -415,5 +415,20 @@ Imports BruTile
         End Set
     End Property
 
-
+    ''' <summary>
+    ''' True when the box around the object's vertices overlaps the view of DrawParams. The box is
+    ''' taken from the vertices on each call, since edits do not refresh the stored bounds. An object
+    ''' without vertices is left to its Draw.
+    ''' </summary>
+    Public Function IsInViewPort(ByVal DrawParams As drawParameters) As Boolean
+        Dim V As Structures.PointZ() = Me.Vertices
+        If V Is Nothing OrElse V.Length = 0 Then Return True
+        Dim MinX As Double = Double.MaxValue, MaxX As Double = Double.MinValue
+        Dim MinY As Double = Double.MaxValue, MaxY As Double = Double.MinValue
+        For I As Integer = 0 To V.Length - 1
+            MinX = Math.Min(MinX, V(I).X) : MaxX = Math.Max(MaxX, V(I).X)
+            MinY = Math.Min(MinY, V(I).Y) : MaxY = Math.Max(MaxY, V(I).Y)
+        Next
+        Return Not (MaxX < DrawParams.grScaleLeft Or MinX > DrawParams.grScaleRight Or MaxY < DrawParams.grScaleBottom Or MinY > DrawParams.grScaleTop)
+    End Function
 End Class

@@ -195,6 +195,7 @@ Public Module Structures
     ''' </summary>
     <Serializable()>
     Public Enum LayerSource
+        Unknown = 0 ' not set yet; AddDrawingLayer treats it as a shapefile
         Directory = 1
         TXTFile = 2
         SHPFile = 3
@@ -230,6 +231,26 @@ Public Module Structures
         TIFFloatSurface = 33
         PFR_LOG = 34
         WMSLayer = 35
+        WMS = WMSLayer
+        MBRasterFile = JPGFile
+        GeoTiff = BMPFile
+        GKImagePack = MB_BMPFile
+        ImageFile = Surfer6Grid
+        ExistingImage = Surfer7Grid
+        ImageChip = ESRI_ASC_GRID
+        FolderOfImagePacks = ESRIFLT
+        SqlLaquila = ARXFile
+        CompressedDBImage = ECWFile
+        AvailableMarker = JPEG2000
+        StructureMap = MAPINFOMidMif
+        GridMap = MAPINFOTab
+        UserDefinedLine = DBFFile
+        CreepingLine = CSVFile
+        YieldSites = YieldFile
+        LocalHost = TIFFile
+        ArcViewRaster = MB_TIFFile
+        IdrisiFile = SIDFile
+        Folder = Directory
     End Enum
 
     <Serializable()>
@@ -271,6 +292,14 @@ Public Module Structures
         PolyLineZ = 13
         PolygonZ = 15
         NotRestricted = 6 ' used for clipping purposes, this can be either lines or polylines.
+        ' The other shapefile shape types keep their shapefile numbers; Unknown and Tin are not shapefile types.
+        MultiPoint = 8
+        PointM = 21
+        PolyLineM = 23
+        PolygonM = 25
+        MultiPatch = 31
+        Unknown = -1
+        Tin = -2
     End Enum
 
     <Serializable()> _

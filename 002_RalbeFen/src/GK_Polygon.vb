@@ -418,5 +418,20 @@
 
     End Sub
 
-
+    ''' <summary>
+    ''' Even-odd ray test of the point against the polygon's vertices (map coordinates). The ring is
+    ''' closed from the last vertex back to the first.
+    ''' </summary>
+    Private Function Contains(ByVal Pt As Structures.PointZ) As Boolean
+        Dim V As Structures.PointZ() = MyBase.Vertices
+        Dim Inside As Boolean = False
+        If V Is Nothing Then Return False
+        Dim J As Integer = V.Length - 1
+        For I As Integer = 0 To V.Length - 1
+            If ((V(I).Y > Pt.Y) <> (V(J).Y > Pt.Y)) AndAlso
+               (Pt.X < (V(J).X - V(I).X) * (Pt.Y - V(I).Y) / (V(J).Y - V(I).Y) + V(I).X) Then Inside = Not Inside
+            J = I
+        Next
+        Return Inside
+    End Function
 End Class

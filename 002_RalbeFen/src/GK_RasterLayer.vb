@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.IO
 Imports System.Drawing
 Imports System.Drawing.Imaging
-Imports System.Drawing.Bitmap
 Imports GKCompressedImage
 Imports RalbeFen.Structures
 Imports System.Runtime.InteropServices
@@ -862,7 +861,7 @@ Partial Public Class GK_RasterLayer
                 Dim wfn As String = wf.GetWorldFileName(NewFileName)
                 ' From here on the layer refers to the new file.
                 Me.LayerName = NewFileName
-                wf.CreateWorldFile24(wfn, Me.mUpperLeftY, Me.mUpperLeftX, Me.mxResolution, Me.myResolution, BandOrdert, BandDatat)
+                wf.CreateWorldFile24(wfn, Me.mUpperLeftY, Me.mUpperLeftX, Me.mxResolution, Me.myResolution, BandOrdert, BandDatat, False, mInterp, Me.BrightnessAdjust)
             Case Else
 
         End Select
@@ -2991,4 +2990,213 @@ Partial Public Class GK_RasterLayer
 #End Region
 
 
+    ''' <summary>
+    ''' Last column inside the extent, counted from MinX. An extent reaching right of the raster
+    ''' gives the full width.
+    ''' </summary>
+    Private Function GetEndColumn(ByVal raster As GK_RasterLayer, ByVal extent As Extents) As Integer
+        If extent.MaxX > raster.MaxX Then
+            Return raster.RasterWidth
+        Else
+            Return CInt(Math.Ceiling((extent.MaxX - raster.MinX) / raster.XResolution))
+        End If
+    End Function
+
+    ''' <summary>
+    ''' First row inside the extent, counted downward from MaxY. An extent starting above the raster
+    ''' gives 0.
+    ''' </summary>
+    Private Function GetStartRow(ByVal raster As GK_RasterLayer, ByVal extent As Extents) As Integer
+        If extent.MaxY > raster.MaxY Then
+            Return 0
+        Else
+            Return CInt(Math.Floor((raster.MaxY - extent.MaxY) / raster.YResolution))
+        End If
+    End Function
+
+    ''' <summary>
+    ''' World points from (x0, y0) to (x1, y1), both ends included, spaced at most one cell apart
+    ''' (XRes across, YRes up and down).
+    ''' </summary>
+    Private Function MyLineDDA(ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double, ByVal XRes As Double, ByVal YRes As Double) As CommonFunctions.PointD()
+        Dim Steps As Integer = CInt(Math.Ceiling(Math.Max(Math.Abs(x1 - x0) / XRes, Math.Abs(y1 - y0) / YRes)))
+        If Steps < 1 Then Steps = 1
+        Dim Pts(Steps) As CommonFunctions.PointD
+        For I As Integer = 0 To Steps
+            Pts(I).X = x0 + (x1 - x0) * I / Steps
+            Pts(I).Y = y0 + (y1 - y0) * I / Steps
+        Next
+        Return Pts
+    End Function
+
+    ''' <summary>
+    ''' Decodes the part of a JPEG 2000 image that the view shows, at about screen resolution. The
+    ''' bitmap covers the whole view, so destRect becomes the view and SubDestRect the bitmap.
+    ''' </summary>
+    Private Function DrawJP2Bitmap(ByVal DrawParam As drawParameters, ByRef destRect As Rectangle, ByRef SubDestRect As Rectangle) As Bitmap
+        Return DrawCompressedBitmap(True, DrawParam, destRect, SubDestRect)
+    End Function
+
+    ''' <summary>
+    ''' As DrawJP2Bitmap, for a MrSID image.
+    ''' </summary>
+    Private Function DrawSIDBitmap(ByVal DrawParam As drawParameters, ByRef destRect As Rectangle, ByRef SubDestRect As Rectangle) As Bitmap
+        Return DrawCompressedBitmap(False, DrawParam, destRect, SubDestRect)
+    End Function
+
+    'Decoder run shared by DrawJP2Bitmap and DrawSIDBitmap; Nothing when the view can't be decoded
+    Private Function DrawCompressedBitmap(ByVal IsJP2 As Boolean, ByVal DrawParam As drawParameters, ByRef destRect As Rectangle, ByRef SubDestRect As Rectangle) As Bitmap
+        Dim Ext As New GKCompressedImage.Extractor
+        Try
+            If IsJP2 Then Ext.OpenJP2(mLayerName) Else Ext.OpenSID(mLayerName)
+            If mBandOrder IsNot Nothing AndAlso mBandOrder.Length > 2 Then
+                Ext.Bands.Red = mBandOrder(0)
+                Ext.Bands.Green = mBandOrder(1)
+                Ext.Bands.Blue = mBandOrder(2)
+            End If
+            Ext.DisplayType = _SIDJP2Display
+            Dim Mag As Double = DrawParam.DestGraphicsWidth * Math.Abs(Ext.XRes) / DrawParam.grScaleWidth
+            Mag = Math.Max(Ext.MinMagnification, Math.Min(Ext.MaxMagnification, Mag))
+            Ext.Extract(DrawParam.grScaleLeft, DrawParam.grScaleTop, DrawParam.grScaleRight, DrawParam.grScaleBottom, Mag)
+            Dim ViewBitmap As Bitmap = Ext.Bitmap
+            destRect = New Rectangle(0, 0, DrawParam.DestGraphicsWidth, DrawParam.DestGraphicsHeight)
+            SubDestRect = New Rectangle(0, 0, ViewBitmap.Width, ViewBitmap.Height)
+            Return ViewBitmap
+        Catch ex As GKCompressedImage.ExtractorErrorsException
+            Return Nothing
+        Finally
+            Ext.Close()
+        End Try
+    End Function
+
+
+    ''' <summary>
+    ''' Cuts the layer down to the box around its cells that hold data. A null cell is 1.70141E+38
+    ''' in RasterVals; without RasterVals it is palette index 255 in an 8 bit image, or black in an
+    ''' RGB image (the colour key of each). Bounds, size and bitmap follow the cut.
+    ''' </summary>
+    Public Sub CropNullAreas()
+        If mBitmap Is Nothing Then Exit Sub
+        Dim W As Integer = mBitmap.Width, H As Integer = mBitmap.Height
+        Dim BytesPerPixel As Integer = Image.GetPixelFormatSize(mBitmap.PixelFormat) \ 8
+        If BytesPerPixel < 1 Then Exit Sub
+        Dim SrcData As BitmapData = mBitmap.LockBits(New Rectangle(0, 0, W, H), ImageLockMode.ReadOnly, mBitmap.PixelFormat)
+        Dim SrcBytes(SrcData.Stride * H - 1) As Byte
+        Marshal.Copy(SrcData.Scan0, SrcBytes, 0, SrcBytes.Length)
+        Dim SrcStride As Integer = SrcData.Stride
+        mBitmap.UnlockBits(SrcData)
+
+        Dim Left As Integer = W, Top As Integer = H, Right As Integer = -1, Bottom As Integer = -1
+        For Y As Integer = 0 To H - 1
+            For X As Integer = 0 To W - 1
+                Dim HasData As Boolean
+                If mRasterVals IsNot Nothing Then
+                    HasData = mRasterVals(X, Y) <> 1.70141E+38F
+                ElseIf BytesPerPixel = 1 Then
+                    HasData = SrcBytes(Y * SrcStride + X) <> 255
+                Else
+                    Dim P As Integer = Y * SrcStride + X * BytesPerPixel
+                    HasData = SrcBytes(P) <> 0 Or SrcBytes(P + 1) <> 0 Or SrcBytes(P + 2) <> 0
+                End If
+                If HasData Then
+                    Left = Math.Min(Left, X) : Right = Math.Max(Right, X)
+                    Top = Math.Min(Top, Y) : Bottom = Math.Max(Bottom, Y)
+                End If
+            Next
+        Next
+        If Right < 0 Then Exit Sub
+        Dim NewW As Integer = Right - Left + 1, NewH As Integer = Bottom - Top + 1
+        If NewW = W And NewH = H Then Exit Sub
+
+        Dim NewBmp As New Bitmap(NewW, NewH, mBitmap.PixelFormat)
+        If BytesPerPixel = 1 Then NewBmp.Palette = mBitmap.Palette
+        Dim DstData As BitmapData = NewBmp.LockBits(New Rectangle(0, 0, NewW, NewH), ImageLockMode.WriteOnly, NewBmp.PixelFormat)
+        Dim DstBytes(DstData.Stride * NewH - 1) As Byte
+        For Y As Integer = 0 To NewH - 1
+            Array.Copy(SrcBytes, (Y + Top) * SrcStride + Left * BytesPerPixel, DstBytes, Y * DstData.Stride, NewW * BytesPerPixel)
+        Next
+        Marshal.Copy(DstBytes, 0, DstData.Scan0, DstBytes.Length)
+        NewBmp.UnlockBits(DstData)
+
+        If mRasterVals IsNot Nothing Then
+            Dim NewVals(NewW - 1, NewH - 1) As Single
+            For Y As Integer = 0 To NewH - 1
+                For X As Integer = 0 To NewW - 1
+                    NewVals(X, Y) = mRasterVals(X + Left, Y + Top)
+                Next
+            Next
+            mRasterVals = NewVals
+        End If
+
+        emBitmap = NewBmp
+        mUpperLeftX += Left * mxResolution
+        mUpperLeftY -= Top * myResolution
+        mRasterWidth = NewW
+        mRasterHeight = NewH
+        mLowerRightX = mUpperLeftX + NewW * mxResolution
+        mLowerRightY = mUpperLeftY - NewH * myResolution
+        mCenterX = (mUpperLeftX + mLowerRightX) / 2
+        mCenterY = (mUpperLeftY + mLowerRightY) / 2
+        _IsDirty = True
+    End Sub
+
+
+    ''' <summary>
+    ''' Reprojects a data layer in place from UTM zone FromZone (the zone its coordinates are in) to
+    ''' the map's zone (mUTMZone), keeping the cell size: each new cell takes the value of the
+    ''' source cell under its centre (nearest, so values are not blended); cells off the source
+    ''' are null. With RebuildBitmap the display bitmap is rebuilt from the new values with the
+    ''' same palette.
+    ''' </summary>
+    Public Sub ReprojectDataRaster(ByVal FromZone As Integer, ByVal RebuildBitmap As Boolean)
+        If mRasterVals Is Nothing Or FromZone = CommonFunctions.mUTMZone Then Exit Sub
+        Dim CornersX() As Double = {mUpperLeftX, mLowerRightX, mLowerRightX, mUpperLeftX}
+        Dim CornersY() As Double = {mUpperLeftY, mUpperLeftY, mLowerRightY, mLowerRightY}
+        For I As Integer = 0 To 3
+            CommonFunctions.ChangeUTMZone(CornersX(I), CornersY(I), FromZone, CommonFunctions.mUTMZone)
+        Next
+        Dim NewLeft As Double = CornersX.Min, NewTop As Double = CornersY.Max
+        Dim NewW As Integer = CInt(Math.Ceiling((CornersX.Max - NewLeft) / mxResolution))
+        Dim NewH As Integer = CInt(Math.Ceiling((NewTop - CornersY.Min) / myResolution))
+        Dim SrcW As Integer = mRasterVals.GetUpperBound(0) + 1, SrcH As Integer = mRasterVals.GetUpperBound(1) + 1
+        Dim NewVals(NewW - 1, NewH - 1) As Single
+        For Y As Integer = 0 To NewH - 1
+            For X As Integer = 0 To NewW - 1
+                Dim WX As Double = NewLeft + (X + 0.5) * mxResolution
+                Dim WY As Double = NewTop - (Y + 0.5) * myResolution
+                CommonFunctions.ChangeUTMZone(WX, WY, CommonFunctions.mUTMZone, FromZone)
+                Dim SX As Integer = CInt(Math.Floor((WX - mUpperLeftX) / mxResolution))
+                Dim SY As Integer = CInt(Math.Floor((mUpperLeftY - WY) / myResolution))
+                If SX >= 0 And SX < SrcW And SY >= 0 And SY < SrcH Then
+                    NewVals(X, Y) = mRasterVals(SX, SY)
+                Else
+                    NewVals(X, Y) = 1.70141E+38F
+                End If
+            Next
+        Next
+        mRasterVals = NewVals
+        mUpperLeftX = NewLeft
+        mUpperLeftY = NewTop
+        mRasterWidth = NewW
+        mRasterHeight = NewH
+        mLowerRightX = NewLeft + NewW * mxResolution
+        mLowerRightY = NewTop - NewH * myResolution
+        mCenterX = (mUpperLeftX + mLowerRightX) / 2
+        mCenterY = (mUpperLeftY + mLowerRightY) / 2
+        mImgUTMZone = CommonFunctions.mUTMZone
+        If RebuildBitmap And mBitmap IsNot Nothing Then
+            Dim Pal As ColorPalette = mBitmap.Palette
+            Dim MinVal As Single = CSng(_MinValue), MaxVal As Single = CSng(_MaxValue)
+            emBitmap = Create8BitBitmapFromSingleArray(mRasterVals, MinVal, MaxVal, False)
+            mBitmap.Palette = Pal
+        End If
+        _IsDirty = True
+    End Sub
+
+    ''' <summary>
+    ''' True when the raster's georeferenced box overlaps the view of DrawParams.
+    ''' </summary>
+    Public Function IsInViewPort(ByVal DrawParams As drawParameters) As Boolean
+        Return Not (LowerRightX < DrawParams.grScaleLeft Or UpperLeftX > DrawParams.grScaleRight Or UpperLeftY < DrawParams.grScaleBottom Or LowerRightY > DrawParams.grScaleTop)
+    End Function
 End Class

@@ -757,6 +757,25 @@ Partial Public Class GK_XYZLine
 
   End Function
 
+  ' Refreshes the extents of the line (X, Y, Z), its length and the segment bearings.
+  Private Sub CalcStats()
+
+    If mxVertices Is Nothing Then Exit Sub
+
+    mMinX = Double.MaxValue : mMaxX = Double.MinValue
+    mMinY = Double.MaxValue : mMaxY = Double.MinValue
+    mMinZ = Double.MaxValue : mMaxZ = Double.MinValue
+    For I As Integer = 0 To mxVertices.GetUpperBound(0)
+      mMinX = Math.Min(mMinX, mxVertices(I)) : mMaxX = Math.Max(mMaxX, mxVertices(I))
+      mMinY = Math.Min(mMinY, myVertices(I)) : mMaxY = Math.Max(mMaxY, myVertices(I))
+      mMinZ = Math.Min(mMinZ, mzVertices(I)) : mMaxZ = Math.Max(mMaxZ, mzVertices(I))
+    Next
+
+    CalcLength()
+    CalcBearings()
+
+  End Sub
+
   Private Sub CalcLength()
 
     mLength = 0

@@ -110,4 +110,14 @@ Partial Public Class GPSCursor
         Return ARGBBM
 
     End Function
+
+    ''' <summary>
+    ''' Point at Distance pixels from StartY, StartX on the icon canvas, in the direction Rotation +
+    ''' OffsetAngle (degrees clockwise from up). Canvas Y grows downward, so up is -Y. Y comes first.
+    ''' </summary>
+    Private Sub CalcOffsetPos(ByVal StartY As Double, ByVal StartX As Double, ByVal Distance As Double, ByVal OffsetAngle As Double, ByVal Rotation As Double, ByRef OutY As Single, ByRef OutX As Single)
+        Dim Rads As Double = (Rotation + OffsetAngle) / 180 * Math.PI
+        OutX = Convert.ToSingle(StartX + Math.Sin(Rads) * Distance)
+        OutY = Convert.ToSingle(StartY - Math.Cos(Rads) * Distance)
+    End Sub
 End Class

@@ -161,6 +161,8 @@ Public Class LiveThematicLayer
         If Not stmReader Is Nothing Then
             Dim L As Integer
             iczReader = New System.IO.BinaryReader(stmReader)
+            ' The table starts with its colour count, as in every .COL_TAB (see LoadColorPalFromFile).
+            iczReader.ReadInt32()
             Dim tmpColors(255) As System.Drawing.Color
             Dim TempQuad As RGBQuad
             'Read in 255 colors from the table; the last entry is white.

@@ -345,7 +345,63 @@ Partial Public Class MapDisplayControl
     End Sub
 
     Public Function QueryPixelsUnderSelectedPoly(ByVal InputRaster As String) As GK_RasterLayer
-        Return Nothing
+        ' Returns a copy of the raster that keeps only the cells under the selected polygons
+        ' (islands excluded); the other cells become 1.70141E+38F (display index 255) and the copy
+        ' is cropped to what is left. Nothing when the raster is unknown or nothing is selected.
+        Dim RstLayer As GK_RasterLayer = RasterCollection.Item(InputRaster)
+        If RstLayer Is Nothing OrElse SelectedDrawingObjects.Count = 0 OrElse RstLayer.RasterVals Is Nothing Then Return Nothing
+        Dim QueryLayer As GK_RasterLayer = CType(RstLayer.Clone, GK_RasterLayer)
+        Dim W As Integer = QueryLayer.emBitmap.Width, H As Integer = QueryLayer.emBitmap.Height
+
+        ' The selected polygons are painted white on black, as in CropDataRasterToSelectedPolys.
+        Dim MaskImage As New Bitmap(W, H, PixelFormat.Format24bppRgb)
+        Dim MaskGfx As Graphics = Graphics.FromImage(MaskImage)
+        MaskGfx.Clear(Color.Black)
+        Dim TmpDP As New drawParameters
+        TmpDP.DestGraphics = MaskGfx
+        TmpDP.CalcDrawParameters(W, H, RstLayer.UpperLeftX, RstLayer.UpperLeftY, RstLayer.XResolution * W, RstLayer.YResolution * H)
+        For Each kvp As KeyValuePair(Of Integer, SelectedDrawingObject) In SelectedDrawingObjects
+            Dim tmpDL As GK_DrawingLayer = DrawingCollection.Item(kvp.Value.LayerName)
+            If tmpDL Is Nothing Then Continue For
+            Dim tmpDO As GK_DrawingObject = tmpDL.Item(kvp.Value.DrawingIndex)
+            Dim SelState As Boolean = tmpDO.Selected, OldFillState As Boolean = tmpDO.FillPolys
+            Dim OldFillColor As Color = tmpDO.FillColor, OldLineColor As Color = tmpDO.LineColor
+            Dim OldPenWidth As Single = tmpDO.PenWidth, DoLabel As Boolean = tmpDO.Label.Visible
+            Dim IslandColor As Color
+            If tmpDO.ObjType = Structures.DrawObjectType.PolyPolygon Then
+                IslandColor = DirectCast(tmpDO, GK_PolyPolygon).IslandBrushColor
+                DirectCast(tmpDO, GK_PolyPolygon).IslandBrushColor = Color.Black
+            End If
+            tmpDO.FillPolys = True : tmpDO.FillColor = Color.White : tmpDO.LineColor = Color.White
+            tmpDO.PenWidth = 1 : tmpDO.Label.Visible = False : tmpDO.Selected = False
+            tmpDO.Draw(TmpDP)
+            tmpDO.Selected = SelState : tmpDO.FillPolys = OldFillState : tmpDO.FillColor = OldFillColor
+            tmpDO.LineColor = OldLineColor : tmpDO.PenWidth = OldPenWidth : tmpDO.Label.Visible = DoLabel
+            If tmpDO.ObjType = Structures.DrawObjectType.PolyPolygon Then DirectCast(tmpDO, GK_PolyPolygon).IslandBrushColor = IslandColor
+        Next
+        MaskGfx.Dispose()
+
+        Dim MaskData As BitmapData = MaskImage.LockBits(New Rectangle(0, 0, W, H), ImageLockMode.ReadOnly, PixelFormat.Format24bppRgb)
+        Dim MaskBytes(MaskData.Stride * H - 1) As Byte
+        Marshal.Copy(MaskData.Scan0, MaskBytes, 0, MaskBytes.Length)
+        MaskImage.UnlockBits(MaskData)
+        MaskImage.Dispose()
+
+        Dim GridData As BitmapData = QueryLayer.emBitmap.LockBits(New Rectangle(0, 0, W, H), ImageLockMode.ReadWrite, PixelFormat.Format8bppIndexed)
+        Dim GridBytes(GridData.Stride * H - 1) As Byte
+        Marshal.Copy(GridData.Scan0, GridBytes, 0, GridBytes.Length)
+        For Y As Integer = 0 To H - 1
+            For X As Integer = 0 To W - 1
+                If MaskBytes(Y * MaskData.Stride + X * 3 + 1) = 0 Then
+                    QueryLayer.RasterVals(X, Y) = 1.70141E+38F
+                    GridBytes(Y * GridData.Stride + X) = 255
+                End If
+            Next
+        Next
+        Marshal.Copy(GridBytes, 0, GridData.Scan0, GridBytes.Length)
+        QueryLayer.emBitmap.UnlockBits(GridData)
+        QueryLayer.CropNullAreas()
+        Return QueryLayer
     End Function
 
     '''<summary>Function to modify raster cell values under the polygons selected

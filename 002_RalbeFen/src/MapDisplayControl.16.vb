@@ -28,7 +28,7 @@ Partial Public Class MapDisplayControl
     Public Sub GK_MBImageCreateFromMultiBandTif(ByVal TifFileName As String)
         Dim MyTiff As New TiffReader.TiffFunctions
         Dim OuputFileName As String
-        Dim myGKimg As GK_Image
+        Dim myGKimg As GK_MBImage
         myGKimg = MyTiff.ReadTifToGK_Image(TifFileName)
         ' Keeps the folder and base name and swaps only the extension, so "C:\maps\area.tif"
         ' becomes "C:\maps\area.GKT_MBI". A name with no extension gets it appended.

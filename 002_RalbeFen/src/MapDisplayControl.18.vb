@@ -426,7 +426,7 @@ Partial Public Class MapDisplayControl
         Dim SHPReader As SHPFileOps
         Dim SHPStream As FileStream
         Dim SHPBinReader As BinaryReader
-        Dim SHPMainHead As SHPMainFileHeader
+        Dim SHPMainHead As SHPFileOps.SHPMainHeader
         Dim ReturnType As DrawObjectType
 
         SHPPath = Path.GetDirectoryName(SHPFile)

@@ -598,7 +598,7 @@ Partial Public Class MapDisplayControl
                 End Select
                 If SelObj IsNot Nothing Then 'if this is not a null reference than the type of object specified is in the current filter
                     ' Modifier keys take priority: Control adds and Alt removes regardless of the
-                    ' select mode; plain New mode replaces the whole selection with this object.
+                    ' select mode; plain Replace mode replaces the whole selection with this object.
                     If (Me.ModKey = Keys.Control) Or (Me.mSelectMode = Structures.ObjectSelectionOperator.SelectMode_Add) Then
                         Dim SelVar As New SelectedDrawingObject
                         SelVar.LayerName = LayerName
@@ -618,7 +618,7 @@ Partial Public Class MapDisplayControl
                                 Exit For
                             End If
                         Next
-                    ElseIf Me.mSelectMode = Structures.ObjectSelectionOperator.SelectMode_New Then
+                    ElseIf Me.mSelectMode = Structures.ObjectSelectionOperator.SelectMode_Replace Then
                         Dim SelVar As New SelectedDrawingObject
                         Me.SelectedDrawingObjects.Clear()
                         SelVar.LayerName = LayerName

@@ -333,7 +333,32 @@ lExit:
     End Sub
 
     Public Sub InvertSelectedObjects()
-
+        ' In the active layer the selected objects become unselected and the others selected.
+        ' Selections in other layers stay. The collection is rebuilt, since its keys are counts.
+        Dim ThisLayer As GK_DrawingLayer = Me.GetAccessToDrawing(mActiveLayer)
+        If ThisLayer Is Nothing Then Exit Sub
+        Dim WasSelected As List(Of Integer) = GetSelectedObjectIdsInLayer(ThisLayer.LayerName)
+        Dim OtherLayers As New List(Of SelectedDrawingObject)
+        For Each CurKVP As KeyValuePair(Of Integer, SelectedDrawingObject) In Me.SelectedDrawingObjects
+            If CurKVP.Value.LayerName <> ThisLayer.LayerName Then OtherLayers.Add(CurKVP.Value)
+        Next
+        Me.SelectedDrawingObjects.Clear()
+        For Each SelVar As SelectedDrawingObject In OtherLayers
+            Me.SelectedDrawingObjects.Add(SelVar, SelVar.LayerName, SelVar.ObjectName)
+        Next
+        For Each CurObj As GK_DrawingObject In ThisLayer
+            CurObj.Selected = Not WasSelected.Contains(CurObj.Index)
+            If CurObj.Selected Then
+                Dim SelVar As New SelectedDrawingObject
+                SelVar.LayerName = ThisLayer.LayerName
+                SelVar.ObjectName = CurObj.ObjectName
+                SelVar.DrawingIndex = CurObj.Index
+                Me.SelectedDrawingObjects.Add(SelVar, SelVar.LayerName, SelVar.ObjectName)
+            End If
+        Next
+        RaiseEvent SelectedObjectsChanged(Me.SelectedDrawingObjects.Count)
+        Me.DrawMap()
+        Me.DrawSelectedObjects()
     End Sub
 
     Public Sub DeleteSelectedObjects()

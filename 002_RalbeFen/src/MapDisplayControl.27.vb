@@ -1003,7 +1003,7 @@ Partial Public Class MapDisplayControl
             ' With Option Compare Text these cases match regardless of letter case.
             Select Case MarkTypeString
                 Case "Point"
-                    MarkType = ObjectTypes.Point
+                    MarkType = Structures.DrawObjectType.Point
                     MarkPoint = New GK_Point
                     MarkPoint.LineColor = Color.Red
                     MarkPoint.PenWidth = 1
@@ -1014,7 +1014,7 @@ Partial Public Class MapDisplayControl
                     StopMark()
 
                 Case "PolyLine"
-                    MarkType = ObjectTypes.PolyLine
+                    MarkType = Structures.DrawObjectType.PolyLine
                     MarkLine = New GK_PolyLine
                     ' One part with a point count of 0 to start with.
                     Dim A(0) As Integer
@@ -1027,7 +1027,7 @@ Partial Public Class MapDisplayControl
                     MarkDataUpdate(CurrPos)
 
                 Case "Polygon"
-                    MarkType = ObjectTypes.Polygon
+                    MarkType = Structures.DrawObjectType.Polygon
                     MarkPolygon = New GK_Polygon
                     MarkPolygon.ObjType = Structures.DrawObjectType.Polygon
                     MarkPolygon.LineColor = Color.Red

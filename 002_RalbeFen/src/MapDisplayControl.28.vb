@@ -549,8 +549,8 @@ Partial Public Class MapDisplayControl
     Private rbstartPosY As Double
     Private rbstartPosConvX As Double
     Private rbstartPosConvY As Double
-    Private SelStartCoor As GK_PointF
-    Private SelStopCoor As GK_PointF
+    Private SelStartCoor As PointF
+    Private SelStopCoor As PointF
 #End Region
 
 #Region "Setting up the map background"
@@ -583,6 +583,8 @@ Partial Public Class MapDisplayControl
 #End Region
 
     Private _HelperLine As String = ""
+    ' HelperLine is declared twice; the copy in MapDisplayControl.22.vb is the one built.
+#If False Then
     Public Property HelperLine() As String
         Get
             Return _HelperLine
@@ -591,6 +593,7 @@ Partial Public Class MapDisplayControl
             _HelperLine = value.ToLower
         End Set
     End Property
+#End If
     Private _AddObjectOnDraw As Boolean = True
 
     Public Delegate Sub ActiveLayerChangedEventHandler(ByVal LayerName As String)
@@ -770,7 +773,7 @@ Partial Public Class MapDisplayControl
             End If
             If Marking And Not mMarkPaused And GoodPos Then
                 Select Case MarkType
-                    Case GK_Object.ObjectType.GK_Point
+                    Case Structures.DrawObjectType.Point
                         If MarkPoint Is Nothing Then
                             MarkPoint = New GK_Point
                         End If
@@ -790,7 +793,7 @@ Partial Public Class MapDisplayControl
                         End With
                         BeepChord()
                         StopMark()
-                    Case GK_Object.ObjectType.GK_Polyline
+                    Case Structures.DrawObjectType.PolyLine
                         If MarkLine Is Nothing Then
                             MarkLine = New GK_PolyLine
                         End If
@@ -835,7 +838,7 @@ Partial Public Class MapDisplayControl
                                 MarkLine.Draw(DrawParam)
                             End If
                         End If
-                    Case GK_Object.ObjectType.GK_Polygon
+                    Case Structures.DrawObjectType.Polygon
                         If MarkPolygon Is Nothing Then
                             MarkPolygon = New GK_Polygon
                         End If
@@ -937,6 +940,7 @@ Partial Public Class MapDisplayControl
         End If
         prgFrm.ProgressBar1.Value = ProcessProgress
         prgFrm.Label1.Text = "Total Process: " & TotalProgress & "%  " & ProcessDescription
+        RaiseEvent Progress(ProcessDescription, ProcessProgress)
         Application.DoEvents()
     End Sub
     Private Sub wsTri_Progress(ByVal Process As String, ByVal Progress As Integer) Handles srfTrianglulation.Progress
@@ -948,6 +952,7 @@ Partial Public Class MapDisplayControl
         End If
         prgFrm.ProgressBar1.Value = Progress
         prgFrm.Label1.Text = Process
+        RaiseEvent Progress(Process, Progress)
         If Progress = 0 Then
 
             prgFrm.Label1.Text = ""
@@ -965,6 +970,7 @@ Partial Public Class MapDisplayControl
         End If
         prgFrm.ProgressBar1.Value = Progress
         prgFrm.Label1.Text = Process
+        RaiseEvent Progress(Process, Progress)
         If Progress = 0 Then
 
             prgFrm.Label1.Text = ""
@@ -981,6 +987,7 @@ Partial Public Class MapDisplayControl
         End If
         prgFrm.ProgressBar1.Value = CurrentProgress
         prgFrm.Label1.Text = "Loading Yield Points"
+        RaiseEvent Progress("Loading Yield Points", CurrentProgress)
         Application.DoEvents()
     End Sub
 

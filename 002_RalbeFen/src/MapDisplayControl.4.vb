@@ -890,7 +890,7 @@ Partial Public Class MapDisplayControl
         Else
             With Rast
                 Dim WFS As New WorldFileSubs
-                WFS.CreateWorldFile(WorldFile, .UpperLeftY, .UpperLeftX, .XResolution, .YResolution, .Item(0), .Item(254), .Units, .DecimalPrecision)
+                WFS.CreateWorldFile(WorldFile, .UpperLeftY, .UpperLeftX, .XResolution, .YResolution, .ImageValue(0), .ImageValue(254), .Units, .DecimalPrecision)
             End With
 
         End If

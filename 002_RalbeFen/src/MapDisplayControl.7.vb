@@ -201,7 +201,9 @@ Partial Public Class MapDisplayControl
             Case LayerSource.DBFFile
             Case LayerSource.GKT_DRW
             Case LayerSource.GKT_GRD
+                SaveRasterToGKT_RAS(Ras.LayerName, Ras.LayerName, False)
             Case LayerSource.GKT_MBR
+                SaveRasterToGKT_RAS(Ras.LayerName, Ras.LayerName, False)
         End Select
 
         Return 0
@@ -219,6 +221,7 @@ Partial Public Class MapDisplayControl
 
         Select Case Drw.LayerSource
             Case LayerSource.TXTFile
+                SaveLayerToCSV(Drw.LayerName, Drw.LayerName)
             Case LayerSource.SHPFile
                 SaveLayerAsSHP(Drw.LayerName, Drw.LayerName, False, False)
             Case LayerSource.MAPINFOMidMif
@@ -228,7 +231,7 @@ Partial Public Class MapDisplayControl
             Case LayerSource.ExcelFile
 
             Case LayerSource.DBFFile
-
+                SaveLayerToDBF(Drw.LayerName, Drw.LayerName)
             Case Else
 
         End Select

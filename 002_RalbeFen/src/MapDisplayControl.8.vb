@@ -83,11 +83,11 @@ Partial Public Class MapDisplayControl
                 Else
                     ' Indexes 0, 64, 127, 191 and 254 fall at 0, 1/4, 1/2, 3/4 and the full width
                     ' of the bar, matching where each tick is drawn.
-                    v5Val = Math.Round(rl.RasterValueAtColor(0), rl.DecimalPrecision).ToString
-                    v25Val = Math.Round(rl.RasterValueAtColor(64), rl.DecimalPrecision).ToString
-                    vMidVal = Math.Round(rl.RasterValueAtColor(127), rl.DecimalPrecision).ToString
-                    v75val = Math.Round(rl.RasterValueAtColor(191), rl.DecimalPrecision).ToString
-                    v95Val = Math.Round(rl.RasterValueAtColor(254), rl.DecimalPrecision).ToString
+                    v5Val = Math.Round(rl.ImageValue(0), rl.DecimalPrecision).ToString
+                    v25Val = Math.Round(rl.ImageValue(64), rl.DecimalPrecision).ToString
+                    vMidVal = Math.Round(rl.ImageValue(127), rl.DecimalPrecision).ToString
+                    v75val = Math.Round(rl.ImageValue(191), rl.DecimalPrecision).ToString
+                    v95Val = Math.Round(rl.ImageValue(254), rl.DecimalPrecision).ToString
                 End If
 
                 vUnits = rl.Units
@@ -266,11 +266,11 @@ Partial Public Class MapDisplayControl
                     vMidVal = rl.MeanValue.ToString
                     v95Val = rl.MaxValue.ToString
                 Else
-                    v5Val = Math.Round(rl.RasterValueAtColor(0), rl.DecimalPrecision).ToString
-                    v25Val = Math.Round(rl.RasterValueAtColor(64), rl.DecimalPrecision).ToString
-                    vMidVal = Math.Round(rl.RasterValueAtColor(127), rl.DecimalPrecision).ToString
-                    v75val = Math.Round(rl.RasterValueAtColor(191), rl.DecimalPrecision).ToString
-                    v95Val = Math.Round(rl.RasterValueAtColor(254), rl.DecimalPrecision).ToString
+                    v5Val = Math.Round(rl.ImageValue(0), rl.DecimalPrecision).ToString
+                    v25Val = Math.Round(rl.ImageValue(64), rl.DecimalPrecision).ToString
+                    vMidVal = Math.Round(rl.ImageValue(127), rl.DecimalPrecision).ToString
+                    v75val = Math.Round(rl.ImageValue(191), rl.DecimalPrecision).ToString
+                    v95Val = Math.Round(rl.ImageValue(254), rl.DecimalPrecision).ToString
                 End If
 
                 vUnits = rl.Units

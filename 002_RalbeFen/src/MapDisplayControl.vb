@@ -450,9 +450,10 @@ Partial Public Class MapDisplayControl
     Public Event ActiveLayerChanged As ActiveLayerChangedEventHandler
     Public Event FoundPixVal As FoundPixValEventHandler
     ''' <summary>
-    ''' Declared Private, so only code inside this class can raise or handle it.
+    ''' Raised with the progress of the long-running workers (yield loading, gridding); the map
+    ''' toolbar shows it.
     ''' </summary>
-    Private Event Progress As ProgressEventHandler
+    Public Event Progress As ProgressEventHandler
     Public Event BadGPS As BadGPSEventHandler
     Public Event ClosestDrawing As ClosestDrawingEventHandler
     Public Event MapRedrawn As MapRedrawnEventHandler

@@ -1,10 +1,8 @@
 Option Compare Text
 Imports NetTopologySuite
 Imports NetTopologySuite.Geometries
-Imports NetTopologySuite.Algorithms
+Imports NetTopologySuite.Algorithm
 Imports System.Collections.Generic
-Imports GeoAPI
-Imports GeoAPI.Geometries
 
 Public Class NetTopologyInterface
     '-------------------------------------------------------------------
@@ -32,7 +30,7 @@ Public Class NetTopologyInterface
 
     End Function
     Public Function ConvertGKPointToGeometry(ByVal DrawObjectIn As GK_Polygon) As NetTopologySuite.Geometries.Point
-        Dim TopologyCoordinate As New GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinate As New CoordinateZ
         ' Only the first vertex is read, and an empty Vertices array throws. Any later vertices
         ' are ignored.
         TopologyCoordinate.X = DrawObjectIn.Vertices(0).X
@@ -42,9 +40,9 @@ Public Class NetTopologyInterface
     End Function
     Public Function ConvertGKPolylineToGeometry(ByVal DrawObjectIn As GK_Polygon) As LineString
         Dim Counter As Integer = 0
-        Dim TopologyCoordinates(DrawObjectIn.Vertices.GetUpperBound(0)) As GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinates(DrawObjectIn.Vertices.GetUpperBound(0)) As CoordinateZ
         For Each pt As Structures.PointZ In DrawObjectIn.Vertices
-            TopologyCoordinates(Counter) = New GeoAPI.Geometries.Coordinate
+            TopologyCoordinates(Counter) = New CoordinateZ
             TopologyCoordinates(Counter).X = pt.X
             TopologyCoordinates(Counter).Y = pt.Y
             TopologyCoordinates(Counter).Z = pt.Z
@@ -55,9 +53,9 @@ Public Class NetTopologyInterface
     End Function
     Public Function ConvertGKPolygonToGeometry(ByVal DrawObjectIn As GK_Polygon) As Polygon
         Dim Counter As Integer = 0
-        Dim TopologyCoordinates(DrawObjectIn.Vertices.GetUpperBound(0)) As GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinates(DrawObjectIn.Vertices.GetUpperBound(0)) As CoordinateZ
         For Each pt As Structures.PointZ In DrawObjectIn.Vertices
-            TopologyCoordinates(Counter) = New GeoAPI.Geometries.Coordinate
+            TopologyCoordinates(Counter) = New CoordinateZ
             TopologyCoordinates(Counter).X = pt.X
             TopologyCoordinates(Counter).Y = pt.Y
             TopologyCoordinates(Counter).Z = pt.Z
@@ -99,10 +97,10 @@ Public Class NetTopologyInterface
                 TempPoints(TempPoints.GetUpperBound(0)) = TempPoints(0)
             End If
 
-            Dim TopologyCoordinates(TempPoints.GetUpperBound(0)) As GeoAPI.Geometries.Coordinate
+            Dim TopologyCoordinates(TempPoints.GetUpperBound(0)) As CoordinateZ
             TempPointCounter = 0
             For Each pt As Structures.PointZ In TempPoints
-                TopologyCoordinates(TempPointCounter) = New GeoAPI.Geometries.Coordinate
+                TopologyCoordinates(TempPointCounter) = New CoordinateZ
                 TopologyCoordinates(TempPointCounter).X = pt.X
                 TopologyCoordinates(TempPointCounter).Y = pt.Y
                 TopologyCoordinates(TempPointCounter).Z = pt.Z
@@ -115,7 +113,7 @@ Public Class NetTopologyInterface
     End Function
     '------------------------------------------------------------------
     Public Function GetBufferPolygonFromPoint(ByVal PointIn As Structures.PointZ, ByVal BufferMeters As Double) As Structures.PointZ()
-        Dim TopologyCoordinate As New GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinate As New CoordinateZ
         TopologyCoordinate.X = PointIn.X
         TopologyCoordinate.Y = PointIn.Y
         TopologyCoordinate.Z = PointIn.Z
@@ -133,7 +131,7 @@ Public Class NetTopologyInterface
         BufferPointsCounter = 0
         ' Coordinates of a buffered polygon list the shell first and then any holes, each ring
         ' closed. Callers receive them as one flat sequence.
-        For Each pt As GeoAPI.Geometries.Coordinate In BufferedPoly.Coordinates
+        For Each pt As Coordinate In BufferedPoly.Coordinates
             BufferPoints(BufferPointsCounter).X = pt.X
             BufferPoints(BufferPointsCounter).Y = pt.Y
             BufferPoints(BufferPointsCounter).Z = pt.Z
@@ -143,9 +141,9 @@ Public Class NetTopologyInterface
     End Function
     Public Function GetBufferPolygonFromLine(ByVal OuterPoints() As Structures.PointZ, ByVal BufferMeters As Double) As Structures.PointZ()
         Dim Counter As Integer = 0
-        Dim TopologyCoordinates(OuterPoints.GetUpperBound(0)) As GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinates(OuterPoints.GetUpperBound(0)) As CoordinateZ
         For Each pt As Structures.PointZ In OuterPoints
-            TopologyCoordinates(Counter) = New GeoAPI.Geometries.Coordinate
+            TopologyCoordinates(Counter) = New CoordinateZ
             TopologyCoordinates(Counter).X = pt.X
             TopologyCoordinates(Counter).Y = pt.Y
             TopologyCoordinates(Counter).Z = pt.Z
@@ -160,7 +158,7 @@ Public Class NetTopologyInterface
         Dim BufferPointsCounter As Integer = 0
 
         BufferPointsCounter = 0
-        For Each pt As GeoAPI.Geometries.Coordinate In BufferedPoly.Coordinates
+        For Each pt As Coordinate In BufferedPoly.Coordinates
             BufferPoints(BufferPointsCounter).X = pt.X
             BufferPoints(BufferPointsCounter).Y = pt.Y
             BufferPoints(BufferPointsCounter).Z = pt.Z
@@ -170,9 +168,9 @@ Public Class NetTopologyInterface
     End Function
     Public Function GetBufferPolygonFromPolygon(ByVal OuterPoints() As Structures.PointZ, ByVal BufferMeters As Double) As Structures.PointZ()
         Dim Counter As Integer = 0
-        Dim TopologyCoordinates(OuterPoints.GetUpperBound(0)) As GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinates(OuterPoints.GetUpperBound(0)) As CoordinateZ
         For Each pt As Structures.PointZ In OuterPoints
-            TopologyCoordinates(Counter) = New GeoAPI.Geometries.Coordinate
+            TopologyCoordinates(Counter) = New CoordinateZ
             TopologyCoordinates(Counter).X = pt.X
             TopologyCoordinates(Counter).Y = pt.Y
             TopologyCoordinates(Counter).Z = pt.Z
@@ -187,7 +185,7 @@ Public Class NetTopologyInterface
         Dim BufferPointsCounter As Integer = 0
 
         BufferPointsCounter = 0
-        For Each pt As GeoAPI.Geometries.Coordinate In BufferedPoly.Coordinates
+        For Each pt As Coordinate In BufferedPoly.Coordinates
             BufferPoints(BufferPointsCounter).X = pt.X
             BufferPoints(BufferPointsCounter).Y = pt.Y
             BufferPoints(BufferPointsCounter).Z = pt.Z
@@ -215,7 +213,7 @@ Public Class NetTopologyInterface
                 Dim BufferPoints(BufferedPoly.Coordinates.GetUpperBound(0)) As Structures.PointZ
                 Dim BufferPointsCounter As Integer = 0
                 BufferPointsCounter = 0
-                For Each pt As GeoAPI.Geometries.Coordinate In BufferedPoly.Coordinates
+                For Each pt As Coordinate In BufferedPoly.Coordinates
                     BufferPoints(BufferPointsCounter).X = pt.X
                     BufferPoints(BufferPointsCounter).Y = pt.Y
                     BufferPoints(BufferPointsCounter).Z = pt.Z
@@ -255,7 +253,7 @@ Public Class NetTopologyInterface
                 ' The list starts with 0 and one entry is appended per polygon. The last entry is
                 ' then removed, so the array ends up with one entry per polygon.
                 NumPointsPerPolyLocal.Add(0)
-                For Each Poly As IGeometry In DirectCast(BufferedMultiPoly, GeometryCollection).Geometries
+                For Each Poly As Geometry In DirectCast(BufferedMultiPoly, GeometryCollection).Geometries
                     NumPointsPerPolyLocal.Add(Poly.Coordinates.Count)
                 Next
                 NumIndividualPolys = NumPointsPerPolyLocal.Count - 1
@@ -275,17 +273,18 @@ Public Class NetTopologyInterface
     End Function
     Public Function GetConvexHull(ByVal PointsIn() As Structures.PointZ) As Structures.PointZ()
         Dim Counter As Integer = 0
-        Dim TopologyCoordinates(PointsIn.GetUpperBound(0)) As GeoAPI.Geometries.Coordinate
+        Dim TopologyCoordinates(PointsIn.GetUpperBound(0)) As CoordinateZ
         For Each pt As Structures.PointZ In PointsIn
-            TopologyCoordinates(Counter) = New GeoAPI.Geometries.Coordinate
+            TopologyCoordinates(Counter) = New CoordinateZ
             TopologyCoordinates(Counter).X = pt.X
             TopologyCoordinates(Counter).Y = pt.Y
             TopologyCoordinates(Counter).Z = pt.Z
             Counter += 1
         Next
-        Dim tempMultiPt As MultiPoint = New GeometryFactory().CreateMultiPoint(TopologyCoordinates)
+        Dim tempMultiPt As MultiPoint = New GeometryFactory().CreateMultiPointFromCoords(TopologyCoordinates)
 
-        Return ConvexHull.MakeConvexHull(PointsIn.ToList).ToArray
+        ' NTS gives the hull as a closed ring.
+        Return New ConvexHull(tempMultiPt).GetConvexHull().Coordinates.Select(Function(c) New Structures.PointZ With {.X = c.X, .Y = c.Y, .Z = c.Z}).ToArray
 
     End Function
 End Class

@@ -210,3 +210,66 @@ Public Class PAMDatasetPAMRasterBandHistogramsHistItem
         End Set
     End Property
 End Class
+
+''' <summary>
+''' One metadata item, written as &lt;MDI key="…"&gt;text&lt;/MDI&gt;.
+''' </summary>
+<System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True)> _
+Public Class PAMDatasetMetadataMDI
+
+    Private keyField As String
+
+    Private valueField As String
+
+    <System.Xml.Serialization.XmlAttributeAttribute()> _
+    Public Property key() As String
+        Get
+            Return Me.keyField
+        End Get
+        Set(ByVal value As String)
+            Me.keyField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlTextAttribute()> _
+    Public Property Value() As String
+        Get
+            Return Me.valueField
+        End Get
+        Set(ByVal value As String)
+            Me.valueField = value
+        End Set
+    End Property
+End Class
+
+''' <summary>
+''' One band metadata item, written as &lt;MDI key="…"&gt;text&lt;/MDI&gt; inside the band's
+''' Metadata element.
+''' </summary>
+<System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True)> _
+Public Class PAMDatasetPAMRasterBandMDI
+
+    Private keyField As String
+
+    Private valueField As String
+
+    <System.Xml.Serialization.XmlAttributeAttribute()> _
+    Public Property key() As String
+        Get
+            Return Me.keyField
+        End Get
+        Set(ByVal value As String)
+            Me.keyField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlTextAttribute()> _
+    Public Property Value() As String
+        Get
+            Return Me.valueField
+        End Get
+        Set(ByVal value As String)
+            Me.valueField = value
+        End Set
+    End Property
+End Class

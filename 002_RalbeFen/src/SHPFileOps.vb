@@ -259,7 +259,7 @@ Partial Public Class SHPFileOps
                             DBrow("GKT_IDX") = TableIdx
                             ' Lengths are converted from meters to the current linear unit and
                             ' rounded to 1 decimal.
-                            DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpline.LineLength, LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
+                            DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpline.LineLength, UOM.LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
                             DBrow.EndEdit()
                             LoadedLayer.Add(tmpline)
                             tmpline = Nothing
@@ -283,7 +283,7 @@ Partial Public Class SHPFileOps
                             tmpline.FillColor = FillColor
                             DBrow.BeginEdit()
                             DBrow("GKT_IDX") = TableIdx
-                            DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpline.LineLength, LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
+                            DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpline.LineLength, UOM.LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
                             DBrow.EndEdit()
                             LoadedLayer.Add(tmpline)
                             tmpline = Nothing
@@ -324,8 +324,8 @@ Partial Public Class SHPFileOps
                                     DBrow("GKT_IDX") = TableIdx
                                     ' Single-ring areas keep 3 decimals and perimeters 2.
                                     ' Multipart polygons below are rounded to 1 decimal for both.
-                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 3)
-                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, LinearMeasureUnit.Meter, mLinearMeasureUnit), 2)
+                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 3)
+                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, UOM.LinearMeasureUnit.Meter, mLinearMeasureUnit), 2)
                                     tmpPoly.Label.LabelPoint = New Structures.PointZ
                                     DBrow.EndEdit()
                                     LoadedLayer.Add(tmpPoly)
@@ -357,8 +357,8 @@ Partial Public Class SHPFileOps
                                     tmpPoly.ObjType = DrawObjectType.PolyPolygon
                                     DBrow.BeginEdit()
                                     DBrow("GKT_IDX") = TableIdx
-                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 1)
-                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
+                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 1)
+                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, UOM.LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
                                     DBrow.EndEdit()
                                     LoadedLayer.Add(tmpPoly)
                                     tmpPoly = Nothing
@@ -423,8 +423,8 @@ Partial Public Class SHPFileOps
                                     tmpPoly.ObjType = DrawObjectType.Polygon
                                     DBrow.BeginEdit()
                                     DBrow("GKT_IDX") = TableIdx
-                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 3)
-                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, LinearMeasureUnit.Meter, mLinearMeasureUnit), 2)
+                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 3)
+                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, UOM.LinearMeasureUnit.Meter, mLinearMeasureUnit), 2)
                                     tmpPoly.Label.LabelPoint = New Structures.PointZ
                                     DBrow.EndEdit()
                                     LoadedLayer.Add(tmpPoly)
@@ -451,8 +451,8 @@ Partial Public Class SHPFileOps
                                     tmpPoly.ObjType = DrawObjectType.PolyPolygon
                                     DBrow.BeginEdit()
                                     DBrow("GKT_IDX") = TableIdx
-                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 1)
-                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
+                                    DBrow("GKT_Area") = Math.Round(UOMConvert.ConvertArea(tmpPoly.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 1)
+                                    DBrow("GKT_Length") = Math.Round(UOMConvert.ConvertLinear(tmpPoly.Circumference, UOM.LinearMeasureUnit.Meter, mLinearMeasureUnit), 1)
                                     DBrow.EndEdit()
                                     LoadedLayer.Add(tmpPoly)
                                     tmpPoly = Nothing
@@ -784,6 +784,22 @@ Partial Public Class SHPFileOps
             shxBW.Write(.ZMax)
             shxBW.Write(.MMin)
             shxBW.Write(.MMax)
+        End With
+    End Sub
+    ''' <summary>
+    ''' Widens mFileExtents to take in one record's box before WriteMainHeaders copies it. The
+    ''' first record of a file sets the extents outright, so a new file's zero box is not kept.
+    ''' </summary>
+    Private Sub BoundFile(ByVal RecordExtents As BoundBox)
+        If mSHPRecordCount = 0 Then
+            mFileExtents = RecordExtents
+            Exit Sub
+        End If
+        With mFileExtents
+            .xMin = Math.Min(.xMin, RecordExtents.xMin)
+            .yMin = Math.Min(.yMin, RecordExtents.yMin)
+            .xMax = Math.Max(.xMax, RecordExtents.xMax)
+            .yMax = Math.Max(.yMax, RecordExtents.yMax)
         End With
     End Sub
     Private Sub WriteSHPMainHeader()

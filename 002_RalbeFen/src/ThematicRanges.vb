@@ -63,7 +63,7 @@ Public Class ThematicRanges
     ''' equal to a range's maximum is not coloured by that range. An item inside several ranges
     ''' keeps the colour of the last one.
     ''' </summary>
-    Public Sub ApplyTheme(ByVal DrawLayer As GKDataModel.GK_DrawingLayer)
+    Public Sub ApplyTheme(ByVal DrawLayer As GK_DrawingLayer)
         Dim FillColor As System.Drawing.Color
         Dim MinVal, MaxVal As Double
         'Loop through the ranges
@@ -107,6 +107,11 @@ Partial Public Class ThemeRange
 
     Public Function DotNetColor() As System.Drawing.Color
         Return WinAPI.IntegerToColor(ThemeColor)
+    End Function
+
+    'Orders ranges by their lowest value
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+        Return CType(x, ThemeRange).RangeStats.MinimumValue.CompareTo(CType(y, ThemeRange).RangeStats.MinimumValue)
     End Function
 End Class
 ''' <summary>
@@ -308,6 +313,38 @@ End Class
 
             Return clusters
 
+        End Function
+
+        ''' <summary>
+        ''' One k-means pass: each record joins the cluster whose mean is nearest; clusters that are
+        ''' empty take no records. Returns the new clusters in the same order.
+        ''' </summary>
+        Public Shared Function ClusterDataSet(ByVal clusters As ClusterCollection, ByVal data As Double(,)) As ClusterCollection
+            Dim rows As Integer = data.GetUpperBound(0) + 1
+            Dim cols As Integer = data.GetUpperBound(1) + 1
+            Dim newClusters As New ClusterCollection
+            Dim means(clusters.Count - 1)() As Double
+            For c As Integer = 0 To clusters.Count - 1
+                newClusters.Add(New Cluster)
+                means(c) = clusters(c).ClusterMean
+                If means(c) IsNot Nothing Then means(c) = CType(means(c).Clone, Double())
+            Next
+            For i As Integer = 0 To rows - 1
+                Dim rowValues As Double() = New Double(cols - 1) {}
+                For j As Integer = 0 To cols - 1
+                    rowValues(j) = data(i, j)
+                Next
+                Dim nearest As Integer = -1
+                Dim nearestDist As Double = Double.MaxValue
+                For c As Integer = 0 To clusters.Count - 1
+                    If means(c) IsNot Nothing Then
+                        Dim dist As Double = EuclideanDistance(rowValues, means(c))
+                        If dist < nearestDist Then nearestDist = dist : nearest = c
+                    End If
+                Next
+                If nearest >= 0 Then newClusters(nearest).Add(rowValues)
+            Next
+            Return newClusters
         End Function
 
         ''' <summary>

@@ -4,7 +4,6 @@ Imports System.IO
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Windows.Forms
-Imports System.Windows
 Imports RalbeFen.Structures
 Imports OSGeo.OGR
 
@@ -716,8 +715,4 @@ Partial Public Class UcNewDataTree
     Private Function UpdateProg(ByVal cbData As IntPtr) As Boolean
         Return False
     End Function
-    Private Declare Ansi Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, _
-                                     ByVal wMsg As Integer, _
-                                     ByVal wParam As Integer, _
-                                     ByVal lParam As Integer) As Integer
 End Class

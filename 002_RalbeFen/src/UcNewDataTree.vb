@@ -67,11 +67,17 @@ Partial Public Class UcNewDataTree
     Private SelItemLaySource As LayerSource
     Private SelShpType As DrawObjectType
     ''' <summary>
-    ''' This binds to the ANSI entry point of user32. The window handle is passed as IntPtr, so it
-    ''' holds a full pointer on either process bitness.
+    ''' user32 is not there under Mono, so the one message the tree sends, WM_VSCROLL (&amp;H115),
+    ''' is done here: a wParam of 1 scrolls the tree one line down and 0 one line up.
     ''' </summary>
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, _
+    Private Shared Function SendMessage(ByVal hwnd As IntPtr, _
         ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim Tree As TreeView = TryCast(Control.FromHandle(hwnd), TreeView)
+        If wMsg <> &H115 OrElse Tree Is Nothing OrElse Tree.TopNode Is Nothing Then Return 0
+        Dim NewTop As TreeNode = If(wParam = 1, Tree.TopNode.NextVisibleNode, Tree.TopNode.PrevVisibleNode)
+        If NewTop IsNot Nothing Then Tree.TopNode = NewTop
+        Return 0
+    End Function
 
     ''' <summary>
     ''' The comment above explains the dummy node. A node whose only child carries this text has not

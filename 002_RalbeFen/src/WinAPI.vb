@@ -6,6 +6,24 @@ Imports System.Drawing
 Imports System.Text
 
 Public Module WinAPI
+    ' GetDC/ReleaseDC, CreatePen/SelectObject/DeleteObject, SetROP2, Polyline and GetShortPathName
+    ' have managed bodies: Windows' user32/gdi32/kernel32 are not there under Mono. A device
+    ' context is a handle to the control it draws on, its selected pen and its drawing mode.
+    Private Class ManagedDC
+        Public Target As Control
+        Public hPen As IntPtr
+        Public DrawMode As ROP = ROP.R2_COPYPEN
+    End Class
+    Private DCs As New Dictionary(Of IntPtr, ManagedDC)
+    Private GdiObjects As New Dictionary(Of IntPtr, IDisposable)
+    Private NextHandle As Integer = 0
+
+    Private Function AddGdiObject(ByVal Obj As IDisposable) As IntPtr
+        NextHandle += 1
+        GdiObjects.Add(New IntPtr(NextHandle), Obj)
+        Return New IntPtr(NextHandle)
+    End Function
+
     Public Const SRCAND As Integer = &H8800C6         ' (DWORD) dest = source AND dest
     Public Const SRCPAINT As Integer = &HEE0086       ' (DWORD) dest = source OR dest
     Public Const SRCCOPY As Integer = &HCC0020        ' (DWORD) dest = source
@@ -97,7 +115,15 @@ Public Module WinAPI
     ''' Pens and brushes created here must be freed with DeleteObject after they are deselected from
     ''' any DC.
     ''' </summary>
-    <DllImport("gdi32")> Public Function CreatePen(ByVal fnPenStyle As ApiPenStyle, ByVal nWidth As Integer, ByVal crColor As Integer) As IntPtr
+    Public Function CreatePen(ByVal fnPenStyle As ApiPenStyle, ByVal nWidth As Integer, ByVal crColor As Integer) As IntPtr
+        Dim NewPen As New Pen(IntegerToColor(crColor), Math.Max(nWidth, 1))
+        Select Case fnPenStyle
+            Case ApiPenStyle.PS_DASH : NewPen.DashStyle = Drawing2D.DashStyle.Dash
+            Case ApiPenStyle.PS_DOT : NewPen.DashStyle = Drawing2D.DashStyle.Dot
+            Case ApiPenStyle.PS_DASHDOT : NewPen.DashStyle = Drawing2D.DashStyle.DashDot
+            Case ApiPenStyle.PS_DASHDOTDOT : NewPen.DashStyle = Drawing2D.DashStyle.DashDotDot
+        End Select
+        Return AddGdiObject(NewPen)
     End Function
 
     'CreateBrushIndirect
@@ -109,12 +135,22 @@ Public Module WinAPI
     '// A handle to the object being replaced.  This value is NULL
     '//   if an error occurs.
     'Select Object
-    <DllImport("gdi32")> Public Function SelectObject(ByVal hdc As IntPtr, ByVal hObject As IntPtr) As IntPtr
+    Public Function SelectObject(ByVal hdc As IntPtr, ByVal hObject As IntPtr) As IntPtr
+        Dim DC As ManagedDC = Nothing
+        If Not DCs.TryGetValue(hdc, DC) Then Return IntPtr.Zero
+        Dim OldPen As IntPtr = DC.hPen
+        DC.hPen = hObject
+        Return OldPen
     End Function
 
     'DeleteObject
 
-    <DllImport("gdi32")> Public Function DeleteObject(ByVal hObject As IntPtr) As IntPtr
+    Public Function DeleteObject(ByVal hObject As IntPtr) As IntPtr
+        Dim Obj As IDisposable = Nothing
+        If Not GdiObjects.TryGetValue(hObject, Obj) Then Return IntPtr.Zero
+        Obj.Dispose()
+        GdiObjects.Remove(hObject)
+        Return New IntPtr(1)
     End Function
 
     '//////////////////////////////////////////////////////////
@@ -137,11 +173,20 @@ Public Module WinAPI
     '//     If a Device context is retrieved, the return value is the
     '//     device context itself, otherwise 0 if an error occured.
     '// Get Device context
-    <DllImport("user32")> Public Function GetDC(ByVal hwnd As IntPtr) As IntPtr
+    Public Function GetDC(ByVal hwnd As IntPtr) As IntPtr
+        Dim Ctl As Control = Control.FromHandle(hwnd)
+        If Ctl Is Nothing Then Return IntPtr.Zero
+        Dim DC As New ManagedDC
+        DC.Target = Ctl
+        NextHandle += 1
+        DCs.Add(New IntPtr(NextHandle), DC)
+        Return New IntPtr(NextHandle)
     End Function
 
     'ReleaseDC
-    <DllImport("user32")> Public Function ReleaseDC(ByVal hwnd As IntPtr, ByVal hdc As IntPtr) As IntPtr
+    Public Function ReleaseDC(ByVal hwnd As IntPtr, ByVal hdc As IntPtr) As IntPtr
+        If Not DCs.Remove(hdc) Then Return IntPtr.Zero
+        Return New IntPtr(1)
     End Function
 
     Public Enum ROP
@@ -167,14 +212,36 @@ Public Module WinAPI
         R2_LAST = (16)
     End Enum
 
-    <DllImport("gdi32")> Public Function SetROP2(ByVal hDC As IntPtr, ByVal ROP As ROP) As Integer
+    Public Function SetROP2(ByVal hDC As IntPtr, ByVal ROP As ROP) As Integer
+        Dim DC As ManagedDC = Nothing
+        If Not DCs.TryGetValue(hDC, DC) Then Return 0
+        Dim OldROP As ROP = DC.DrawMode
+        DC.DrawMode = ROP
+        Return OldROP
     End Function
 
     ''' <summary>
     ''' PointCount must be at least 2 and no more than the length of Points.
     ''' </summary>
-    <DllImport("gdi32", EntryPoint:="Polyline")> _
     Public Function apiPolyline(ByVal hdc As IntPtr, ByVal Points As Point(), ByVal PointCount As Integer) As Boolean
+        Dim DC As ManagedDC = Nothing
+        If Not DCs.TryGetValue(hdc, DC) OrElse PointCount < 2 Then Return False
+        If DC.DrawMode = ROP.R2_XORPEN Or DC.DrawMode = ROP.R2_NOT Or DC.DrawMode = ROP.R2_NOTXORPEN Then
+            ' Reversible lines (XOR on the screen): drawing the same line again erases it.
+            For I As Integer = 1 To PointCount - 1
+                ControlPaint.DrawReversibleLine(DC.Target.PointToScreen(Points(I - 1)), DC.Target.PointToScreen(Points(I)), DC.Target.BackColor)
+            Next
+        Else
+            Dim Obj As IDisposable = Nothing
+            Dim LinePen As Pen = Pens.Black
+            If GdiObjects.TryGetValue(DC.hPen, Obj) AndAlso TypeOf Obj Is Pen Then LinePen = DirectCast(Obj, Pen)
+            Dim PolyPts(PointCount - 1) As Point
+            Array.Copy(Points, PolyPts, PointCount)
+            Using G As Graphics = DC.Target.CreateGraphics
+                G.DrawLines(LinePen, PolyPts)
+            End Using
+        End If
+        Return True
     End Function
 
     <DllImport("gdi32")> _
@@ -193,8 +260,17 @@ Public Module WinAPI
     End Function
 
     'Long Path Name To Short Path Name!
-    <DllImport("kernel32.dll", SetLastError:=True, CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
+    ''' <summary>
+    ''' There are no 8.3 names here: the path itself is the short name. As the Windows call, it
+    ''' returns 0 for a path that does not exist, and the size needed (with the terminator) when
+    ''' the buffer is too small.
+    ''' </summary>
     Public Function GetShortPathName(ByVal lpszLongPath As String, ByVal lpszShortPath As StringBuilder, ByVal cchBuffer As Int32) As Int32
+        If Not (System.IO.File.Exists(lpszLongPath) Or System.IO.Directory.Exists(lpszLongPath)) Then Return 0
+        If lpszLongPath.Length + 1 > cchBuffer Then Return lpszLongPath.Length + 1
+        lpszShortPath.Length = 0
+        lpszShortPath.Append(lpszLongPath)
+        Return lpszLongPath.Length
     End Function
 
     ''' <summary>

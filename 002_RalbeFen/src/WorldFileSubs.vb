@@ -136,7 +136,7 @@ Public Class WorldFileSubs
     ''' Writes the six world-file lines and then display settings for a three-band image. Nothing is
     ''' written when the existing file is read-only.
     ''' </summary>
-    Public Sub CreateWorldFile24(ByVal TFWFileName As String, ByVal Northing As Double, ByVal Easting As Double, ByVal XResolution As Double, ByVal YResolution As Double, ByVal BandSelection() As Integer, ByVal BandData() As String, ByVal Equalize As Boolean, ByVal ResampleMethod As Integer, ByVal BrightnessAdj As Single)
+    Public Sub CreateWorldFile24(ByVal TFWFileName As String, ByVal Northing As Double, ByVal Easting As Double, ByVal XResolution As Double, ByVal YResolution As Double, ByVal BandSelection() As Integer, ByVal BandData() As String, Optional ByVal Equalize As Boolean = False, Optional ByVal ResampleMethod As Integer = 0, Optional ByVal BrightnessAdj As Single = 1)
         Dim FileInfo = New System.IO.FileInfo(TFWFileName)
         If FileInfo.Attributes = IO.FileAttributes.ReadOnly Then
             Exit Sub

@@ -2,6 +2,26 @@ Public Class dlgCorrelationMatDisp
 
     Dim DT As DataTable
 
+    ''' <summary>
+    ''' Shows the matrix CalcCorrelationMatrix returns: row 0 and column 0 hold the layer names, the
+    ''' rest the coefficients. The same table is what Save writes.
+    ''' </summary>
+    Public Sub DisplayMatrix(ByVal Matrix As Object(,))
+        DT = New DataTable("Correlation")
+        DT.Columns.Add("Layer", GetType(String))
+        For ColIndex As Integer = 1 To Matrix.GetUpperBound(1)
+            DT.Columns.Add(CStr(Matrix(0, ColIndex)), GetType(Object))
+        Next
+        For RowIndex As Integer = 1 To Matrix.GetUpperBound(0)
+            Dim Row As DataRow = DT.NewRow
+            For ColIndex As Integer = 0 To Matrix.GetUpperBound(1)
+                Row(ColIndex) = If(Matrix(RowIndex, ColIndex), DBNull.Value)
+            Next
+            DT.Rows.Add(Row)
+        Next
+        DataGridView1.DataSource = DT
+    End Sub
+
     Private Sub SaveToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveToolStripMenuItem.Click
         Dim DIO As dataImportText = New dataImportText()
 

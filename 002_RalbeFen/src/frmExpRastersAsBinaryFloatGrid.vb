@@ -10,7 +10,7 @@ Public Class frmExpRastersAsBinaryFloatGrid
     Dim CellMerge As MapDisplayControl.CellMergeMethod
     Private BoundMap As MapDisplayControl
 
-    Private Sub frmExpRastersAsSHP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmExpRastersAsBinaryFloatGrid_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Index 4 is "5", so output cells default to 5 units.
         cmbResolution.SelectedIndex = 4
         ' Setting Checked raises CheckedChanged, which is what puts Average into CellMerge.

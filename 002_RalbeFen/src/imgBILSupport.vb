@@ -90,12 +90,13 @@ Partial Public Class imgBILSupport
         Dim sr1 As New IO.StreamReader(ASCFile, System.Text.Encoding.ASCII)
         ReDim TChar(0 To EPos)
         ' Skips the first EPos characters so the second reader starts at the data. The data is
-        ' then split on single spaces only.
+        ' then split on spaces and line breaks, so rows written with a leading space (as GDAL
+        ' writes them) give no empty tokens.
         sr1.Read(TChar, 0, EPos)
 
         ShowProgress("Loading ASCII Grid")
 
-        Dim AData() As String = sr1.ReadToEnd.Split(CChar(" "))
+        Dim AData() As String = sr1.ReadToEnd.Split(New Char() {" "c, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         ' The progress form is already showing here, so it is hidden before throwing.
         If TCCnt < 0 OrElse TRCnt < 0 OrElse CLng(TCCnt) * TRCnt > AData.Length Then
             Call HideProgress()
@@ -295,6 +296,92 @@ Partial Public Class imgBILSupport
     End Function
 
     ''' <summary>
+    ''' Reads the first band of the BIL/BIP/BSQ pixel file into DestRas as cell values, laid out
+    ''' by the header fields ReadHDRFIle has set (NBITS 8 = Byte, 16 = Int16, 32 = Single; BYTEORDER
+    ''' M is big-endian). ULXMAP/ULYMAP name the centre of the upper-left cell, so the corner is
+    ''' half a cell out from it. 8-bit cells equal to NODATA become the null value 1.70141E+38.
+    ''' </summary>
+    Private Function ReadBILtoRaster(ByVal BilFile As String, ByVal DestRas As GK_RasterLayer) As Boolean
+        Dim Cols As Integer = DestRas.RasterWidth
+        Dim Rows As Integer = DestRas.RasterHeight
+        Dim BytesPerPix As Integer = BitsPerPixel \ 8
+        If BandCount < 1 Then BandCount = 1
+        If Layout Is Nothing OrElse Layout = "" Then Layout = "BIL"
+        ' Header defaults: one band row is a row of pixels, bands follow each other without gaps.
+        Dim RowBytes As Integer = BandRowBytes
+        If RowBytes = 0 Then RowBytes = Cols * BytesPerPix
+
+        Dim AllBytes() As Byte = IO.File.ReadAllBytes(BilFile)
+        Dim BigEndian As Boolean = (ByteOrder IsNot Nothing AndAlso ByteOrder.StartsWith("M"))
+        Dim MinVal As Single = Single.MaxValue
+        Dim MaxVal As Single = Single.MinValue
+        Dim RVals(0 To Cols - 1, 0 To Rows - 1) As Single
+        Dim PixBytes(0 To 3) As Byte
+
+        ShowProgress("Loading BIL File")
+        For iR As Integer = 0 To Rows - 1
+            For iC As Integer = 0 To Cols - 1
+                Dim Offset As Long
+                Select Case Layout.ToUpper
+                    Case "BIP"
+                        Offset = (CLng(iR) * Cols + iC) * BandCount * BytesPerPix
+                    Case "BSQ"
+                        Offset = (CLng(iR) * Cols + iC) * BytesPerPix
+                    Case Else
+                        Offset = CLng(iR) * RowBytes * BandCount + CLng(iC) * BytesPerPix
+                End Select
+                Array.Copy(AllBytes, Offset, PixBytes, 0, BytesPerPix)
+                If BigEndian Then Array.Reverse(PixBytes, 0, BytesPerPix)
+                Dim Val As Single
+                Select Case BitsPerPixel
+                    Case 8
+                        Val = PixBytes(0)
+                        If PixBytes(0) = ByteNullVal Then Val = 1.70141E+38F
+                    Case 16
+                        Val = BitConverter.ToInt16(PixBytes, 0)
+                    Case Else
+                        Val = BitConverter.ToSingle(PixBytes, 0)
+                End Select
+                RVals(iC, iR) = Val
+                If Val <> 1.70141E+38F Then
+                    MinVal = Math.Min(Val, MinVal)
+                    MaxVal = Math.Max(Val, MaxVal)
+                End If
+            Next
+            prgFrm.ProgressBar1.Value = CInt((iR / Rows) * 100)
+        Next
+        Call HideProgress()
+
+        With DestRas
+            .RasterVals = RVals
+            .UpperLeftX = .UpperLeftX - .XResolution / 2
+            .UpperLeftY = .UpperLeftY + .YResolution / 2
+            .LowerRightX = .UpperLeftX + (.XResolution * .RasterWidth)
+            .LowerRightY = .UpperLeftY - (.YResolution * .RasterHeight)
+
+            .LayerName = BilFile
+            .Units = ""
+            .CanGetValue = True
+            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, MaxVal, False)
+            .MinValue = MinVal
+            .MaxValue = MaxVal
+            .DecimalPrecision = 1
+
+            .BandCount = 1
+            .BandOrder(0) = 1
+            .BandOrder(1) = 0
+            .BandOrder(2) = 0
+            .CalcImageValueArray(MinVal, MaxVal)
+            If PalFile IsNot Nothing AndAlso PalFile <> "" Then .LoadColorPalFromFile(PalFile)
+            .Visible = True
+            .RasterSource = Structures.LayerSource.ESRIBIL
+            .IsDirty = False
+        End With
+
+        Return True
+    End Function
+
+    ''' <summary>
     ''' The .stx text holds whitespace-separated channel ID, min, max, mean and standard
     ''' deviation. Only the first five tokens are used, so only one band's statistics are kept.
     ''' </summary>
@@ -307,6 +394,7 @@ Partial Public Class imgBILSupport
         Dim AllFile As String
 
         If StatsFI.Exists = True Then StatsPres = True
+        If Not StatsPres Then Return False
 
         StatsFS = New IO.FileStream(IO.Path.ChangeExtension(BilFile, ".stx"), IO.FileMode.Open)
         StatsSR = New IO.StreamReader(StatsFS)

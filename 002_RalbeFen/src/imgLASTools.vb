@@ -157,6 +157,183 @@ Partial Public Class imgLASTools
         Next
     End Sub
 
+    ''' <summary>
+    ''' Grids every point of the LAS files (LAZ files are extracted first and their .las removed
+    ''' afterwards) over the files' joint bounds. Returns Nothing when no point falls in.
+    ''' </summary>
+    Public Function ReadLASToRaster(FileNames() As String,
+                                    DestinationFileName As String,
+                                    DesiredResolution As Double,
+                                    IncludedClasses As List(Of Integer),
+                                    ConvertToFeet As Boolean) As GK_RasterLayer
+        Return RasterizeLASFiles(FileNames, DestinationFileName, Nothing, DesiredResolution, IncludedClasses, ConvertToFeet)
+    End Function
+
+    ''' <summary>
+    ''' Grids the points of those LAS files whose bounds overlap ExtentsToExtract (see
+    ''' GetFilesUnderMBR) over ExtentsToExtract only. Returns Nothing when no point falls in.
+    ''' </summary>
+    Public Function ExtractRasterByExtentsFromLASFiles(FileNames() As String,
+                                                       DestinationFileName As String,
+                                                       ExtentsToExtract As Extents,
+                                                       DesiredResolution As Double,
+                                                       IncludedClasses As List(Of Integer),
+                                                       ConvertToFeet As Boolean) As GK_RasterLayer
+        Return RasterizeLASFiles(FileNames, DestinationFileName, ExtentsToExtract, DesiredResolution, IncludedClasses, ConvertToFeet)
+    End Function
+
+    ''' <summary>
+    ''' True when the two rectangles overlap (upper-left / lower-right corners, Y growing upward).
+    ''' </summary>
+    Private Function ContainsDataForCroppedOutput(DataExtents As Extents, CropExtents As Extents) As Boolean
+        Return DataExtents.UpperLeftX <= CropExtents.LowerRightX AndAlso DataExtents.LowerRightX >= CropExtents.UpperLeftX AndAlso
+               DataExtents.LowerRightY <= CropExtents.UpperLeftY AndAlso DataExtents.UpperLeftY >= CropExtents.LowerRightY
+    End Function
+
+    ''' <summary>
+    ''' Each cell holds the mean elevation of the points of the included classes (all classes when
+    ''' the list is empty) that fall in it; empty cells hold the null value 1.70141E+38. Z is
+    ''' turned from meters to feet when asked. The layer is named DestinationFileName and comes
+    ''' back as a Surfer grid source, so the map writes its values straight to that grid.
+    ''' </summary>
+    Private Function RasterizeLASFiles(FileNames() As String, DestinationFileName As String, CropExtents As Extents,
+                                       DesiredResolution As Double, IncludedClasses As List(Of Integer),
+                                       ConvertToFeet As Boolean) As GK_RasterLayer
+        Dim LAZFiles As New List(Of String)
+        Dim LASFiles As New List(Of String)
+        For Each InFile In FileNames
+            If Path.GetExtension(InFile).ToUpper = ".LAZ" Then
+                LAZFiles.Add(InFile)
+                LASFiles.Add(Path.ChangeExtension(InFile, "las"))
+            Else
+                LASFiles.Add(InFile)
+            End If
+        Next
+        If LAZFiles.Count > 0 Then UnZipLAZFiles(LAZFiles.ToArray)
+        LASFiles = LASFiles.FindAll(Function(f) File.Exists(f))
+
+        If CropExtents IsNot Nothing Then
+            LASFiles = GetFilesUnderMBR(LASFiles.ToArray, DestinationFileName, CropExtents, DesiredResolution, IncludedClasses, ConvertToFeet)
+            MinX = CropExtents.UpperLeftX : MaxX = CropExtents.LowerRightX
+            MinY = CropExtents.LowerRightY : MaxY = CropExtents.UpperLeftY
+        Else
+            MinX = Double.MaxValue : MaxX = Double.MinValue
+            MinY = Double.MaxValue : MaxY = Double.MinValue
+            For Each lasFile In LASFiles
+                Dim Info As New LASFileInfo
+                If Info.ReadHeader(lasFile) = 0 Then
+                    MinX = Math.Min(MinX, Info.MinX) : MaxX = Math.Max(MaxX, Info.MaxX)
+                    MinY = Math.Min(MinY, Info.MinY) : MaxY = Math.Max(MaxY, Info.MaxY)
+                End If
+            Next
+        End If
+        If LASFiles.Count = 0 OrElse MaxX < MinX OrElse MaxY < MinY Then
+            If LAZFiles.Count > 0 Then CleanUpLASFiles(LAZFiles.ToArray)
+            Return Nothing
+        End If
+
+        Dim Cols As Integer = Math.Max(1, CInt(Math.Ceiling((MaxX - MinX) / DesiredResolution)))
+        Dim Rows As Integer = Math.Max(1, CInt(Math.Ceiling((MaxY - MinY) / DesiredResolution)))
+        Dim Sums(Cols - 1, Rows - 1) As Double
+        Dim Counts(Cols - 1, Rows - 1) As Integer
+        Dim PointCount As Integer = 0
+        MinZ = Double.MaxValue : MaxZ = Double.MinValue
+
+        Dim FileCount As Integer = 0
+        For Each lasFile In LASFiles
+            FileCount += 1
+            ShowProgress("Reading LAS " & FileCount & " of " & LASFiles.Count)
+            Dim FS As New FileStream(lasFile, FileMode.Open, FileAccess.Read)
+            Dim BR As New BinaryReader(FS)
+            Dim Info As New LASFileInfo
+            If Info.ReadPublicHeader(BR) = 0 Then
+                Dim Format As Integer = AscW(Info.PointDataFormatID)
+                Dim StdLength As Integer = New Integer() {20, 28, 26, 34}(Math.Min(Format, 3))
+                FS.Position = Info.OffsetToPointData
+                For PtIdx = 1 To Info.NumberOfPointRecords
+                    Dim X, Y, Z As Integer
+                    Dim PtClass As Byte
+                    Select Case Format
+                        Case 1
+                            Dim P As New POINTDATARECORDFORMAT1 : P.Read(BR)
+                            X = P.X : Y = P.Y : Z = P.Z : PtClass = P.Classification
+                        Case 2
+                            Dim P As New POINTDATARECORDFORMAT2 : P.Read(BR)
+                            X = P.X : Y = P.Y : Z = P.Z : PtClass = P.Classification
+                        Case 3
+                            Dim P As New POINTDATARECORDFORMAT3 : P.Read(BR)
+                            X = P.X : Y = P.Y : Z = P.Z : PtClass = P.Classification
+                        Case Else
+                            Dim P As New POINTDATARECORDFORMAT0 : P.Read(BR)
+                            X = P.X : Y = P.Y : Z = P.Z : PtClass = P.Classification
+                    End Select
+                    ' Extra bytes beyond the standard record are skipped.
+                    If Info.PointDataRecordLength > StdLength Then FS.Position += Info.PointDataRecordLength - StdLength
+                    ' Bits 0 to 4 hold the ASPRS class; bits 5 to 7 are flags.
+                    If IncludedClasses IsNot Nothing AndAlso IncludedClasses.Count > 0 AndAlso Not IncludedClasses.Contains(PtClass And &H1F) Then Continue For
+                    Dim RealX As Double = X * Info.XScaleFactor + Info.XOffset
+                    Dim RealY As Double = Y * Info.YScaleFactor + Info.YOffset
+                    Dim RealZ As Double = Z * Info.ZScaleFactor + Info.ZOffset
+                    If ConvertToFeet Then RealZ = RealZ * 3.280839895
+                    If RealX < MinX OrElse RealX > MaxX OrElse RealY < MinY OrElse RealY > MaxY Then Continue For
+                    Dim iC As Integer = Math.Min(Cols - 1, CInt(Math.Floor((RealX - MinX) / DesiredResolution)))
+                    Dim iR As Integer = Math.Min(Rows - 1, CInt(Math.Floor((MaxY - RealY) / DesiredResolution)))
+                    Sums(iC, iR) += RealZ
+                    Counts(iC, iR) += 1
+                    PointCount += 1
+                Next
+            End If
+            FS.Close()
+            HideProgress()
+        Next
+        If LAZFiles.Count > 0 Then CleanUpLASFiles(LAZFiles.ToArray)
+        If PointCount = 0 Then Return Nothing
+
+        Dim RVals(Cols - 1, Rows - 1) As Single
+        For iR = 0 To Rows - 1
+            For iC = 0 To Cols - 1
+                If Counts(iC, iR) = 0 Then
+                    RVals(iC, iR) = 1.70141E+38F
+                Else
+                    RVals(iC, iR) = CSng(Sums(iC, iR) / Counts(iC, iR))
+                    MinZ = Math.Min(MinZ, RVals(iC, iR))
+                    MaxZ = Math.Max(MaxZ, RVals(iC, iR))
+                End If
+            Next
+        Next
+
+        Dim Ras As New GK_RasterLayer
+        Dim MinVal As Single = CSng(MinZ)
+        Dim MaxVal As Single = CSng(MaxZ)
+        With Ras
+            .RasterVals = RVals
+            .XResolution = DesiredResolution
+            .YResolution = DesiredResolution
+            .RasterWidth = Cols
+            .RasterHeight = Rows
+            .UpperLeftX = MinX
+            .UpperLeftY = MaxY
+            .LowerRightX = MinX + Cols * DesiredResolution
+            .LowerRightY = MaxY - Rows * DesiredResolution
+            .LayerName = DestinationFileName
+            .Units = If(ConvertToFeet, "ft", "m")
+            .CanGetValue = True
+            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, MaxVal, False)
+            .MinValue = MinVal
+            .MaxValue = MaxVal
+            .DecimalPrecision = 1
+            .BandCount = 1
+            .BandOrder(0) = 1
+            .BandOrder(1) = 0
+            .BandOrder(2) = 0
+            .CalcImageValueArray(MinVal, MaxVal)
+            .Visible = True
+            .RasterSource = Structures.LayerSource.Surfer6Grid
+            .IsDirty = True
+        End With
+        Return Ras
+    End Function
+
     Private Sub ShowProgress(Operation As String)
         ' A new form is created on every call. prgFrm then refers only to the newest one, and
         ' that is the one HideProgress hides.

@@ -7,8 +7,6 @@ Partial Public Class ucDataTree
 
     '----------------------------------------------------------------------------
 
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
-
     ''' <summary>
     ''' Adds or updates the node for a path the map reports, creating any missing folder nodes
     ''' between the tree root and that path.

@@ -9,8 +9,6 @@ Partial Public Class ucDataTree
     Friend WithEvents UploadBoundarytoSelleToToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 
 
-    Private WithEvents _SecondaryMap As MapDisplayControl
-
     Private Sub tsbUnlockTree_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbUnlockTree.Click
         Me.TreeView1.Enabled = True
     End Sub

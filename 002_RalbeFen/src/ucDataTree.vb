@@ -71,10 +71,16 @@ Partial Public Class ucDataTree
     Public Event OpenAgriImagis As OpenAgriImagisEventHandler
 
     ''' <summary>
-    ''' Declare statements are implicitly Shared, so this can be called without an instance. Every
-    ''' parameter is numeric, so Ansi marshalling affects no arguments here. The choice of the "A"
-    ''' entry point only matters for messages whose lParam points at text. The handle is IntPtr, so
-    ''' a Control.Handle value passes without conversion.
+    ''' Shared, so this can be called without an instance. user32 is not there under Mono, so the
+    ''' one message the tree sends, WM_VSCROLL (&amp;H115), is done here: a wParam of 1 scrolls the
+    ''' tree one line down and 0 one line up. The handle is IntPtr, so a Control.Handle value passes
+    ''' without conversion.
     ''' </summary>
-    Private Declare Ansi Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Shared Function SendMessage(ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim Tree As TreeView = TryCast(Control.FromHandle(hwnd), TreeView)
+        If wMsg <> &H115 OrElse Tree Is Nothing OrElse Tree.TopNode Is Nothing Then Return 0
+        Dim NewTop As TreeNode = If(wParam = 1, Tree.TopNode.NextVisibleNode, Tree.TopNode.PrevVisibleNode)
+        If NewTop IsNot Nothing Then Tree.TopNode = NewTop
+        Return 0
+    End Function
 End Class

@@ -77,7 +77,7 @@ Partial Public Class ucLayerToolBar
 
         If Loading Then Exit Sub
 
-        mTransMatrix = mDestMapControl.ImageTransMatrix(CommonFunctions.mActiveLayer)
+        mTransMatrix = mDestMapControl.RasterColorMatrix(CommonFunctions.mActiveLayer)
         ' The combo text is a percentage scaled to 0..1 and written to Matrix33, the alpha factor
         ' of the ColorMatrix, so "75" gives 0.75. Text that is not a number throws here.
         newTransparency = CType(((cboTransparencySurf).Text), Single) / 100
@@ -90,7 +90,7 @@ Partial Public Class ucLayerToolBar
 
         ' The matrix is assigned back so the layer gets the change even if the getter returned a
         ' copy.
-        mDestMapControl.ImageTransMatrix(CommonFunctions.mActiveLayer) = mTransMatrix
+        mDestMapControl.RasterColorMatrix(CommonFunctions.mActiveLayer) = mTransMatrix
         Call mDestMapControl.DrawMap()
     End Sub
 
@@ -100,7 +100,7 @@ Partial Public Class ucLayerToolBar
 
         If Loading Then Exit Sub
 
-        mTransMatrix = mDestMapControl.ImageTransMatrix(CommonFunctions.mActiveLayer)
+        mTransMatrix = mDestMapControl.RasterColorMatrix(CommonFunctions.mActiveLayer)
         newTransparency = CType(((cboTransparencyImg).Text), Single) / 100
 
 
@@ -109,7 +109,7 @@ Partial Public Class ucLayerToolBar
             mTransMatrix.Matrix33 = newTransparency
         End If
 
-        mDestMapControl.ImageTransMatrix(CommonFunctions.mActiveLayer) = mTransMatrix
+        mDestMapControl.RasterColorMatrix(CommonFunctions.mActiveLayer) = mTransMatrix
         Call mDestMapControl.DrawMap()
     End Sub
 

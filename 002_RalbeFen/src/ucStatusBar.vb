@@ -27,6 +27,14 @@ Public Class ucStatusBar
         End If
     End Sub
 
+    ''' <summary>
+    ''' While a circle is drawn, label 5 shows its radius in the map's linear measure unit, as the
+    ''' measure line shows its total length there. The map sends 0 when the circle is finished.
+    ''' </summary>
+    Private Sub _BoundMap_CircleRadius(ByVal Radius As Double) Handles _BoundMap.CircleRadius
+        Me.ToolStripStatusLabel5.Text = FormatNumberCommasAndDecimals(Radius, 1, "Radius:", Me._BoundMap.LinearMeasure.ToString)
+    End Sub
+
     Private Sub Map_FoundPixVal(ByVal RasterName As String, ByVal Value As Double, ByVal FormattedValue As String, ByVal Units As String) Handles _BoundMap.FoundPixVal
         Me.ToolStripStatusLabel3.Text = FormattedValue
     End Sub

@@ -149,6 +149,24 @@ Partial Public Class wsModeling
         Next j
     End Sub
 
+    ''' <summary>
+    ''' Evans-Young slope of a 3x3 window (EMat(column, row), row 0 to the north): Gradient is the
+    ''' rise over run, Slope its angle in degrees and Direction the downhill azimuth in degrees
+    ''' (0 = North, 90 = East), or -1 on a flat cell.
+    ''' </summary>
+    Private Sub CalcSlopeAndAspect(ByVal EMat(,) As Single, ByVal XRes As Double, ByVal YRes As Double, ByVal ZMult As Double, ByRef Slope As Double, ByRef Gradient As Double, ByRef Direction As Double)
+        Dim p As Double = (CDbl(EMat(2, 0)) + EMat(2, 1) + EMat(2, 2) - EMat(0, 0) - EMat(0, 1) - EMat(0, 2)) * ZMult / (6 * XRes)
+        Dim q As Double = (CDbl(EMat(0, 0)) + EMat(1, 0) + EMat(2, 0) - EMat(0, 2) - EMat(1, 2) - EMat(2, 2)) * ZMult / (6 * YRes)
+        Gradient = Math.Sqrt(p * p + q * q)
+        Slope = Math.Atan(Gradient) * 180 / Math.PI
+        If Gradient = 0 Then
+            Direction = -1
+        Else
+            Direction = Math.Atan2(-p, -q) * 180 / Math.PI
+            If Direction < 0 Then Direction += 360
+        End If
+    End Sub
+
     Private Function CalculateD8FlowDirections(ByVal FilledTopoLayer(,) As Single, ByVal MinZ As Single) As Single(,)
 
         Dim AspectLayer(,) As Single

@@ -43,7 +43,7 @@ namespace OSGeo.GDAL
 
         public static Dataset Open(string utf8_path, Access eAccess)
         {
-            IntPtr h = GDALOpen(utf8_path, eAccess);
+            IntPtr h = GDALOpen(Native.FilePath(utf8_path), eAccess);
             return h == IntPtr.Zero ? null : new Dataset(h);
         }
 
@@ -94,7 +94,7 @@ namespace OSGeo.GDAL
         {
             using (var csl = new Native.Csl(options))
             {
-                IntPtr h = GDALCreate(Handle, utf8_path, xsize, ysize, bands, eType, csl.Handle);
+                IntPtr h = GDALCreate(Handle, Native.FilePath(utf8_path), xsize, ysize, bands, eType, csl.Handle);
                 return h == IntPtr.Zero ? null : new Dataset(h);
             }
         }
@@ -104,7 +104,7 @@ namespace OSGeo.GDAL
         {
             using (var csl = new Native.Csl(options))
             {
-                IntPtr h = GDALCreateCopy(Handle, utf8_path, src.Handle, strict, csl.Handle, callback, callback_data);
+                IntPtr h = GDALCreateCopy(Handle, Native.FilePath(utf8_path), src.Handle, strict, csl.Handle, callback, callback_data);
                 GC.KeepAlive(callback);
                 return h == IntPtr.Zero ? null : new Dataset(h);
             }

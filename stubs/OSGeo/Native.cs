@@ -14,6 +14,13 @@ namespace OSGeo
         [DllImport(Lib)] internal static extern void VSIFree(IntPtr p);
         [DllImport(Lib)] internal static extern IntPtr CPLGetLastErrorMsg();
 
+        /// <summary>A file name as GDAL reads it here: GDAL is native code that MONO_IOMAP doesn't reach, so the callers'
+        /// Windows backslashes become slashes on Linux.</summary>
+        internal static string FilePath(string path)
+        {
+            return path == null || System.IO.Path.DirectorySeparatorChar == '\\' ? path : path.Replace('\\', '/');
+        }
+
         /// <summary>A UTF-8 string GDAL owns (not freed here); null for a NULL pointer.</summary>
         internal static string Str(IntPtr p)
         {

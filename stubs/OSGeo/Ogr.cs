@@ -27,7 +27,7 @@ namespace OSGeo.OGR
 
         public static DataSource Open(string utf8_path, int update)
         {
-            IntPtr h = OGROpen(utf8_path, update, IntPtr.Zero);
+            IntPtr h = OGROpen(Native.FilePath(utf8_path), update, IntPtr.Zero);
             return h == IntPtr.Zero ? null : new DataSource(h);
         }
     }
@@ -45,7 +45,7 @@ namespace OSGeo.OGR
         {
             using (var csl = new Native.Csl(options))
             {
-                IntPtr h = OGR_Dr_CreateDataSource(_handle, utf8_path, csl.Handle);
+                IntPtr h = OGR_Dr_CreateDataSource(_handle, Native.FilePath(utf8_path), csl.Handle);
                 return h == IntPtr.Zero ? null : new DataSource(h);
             }
         }
@@ -54,7 +54,7 @@ namespace OSGeo.OGR
         {
             using (var csl = new Native.Csl(options))
             {
-                IntPtr h = OGR_Dr_CopyDataSource(_handle, copy_ds.Handle, utf8_path, csl.Handle);
+                IntPtr h = OGR_Dr_CopyDataSource(_handle, copy_ds.Handle, Native.FilePath(utf8_path), csl.Handle);
                 return h == IntPtr.Zero ? null : new DataSource(h);
             }
         }

@@ -56,6 +56,21 @@ Namespace GeoStatisticalTool
 			End Get
 		End Property
 
+		''' <summary>
+		''' Spherical semivariance: rises as 1.5(h/a) - 0.5(h/a)^3 and is flat at nugget + sill from the range on.
+		''' </summary>
+		Public Function GetValue(ByVal distance As Double) As Double Implements RalbeFen.GeoStatisticalTool.IKrigingModel.GetValue
+			Dim h As Double = System.Math.Abs(distance)
+			If h = 0 Then
+				Return Me.mnugget
+			ElseIf h < Me.mrange Then
+				Dim r As Double = h / Me.mrange
+				Return Me.mnugget + Me.msill * (1.5 * r - 0.5 * r * r * r)
+			Else
+				Return Me.mnugget + Me.msill
+			End If
+		End Function
+
 #End Region
 	End Class
 
@@ -188,6 +203,17 @@ Namespace GeoStatisticalTool
 			End Get
 		End Property
 
+		''' <summary>
+		''' Gaussian semivariance; the factor 3 makes the curve reach about 95% of the sill at distance = Range.
+		''' </summary>
+		Public Function GetValue(ByVal distance As Double) As Double Implements RalbeFen.GeoStatisticalTool.IKrigingModel.GetValue
+			If distance = 0 Then
+				Return Me.mnugget
+			Else
+				Return Me.mnugget + Me.msill * (1 - System.Math.Exp(-3 * distance * distance / (Me.mrange * Me.mrange)))
+			End If
+		End Function
+
 #End Region
 	End Class
 
@@ -241,6 +267,21 @@ Namespace GeoStatisticalTool
 				Return Model.Circular
 			End Get
 		End Property
+
+		''' <summary>
+		''' Circular semivariance: the overlap of two discs of diameter Range, flat at nugget + sill from the range on.
+		''' </summary>
+		Public Function GetValue(ByVal distance As Double) As Double Implements RalbeFen.GeoStatisticalTool.IKrigingModel.GetValue
+			Dim h As Double = System.Math.Abs(distance)
+			If h = 0 Then
+				Return Me.mnugget
+			ElseIf h < Me.mrange Then
+				Dim r As Double = h / Me.mrange
+				Return Me.mnugget + Me.msill * (1 - 2 / System.Math.PI * System.Math.Acos(r) + 2 * r / System.Math.PI * System.Math.Sqrt(1 - r * r))
+			Else
+				Return Me.mnugget + Me.msill
+			End If
+		End Function
 
 #End Region
 	End Class

@@ -200,6 +200,53 @@ Public Class SearchData
         distConst = 2 * mayor
     End Sub
 
+    ''' <summary>
+    ''' Puts k into its sector's list when it lies inside the search ellipse (the sum of its distances
+    ''' to the foci is no more than the major axis). Sectors are equal angles clockwise from the
+    ''' azimuth. A point lying on the centre is taken only when include is True.
+    ''' </summary>
+    Private Sub CheckSector(ByVal center As Kpoint, ByVal k As Kpoint, ByVal include As Boolean)
+        Dim d As Double = center.Distance(k)
+        If d = 0 AndAlso Not include Then Return
+        If focu1.Distance(k) + focu2.Distance(k) > distConst Then Return
+        Dim sector As Integer = 0
+        If m_type > 1 Then
+            Dim ang As Double = Math.Atan2(k.X - center.X, k.Y - center.Y) - m_azimuth
+            ang = ((ang Mod (2 * Math.PI)) + 2 * Math.PI) Mod (2 * Math.PI)
+            sector = Math.Min(m_type - 1, CInt(Math.Floor(ang / (2 * Math.PI / m_type))))
+        End If
+        ListToCheck(sector).Add(New KDistance(k, d))
+    End Sub
+
+    ''' <summary>
+    ''' The neighbours of center: candidates from the quadtree inside the ellipse's box, widened by
+    ''' half the radii each pass until Conditions has enough; each sector then gives its nearest
+    ''' evaluteNumPoints.
+    ''' </summary>
+    Public Function SearchPoints(ByVal center As Kpoint, ByVal include As Boolean) As List(Of Kpoint)
+        Dim [loop] As Integer = 0
+        mult = 0
+        Do
+            [loop] += 1
+            Me.Type = m_type
+            ConfigEllipse(center)
+            Dim z As Double() = zone(center)
+            Dim halfX As Double = z(0) / 2 * (1 + mult)
+            Dim halfY As Double = z(1) / 2 * (1 + mult)
+            Dim candidates As List(Of Kpoint) = m_quadTreeValues.Query(New Interval(center.X - halfX, center.X + halfX), New Interval(center.Y - halfY, center.Y + halfY))
+            If Not Conditions(center, candidates, include) OrElse candidates.Count >= m_kpoints.Count OrElse [loop] >= 50 Then Exit Do
+            mult += 0.5
+        Loop
+        m_selectedPoints = New List(Of Kpoint)
+        For i As Integer = 0 To m_type - 1
+            Dim take As Integer = Math.Min(ListToCheck(i).Count, evaluteNumPoints([loop], ListToCheck(i).Count))
+            For j As Integer = 0 To take - 1
+                m_selectedPoints.Add(ListToCheck(i)(j).Point)
+            Next
+        Next
+        Return m_selectedPoints
+    End Function
+
     Private ListToCheck As List(Of KDistance)()
 
 #End Region

@@ -467,6 +467,7 @@ Partial Class frmKriging
         'ComboBoxPixRes
         '
         Me.ComboBoxPixRes.FormattingEnabled = True
+        Me.ComboBoxPixRes.Items.AddRange(New Object() {"1", "2", "5", "10", "20", "30"})
         Me.ComboBoxPixRes.Location = New System.Drawing.Point(260, 44)
         Me.ComboBoxPixRes.Name = "ComboBoxPixRes"
         Me.ComboBoxPixRes.Size = New System.Drawing.Size(93, 28)

@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports System.ComponentModel
 Imports System.Security.Permissions
-Imports System.Windows
+Imports System.Windows.Forms
 Imports RalbeFen.GK_RasterLayer
 Imports RalbeFen.GK_DrawingLayer
 
@@ -124,7 +124,8 @@ Namespace GeoStatisticalTool
             End If
 
         End Sub
-        Private Sub FieldsCombobox_SelectedIndexChanged(sender As Object, e As EventArgs)
+        Private Sub FieldsCombobox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListView1.SelectedIndexChanged
+            If ListView1.SelectedItems.Count = 0 Then Return
             ProgressTextbox.Clear()
 
             Dim method As String = "Ordinary Kriging"
@@ -132,7 +133,8 @@ Namespace GeoStatisticalTool
             Dim trans As String = "None"
             Dim trend As String = "None"
 
-            Dim fil As String = ""
+            ' The field chosen in the list is the one kriged.
+            Dim fil As String = ListView1.SelectedItems(0).Text
 
             ' The ConfigurationMethod is created once and then reused through SetParameters, with
             ' an empty filter and no transformation or trend.
@@ -311,6 +313,8 @@ Namespace GeoStatisticalTool
 
             ' The labels do not follow index order: errors(1) is shown as the mean and errors(0)
             ' as the RMS. The array must hold at least five values.
+            ' The model the controls show now (it is replaced on each fit) is the one validated.
+            dataK.SetKrigingModel(theoretical.KrigingModel)
             Dim errors As Double() = dataK.CrossValidation
             ext = env.Data.LayerExtents
             ' The integer 1 is converted to the text "1", so this selects the first item starting
@@ -362,7 +366,15 @@ Namespace GeoStatisticalTool
         End Sub
 
         Private Sub ButtonCreateGrid_Click(sender As System.Object, e As System.EventArgs) Handles ButtonCreateGrid.Click
-
+            ' Grids the current model over the layer's extent in the background; the worker's
+            ' completion adds the grid to the map.
+            If dataK Is Nothing Then Return
+            dataK.SetKrigingModel(TheoreticalModelControl1.KrigingModel)
+            CurrLayer = IO.Path.GetFileNameWithoutExtension(_PointLayer.LayerName) & "_" & env.Field & "_Kriging"
+            If _bw Is Nothing Then InitBW()
+            Me.Cursor = Cursors.WaitCursor
+            SetupProgressbar("Creating Surface")
+            RunOrCancelBW()
         End Sub
 
         ''' <summary>

@@ -122,6 +122,187 @@ Public Class TiffFunctions
 
         Return NewRasterLayer
     End Function
+    ''' <summary>
+    ''' Reads the header and tags of a TIFF and returns its size, georeference, bit depth,
+    ''' band count (samples per pixel), compression and photometric interpretation. A missing
+    ''' file gives an empty TifInfo (BandCount 0).
+    ''' </summary>
+    Public Function GetTifInfo(ByVal TifFileName As String) As TifInfo
+        Dim Info As New TifInfo
+        If Not IO.File.Exists(TifFileName) Then Return Info
+        Dim Ras As GK_RasterLayer = ReadGeoTifTags(TifFileName)
+        With Info
+            .UpperLeftX = Ras.UpperLeftX
+            .UpperLeftY = Ras.UpperLeftY
+            .LowerRightX = Ras.LowerRightX
+            .LowerRightY = Ras.LowerRightY
+            .Width = Ras.RasterWidth
+            .Height = Ras.RasterHeight
+            .XResolution = Ras.XResolution
+            .YResolution = Ras.YResolution
+            .PCSType = Ras.PCSType
+            .UTMZone = Ras.ImgUTMZone
+            .BitDepth = Convert.ToInt32(TifTags(258).Values(0))
+            .BandCount = If(TifTags.ContainsKey(277), Convert.ToInt32(TifTags(277).Values(0)), 1)
+            .Compression = If(TifTags.ContainsKey(259), Convert.ToInt32(TifTags(259).Values(0)), 1)
+            .PhotoInterp = Convert.ToInt32(TifTags(262).Values(0))
+        End With
+        Return Info
+    End Function
+
+    ''' <summary>
+    ''' Loads an uncompressed GeoTIFF (or a TIFF with a .tfw world file) as a map layer: one
+    ''' 8-bit or 16-bit band as a grey value raster, one 32-bit band as a float surface, three or
+    ''' more bands as an RGB image (bands picked by the world file, else 1, 2, 3). Returns Nothing
+    ''' when the file is missing or compressed, or its layout has no renderer.
+    ''' </summary>
+    Public Function ReadTif(ByVal TifFileName As String) As GK_RasterLayer
+        Dim Info As TifInfo = GetTifInfo(TifFileName)
+        If Info.BandCount = 0 OrElse Info.Compression <> 1 Then Return Nothing
+        Dim Ras As GK_RasterLayer = ReadGeoTifTags(TifFileName)
+        Dim PlanarConfig As Integer = If(TifTags.ContainsKey(284), Convert.ToInt32(TifTags(284).Values(0)), 1)
+        Dim BndSel() As Integer = New Integer() {1, 2, 3}
+        Dim BndNames() As String = New String() {"RED", "GREEN", "BLUE"}
+        Dim WorldFileName As String = IO.Path.ChangeExtension(TifFileName, ".tfw")
+        If Info.BandCount > 1 AndAlso IO.File.Exists(WorldFileName) Then
+            Dim WF As New WorldFileSubs
+            WF.ReadWorldFile24(WorldFileName, Ras.UpperLeftY, Ras.UpperLeftX, Ras.XResolution, Ras.YResolution, BndSel, BndNames, False, 1, 1)
+        End If
+        With Ras
+            ' The world file may have moved the corner, so the lower right follows it again.
+            .LowerRightX = .UpperLeftX + .RasterWidth * .XResolution
+            .LowerRightY = .UpperLeftY - .RasterHeight * .YResolution
+            .CenterX = .UpperLeftX + .RasterWidth * .XResolution * 0.5
+            .CenterY = .LowerRightY + .RasterHeight * .YResolution * 0.5
+            .LayerName = TifFileName
+            .Visible = True
+        End With
+
+        Dim Result As Integer = -1
+        Dim TifStream As New IO.FileStream(TifFileName, IO.FileMode.Open, IO.FileAccess.Read)
+        Dim TIFR As New IO.BinaryReader(TifStream)
+        Try
+            If Info.BandCount = 1 Then
+                Select Case Info.BitDepth
+                    Case 8
+                        Result = RenderPlanarConfig1_8Bit(Ras, TIFR, 8, 1, New Integer() {1}, True)
+                    Case 16
+                        Result = RenderPlanarConfig1_16Bit(Ras, TIFR, 16, 1, New Integer() {1}, True)
+                    Case 32
+                        Result = RenderPlanarConfig1_32BitSurface(Ras, TIFR, 32, 1, New Integer() {1}, True)
+                End Select
+                If Info.BitDepth <> 32 Then
+                    Ras.CanGetValue = True
+                    Ras.RasterSource = Structures.LayerSource.TIFFile
+                    Ras.BandCount = 1
+                    ' The value range comes from the .tfw when it holds one, else the CreateWorldFile default.
+                    If Ras.MaxValue > Ras.MinValue Then
+                        Ras.CalcImageValueArray(Ras.MinValue, Ras.MaxValue)
+                    Else
+                        Ras.CalcImageValueArray(0, 254)
+                    End If
+                    If Info.BitDepth = 8 AndAlso Ras.emBitmap IsNot Nothing Then Ras.RasterVals = Ras.CreateSingleArrayfromBitmap(Ras.emBitmap)
+                End If
+            Else
+                Select Case Info.BitDepth
+                    Case 8
+                        If PlanarConfig = 1 Then
+                            Result = RenderPlanarConfig1_24Bit(Ras, TIFR, 8, Info.BandCount, BndSel)
+                        Else
+                            Result = RenderPlanarConfig2_24Bit(Ras, TIFR, 8, Info.BandCount, BndSel)
+                        End If
+                    Case 16
+                        If PlanarConfig = 2 Then
+                            Result = RenderPlanarConfig2_48Bit(Ras, TIFR, 16, Info.BandCount, BndSel)
+                        ElseIf Info.BandCount >= 4 Then
+                            Result = RenderPlanarConfig1_64Bit(Ras, TIFR, 16, Info.BandCount, BndSel)
+                        Else
+                            Result = RenderPlanarConfig1_48Bit(Ras, TIFR, 16, Info.BandCount, BndSel)
+                        End If
+                End Select
+                Ras.CanGetValue = False
+                Ras.RasterSource = Structures.LayerSource.MB_TIFFile
+                Ras.BandCount = Info.BandCount
+                Ras.BandOrder = BndSel
+                Ras.BandData = BndNames
+            End If
+        Finally
+            TIFR.Close()
+            HideProgress()
+        End Try
+        If Result = -1 OrElse Ras.emBitmap Is Nothing Then Return Nothing
+        Return Ras
+    End Function
+
+    ''' <summary>
+    ''' Cuts the part of an uncompressed 3-band, 8-bit GeoTIFF that lies under AOI into a new RGB
+    ''' layer, without reading the rest of the image into a bitmap. The band order and names come
+    ''' from the .tfw world file when it holds them; ExtractionType names the vegetation index
+    ''' the caller will build from those bands and does not change what is cut. Returns Nothing
+    ''' when AOI misses the image or the layout is not supported.
+    ''' </summary>
+    Public Function ExtractRasterFromTIF(ByVal TifFileName As String, ByVal AOI As Extents, ByVal ExtractionType As Structures.VegIndexSelection) As GK_RasterLayer
+        Dim Info As TifInfo = GetTifInfo(TifFileName)
+        If Info.BandCount < 3 OrElse Info.BitDepth <> 8 OrElse Info.Compression <> 1 OrElse Not TifTags.ContainsKey(273) Then Return Nothing
+        Dim Src As GK_RasterLayer = ReadGeoTifTags(TifFileName)
+        Dim PlanarConfig As Integer = If(TifTags.ContainsKey(284), Convert.ToInt32(TifTags(284).Values(0)), 1)
+        Dim BndSel() As Integer = New Integer() {1, 2, 3}
+        Dim BndNames() As String = New String() {"RED", "GREEN", "BLUE"}
+        Dim WorldFileName As String = IO.Path.ChangeExtension(TifFileName, ".tfw")
+        If IO.File.Exists(WorldFileName) Then
+            Dim WF As New WorldFileSubs
+            WF.ReadWorldFile24(WorldFileName, Src.UpperLeftY, Src.UpperLeftX, Src.XResolution, Src.YResolution, BndSel, BndNames, False, 1, 1)
+        End If
+
+        ' The AOI in whole source pixels, clipped to the image.
+        Dim NWX As Integer = Math.Max(0, CInt(Math.Floor(XPixLocFromWorldCoord(AOI.UpperLeftX, Src.UpperLeftX, Src.XResolution))))
+        Dim NWY As Integer = Math.Max(0, CInt(Math.Floor(YPixLocFromWorldCoord(AOI.UpperLeftY, Src.UpperLeftY, Src.YResolution))))
+        Dim SEX As Integer = Math.Min(Info.Width, CInt(Math.Ceiling(XPixLocFromWorldCoord(AOI.LowerRightX, Src.UpperLeftX, Src.XResolution))))
+        Dim SEY As Integer = Math.Min(Info.Height, CInt(Math.Ceiling(YPixLocFromWorldCoord(AOI.LowerRightY, Src.UpperLeftY, Src.YResolution))))
+        If SEX <= NWX OrElse SEY <= NWY Then Return Nothing
+
+        Dim Ras As New GK_RasterLayer
+        With Ras
+            .RasterWidth = SEX - NWX
+            .RasterHeight = SEY - NWY
+            .XResolution = Src.XResolution
+            .YResolution = Src.YResolution
+            .UpperLeftX = Src.UpperLeftX + NWX * Src.XResolution
+            .UpperLeftY = Src.UpperLeftY - NWY * Src.YResolution
+            .LowerRightX = .UpperLeftX + .RasterWidth * .XResolution
+            .LowerRightY = .UpperLeftY - .RasterHeight * .YResolution
+            .CenterX = .UpperLeftX + .RasterWidth * .XResolution * 0.5
+            .CenterY = .LowerRightY + .RasterHeight * .YResolution * 0.5
+            .PCSType = Src.PCSType
+            .ImgUTMZone = Src.ImgUTMZone
+            .LayerName = IO.Path.Combine(IO.Path.GetDirectoryName(TifFileName), IO.Path.GetFileNameWithoutExtension(TifFileName) & "_Extract.tif")
+        End With
+
+        Dim Result As Integer
+        Dim TifStream As New IO.FileStream(TifFileName, IO.FileMode.Open, IO.FileAccess.Read)
+        Dim TIFR As New IO.BinaryReader(TifStream)
+        Try
+            If PlanarConfig = 1 Then
+                Result = ExtractPlanarConfig1_24Bit(Ras, TIFR, Info.Height, Info.Width, 8, Info.BandCount, BndSel, NWX, NWY, SEX, SEY)
+            Else
+                Result = ExtractPlanarConfig2_24Bit(Ras, TIFR, Info.Height, Info.Width, 8, Info.BandCount, BndSel, NWX, NWY, SEX, SEY)
+            End If
+        Finally
+            TIFR.Close()
+            HideProgress()
+        End Try
+        If Result <> 1 Then Return Nothing
+        With Ras
+            .CanGetValue = False
+            .RasterSource = Structures.LayerSource.MB_TIFFile
+            .BandCount = 3
+            .BandOrder = BndSel
+            .BandData = BndNames
+            .Visible = True
+        End With
+        Return Ras
+    End Function
+
     Private Function RenderPlanarConfig1_8Bit(ByVal Ras As GK_RasterLayer, ByVal TIFR As IO.BinaryReader, ByVal BitsPerSample As Integer, ByVal SamplesPerPixel As Integer, ByVal BandSelection() As Integer, ByVal CalcStats As Boolean) As Integer
         Dim ImgFileDirTag As ImgFileDirectory.TifTag
         Dim RowCnt As Integer
@@ -2648,7 +2829,7 @@ NextRow:
         For J = 0 To BandCount - 1
             CurPosition = 0
             Dim ImgBytes(,) As Byte
-            ImgBytes = Ras.Item(J).BandData
+            ImgBytes = Ras.ImageBands(J).BandData
 
             For Strip = J * StripSize To (J * StripSize) + StripSize - 2
                 TIFR.BaseStream.Seek(Convert.ToInt64(ImgFileDirTag.Values(Strip)), IO.SeekOrigin.Begin)

@@ -534,8 +534,10 @@ Namespace WebMap
                     geoTransformResampled(2) = 0
                     geoTransformResampled(3) = tilesToSave.TopLeftTile.UpperLeftY
                     geoTransformResampled(4) = 0
-                    geoTransformResampled(5) = (tilesToSave.TopLeftTile.UpperLeftY - _
-                                              tilesToSave.BottomRightTile.LowerRightY) / CDbl(stitchedBasemap.Height)
+                    ' The pixel height is negative, as in GDAL's transform, which the world file,
+                    ' the GeoTIFF and the layer below all negate.
+                    geoTransformResampled(5) = (tilesToSave.BottomRightTile.LowerRightY - _
+                                              tilesToSave.TopLeftTile.UpperLeftY) / CDbl(stitchedBasemap.Height)
 
 
                     Dim ext As String = System.IO.Path.GetExtension(imageFilename)
@@ -965,7 +967,7 @@ Namespace WebMap
             DefineRasterProjection(basemapWGS84, srcProj, TL_UL, resX, resY)
 
             ' Reproject source imagery into outputImage to coincide with the clip boundary coordinates in outCoordinateSystem
-            Dim resampling As resample_type = resample_type.GRA_Cubic
+            Dim resampling As resample_type = resample_type.Cubic
 
             geoTransformResampled = ReprojectRaster(basemapWGS84, basemapUTM, _
                                                     srcProj, dstProj, Nothing, True, outRes, resampling)

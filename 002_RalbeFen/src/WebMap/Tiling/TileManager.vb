@@ -89,6 +89,40 @@ Namespace WebMap.Tiling
             ' requested envelope.
             Return New Tiles(tiles, GetTileEnvelope(CInt(Math.Truncate(start.X)), CInt(Math.Truncate(start.Y)), zoom), GetTileEnvelope(CInt(Math.Truncate([end].X)), CInt(Math.Truncate([end].Y)), zoom))
         End Function
+        ''' <summary>
+        ''' Tiles of 256 pixels in the envelope's own projected units, laid from its top-left
+        ''' corner at the view's resolution (envelope width over bounds width), enough to cover
+        ''' the envelope. forcedRes is handed to the provider as the zoom.
+        ''' </summary>
+        Private Function GetTilesUTM(envelope As Extents, bounds As Drawing.Rectangle, forcedRes As Double, bw As System.ComponentModel.BackgroundWorker) As Tiles
+            Dim TL As New WebMap.Topology.Coordinate(envelope.UpperLeftX, envelope.UpperLeftY)
+            Dim res As Double = (envelope.LowerRightX - envelope.UpperLeftX) / bounds.Width
+            ' Pixel counts are rounded first so that a span of exactly n tiles does not take n + 1.
+            Dim columns As Integer = CInt(Math.Ceiling(bounds.Width / 256.0))
+            Dim rows As Integer = CInt(Math.Ceiling(Math.Round((envelope.UpperLeftY - envelope.LowerRightY) / res, 6) / 256))
+            Dim zoom As Integer = CInt(forcedRes)
+            Dim tiles(columns - 1, rows - 1) As Drawing.Bitmap
+
+            Parallel.For(0, rows, Sub(y, loopState)
+                                      For x As Integer = 0 To columns - 1
+                                          If bw IsNot Nothing AndAlso bw.CancellationPending Then
+                                              loopState.Stop()
+                                              Exit For
+                                          End If
+                                          tiles(x, y) = GetTile(x, y, GetTileEnvelopeUTM(x, y, TL, res), zoom)
+                                      Next
+                                  End Sub)
+
+            Return New Tiles(tiles, GetTileEnvelopeUTM(0, 0, TL, res), GetTileEnvelopeUTM(columns - 1, rows - 1, TL, res))
+        End Function
+
+        ''' <summary>
+        ''' Projections in feet lay their tiles the same way as UTM, in their own units.
+        ''' </summary>
+        Private Function GetTilesFeet(envelope As Extents, bounds As Drawing.Rectangle, forcedRes As Double, bw As System.ComponentModel.BackgroundWorker) As Tiles
+            Return GetTilesUTM(envelope, bounds, forcedRes, bw)
+        End Function
+
         Public Function GetTilesOther(envelope As Extents, bounds As Drawing.Rectangle, forcedRes As Double, bw As System.ComponentModel.BackgroundWorker) As Tiles
             Dim zoom As Integer
 
@@ -111,10 +145,10 @@ Namespace WebMap.Tiling
         End Function
 
         Private Shared Function GetTileEnvelope(x As Integer, y As Integer, zoom As Integer) As Extents
-            Dim left = RalbeFen.WebMap.TileCalculator.TileXYToTopLeftPixelXY(x, y)
-            Dim leftUp As WebMap.Topology.Coordinate = WebMap.TileCalculator.PixelXYToLatLong(CInt(Math.Truncate(left.X)), CInt(Math.Truncate(left.Y)), zoom)
-            Dim right As WebMap.Topology.Point = WebMap.TileCalculator.TileXYToBottomRightPixelXY(x, y)
-            Dim rigthBottom As WebMap.Topology.Coordinate = WebMap.TileCalculator.PixelXYToLatLong(CInt(Math.Truncate(right.X)), CInt(Math.Truncate(right.Y)), zoom)
+            Dim left = TileCalculator.TileXYToTopLeftPixelXY(x, y)
+            Dim leftUp As WebMap.Topology.Coordinate = TileCalculator.PixelXYToLatLong(CInt(Math.Truncate(left.X)), CInt(Math.Truncate(left.Y)), zoom)
+            Dim right As WebMap.Topology.Point = TileCalculator.TileXYToBottomRightPixelXY(x, y)
+            Dim rigthBottom As WebMap.Topology.Coordinate = TileCalculator.PixelXYToLatLong(CInt(Math.Truncate(right.X)), CInt(Math.Truncate(right.Y)), zoom)
             Return New Extents(leftUp.X, leftUp.Y, rigthBottom.X, rigthBottom.Y)
         End Function
 
