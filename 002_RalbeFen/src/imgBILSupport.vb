@@ -362,7 +362,9 @@ Partial Public Class imgBILSupport
             .LayerName = BilFile
             .Units = ""
             .CanGetValue = True
-            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, MaxVal, False)
+            ' A flat grid still needs a value range for its grey scale.
+            Dim ScaleMax As Single = If(MaxVal > MinVal, MaxVal, MinVal + 1)
+            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, ScaleMax, False)
             .MinValue = MinVal
             .MaxValue = MaxVal
             .DecimalPrecision = 1
@@ -371,7 +373,7 @@ Partial Public Class imgBILSupport
             .BandOrder(0) = 1
             .BandOrder(1) = 0
             .BandOrder(2) = 0
-            .CalcImageValueArray(MinVal, MaxVal)
+            .CalcImageValueArray(MinVal, ScaleMax)
             If PalFile IsNot Nothing AndAlso PalFile <> "" Then .LoadColorPalFromFile(PalFile)
             .Visible = True
             .RasterSource = Structures.LayerSource.ESRIBIL

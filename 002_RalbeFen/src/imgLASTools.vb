@@ -318,7 +318,9 @@ Partial Public Class imgLASTools
             .LayerName = DestinationFileName
             .Units = If(ConvertToFeet, "ft", "m")
             .CanGetValue = True
-            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, MaxVal, False)
+            ' A flat grid still needs a value range for its grey scale.
+            Dim ScaleMax As Single = If(MaxVal > MinVal, MaxVal, MinVal + 1)
+            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, ScaleMax, False)
             .MinValue = MinVal
             .MaxValue = MaxVal
             .DecimalPrecision = 1
@@ -326,7 +328,7 @@ Partial Public Class imgLASTools
             .BandOrder(0) = 1
             .BandOrder(1) = 0
             .BandOrder(2) = 0
-            .CalcImageValueArray(MinVal, MaxVal)
+            .CalcImageValueArray(MinVal, ScaleMax)
             .Visible = True
             .RasterSource = Structures.LayerSource.Surfer6Grid
             .IsDirty = True

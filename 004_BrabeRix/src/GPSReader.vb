@@ -331,6 +331,8 @@ Public Class GPSReader
         Dim StripString As String = "COM"
 
         Dim TrimChars As Char() = StripString.ToCharArray()
+        ' Under Mono a port is a device path such as /dev/pts/3 or /dev/ttyUSB0: its number is the digits at the end.
+        If StringIn.StartsWith("/") Then Return Convert.ToInt32(System.Text.RegularExpressions.Regex.Match(StringIn, "\d+$").Value)
 
         ' "COM3:" is cut at the colon to "COM3", and Trim strips any C, O or M characters from
         ' both ends, leaving 3. With a colon a bad number returns 0; without one the conversion
@@ -459,7 +461,9 @@ Public Class GPSReader
 
         If m_CanRead Then
             Dim strInputBuf As String
-            RawGPS &= Com.ReadExisting
+            ' Mono's ReadExisting waits ReadTimeout and throws when nothing is buffered (the framework returns ""),
+            ' so the port is read only when bytes are waiting.
+            If Com.BytesToRead > 0 Then RawGPS &= Com.ReadExisting
 
             If Not RawGPS Is Nothing Then
                 ' Text is moved to the parse buffer only once a CRLF has arrived. Partial data
@@ -494,13 +498,13 @@ Public Class GPSReader
 
         'Offset 
         Select Case m_OffsetPosSel
-            Case OffsetPos.gpsAntenna
+            Case OffsetPos.Center
                 OffsetDistance = 0
                 OffsetBearing = 0
             Case OffsetPos.center
                 OffsetDistance = m_MarkOffsetAmount
                 OffsetBearing = m_OffsetPosSel * 90
-            Case OffsetPos.rightside
+            Case OffsetPos.Right
                 OffsetDistance = m_MarkOffsetAmount
                 OffsetBearing = m_OffsetPosSel * 90
         End Select
@@ -578,7 +582,7 @@ Public Class GPSReader
                 Pos.PositionMeetsQualityCriteria = False
                 Pos.GPSFix = False
                 Pos.GoodGPS = False
-                Pos.GPSStatusInt = GPSQuality.gpsNotAvailable
+                Pos.GPSStatusInt = GPSQuality.NoFix
                 Pos.GPSStatus = "No Fix"
                 BeepChord()
                 LastAlarm = CurrentTick
@@ -776,61 +780,61 @@ Public Class GPSReader
                     Exit Sub
                 Case 0
                     Pos.GPSStatus = "No GPS Fix"
-                    Pos.GPSStatusInt = GPSQuality.gpsNotAvailable
+                    Pos.GPSStatusInt = GPSQuality.NoFix
                     m_BadGPSCriteria = "No GPS Fix"
                     Pos.GPSFix = False
                     Pos.GoodGPS = False
                 Case 1
                     Pos.GPSStatus = "GPS Fix Only"
-                    Pos.GPSStatusInt = GPSQuality.gpsFix
+                    Pos.GPSStatusInt = GPSQuality.GPSFix
                     m_BadGPSCriteria = "No Differential"
                     Pos.GPSFix = True
                     Pos.GoodGPS = False
                 Case 2
                     Pos.GPSStatus = "Differential GPS"
-                    Pos.GPSStatusInt = GPSQuality.gps2D3D
+                    Pos.GPSStatusInt = GPSQuality.DiffGPS
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 3
                     Pos.GPSStatus = "3-PPS Fix"
-                    Pos.GPSStatusInt = GPSQuality.gps3PPS
+                    Pos.GPSStatusInt = GPSQuality.PPSFix
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 4
                     Pos.GPSStatus = "4-RTK Fixed"
-                    Pos.GPSStatusInt = GPSQuality.gpsRTKFixed
+                    Pos.GPSStatusInt = GPSQuality.RTKFixed
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 5
                     Pos.GPSStatus = "5-RTK Float"
-                    Pos.GPSStatusInt = GPSQuality.gpsRTKFloat
+                    Pos.GPSStatusInt = GPSQuality.RTKFloat
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 6
                     Pos.GPSStatus = "6-Dead Reckoning"
-                    Pos.GPSStatusInt = GPSQuality.gpsDeadReconing
+                    Pos.GPSStatusInt = GPSQuality.DeadReckon
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 7
                     Pos.GPSStatus = "7-Manual Input"
-                    Pos.GPSStatusInt = GPSQuality.gpsManual
+                    Pos.GPSStatusInt = GPSQuality.Manual
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 8
                     Pos.GPSStatus = "8-Simulated"
-                    Pos.GPSStatusInt = GPSQuality.gpsSimulated
+                    Pos.GPSStatusInt = GPSQuality.Simulated
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
                 Case 9
                     Pos.GPSStatus = "9-BeeLine WAAS"
-                    Pos.GPSStatusInt = GPSQuality.gps2D3D
+                    Pos.GPSStatusInt = GPSQuality.DiffGPS
                     Pos.DiffStatus = True
                     Pos.GPSFix = True
                     Pos.GoodGPS = True
@@ -848,7 +852,7 @@ Public Class GPSReader
             If GgaBufOutString(7) <> "" Then Pos.NumSats = Convert.ToInt16(GgaBufOutString(7)) 'satinuse
             If GgaBufOutString(8) <> "" Then Pos.HDOP = Convert.ToSingle(GgaBufOutString(8)) 'HDOP
             ' Altitude arrives in meters and is stored in centimeters.
-            If IsNumeric(GgaBufOutString(9)) = True Then Pos.GPSAltitude = Convert.ToDouble(UOMConvert.ConvertLinear(Convert.ToSingle(GgaBufOutString(9)), LinearMeasureUnit.Meters, LinearMeasureUnit.Centimeters)) 'Altitude
+            If IsNumeric(GgaBufOutString(9)) = True Then Pos.GPSAltitude = Convert.ToDouble(UOMConvert.ConvertLinear(Convert.ToSingle(GgaBufOutString(9)), LinearMeasureUnit.Meter, LinearMeasureUnit.Centimeter)) 'Altitude
             If CInt(GgaBufOutString(6)) > 1 Then Pos.DiffStatus = True
 
 
@@ -1064,7 +1068,7 @@ Public Class GPSReader
             ' stored, so 0.4 and 0.6 give 0.5. Field 2 is the RMS value.
             Pos.HorizErrorEst = (CSng(BufIn(6)) + CSng(BufIn(7))) / 2
             Pos.VerticalErrorEst = BufIn(8)
-            Pos.ErrorEstUnit = LinearMeasureUnit.Meters
+            Pos.ErrorEstUnit = LinearMeasureUnit.Meter
 
         Catch ex As Exception
             Debug.Print("GST " & ex.Message)
@@ -1166,7 +1170,7 @@ Public Class GPSReader
             Pos.PosErrorEst = BufIn(2)
             Pos.HorizErrorEst = (CSng(BufIn(6)) + CSng(BufIn(7))) / 2
             Pos.VerticalErrorEst = BufIn(8)
-            Pos.ErrorEstUnit = LinearMeasureUnit.Meters
+            Pos.ErrorEstUnit = LinearMeasureUnit.Meter
 
         Catch ex As Exception
             Debug.Print("GST " & ex.Message)
@@ -1212,7 +1216,7 @@ Public Class GPSReader
             Pos.PosErrorEst = OverAll
             Pos.HorizErrorEst = HPE
             Pos.VerticalErrorEst = VPE
-            If UOM = "M" Then Pos.ErrorEstUnit = LinearMeasureUnit.Meters
+            If UOM = "M" Then Pos.ErrorEstUnit = LinearMeasureUnit.Meter
 
         Catch ex As Exception
             Debug.Print("RME " & ex.Message)

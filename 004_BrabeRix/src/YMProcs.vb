@@ -714,7 +714,7 @@ Public Class YMProcs : Implements IDisposable
         Dim j As New GK_PointZ
         With j
             ReDim .Vertices(0)
-            .ObjType = Structures.DrawObjectType.GKPointZ
+            .ObjType = Structures.DrawObjectType.PointZ
             .Vertices(0).X = PosIn.GPSEasting
             .Vertices(0).Y = PosIn.GPSNorthing
             .Vertices(0).Z = m_CurrYield
@@ -844,7 +844,7 @@ Public Class YMProcs : Implements IDisposable
                 Dim i As New GK_PointZ
                 With i
                     ReDim .Vertices(0)
-                    .ObjType = Structures.DrawObjectType.GKPointZ
+                    .ObjType = Structures.DrawObjectType.PointZ
                     .Vertices(0).X = tempLong
                     .Vertices(0).Y = tempLat
                     .Vertices(0).Z = CDbl(row("Yield"))
@@ -905,7 +905,8 @@ Public Class YMProcs : Implements IDisposable
             ' The stored ID is trimmed but m_FieldID is not, so a field ID with surrounding spaces
             ' never matches and the totals are not saved.
             If Trim(FieldStatsRow.FieldID) = m_FieldID Then 'it's a match
-                FieldStatsRow.LoadCount = m_LoadCount
+                ' The load being saved is counted, so after a restart LoadID = LoadCount + 1 numbers the next one.
+                FieldStatsRow.LoadCount = m_LoadCount + 1
                 FieldStatsRow.TotalWeight = CSng(m_FieldWeight)
                 FieldStatsRow.TotalArea = CSng(m_FieldArea)
                 FieldStatsRow.PassCount = m_Pass

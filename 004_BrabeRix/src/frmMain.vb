@@ -145,9 +145,9 @@ Public Class frmMain
     Private Sub LoadSettings()
         Dim ctl As MDBUtils = New MDBUtils
 
-        ' Loading suppresses ComboBoxCrops_SelectedIndexChanged while the tables fill. It is
-        ' cleared before the last selections are restored, so those selections do update the crop
-        ' info.
+        ' Loading suppresses the crop and field handlers while the tables fill and the last
+        ' selections are restored. The restored crop and field are then applied once, so the
+        ' field's yield table is named with its crop.
         Loading = True
         YMSet = LoadYMSettings()
         If YMSet.MapPath = "NotSet" Then
@@ -161,7 +161,9 @@ Public Class frmMain
                     YMSet.Save()
                 End If
             End With
-        Else
+        End If
+        ' A folder chosen above is used at once, so the database is made there and not in the working folder.
+        If YMSet.MapPath <> "NotSet" Then
             YDataDIR = YMSet.MapPath
             ' A trailing backslash is required because the file paths below are built by
             ' concatenation, such as YDataDIR & "LorleVel.mdb".
@@ -179,6 +181,8 @@ Public Class frmMain
         AppDomain.CurrentDomain.SetData("DataDirectory", YDataDIR)
         Application.DoEvents()
         m_UTMZone = YMSet.UTMZone
+        ' The stored yield is mapped below (restoring the last field), so the map's zone is set first.
+        mUTMZone = YMSet.UTMZone
         ' The database is created and seeded with crops only when the file is missing. An existing
         ' file keeps its own crops.
         If Not System.IO.File.Exists(YDataDIR & "LorleVel.mdb") Then
@@ -225,7 +229,6 @@ Public Class frmMain
         Me.FieldsTableAdapter.Fill(Me.YieldMonDataSet.Fields)
         Me.CropTableAdapter.Fill(Me.YieldMonDataSet.Crop)
         Me.TrucksTableAdapter.Fill(Me.YieldMonDataSet.Trucks)
-        Loading = False
         Dim STest As String
         STest = Trim(YMSet.LastLoadedField)
         If YMSet.LastLoadedField <> "" Then
@@ -245,6 +248,9 @@ Public Class frmMain
         Else
             If ComboBoxVariety.Items.Count > 0 Then ComboBoxVariety.SelectedIndex = 0
         End If
+        Loading = False
+        UpdateCropInfo(Trim(ComboBoxCrops.Text))
+        ComboBoxFields_SelectedIndexChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub CreateDataBase()
@@ -446,7 +452,7 @@ Public Class frmMain
         If Not MDC1.GPSIsRunning Then
             IAmUsingGPS = True
             MDC1.GPSIsRunning = True
-            MDC1.GPSIndMovingOffScreenOperation = RalbeFen.Structures.MovingOffScreenOp.Center
+            MDC1.GPSIndMovingOffScreenOperation = RalbeFen.Structures.MovingOffScreenOp.PanMap
             ' Start the GPS Receiver Port
 
             Cursor.Current = Cursors.WaitCursor
@@ -724,6 +730,7 @@ Public Class frmMain
     Private Sub ComboBoxFields_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBoxFields.SelectedIndexChanged
         Dim YieldMapName As String
         Dim ctl As MDBUtils = New MDBUtils
+        If Loading Then Exit Sub
         If ComboBoxFields.Text = "" Then Exit Sub
         FieldID = Trim(ComboBoxFields.Text)
         YieldMapName = Trim(ComboBoxFields.Text) & "_" & Trim(ComboBoxCrops.Text) & "_" & Trim(YMSet.HarvesterID) & "_TCYM"
@@ -923,7 +930,8 @@ Public Class frmMain
                 If LastReadTime = 0 Then
                     LastReadTime = Environment.TickCount
                 End If
-                rawdat = YMCommPort.ReadExisting
+                ' Read only when bytes are waiting: Mono's ReadExisting throws after ReadTimeout on an empty buffer.
+                rawdat = If(YMCommPort.BytesToRead > 0, YMCommPort.ReadExisting, "")
                 Reading = Reading & rawdat
                 ' Frames are delimited by STX. rs(0), the text before the first STX, is taken as a
                 ' finished frame, and rs(1) is kept as the start of the next one. Any further STX
@@ -1045,7 +1053,7 @@ Public Class frmMain
                         ' Controls may only be touched on the thread that created them, so the
                         ' values are handed to the UI thread. BeginInvoke does not wait, so the
                         ' reader keeps polling while the labels update.
-                        Me.BeginInvoke(New UYHandler(AddressOf UpdateYield), CalVal, RawVal, CalFactor, IntervalAvg, RPM, HeaderStatus)
+                        Me.BeginInvoke(New UYHandler(AddressOf UpdateYield), RawVal, CalVal, CalFactor, IntervalAvg, RPM, HeaderStatus)
                     End If
                 End If
                 ' The sleep between polls keeps the loop from spinning a core while no data is

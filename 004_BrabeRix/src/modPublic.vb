@@ -60,8 +60,9 @@ Module modPublic
         'zone 16 L(o)n=-87 MidWest and parts of TN,KY,and Georgia
 
         ''calculate the ellipsoidal to UTM conversion
-        PHI = Y / (Math.PI / 180)
-        LAM = X / (Math.PI / 180)
+        ' Degrees are divided by 180/PI (57.2958) to give radians.
+        PHI = Y / (180 / Math.PI)
+        LAM = X / (180 / Math.PI)
 
 
         ' This series gives the distance along the meridian from the equator to PHI, scaled by
@@ -72,7 +73,7 @@ Module modPublic
         ' -99, matching the note above.
         LAM0 = (UTMZone * 6 - 183)
 
-        M = (X - LAM0) / (Math.PI / 180) * Math.Cos(PHI)
+        M = (X - LAM0) / (180 / Math.PI) * Math.Cos(PHI)
 
         V = UTM_F0 * EQ_RAD / (Math.Sqrt(1 - AE * Math.Pow(Math.Sin(PHI), 2)))
 
@@ -106,7 +107,7 @@ Module modPublic
         Dim OffsetRads As Double = Bearing / 180 * Math.PI
         ' The offset is taken in US survey feet and converted to metres, so StartNorth and
         ' StartEast must be metres.
-        RadFromVehCtr = CDbl(UOMConvert.ConvertLinear(OffsetFeet, UOM.LinearMeasureUnit.USSurveyFeet, UOM.LinearMeasureUnit.Meter))
+        RadFromVehCtr = CDbl(UOMConvert.ConvertLinear(OffsetFeet, UOM.LinearMeasureUnit.US_SurveyFoot, UOM.LinearMeasureUnit.Meter))
         ' For example, with Bearing 0 and OffsetBearing 0 the angle is 90. North grows by the full
         ' offset and East is unchanged.
         OutNorth = StartNorth + (Math.Sin(OffsetRads) * RadFromVehCtr)
@@ -300,8 +301,17 @@ Module modPublic
             Sound.PlaySound(m_fileName, IntPtr.Zero, Flags.SND_FILENAME Or Flags.SND_ASYNC)
         End Sub
 
-        ''' <summary> Declaration for playing a .wav file.</summary>
-        Public Declare Function PlaySound Lib "winmm.dll" Alias "PlaySoundA" (ByVal szSound As [String], ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
+        ''' <summary> Plays a .wav file, as winmm's PlaySound did: SND_ASYNC returns at once while it plays,
+        ''' and a sound that can't be played returns 0.</summary>
+        Public Shared Function PlaySound(ByVal szSound As [String], ByVal hMod As IntPtr, ByVal flags As Integer) As Integer
+            Try
+                Dim Player As New System.Media.SoundPlayer(szSound)
+                If (flags And Sound.Flags.SND_ASYNC) <> 0 Then Player.Play() Else Player.PlaySync()
+                Return 1
+            Catch ex As Exception
+                Return 0
+            End Try
+        End Function
     End Class
 
 End Module

@@ -71,31 +71,31 @@ Public Class ucMapToolbar
                 Case 10
                     ToolBar1.Buttons(11).Pushed = False
                     ToolBar1.Buttons(12).Pushed = False
-                    mDestMapControl.SelectionFilter = ObjectSelectionFilter.AllObjects
+                    mDestMapControl.SelectionFilter = ObjectSelectionFilter.Select_Lines
                 Case 11
                     ToolBar1.Buttons(10).Pushed = False
                     ToolBar1.Buttons(12).Pushed = False
-                    mDestMapControl.SelectionFilter = ObjectSelectionFilter.OnlyPolygons
+                    mDestMapControl.SelectionFilter = ObjectSelectionFilter.Select_Polygons
                 Case 12
                     ToolBar1.Buttons(10).Pushed = False
                     ToolBar1.Buttons(11).Pushed = False
-                    mDestMapControl.SelectionFilter = ObjectSelectionFilter.OnlyPoints
+                    mDestMapControl.SelectionFilter = ObjectSelectionFilter.Select_Points
                 Case 14
                     ToolBar1.Buttons(15).Pushed = False
                     ToolBar1.Buttons(16).Pushed = False
-                    mDestMapControl.SelectionMode = ObjectSelectionOperator.[New]
+                    mDestMapControl.SelectionMode = ObjectSelectionOperator.SelectMode_Replace
                     ' Following the pushed state lets a second click on the same mode button turn
                     ' find-drawing off.
                     mDestMapControl.SetFindDrawing = e.Button.Pushed
                 Case 15
                     ToolBar1.Buttons(14).Pushed = False
                     ToolBar1.Buttons(16).Pushed = False
-                    mDestMapControl.SelectionMode = ObjectSelectionOperator.Add
+                    mDestMapControl.SelectionMode = ObjectSelectionOperator.SelectMode_Add
                     mDestMapControl.SetFindDrawing = e.Button.Pushed
                 Case 16
                     ToolBar1.Buttons(14).Pushed = False
                     ToolBar1.Buttons(15).Pushed = False
-                    mDestMapControl.SelectionMode = ObjectSelectionOperator.Subtract
+                    mDestMapControl.SelectionMode = ObjectSelectionOperator.SelectMode_Subtract
                     mDestMapControl.SetFindDrawing = e.Button.Pushed
 
                 Case 17
@@ -143,15 +143,15 @@ Public Class ucMapToolbar
         If FindDrawingOn = True Then
             ' Exactly one of buttons 14 to 16 is left pushed, matching the given mode.
             Select Case SelectionMode
-                Case ObjectSelectionOperator.[New]
+                Case ObjectSelectionOperator.SelectMode_Replace
                     ToolBar1.Buttons(14).Pushed = True
                     ToolBar1.Buttons(15).Pushed = False
                     ToolBar1.Buttons(16).Pushed = False
-                Case ObjectSelectionOperator.Add
+                Case ObjectSelectionOperator.SelectMode_Add
                     ToolBar1.Buttons(14).Pushed = False
                     ToolBar1.Buttons(15).Pushed = True
                     ToolBar1.Buttons(16).Pushed = False
-                Case ObjectSelectionOperator.Subtract
+                Case ObjectSelectionOperator.SelectMode_Subtract
                     ToolBar1.Buttons(14).Pushed = False
                     ToolBar1.Buttons(15).Pushed = False
                     ToolBar1.Buttons(16).Pushed = True
