@@ -362,9 +362,7 @@ Partial Public Class imgBILSupport
             .LayerName = BilFile
             .Units = ""
             .CanGetValue = True
-            ' A flat grid still needs a value range for its grey scale.
-            Dim ScaleMax As Single = If(MaxVal > MinVal, MaxVal, MinVal + 1)
-            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, ScaleMax, False)
+            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, MaxVal, False)
             .MinValue = MinVal
             .MaxValue = MaxVal
             .DecimalPrecision = 1
@@ -373,7 +371,7 @@ Partial Public Class imgBILSupport
             .BandOrder(0) = 1
             .BandOrder(1) = 0
             .BandOrder(2) = 0
-            .CalcImageValueArray(MinVal, ScaleMax)
+            .CalcImageValueArray(MinVal, MaxVal)
             If PalFile IsNot Nothing AndAlso PalFile <> "" Then .LoadColorPalFromFile(PalFile)
             .Visible = True
             .RasterSource = Structures.LayerSource.ESRIBIL

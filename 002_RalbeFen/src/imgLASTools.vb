@@ -318,9 +318,7 @@ Partial Public Class imgLASTools
             .LayerName = DestinationFileName
             .Units = If(ConvertToFeet, "ft", "m")
             .CanGetValue = True
-            ' A flat grid still needs a value range for its grey scale.
-            Dim ScaleMax As Single = If(MaxVal > MinVal, MaxVal, MinVal + 1)
-            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, ScaleMax, False)
+            .emBitmap = Create8BitBitmapFromSingleArray(.RasterVals, MinVal, MaxVal, False)
             .MinValue = MinVal
             .MaxValue = MaxVal
             .DecimalPrecision = 1
@@ -328,7 +326,7 @@ Partial Public Class imgLASTools
             .BandOrder(0) = 1
             .BandOrder(1) = 0
             .BandOrder(2) = 0
-            .CalcImageValueArray(MinVal, ScaleMax)
+            .CalcImageValueArray(MinVal, MaxVal)
             .Visible = True
             .RasterSource = Structures.LayerSource.Surfer6Grid
             .IsDirty = True

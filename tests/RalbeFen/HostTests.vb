@@ -1,0 +1,171 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+Imports RalbeFen
+
+''' <summary>
+''' RalbeFen's controls joined as a host joins them (examples/MapHost): a MapDisplayControl with a
+''' ucDataTree, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured and the
+''' host settings made, with no licence key. The data folder holds a polygon shapefile and a grey
+''' GeoTIFF in UTM zone 14 made with GDAL's tools.
+''' </summary>
+<Collection("RalbeFen map")>
+Public Class HostTests
+    Implements IDisposable
+
+    Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "HostTests_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly DataFolder As String = Path.Combine(TempFolder, "data")
+    ' Named as the data tree names them: its start folder, a backslash, the file.
+    Private ReadOnly ShpFile As String = DataFolder & "\fields.shp"
+    Private ReadOnly TifFile As String = DataFolder & "\elevation.tif"
+    Private ReadOnly Host As Form
+    Private ReadOnly Map As MapDisplayControl
+    Private ReadOnly Tree As ucDataTree
+    Private ReadOnly LayerBar As ucLayerToolBar
+    Private ReadOnly StatusBar As ucStatusBar
+
+    Public Sub New()
+        Directory.CreateDirectory(DataFolder)
+        ' Two fields between (500050, 4000050) and (500350, 4000380); a 40 x 40 grid of 10 m cells
+        ' from (500000, 4000000) to (500400, 4000400).
+        Dim Csv As String = Path.Combine(TempFolder, "fields.csv")
+        File.WriteAllText(Csv, "WKT,Name" & vbLf &
+                          """POLYGON((500050 4000050,500350 4000050,500350 4000250,500050 4000250,500050 4000050))"",North" & vbLf &
+                          """POLYGON((500050 4000270,500350 4000270,500350 4000380,500050 4000380,500050 4000270))"",South" & vbLf)
+        RunGdal("ogr2ogr", "-q -f ""ESRI Shapefile"" -a_srs EPSG:32614 -oo GEOM_POSSIBLE_NAMES=WKT -oo KEEP_GEOM_COLUMNS=NO """ & Path.Combine(DataFolder, "fields.shp") & """ """ & Csv & """")
+        Dim Asc As String = Path.Combine(TempFolder, "elevation.asc")
+        Dim Grid As New Text.StringBuilder("ncols 40" & vbLf & "nrows 40" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf)
+        For Row As Integer = 0 To 39
+            Grid.AppendLine(String.Join(" ", Enumerable.Range(0, 40).Select(Function(Col) CStr(10 + Row * 4 + Col * 2))))
+        Next
+        File.WriteAllText(Asc, Grid.ToString)
+        RunGdal("gdal_translate", "-q -of GTiff -ot Byte -a_srs EPSG:32614 """ & Asc & """ """ & Path.Combine(DataFolder, "elevation.tif") & """")
+
+        Host = New Form With {.ClientSize = New Size(900, 600), .ShowInTaskbar = False}
+        Map = New MapDisplayControl With {.Dock = DockStyle.Fill}
+        Tree = New ucDataTree With {.Dock = DockStyle.Left}
+        LayerBar = New ucLayerToolBar With {.Dock = DockStyle.Top}
+        Dim MapBar As New ucMapToolBar With {.Dock = DockStyle.Top}
+        StatusBar = New ucStatusBar With {.Dock = DockStyle.Bottom}
+        Host.Controls.AddRange({Map, Tree, LayerBar, MapBar, StatusBar})
+
+        Dim AppFolder As String = AppDomain.CurrentDomain.BaseDirectory
+        GK_GDAL.GdalHelper.Configure(AppFolder)
+        Map.SettingsFolder = Path.Combine(TempFolder, "settings")
+        Map.PalettePath = Path.Combine(AppFolder, "Color Tables")
+        Map.UTMZone = 14
+        Tree.DestMapControl = Map
+        LayerBar.DestMapControl = Map
+        MapBar.DestMapControl = Map
+        StatusBar.BoundMap = Map
+        Tree.TreeStartPath = DataFolder
+        Tree.LoadTreeView(DataFolder)
+        Host.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Host.Close()
+        Host.Dispose()
+        Try
+            Directory.Delete(TempFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
+        Dim Info As New ProcessStartInfo(Tool, Args) With {.UseShellExecute = False}
+        Using P As Process = Process.Start(Info)
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+    End Sub
+
+    ' The controls' parts are Friend to RalbeFen: reach them by name, as the form holds them.
+    Private Shared Function Part(Of T As Control)(ByVal Owner As Control, ByVal Name As String) As T
+        Return CType(Owner.Controls.Find(Name, True).Single, T)
+    End Function
+
+    Private Function StatusText(ByVal Name As String) As String
+        Return Part(Of StatusStrip)(StatusBar, "StatusStrip1").Items(Name).Text
+    End Function
+
+    Private Sub Mouse(ByVal Handler As String, ByVal X As Integer, ByVal Y As Integer)
+        Dim Picture As Control = Part(Of Control)(Map, "MapPicture")
+        GetType(Control).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Picture, {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub TheMapLoadsAShapefileAndAGeoTiffWithTheirExtents()
+        Map.LoadSHP(ShpFile)
+        Map.LoadGeoTIFWithGDAL(TifFile)
+        Map.ScaleToExtents()
+
+        Assert.Equal({ShpFile}, Map.GetDrawingLayerList())
+        Assert.Equal(2, Map.GetAccessToDrawing(ShpFile).Count)
+        Dim Fields As Extents = Map.GetAccessToDrawing(ShpFile).LayerExtents
+        Assert.Equal({500050.0, 4000380.0, 500350.0, 4000050.0}, {Fields.UpperLeftX, Fields.UpperLeftY, Fields.LowerRightX, Fields.LowerRightY})
+        Dim Raster As GK_RasterLayer = Map.GetAccessToRaster(TifFile)
+        Assert.Equal({500000.0, 4000400.0, 500400.0, 4000000.0}, {Raster.UpperLeftX, Raster.UpperLeftY, Raster.LowerRightX, Raster.LowerRightY})
+        ' The view holds the grid, which holds the fields.
+        Assert.True(Map.IsMapScaled)
+        Assert.True(Map.DrawParam.grScaleLeft <= 500000 And Map.DrawParam.grScaleRight >= 500400)
+        Assert.True(Map.DrawParam.grScaleBottom <= 4000000 And Map.DrawParam.grScaleTop >= 4000400)
+    End Sub
+
+    <Fact>
+    Public Sub TheDataTreeListsTheFolderAndLoadsAFileWhenItIsTicked()
+        Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
+        Assert.Equal({"elevation.tif", "fields.shp"}, View.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text).ToArray)
+
+        View.Nodes(1).Checked = True
+
+        Assert.Equal({ShpFile}, Map.GetDrawingLayerList())
+        Assert.Equal(ShpFile, Map.ActiveLayer)
+        Assert.True(Map.IsMapScaled)
+        Assert.Empty(Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+    End Sub
+
+    <Fact>
+    Public Sub TheLayerToolBarRemovesTheActiveLayer()
+        Map.LoadSHP(ShpFile)
+        Map.LoadGeoTIFWithGDAL(TifFile)
+        Map.ActiveLayer = ShpFile
+        Dim Removed As String = Nothing
+        AddHandler Map.LayerRemoved, Sub(Name) Removed = Name
+
+        Part(Of ToolStrip)(LayerBar, "tsLayer").Items("tsbRemoveLayer").PerformClick()
+
+        Assert.Equal(ShpFile, Removed)
+        Assert.Empty(Map.GetDrawingLayerList())
+        Assert.NotNull(Map.GetAccessToRaster(TifFile))
+    End Sub
+
+    <Fact>
+    Public Sub TheStatusBarShowsTheCursorCoordinatesAndTheCircleRadius()
+        Map.LoadSHP(ShpFile)
+        Map.ScaleToExtents()
+        Map.DrawMap()
+        Map.LinearMeasure = UOM.LinearMeasureUnit.Meter
+        Dim DP As drawParameters = Map.DrawParam
+        Dim Easting As Double = DP.grScaleLeft + 100 / DP.MetersPerGraphicsPixX
+        Dim Northing As Double = DP.grScaleTop - 80 / DP.MetersPerGraphicsPixY
+
+        Mouse("OnMouseMove", 100, 80)
+
+        Assert.Equal("N: " & Format(Northing, "#,###,###.00"), StatusText("ToolStripStatusLabel1"))
+        Assert.Equal("E: " & Format(Easting, "#,###,###.00"), StatusText("ToolStripStatusLabel2"))
+
+        ' The circle tool of the layer toolbar (shown for the polygon layer): press at the centre,
+        ' move 60 pixels right.
+        Map.ActiveLayer = ShpFile
+        Part(Of ToolStrip)(LayerBar, "tsDrawing").Items("tsbDrawCircle").PerformClick()
+        Mouse("OnMouseDown", 100, 80)
+        Mouse("OnMouseMove", 160, 80)
+
+        Dim Radius As Double = 60 / DP.MetersPerGraphicsPixX
+        Assert.Equal("Radius:" & Format(Radius, "##,###,##0.0") & " " & UOM.LinearMeasureUnit.Meter.ToString, StatusText("ToolStripStatusLabel5"))
+    End Sub
+
+End Class
