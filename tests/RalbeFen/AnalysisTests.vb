@@ -1,0 +1,306 @@
+Imports System.IO
+Imports Xunit
+Imports RalbeFen
+Imports RalbeFen.GeoStatisticalTool
+
+''' <summary>
+''' RalbeFen's analysis jobs on small inputs made here: kriging, inverse-distance and TIN grids, hulls, the
+''' correlation matrix, geodesy, depression filling, contours and a map-math script. Coordinates are UTM metres.
+''' </summary>
+<Collection("RalbeFen readers")>
+Public Class AnalysisTests
+    Implements IDisposable
+
+    Private Const NullCell As Single = 1.70141E+38F
+    Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "AnalysisTests_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(TempFolder)
+        CommonFunctions.mUTMZone = 14
+        CommonFunctions.UOMConvert = New UOM
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(TempFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    ' A point layer with a "Yield" column: one point per (x, y, value).
+    Private Shared Function PointLayer(ByVal Samples As Double(,)) As GK_DrawingLayer
+        Dim Layer As New GK_DrawingLayer("points.shp")
+        Dim Table As New DataTable
+        Table.Columns.Add("Yield", GetType(Double))
+        Layer.LayerDataTable = Table
+        For i As Integer = 0 To Samples.GetUpperBound(0)
+            Dim Pt As New GK_Point
+            Pt.ObjType = Structures.DrawObjectType.Point
+            Pt.Vertices = {New Structures.PointZ With {.X = Samples(i, 0), .Y = Samples(i, 1), .Z = Samples(i, 2)}}
+            Pt.CalcDrawingObjectExtents()
+            Layer.Add(Pt)
+            Table.Rows.Add(Samples(i, 2))
+        Next
+        Return Layer
+    End Function
+
+    ' A 7 x 7 grid of samples 20 m apart rising 1 per 10 m to the east, with a bump in the middle.
+    Private Shared Function FieldSamples() As Double(,)
+        Dim S(48, 2) As Double
+        For i As Integer = 0 To 48
+            S(i, 0) = 500000 + (i Mod 7) * 20
+            S(i, 1) = 4000000 + (i \ 7) * 20
+            S(i, 2) = 100 + (S(i, 0) - 500000) / 10 + If(i = 24, 5, 0)
+        Next
+        Return S
+    End Function
+
+    <Fact>
+    Public Sub KrigingFitsTheSemivariogramCrossValidatesAndWritesTheGrid()
+        Dim Check As New CheckDataInput(PointLayer(FieldSamples()), "Yield", "None")
+        Dim Output As String() = Check.LoadPoints()
+        Assert.Null(Output(0))
+        Dim Krig As New Kriging(Check.DataLayer, KrigingType.OrdinaryKriging)
+        Dim Spatial As New SpatialContinuity(Krig.GetDataSource)
+        Assert.True(Spatial.GetSemivariancesValues().Length > 3)
+        Dim Theoretical As New TheoreticalModel(Spatial)
+        Dim Model As IKrigingModel = Theoretical.GetFunctionDefault()
+        Assert.True(Model.Range > 0 AndAlso Model.C1 > 0)
+        Krig.SetKrigingModel(Model)
+        Krig.GetSearch.SetAniso(0, Model.Range, Model.Range)
+
+        ' A sample on the spot is reproduced; halfway between two samples the rise is followed.
+        Assert.Equal(112.0, Krig.Interpolate(500120, 4000020, True)(0), 3)
+        Assert.InRange(Krig.Interpolate(500010, 4000010, True)(0), 100.5, 101.5)
+        Dim Errors As Double() = Krig.CrossValidation()
+        Assert.InRange(Errors(0), 0.0, 2.0)
+
+        OSGeo.GDAL.Gdal.AllRegister()
+        Dim GridPath As String = Path.Combine(TempFolder, "yield.tif")
+        Dim Grid As GK_RasterLayer = CType(Krig, IKriging).Surface(New Extents(500000, 4000120, 500120, 4000000), 10, 10, "32614", -32768, GridPath)
+        Assert.NotNull(Grid)
+        Assert.True(File.Exists(GridPath))
+    End Sub
+
+    <Fact>
+    Public Sub InverseDistanceGridWeighsTheNearestSamples()
+        Dim Idw As New GKSurfacing.InverseDistance
+        Dim Ras As GK_RasterLayer = Idw.GridDataInverseDistance("idw", 500000, 4000040, 500040, 4000000, 10,
+                                                                {500005.0, 500035.0}, {4000035.0, 4000035.0}, {10.0, 40.0}, 2, "Yield", "bu/ac", 1)
+        Assert.Equal(4, Ras.RasterWidth)
+        Assert.Equal(4, Ras.RasterHeight)
+        Assert.Equal(10.0F, Ras.RasterVals(0, 0))
+        Assert.Equal(40.0F, Ras.RasterVals(3, 0))
+        ' Cell (1, 0) is 10 m from the first sample and 20 m from the second: (10/100 + 40/400) / (1/100 + 1/400) = 16.
+        Assert.Equal(16.0F, Ras.RasterVals(1, 0), 3)
+    End Sub
+
+    <Fact>
+    Public Sub TinGridFollowsThePlaneInsideTheHullAndIsNullOutside()
+        Dim Pts As Structures.PointZ() = {
+            New Structures.PointZ With {.X = 500000, .Y = 4000000, .Z = 0},
+            New Structures.PointZ With {.X = 500100, .Y = 4000000, .Z = 100},
+            New Structures.PointZ With {.X = 500000, .Y = 4000100, .Z = 200},
+            New Structures.PointZ With {.X = 500100, .Y = 4000100, .Z = 300},
+            New Structures.PointZ With {.X = 500040, .Y = 4000060, .Z = 160}}
+        Dim Tin As New GKSurfacing.Triangulation
+        Dim Ras As GK_RasterLayer = Tin.CreateTriangulationSurface(Path.Combine(TempFolder, "tin.grd"), Pts, 500000, 4000110, 500110, 4000000, 10, 10, "ft", 2, False)
+        Assert.Equal(11, Ras.RasterWidth)
+        ' Cell (2, 5) has its centre at (500025, 4000055): z = x + 2y = 25 + 110.
+        Assert.Equal(135.0F, Ras.RasterVals(2, 5), 3)
+        ' Row 0 lies north of the samples.
+        Assert.Equal(NullCell, Ras.RasterVals(2, 0))
+        Assert.Equal(4, Tin.SaveTINLayer("tin.shp", 5, 5).Count)
+    End Sub
+
+    <Fact>
+    Public Sub ConvexHullLeavesOutTheInnerPoint()
+        Dim Pts As Structures.PointZ() = {
+            New Structures.PointZ With {.X = 0, .Y = 0}, New Structures.PointZ With {.X = 10, .Y = 0},
+            New Structures.PointZ With {.X = 10, .Y = 10}, New Structures.PointZ With {.X = 0, .Y = 10},
+            New Structures.PointZ With {.X = 5, .Y = 5}}
+        Dim Hull As Structures.PointZ() = New NetTopologyInterface().GetConvexHull(Pts)
+        Assert.Equal(5, Hull.Length)
+        Assert.DoesNotContain(Hull, Function(P) P.X = 5 AndAlso P.Y = 5)
+    End Sub
+
+    <Fact>
+    Public Sub GeodesicDistanceAndBearingOnWgs84()
+        CommonFunctions.GP = New Geodesy.GeodeticCalculator
+        Dim Feet As Double, Course As Double
+        ' Flinders Peak to Buninyong: 54972.271 m on a bearing of 306 deg 52' 05.37".
+        CommonFunctions.CalcDistanceandBearingGeodesy(144 + 25 / 60 + 29.5244 / 3600, -(37 + 57 / 60 + 3.7203 / 3600),
+                                                      143 + 55 / 60 + 35.3839 / 3600, -(37 + 39 / 60 + 10.1561 / 3600), Feet, Course)
+        Assert.Equal(54972.271 / 0.3048, Feet, 1)
+        Assert.Equal(306 + 52 / 60 + 5.37 / 3600, Course, 4)
+    End Sub
+
+    <Fact>
+    Public Sub FillDepressionsRaisesThePitToItsRim()
+        Dim Dem(6, 6) As Single
+        For C As Integer = 0 To 6
+            For R As Integer = 0 To 6
+                Dem(C, R) = 10 + C
+            Next
+        Next
+        Dem(3, 3) = 5
+        GreyPalette()
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(GridOf("dem.grd", Dem))
+            Map.CreateDepressionLayers("dem.grd", 1, "depless.grd", "dep.grd", "hills.grd", "topo.grd")
+            ' The pit drains west over the 12 m cell beside it.
+            Assert.InRange(Map.GetAccessToRaster("depless.grd").RasterVals(3, 3), 12.0F, 12.01F)
+            Assert.InRange(Map.GetAccessToRaster("dep.grd").RasterVals(3, 3), 7.0F, 7.01F)
+            ' Cells outside any depression are null.
+            Assert.Equal(NullCell, Map.GetAccessToRaster("dep.grd").RasterVals(1, 1))
+        End Using
+    End Sub
+
+    ' New layers take the default palette, found in the palette folder: a grey one here.
+    Private Sub GreyPalette()
+        Dim Pal As New List(Of Byte)(BitConverter.GetBytes(256))
+        For I As Integer = 0 To 255
+            Pal.AddRange({CByte(I), CByte(I), CByte(I), CByte(0)})
+        Next
+        CommonFunctions.mPalPath = TempFolder & Path.DirectorySeparatorChar
+        CommonFunctions.mDefColorTable = Path.Combine(TempFolder, "grey.COL_TAB")
+        File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
+    End Sub
+
+    ' A control of a form (most are Friend), as its buttons and editor are reached from inside the library.
+    Private Shared Function Member(ByVal Frm As Object, ByVal Name As String) As Object
+        Return Frm.GetType().GetProperty(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Frm)
+    End Function
+
+    ' A raster of 10 m cells from (500000, 4000000) holding Vals(column, row), gridded from one sample per cell centre.
+    Private Shared Function GridOf(ByVal Name As String, ByVal Vals As Single(,)) As GK_RasterLayer
+        Dim W As Integer = Vals.GetLength(0), H As Integer = Vals.GetLength(1)
+        Dim X(W * H - 1) As Double, Y(W * H - 1) As Double, Z(W * H - 1) As Double
+        For C As Integer = 0 To W - 1
+            For R As Integer = 0 To H - 1
+                X(C * H + R) = 500005 + C * 10
+                Y(C * H + R) = 4000000 + H * 10 - 5 - R * 10
+                Z(C * H + R) = Vals(C, R)
+            Next
+        Next
+        Return New GKSurfacing.InverseDistance().GridDataInverseDistance(Name, 500000, 4000000 + H * 10, 500000 + W * 10, 4000000, 10, X, Y, Z, 2, Name, "", 2)
+    End Function
+
+    ' A raster whose value rises Sign per 10 m cell to the east.
+    Private Shared Function EastRamp(ByVal Name As String, ByVal Sign As Single) As GK_RasterLayer
+        Dim Vals(5, 5) As Single
+        For C As Integer = 0 To 5
+            For R As Integer = 0 To 5
+                Vals(C, R) = Sign * C
+            Next
+        Next
+        Return GridOf(Name, Vals)
+    End Function
+
+    <Fact>
+    Public Sub ContoursCrossTheRampAtTheBreak()
+        Dim Name As String = "ramp-Contours.shp"
+        Dim Lines As GK_DrawingLayer = New Vectorize().CreateContours(EastRamp("ramp.grd", 1), Name, 1, {2.5F})
+        Assert.NotEmpty(Lines)
+        For Each Segment As GK_DrawingObject In Lines
+            For Each V As Structures.PointZ In Segment.Vertices
+                ' Contouring puts each value on its cell's upper left corner, x = 500000 + 10·value.
+                Assert.Equal(500025.0, V.X, 3)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CorrelationMatrixOfARampAndItsMirror()
+        Dim Layers As New RasterLayers(Nothing)
+        Layers.Add(EastRamp("a.grd", 1))
+        Layers.Add(EastRamp("b.grd", -1))
+        Dim Matrix As Object(,) = New Correlation().CalcCorrelationMatrix({"a.grd", "b.grd"}, Layers)
+        Assert.Equal("b", Matrix(0, 2))
+        Assert.Equal(1.0, CDbl(Matrix(1, 1)), 6)
+        Assert.Equal(-1.0, CDbl(Matrix(1, 2)), 6)
+    End Sub
+
+    <Fact>
+    Public Sub MapMathScriptOnOneRasterCompilesAndRuns()
+        GreyPalette()
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(EastRamp("ramp.grd", 1))
+            Using Frm As New frmMapMathSng
+                Frm.BoundMapControl = Map
+                Frm.MapExtents = New Extents(500000, 4000060, 500060, 4000000)
+                Frm.Show()
+                Frm.InitForm(TempFolder & Path.DirectorySeparatorChar)
+                Dim Editor As Object = Member(Frm, "SyntaxEdit1")
+                Dim Script As String = CStr(Editor.Text)
+                Editor.Text = Script.Replace("Public Shared Function MainFunction() As Single" & vbCrLf, "Public Shared Function MainFunction() As Single" & vbCrLf & "Return Rasters(""ramp"").Value * 2" & vbCrLf)
+                CType(Member(Frm, "btnCompile"), Button).PerformClick()
+                Dim Messages As ListBox = CType(Member(Frm, "lbErrors"), ListBox)
+                Assert.Contains("The Script Compiled without errors! :-)", Messages.Items.Cast(Of Object).Select(Function(I) I.ToString()))
+
+                CType(Member(Frm, "cmbResolution"), ComboBox).Text = "10"
+                CType(Member(Frm, "cmbMasterLayer"), ComboBox).SelectedIndex = 1
+                CType(Member(Frm, "btnRun"), Button).PerformClick()
+                Dim Output As GK_RasterLayer = Map.GetAccessToRaster(Path.Combine(TempFolder, "Map Math Output.grd"))
+                ' The run samples each cell's upper left corner: column 3 of the ramp holds 3.
+                Assert.Equal(6.0F, Output.RasterVals(3, 2))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub KrigingFormGridsTheChosenFieldIntoTheMap()
+        GreyPalette()
+        OSGeo.GDAL.Gdal.AllRegister()
+        Dim Layer As GK_DrawingLayer = PointLayer(FieldSamples())
+        Layer.LayerName = Path.Combine(TempFolder, "points.shp")
+        Using Map As New MapDisplayControl
+            Map.AddDrawingLayer(Layer)
+            Using Frm As New frmKriging(Map, Layer.LayerName)
+                Frm.Show()
+                ' Choosing the field computes the semivariogram, fits the model and cross-validates.
+                CType(Member(Frm, "ListView1"), ListView).Items(0).Selected = True
+                Assert.Contains("RMS prediction errors", CType(Member(Frm, "uxErrorResult"), TextBox).Text)
+                CType(Member(Frm, "ComboBoxPixRes"), ComboBox).Text = "10"
+                CType(Member(Frm, "ButtonCreateGrid"), Button).PerformClick()
+                Dim Waited As Stopwatch = Stopwatch.StartNew()
+                Do While Map.GetDataRasterList().Count = 0 AndAlso Waited.ElapsedMilliseconds < 60000
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(50)
+                Loop
+                Assert.Equal(Path.Combine(TempFolder, "points_Yield_Kriging.grd"), Map.GetDataRasterList()(0))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConcaveHullFollowsTheNotchOfAnLShapedField()
+        ' Points every 10 m over 100 x 100 m, less the 50 x 50 m north-east corner.
+        Dim Samples As New List(Of Double())
+        For X As Integer = 0 To 10
+            For Y As Integer = 0 To 10
+                If X <= 5 OrElse Y <= 5 Then Samples.Add({500000 + X * 10, 4000000 + Y * 10, 1})
+            Next
+        Next
+        Dim S(Samples.Count - 1, 2) As Double
+        For I As Integer = 0 To Samples.Count - 1
+            S(I, 0) = Samples(I)(0) : S(I, 1) = Samples(I)(1) : S(I, 2) = Samples(I)(2)
+        Next
+        Dim Layer As GK_DrawingLayer = PointLayer(S)
+        ' The hull also writes a check file to C:\GKData, which is made under the temp folder here.
+        Dim OldDir As String = Environment.CurrentDirectory
+        Directory.CreateDirectory(Path.Combine(TempFolder, "C:", "GKData"))
+        Environment.CurrentDirectory = TempFolder
+        Try
+            Using Map As New MapDisplayControl
+                Map.AddDrawingLayer(Layer)
+                Dim HullName As String = Path.Combine(TempFolder, "hull.shp")
+                Map.MakeConcaveHull(Layer.LayerName, HullName, 3, 1)
+                Dim Hull As GK_Polygon = CType(Map.GetAccessToDrawing(HullName)(0), GK_Polygon)
+                Assert.Equal(7500.0, Hull.Area, 3)
+            End Using
+        Finally
+            Environment.CurrentDirectory = OldDir
+        End Try
+    End Sub
+End Class
