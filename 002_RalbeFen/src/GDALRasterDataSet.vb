@@ -664,11 +664,11 @@ Public Class GDALRasterDataSet
                 ' thread.
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -696,11 +696,11 @@ Public Class GDALRasterDataSet
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -798,11 +798,11 @@ Public Class GDALRasterDataSet
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 If Not (RasterBand2 Is Nothing) Then RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DataType, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DataType, dataTypeN, stride)
                 RaiseEvent Progress("Loading Blue Band", 60)
                 Application.DoEvents()
                 If Not (RasterBand1 Is Nothing) Then RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DataType, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DataType, dataTypeN, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -829,11 +829,11 @@ Public Class GDALRasterDataSet
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 If Not (RasterBand2 Is Nothing) Then RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DataType, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DataType, dataTypeN, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 If Not (RasterBand1 Is Nothing) Then RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DataType, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DataType, dataTypeN, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
 
@@ -914,10 +914,10 @@ Public Class GDALRasterDataSet
                                 scan0, X, Y, DIM1, dataTypeN, stride)
 
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
 
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
             Finally
                 _OutRas.emBitmap.UnlockBits(bmd_Out)
             End Try
@@ -940,10 +940,10 @@ Public Class GDALRasterDataSet
                                 scan0, X, Y, DIM1, dataTypeN, stride)
 
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
 
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
 
             Finally
                 _OutRas.emBitmap.UnlockBits(bmd_Out)
@@ -1018,11 +1018,11 @@ Public Class GDALRasterDataSet
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -1049,11 +1049,11 @@ Public Class GDALRasterDataSet
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt32 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt32 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally

@@ -1,0 +1,396 @@
+Imports System.IO
+Imports System.Text
+Imports Xunit
+Imports RalbeFen
+
+''' <summary>
+''' RalbeFen's readers and writers of its file formats, each on a small file the test makes itself (by hand, or
+''' with gdal_translate where the format is GDAL's own). Coordinates are UTM zone 14 metres.
+''' </summary>
+<Collection("RalbeFen readers")>
+Public Class ReadersTests
+    Implements IDisposable
+
+    Private Const NullCell As Single = 1.70141E+38F
+    Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "ReadersTests_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(TempFolder)
+        CommonFunctions.mUTMZone = 14
+        CommonFunctions.UOMConvert = New UOM
+        CommonFunctions.GP = New Geodesy.GeodeticCalculator
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(TempFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Function TempFile(ByVal Name As String) As String
+        Return Path.Combine(TempFolder, Name)
+    End Function
+
+    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
+        Dim Info As New ProcessStartInfo(Tool, Args)
+        Info.UseShellExecute = False
+        Using P As Process = Process.Start(Info)
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+    End Sub
+
+    ' Raw bytes with an ESRI .hdr, turned into a GeoTIFF in EPSG:32614 whose upper left corner is (500000, 4000020)
+    ' and whose cells are 10 m.
+    Private Function MakeGeoTiff(ByVal Name As String, ByVal Width As Integer, ByVal Height As Integer, ByVal Bands As Byte()()) As String
+        Dim RawFile As String = TempFile(Name & ".bsq")
+        Dim TifFile As String = TempFile(Name & ".tif")
+        Dim Data As New List(Of Byte)
+        For Each Band In Bands
+            Data.AddRange(Band)
+        Next
+        File.WriteAllBytes(RawFile, Data.ToArray())
+        File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "NROWS " & Height & vbLf & "NCOLS " & Width & vbLf & "NBANDS " & Bands.Length & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        RunGdal("gdal_translate", "-q -of GTiff " & If(Bands.Length = 3, "-co PHOTOMETRIC=RGB ", "") & "-a_srs EPSG:32614 -a_ullr 500000 4000020 " & (500000 + Width * 10) & " " & (4000020 - Height * 10) & " """ & RawFile & """ """ & TifFile & """")
+        Return TifFile
+    End Function
+
+    Private Shared Function Square(ByVal X As Double, ByVal Y As Double, ByVal Size As Double) As GK_Polygon
+        Dim Poly As New GK_Polygon
+        Poly.Vertices = New Structures.PointZ() {
+            New Structures.PointZ With {.X = X, .Y = Y},
+            New Structures.PointZ With {.X = X + Size, .Y = Y},
+            New Structures.PointZ With {.X = X + Size, .Y = Y + Size},
+            New Structures.PointZ With {.X = X, .Y = Y + Size}}
+        Poly.CalcDrawingObjectExtents()
+        Return Poly
+    End Function
+
+    <Fact>
+    Public Sub PolygonShapefileWrittenRecordByRecordLoadsBackWithItsTableAndBoundingBox()
+        Dim ShpFile As String = TempFile("fields.shp")
+        Dim Writer As New SHPFileOps
+        Writer.CreateSHPFile(ShpFile, 5, New String() {"NAME", "RATE"}, New dbaseDataTypes() {dbaseDataTypes.xCharacter, dbaseDataTypes.xNumeric},
+                             New Integer() {10, 8}, New Integer() {0, 2}, True, 14)
+        Assert.Equal(0, Writer.OpenSHPFile(ShpFile, 14, True))
+        Writer.WritePolygon(Square(500000, 4000000, 100), New String() {"NAME", "RATE"}, New Object() {"North", 12.5})
+        Writer.WritePolygon(Square(500300, 3999800, 50), New String() {"NAME", "RATE"}, New Object() {"South", 7.25})
+        Writer.CloseSHPFiles()
+
+        ' The file's box takes in both records (BoundFile), not only the last one.
+        Using BR As New BinaryReader(File.OpenRead(ShpFile))
+            Dim Header As SHPFileOps.SHPMainHeader = (New SHPFileOps).ReadSHPMainHeader(BR)
+            Assert.Equal(5, Header.ShapeType)
+            Assert.Equal(500000, Header.XMin, 3)
+            Assert.Equal(3999800, Header.YMin, 3)
+            Assert.Equal(500350, Header.XMax, 3)
+            Assert.Equal(4000100, Header.YMax, 3)
+        End Using
+
+        Dim Layer As GK_DrawingLayer = (New SHPFileOps).LoadSHP(ShpFile, New DrawingAttributes, 14, New frmProgress)
+        Assert.Equal(2, Layer.Count)
+        Dim Table As DataTable = Layer.LayerDataTable
+        Assert.Equal("North", Table.Rows(0)("NAME"))
+        Assert.Equal(7.25, Convert.ToDouble(Table.Rows(1)("RATE")), 3)
+        Assert.True(Table.Columns.Contains("GKT_Area"))
+        Assert.Equal(500300, Layer(1).Vertices.Min(Function(v) v.X), 3)
+    End Sub
+
+    <Fact>
+    Public Sub DBaseIVTableSavedFromDataTableReadsBackWithCDLNFields()
+        Dim DbfFile As String = TempFile("table.dbf")
+        Dim Source As New DataTable("table")
+        Source.Columns.Add(New DataColumn("NAME", GetType(String)) With {.MaxLength = 12})
+        Source.Columns.Add("COUNT", GetType(Integer))
+        Source.Columns.Add("RATE", GetType(Double))
+        Source.Columns.Add("SAMPLED", GetType(DateTime))
+        Source.Columns.Add("OK", GetType(Boolean))
+        Source.Columns.Add("GKT_IDX", GetType(Integer))
+        Source.Rows.Add("Corn", 42, 3.125, New DateTime(2024, 3, 15), True, 1)
+        Source.Rows.Add("Wheat", -7, 0.5, New DateTime(2023, 12, 1), False, 2)
+
+        Assert.True((New dBaseIV).SaveDataTableToDBaseIV(DbfFile, Source, True))
+
+        ' The descriptors hold the C/N/N/D/L codes at byte 11 of each 32-byte slot after the 32-byte header.
+        Dim Bytes As Byte() = File.ReadAllBytes(DbfFile)
+        Assert.Equal(3, Bytes(0))
+        Assert.Equal("CNNDL", Encoding.ASCII.GetString(New Byte() {Bytes(43), Bytes(75), Bytes(107), Bytes(139), Bytes(171)}))
+
+        Dim Db As New dBaseIV
+        Assert.Equal(0, Db.OpenDatabase(DbfFile))
+        Assert.Equal(5, Db.Fields.Count)
+        Assert.Equal(dbaseDataTypes.xNumeric, Db.Fields("RATE").FieldDataType)
+        Assert.Equal(8S, Db.Fields("RATE").DecimalDigits)
+        Assert.Equal(dbaseDataTypes.xDate, Db.Fields("SAMPLED").FieldDataType)
+        Dim Table As DataTable = Db.GetDataTable(True)
+        Assert.Equal(2, Table.Rows.Count)
+        Assert.Equal("Wheat", Table.Rows(1)("NAME"))
+        Assert.Equal(-7, Table.Rows(1)("COUNT"))
+        Assert.Equal(3.125, CDbl(Table.Rows(0)("RATE")), 6)
+        Assert.Equal(New DateTime(2024, 3, 15), Table.Rows(0)("SAMPLED"))
+        Assert.Equal(True, Table.Rows(0)("OK"))
+        Assert.Equal(False, Table.Rows(1)("OK"))
+    End Sub
+
+    <Fact>
+    Public Sub BuiltInTiffReaderLoadsGreyGeoTiffAsValueRaster()
+        Dim TifFile As String = MakeGeoTiff("grey", 4, 2, New Byte()() {New Byte() {10, 20, 30, 40, 50, 60, 70, 80}})
+        Dim Tiff As New TiffReader.TiffFunctions
+        Assert.Equal(1, Tiff.GetTifInfo(TifFile).BandCount)
+
+        Dim Ras As GK_RasterLayer = (New TiffReader.TiffFunctions).ReadTif(TifFile)
+        Assert.NotNull(Ras)
+        Assert.Equal(Structures.LayerSource.TIFFile, Ras.RasterSource)
+        Assert.Equal(4, Ras.RasterWidth)
+        Assert.Equal(2, Ras.RasterHeight)
+        Assert.Equal(500000, Ras.UpperLeftX, 6)
+        Assert.Equal(4000020, Ras.UpperLeftY, 6)
+        Assert.Equal(4000000, Ras.LowerRightY, 6)
+        Assert.Equal(70.0F, Ras.RasterVals(2, 1))
+        Assert.Equal(20, Ras.emBitmap.GetPixel(1, 0).R)
+    End Sub
+
+    <Fact>
+    Public Sub BuiltInTiffReaderLoadsRgbGeoTiffAndExtractsTheAreaAskedFor()
+        Dim Red As Byte() = {200, 201, 202, 203, 204, 205, 206, 207}
+        Dim Green As Byte() = {100, 101, 102, 103, 104, 105, 106, 107}
+        Dim Blue As Byte() = {10, 11, 12, 13, 14, 15, 16, 17}
+        Dim TifFile As String = MakeGeoTiff("rgb", 4, 2, New Byte()() {Red, Green, Blue})
+        Assert.Equal(3, (New TiffReader.TiffFunctions).GetTifInfo(TifFile).BandCount)
+
+        Dim Ras As GK_RasterLayer = (New TiffReader.TiffFunctions).ReadTif(TifFile)
+        Assert.Equal(Structures.LayerSource.MB_TIFFile, Ras.RasterSource)
+        Assert.Equal(Color.FromArgb(206, 106, 16).ToArgb(), Ras.emBitmap.GetPixel(2, 1).ToArgb())
+
+        ' The right half of the top row: pixels (2, 0) and (3, 0).
+        Dim Part As GK_RasterLayer = (New TiffReader.TiffFunctions).ExtractRasterFromTIF(TifFile, New Extents(500020, 4000020, 500040, 4000010), Structures.VegIndexSelection.NDVIRed)
+        Assert.Equal(2, Part.RasterWidth)
+        Assert.Equal(1, Part.RasterHeight)
+        Assert.Equal(500020, Part.UpperLeftX, 6)
+        Assert.Equal(Color.FromArgb(203, 103, 13).ToArgb(), Part.emBitmap.GetPixel(1, 0).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub GdalRasterDataSetOpensGreyGeoTiff()
+        Dim TifFile As String = MakeGeoTiff("gdalgrey", 4, 2, New Byte()() {New Byte() {10, 20, 30, 40, 50, 60, 70, 80}})
+        OSGeo.GDAL.Gdal.AllRegister()
+        Dim Reader As New GDALRasterDataSet
+        Reader.OutRas = New GK_RasterLayer
+        Assert.True(Reader.OpenDataset(TifFile))
+        Assert.Equal(4, Reader.OutRas.RasterWidth)
+        Assert.Equal(500000, Reader.OutRas.UpperLeftX, 6)
+        Assert.Equal(10, Reader.OutRas.XResolution, 6)
+        Assert.NotNull(Reader.OutRas.emBitmap)
+    End Sub
+
+    <Fact>
+    Public Sub GdalRasterDataSetOpensRgbGeoTiffWithTheBandsOfItsWorldFile()
+        Dim TifFile As String = MakeGeoTiff("gdalrgb", 4, 2, New Byte()() {New Byte() {200, 201, 202, 203, 204, 205, 206, 207},
+                                                                         New Byte() {100, 101, 102, 103, 104, 105, 106, 107},
+                                                                         New Byte() {10, 11, 12, 13, 14, 15, 16, 17}})
+        ' Without a world file the reader asks for the bands in a dialog; this one shows blue, green, red.
+        Call (New WorldFileSubs).CreateWorldFile24(Path.ChangeExtension(TifFile, ".tfw"), 4000020, 500000, 10, 10, New Integer() {3, 2, 1}, New String() {"BLUE", "GREEN", "RED"})
+        OSGeo.GDAL.Gdal.AllRegister()
+        Dim Reader As New GDALRasterDataSet
+        Reader.OutRas = New GK_RasterLayer
+        Assert.True(Reader.OpenDataset(TifFile))
+        Assert.Equal(Structures.LayerSource.MB_TIFFile, Reader.OutRas.RasterSource)
+        Assert.Equal(Color.FromArgb(16, 106, 206).ToArgb(), Reader.OutRas.emBitmap.GetPixel(2, 1).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub BilFileReadsHeaderAndSixteenBitCells()
+        Dim BilFile As String = TempFile("dem.bil")
+        Dim Cells As Short() = {1, 2, 3, 4, 5, 600}
+        Dim Bytes As New List(Of Byte)
+        For Each C In Cells
+            Bytes.AddRange(BitConverter.GetBytes(C))
+        Next
+        File.WriteAllBytes(BilFile, Bytes.ToArray())
+        ' ULXMAP/ULYMAP name the centre of the upper left cell; lines end in CRLF as the reader expects.
+        File.WriteAllText(Path.ChangeExtension(BilFile, ".hdr"), String.Join(vbCrLf, "BYTEORDER I", "LAYOUT BIL", "NROWS 2", "NCOLS 3", "NBANDS 1", "NBITS 16",
+                                                                           "ULXMAP 500005", "ULYMAP 4000015", "XDIM 10", "YDIM 10") & vbCrLf)
+        Dim Ras As GK_RasterLayer = (New imgBILSupport).LoadBilFIle(BilFile, "")
+        Assert.Equal(3, Ras.RasterWidth)
+        Assert.Equal(500000, Ras.UpperLeftX, 6)
+        Assert.Equal(4000020, Ras.UpperLeftY, 6)
+        Assert.Equal(4000000, Ras.LowerRightY, 6)
+        Assert.Equal(600.0F, Ras.RasterVals(2, 1))
+        Assert.Equal(2.0F, Ras.RasterVals(1, 0))
+        Assert.Equal(1.0, Ras.MinValue, 6)
+        Assert.Equal(600.0, Ras.MaxValue, 6)
+    End Sub
+
+    <Fact>
+    Public Sub EsriAsciiGridWithRowsInGdalStyleReadsWithNoDataCells()
+        ' The reader takes its header from the first 141 characters, so the grid is wide enough that the first row
+        ' begins after them; each row starts with a space, as gdal_translate writes them.
+        Dim AscFile As String = TempFile("grid.asc")
+        Dim Text As New StringBuilder("ncols 30" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
+        Text.Append(" -9999" & String.Concat(Enumerable.Repeat(" 12.5", 29)) & vbLf)
+        Text.Append(String.Concat(Enumerable.Repeat(" 7", 30)) & vbLf)
+        File.WriteAllText(AscFile, Text.ToString())
+
+        Dim Ras As GK_RasterLayer = (New imgBILSupport).Read_ESRI_ASCIIGridToRaster(AscFile)
+        Assert.Equal(30, Ras.RasterWidth)
+        Assert.Equal(4000020, Ras.UpperLeftY, 6)
+        Assert.Equal(NullCell, Ras.RasterVals(0, 0))
+        Assert.Equal(12.5F, Ras.RasterVals(1, 0))
+        Assert.Equal(7.0F, Ras.RasterVals(29, 1))
+        Assert.Equal(7.0, Ras.MinValue, 6)
+        Assert.Equal(12.5, Ras.MaxValue, 6)
+    End Sub
+
+    <Fact>
+    Public Sub Surfer6GridReadsCellsTopRowFirst()
+        Dim SrcFile As String = TempFile("surf.asc")
+        File.WriteAllText(SrcFile, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "1 2 3" & vbLf & "4 5 6" & vbLf)
+        Dim GrdFile As String = TempFile("surf.grd")
+        RunGdal("gdal_translate", "-q -of GSBG """ & SrcFile & """ """ & GrdFile & """")
+        ' Its palette beside it (count, then red, green, blue, reserved per entry), so no default palette is looked up.
+        Using BW As New BinaryWriter(File.Create(Path.ChangeExtension(GrdFile, ".COL_TAB")))
+            BW.Write(256)
+            For I As Integer = 0 To 255
+                BW.Write(New Byte() {CByte(I), CByte(I), CByte(I), 0})
+            Next
+        End Using
+
+        Dim Ras As GK_RasterLayer = (New SurferOperations.SurfurLib).LoadSurfurGrid(GrdFile)
+        Assert.Equal(3, Ras.RasterWidth)
+        Assert.Equal(2, Ras.RasterHeight)
+        Assert.Equal(1.0F, Ras.RasterVals(0, 0))
+        Assert.Equal(6.0F, Ras.RasterVals(2, 1))
+    End Sub
+
+    ' A LAS 1.2 file of point format 0 with scale 0.01 and offset (500000, 4000000, 0), bounds 500000..500020 and
+    ' 4000000..4000020. Each point is (x, y, z, class).
+    Private Function MakeLas(ByVal Name As String, ByVal Points As Double()()) As String
+        Dim LasFile As String = TempFile(Name)
+        Using BW As New BinaryWriter(File.Create(LasFile))
+            BW.Write(Encoding.ASCII.GetBytes("LASF"))
+            BW.Write(CUShort(0)) : BW.Write(CUShort(0)) : BW.Write(0) : BW.Write(CUShort(0)) : BW.Write(CUShort(0))
+            BW.Write(New Byte(7) {})
+            BW.Write(CByte(1)) : BW.Write(CByte(2))
+            BW.Write(New Byte(63) {})
+            BW.Write(CUShort(1)) : BW.Write(CUShort(2024)) : BW.Write(CUShort(227))
+            BW.Write(227) : BW.Write(0) : BW.Write(CByte(0)) : BW.Write(CUShort(20))
+            BW.Write(Points.Length)
+            BW.Write(Points.Length) : BW.Write(0) : BW.Write(0) : BW.Write(0) : BW.Write(0)
+            For Each D As Double In {0.01, 0.01, 0.01, 500000, 4000000, 0, 500020, 500000, 4000020, 4000000, 1000, 0}
+                BW.Write(D)
+            Next
+            For Each P In Points
+                BW.Write(CInt((P(0) - 500000) / 0.01)) : BW.Write(CInt((P(1) - 4000000) / 0.01)) : BW.Write(CInt(P(2) / 0.01))
+                BW.Write(CUShort(0)) : BW.Write(CByte(9)) : BW.Write(CByte(P(3))) : BW.Write(CByte(0)) : BW.Write(CByte(0)) : BW.Write(CUShort(0))
+            Next
+        End Using
+        Return LasFile
+    End Function
+
+    <Fact>
+    Public Sub LasPointsOfTheChosenClassesAreGriddedAsCellMeans()
+        Dim LasFile As String = MakeLas("ground.las", New Double()() {
+            New Double() {500002, 4000018, 100, 2}, New Double() {500004, 4000016, 104, 2},
+            New Double() {500015, 4000005, 50, 2}, New Double() {500015, 4000015, 999, 7}, New Double() {500012, 4000012, 80, 2}})
+        Dim Ground As New List(Of Integer) From {2}
+
+        Dim Ras As GK_RasterLayer = (New imgLASTools).ReadLASToRaster(New String() {LasFile}, TempFile("ground.grd"), 10, Ground, False)
+        Assert.Equal(2, Ras.RasterWidth)
+        Assert.Equal(2, Ras.RasterHeight)
+        Assert.Equal(500000, Ras.UpperLeftX, 6)
+        Assert.Equal(4000020, Ras.UpperLeftY, 6)
+        Assert.Equal(102.0F, Ras.RasterVals(0, 0), 3)
+        Assert.Equal(50.0F, Ras.RasterVals(1, 1), 3)
+        Assert.Equal(80.0F, Ras.RasterVals(1, 0), 3)
+        Assert.Equal(NullCell, Ras.RasterVals(0, 1))
+
+        ' The right column only, in feet.
+        Dim Part As GK_RasterLayer = (New imgLASTools).ExtractRasterByExtentsFromLASFiles(New String() {LasFile}, TempFile("part.grd"), New Extents(500010, 4000020, 500020, 4000000), 10, Ground, True)
+        Assert.Equal(1, Part.RasterWidth)
+        Assert.Equal(2, Part.RasterHeight)
+        Assert.Equal(500010, Part.UpperLeftX, 6)
+        Assert.Equal(80 * 3.280839895, Part.RasterVals(0, 0), 2)
+        Assert.Equal(50 * 3.280839895, Part.RasterVals(0, 1), 2)
+    End Sub
+
+    <Fact>
+    Public Sub WinMobileYieldLogGivesOnePointPerInnerRecord()
+        Dim LogFile As String = TempFile("field.GKT_YLD")
+        Using BW As New BinaryWriter(File.Create(LogFile))
+            For I As Integer = 0 To 4
+                BW.Write(35.2 + I * 0.0001) : BW.Write(-97.5)
+                BW.Write(4.5F) : BW.Write(90.0F) : BW.Write(300.0) : BW.Write(CLng(1700000000 + I)) : BW.Write(0.9F) : BW.Write(True)
+                BW.Write(500.0F) : BW.Write(1200) : BW.Write(1) : BW.Write("L1") : BW.Write(CSng(150 + I)) : BW.Write(3.5F) : BW.Write(6.0F) : BW.Write(360) : BW.Write(1.0F)
+            Next
+        End Using
+
+        Dim Layer As GK_DrawingLayer = (New LorleVelObjects.WinMobileYieldLogReader).ReadYieldFile(LogFile, False, 0, 0, New Panel)
+        ' With no delay the first and last records give no point.
+        Assert.Equal(3, Layer.Count)
+        Assert.Equal(151.0F, CSng(Layer.LayerDataTable.Rows(0)("Yield")))
+        Dim X As Double = -97.5, Y As Double = 35.2001
+        CommonFunctions.ConvertGeotoUTM(X, Y, 14)
+        Assert.Equal(Y, Layer(0).Vertices(0).Y, 0)
+        Assert.Equal(X, Layer(0).Vertices(0).X, 0)
+    End Sub
+
+    <Fact>
+    Public Sub MapInfoInterchangeFileLoadsAsUtmLayerWithItsTable()
+        Dim MifFile As String = TempFile("wells.mif")
+        File.WriteAllText(MifFile, String.Join(vbLf, "Version 300", "Charset ""Neutral""", "Delimiter "","" ", "CoordSys Earth Projection 1, 104",
+                                               "Columns 1", "  Name Char(10)", "Data", "", "Point -97.5 35.2", "Point -97.4 35.3") & vbLf)
+        File.WriteAllText(Path.ChangeExtension(MifFile, ".mid"), """Well1""" & vbLf & """Well2""" & vbLf)
+
+        Dim Layer As GK_DrawingLayer = (New MapInfo.MapInfoApi).ReadMapInfoFile(MifFile, 14, New frmProgress)
+        Assert.Equal(2, Layer.Count)
+        Assert.Equal(Structures.LayerSource.MAPINFOMidMif, Layer.LayerSource)
+        Assert.Equal("Well2", Layer.LayerDataTable.Rows(1)("Name"))
+        Dim X As Double = -97.5, Y As Double = 35.2
+        CommonFunctions.ConvertGeotoUTM(X, Y, 14)
+        Assert.Equal(X, Layer(0).Vertices(0).X, 0)
+        Assert.Equal(Y, Layer(0).Vertices(0).Y, 0)
+    End Sub
+
+    ' An 8 x 8 JPEG with an EXIF APP1 segment holding only a GPS IFD: 35° 12' N, 97° 30' W.
+    Private Function MakeGeotaggedJpeg(ByVal Name As String) As String
+        Dim Plain As Byte()
+        Using Bmp As New Bitmap(8, 8), MS As New MemoryStream
+            Bmp.Save(MS, Imaging.ImageFormat.Jpeg)
+            Plain = MS.ToArray()
+        End Using
+        Dim Tiff As New MemoryStream
+        Using BW As New BinaryWriter(Tiff, Encoding.ASCII, True)
+            BW.Write(Encoding.ASCII.GetBytes("II")) : BW.Write(CUShort(42)) : BW.Write(8)
+            ' IFD0: one entry pointing at the GPS IFD at offset 26.
+            BW.Write(CUShort(1)) : BW.Write(CUShort(&H8825)) : BW.Write(CUShort(4)) : BW.Write(1) : BW.Write(26) : BW.Write(0)
+            ' GPS IFD: 4 entries, rationals after it at 80 and 104.
+            BW.Write(CUShort(4))
+            BW.Write(CUShort(1)) : BW.Write(CUShort(2)) : BW.Write(2) : BW.Write(Encoding.ASCII.GetBytes("N" & ChrW(0) & ChrW(0) & ChrW(0)))
+            BW.Write(CUShort(2)) : BW.Write(CUShort(5)) : BW.Write(3) : BW.Write(80)
+            BW.Write(CUShort(3)) : BW.Write(CUShort(2)) : BW.Write(2) : BW.Write(Encoding.ASCII.GetBytes("W" & ChrW(0) & ChrW(0) & ChrW(0)))
+            BW.Write(CUShort(4)) : BW.Write(CUShort(5)) : BW.Write(3) : BW.Write(104)
+            BW.Write(0)
+            For Each R As Integer In {35, 1, 12, 1, 0, 1, 97, 1, 30, 1, 0, 1}
+                BW.Write(R)
+            Next
+        End Using
+        Dim Exif As Byte() = Encoding.ASCII.GetBytes("Exif" & ChrW(0) & ChrW(0)).Concat(Tiff.ToArray()).ToArray()
+        Dim Out As New List(Of Byte) From {&HFF, &HD8, &HFF, &HE1, CByte((Exif.Length + 2) \ 256), CByte((Exif.Length + 2) Mod 256)}
+        Out.AddRange(Exif)
+        Out.AddRange(Plain.Skip(2))
+        Dim JpgFile As String = TempFile(Name)
+        File.WriteAllBytes(JpgFile, Out.ToArray())
+        Return JpgFile
+    End Function
+
+    <Fact>
+    Public Sub GeotaggedPhotoIsPlacedAtItsGpsPositionInUtm()
+        Dim Photo As New GK_GeoTagPhoto(MakeGeotaggedJpeg("photo.jpg"))
+        Dim X As Double = -97.5, Y As Double = 35.2
+        CommonFunctions.ConvertGeotoUTM(X, Y, 14)
+        Assert.Equal(X, Photo.Vertices(0).X, 1)
+        Assert.Equal(Y, Photo.Vertices(0).Y, 1)
+        Assert.Equal(100, Photo.ThumnailImage.Width)
+    End Sub
+End Class
