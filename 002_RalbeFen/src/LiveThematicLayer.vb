@@ -185,4 +185,18 @@ Public Class LiveThematicLayer
         End If
     End Function
 
+    ''' <summary>
+    ''' Returns the colour of the band that holds Value. Band F starts at its MaxVal (band 0 at the low
+    ''' end of the colour bar), so a value takes the last band whose MaxVal it reaches; values below the
+    ''' bar take band 0 and values above it the last band.
+    ''' </summary>
+    Public Function FindColor(ByVal Value As Double) As Color
+        Dim Band As Integer = 0
+        For F As Integer = 0 To _ColorByValueItems.Length - 1
+            If Value >= _ColorByValueItems(F).MaxVal Then Band = F
+        Next
+        ' eColor is VB's RGB value, red in the low byte, which is an OLE colour.
+        Return ColorTranslator.FromOle(_ColorByValueItems(Band).eColor)
+    End Function
+
 End Class
