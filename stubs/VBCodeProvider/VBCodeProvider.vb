@@ -1,3 +1,5 @@
+' Stand-in for the VB compiler behind the framework's VBCodeProvider (vbc, or vbnc under Mono, which Debian doesn't ship):
+' a CodeDomProvider of the same name, linked into RalbeFen's source, over the served Roslyn VB compiler.
 Imports System.CodeDom.Compiler
 Imports System.IO
 Imports System.Reflection
