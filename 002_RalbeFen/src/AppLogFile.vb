@@ -101,7 +101,8 @@ Partial Public Class AppLogFile
             _IsOpenForWrite = True
 
             ' The layer key is the full path. If the map already holds this layer, its table and
-            ' drawing are reused and the file is not replayed.
+            ' drawing are reused. The caller replays the file with ReadFileToMap, as the data trees
+            ' do; reading it here as well drew every record twice.
             If DestMapControl.GetDrawingLayerList.Contains(_DestFolder & _FileName) = False Then
                 DestMapControl.AddDrawingLayer(_DestFolder & _FileName)
                 Layer = DestMapControl.GetAccessToDrawing(_DestFolder & _FileName)
@@ -126,8 +127,6 @@ Partial Public Class AppLogFile
                     .Columns.Add("BoomsOn", Type.GetType("System.String"))
                     .Columns.Add("GKT_IDX", Type.GetType("System.Int32"))
                 End With
-
-                ReadFileToMap(DestMapControl)
             Else
                 _IsOpenForWrite = True
                 LayerDT = DestMapControl.GetAccessToLayerDataTable(_DestFolder & _FileName)
@@ -1074,9 +1073,9 @@ Partial Public Class AppLogFile
         ' 14336 = 16384.
         FS.Position = 16384
 
-        ' A log record is 45 bytes including its 2-byte type code. The loop runs only while 50 or
-        ' more bytes remain from the current position.
-        Do While FS.Position + 50 <= FS.Length
+        ' A log record is 45 bytes including its 2-byte type code. The loop runs while 45 or more
+        ' bytes remain from the current position, so the last record is read too.
+        Do While FS.Position + 45 <= FS.Length
             TempRecType = CType(BR.ReadInt16, ALF_RecordTypeEnum)
             ' There is no Case Else, so an unknown type code consumes only its 2 bytes and the
             ' bytes after it are read as the next type code. Each Read below expects the type code

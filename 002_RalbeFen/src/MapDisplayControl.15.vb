@@ -676,8 +676,8 @@ Partial Public Class MapDisplayControl
             _MaskedRaster.Visible = False
             _MaskRaster.TransparencyDisabled = True
             _MaskedRaster.TransparencyDisabled = True
-            Dim RasterWidth As Integer = _MaskRaster.RasterWidth - 1
-            Dim RasterHeight As Integer = _MaskRaster.RasterHeight - 1
+            Dim RasterWidth As Integer = _MaskRaster.RasterWidth
+            Dim RasterHeight As Integer = _MaskRaster.RasterHeight
             Dim UpperLeftY As Double = _MaskRaster.UpperLeftY
             Dim UpperLeftX As Double = _MaskRaster.UpperLeftX
             LeVals = LayerRef.ImageValues
@@ -795,8 +795,8 @@ Partial Public Class MapDisplayControl
             _MaskedRaster.Visible = False
             _MaskRaster.TransparencyDisabled = True
             _MaskedRaster.TransparencyDisabled = True
-            Dim RasterWidth As Integer = _MaskRaster.RasterWidth - 1
-            Dim RasterHeight As Integer = _MaskRaster.RasterHeight - 1
+            Dim RasterWidth As Integer = _MaskRaster.RasterWidth
+            Dim RasterHeight As Integer = _MaskRaster.RasterHeight
             Dim UpperLeftY As Double = _MaskRaster.UpperLeftY
             Dim UpperLeftX As Double = _MaskRaster.UpperLeftX
             LeVals = LayerRef.ImageValues

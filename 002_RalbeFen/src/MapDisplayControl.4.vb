@@ -877,7 +877,7 @@ Partial Public Class MapDisplayControl
 
         ' The grid's georeferencing is kept in a .GDW file beside it. If that file exists it is
         ' read into the raster; otherwise one is written from the raster's current values.
-        Dim WorldFile As String = Path.ChangeExtension(GridFileName, ".GDW")
+        Dim WorldFile As String = Path.ChangeExtension(GridFileName, ".gdw")
         Dim WFI As New FileInfo(WorldFile)
         Dim MinVal As Double
         Dim MaxVal As Double

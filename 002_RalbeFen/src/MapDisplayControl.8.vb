@@ -736,9 +736,10 @@ Partial Public Class MapDisplayControl
                         ' the same loop over ri.Ranges in the same order. If two ranges share a
                         ' colour, IndexOf returns the first one.
                         Dim im As Integer = clrList.IndexOf(rgInt)
-                        ' Each matched cell gets its range's MaximumValue. A cell whose pixel
-                        ' colour matches no range colour keeps the default 0.
-                        RastNew(lCol, lRow) = CSng(ri.Ranges(im).RangeStats.MaximumValue)
+                        ' Each matched cell gets its range's minimum, mean or maximum, as chosen
+                        ' by MinMeanMax. A cell whose pixel colour matches no range colour keeps
+                        ' the default 0.
+                        RastNew(lCol, lRow) = indxList(im)
                     End If
                 Else
                     RastNew(lCol, lRow) = 1.70141E+38F

@@ -494,7 +494,7 @@ Partial Public Class MapDisplayControl
                                     End If
 
                                     'Now, for now, run through the pixel list and set the desired value for the line that extends into the raster
-                                    For Each TmpPt As Point In TmpPixList0
+                                    For Each TmpPt As Drawing.Point In TmpPixList0
                                         Dim TmpX2 As Integer = TmpPt.X
                                         Dim TmpY2 As Integer = TmpPt.Y
                                         If TmpX2 > 0 And TmpX2 <= TmpMaxX Then
@@ -601,7 +601,7 @@ Partial Public Class MapDisplayControl
                                         End If
 
                                         'Now, for now, run through the pixel list and set the desired value for the line that extends into the raster
-                                        For Each TmpPt As Point In TmpPixList0
+                                        For Each TmpPt As Drawing.Point In TmpPixList0
                                             Dim TmpX2 As Integer = TmpPt.X
                                             Dim TmpY2 As Integer = TmpPt.Y
                                             If TmpX2 > 0 And TmpX2 <= TmpMaxX Then

@@ -355,6 +355,9 @@ Public Module WinAPI
         If System.IO.File.Exists(PathToRecycle) = True Then
             Try
                 My.Computer.FileSystem.DeleteFile(PathToRecycle, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+            Catch ex As IO.DirectoryNotFoundException
+                ' Mono's Microsoft.VisualBasic takes the file for a folder in this overload; it has no recycle bin, so the file is deleted.
+                My.Computer.FileSystem.DeleteFile(PathToRecycle)
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             End Try

@@ -79,10 +79,10 @@ Public Class ucColorCombo
 
         For Each CurColor As SolidBrush In Items
             Dim CurRGB As Structures.RGBQuad = WinAPI.ColorToRGBQuad(CurColor.Color)
-            RedDif = Math.Abs(CurRGB.Red - InRGB.Red)
-            GreenDif = Math.Abs(CurRGB.Green - InRGB.Green)
-            BlueDif = Math.Abs(CurRGB.Blue - InRGB.Blue)
-            AlfaDif = Math.Abs(CurRGB.Reserved - InRGB.Reserved)
+            RedDif = Math.Abs(CInt(CurRGB.Red) - InRGB.Red)
+            GreenDif = Math.Abs(CInt(CurRGB.Green) - InRGB.Green)
+            BlueDif = Math.Abs(CInt(CurRGB.Blue) - InRGB.Blue)
+            AlfaDif = Math.Abs(CInt(CurRGB.Reserved) - InRGB.Reserved)
             ' The distance is the sum of absolute channel differences, lowest wins: an input of
             ' (250, 0, 0) is 5 away from Red.
             Similarity = RedDif + GreenDif + BlueDif + AlfaDif

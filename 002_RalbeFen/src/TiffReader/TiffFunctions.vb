@@ -605,12 +605,13 @@ NextRow:
 
             ReDim ImgBytes(CInt(ImgWidth * SamplesPerPixel * (BitsPerSample / 8)))
             Try
-                CurBitMap = New Bitmap(ImgWidth, ImgHeight, System.Drawing.Imaging.PixelFormat.Format16bppGrayScale)
-                CurBMD = CurBitMap.LockBits(New System.Drawing.Rectangle(0, 0, ImgWidth, ImgHeight), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format16bppGrayScale)
+                ' libgdiplus makes no 16bpp grey bitmap: the cells are kept in OutBuffer and shown
+                ' through an 8-bit grey bitmap scaled from their range, as the 8-bit reader shows its.
+                CurBitMap = New Bitmap(ImgWidth, ImgHeight, System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
+                CurBMD = CurBitMap.LockBits(New System.Drawing.Rectangle(0, 0, ImgWidth, ImgHeight), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
                 CurBitmapAddress = CurBMD.Scan0
                 BuffLen = CurBMD.Stride * CurBMD.Height
                 ReDim OutBuffer(BuffLen - 1)
-                Runtime.InteropServices.Marshal.Copy(CurBitmapAddress, OutBuffer, 0, BuffLen)
             Catch MemEx As Exception
                 MessageBox.Show(MemEx.Message)
                 MessageBox.Show("Bitmap Create Failed, Image Possibly too large for me.")
@@ -632,7 +633,7 @@ NextRow:
                         For ColCnt = 0 To ImgWidth - 1
 
                             BufferPos = J * CurBMD.Stride + ColCnt
-                            CurByteVal = BitConverter.ToInt32(ByteVals, ColCnt * 2)
+                            CurByteVal = BitConverter.ToInt16(ByteVals, ColCnt * 2)
                             OutBuffer(BufferPos) = CurByteVal
                             RedStats.AddValue(CurByteVal, Pixelcnt)
                         Next
@@ -657,7 +658,7 @@ NextRow:
                     For ColCnt = 0 To ImgWidth - 1
 
                         BufferPos = J * CurBMD.Stride + ColCnt
-                        CurByteVal = BitConverter.ToInt32(ByteVals, ColCnt * 2)
+                        CurByteVal = BitConverter.ToInt16(ByteVals, ColCnt * 2)
                         OutBuffer(BufferPos) = CurByteVal
                         RedStats.AddValue(CurByteVal, Pixelcnt)
                     Next
@@ -678,7 +679,7 @@ NextRow:
                         For ColCnt = 0 To ImgWidth - 1
 
                             BufferPos = J * CurBMD.Stride + ColCnt
-                            CurByteVal = BitConverter.ToInt32(ByteVals, ColCnt * 2)
+                            CurByteVal = BitConverter.ToInt16(ByteVals, ColCnt * 2)
                             OutBuffer(BufferPos) = CurByteVal
                         Next
                         J = J + 1
@@ -702,7 +703,7 @@ NextRow:
                     For ColCnt = 0 To ImgWidth - 1
 
                         BufferPos = J * CurBMD.Stride + ColCnt
-                        CurByteVal = BitConverter.ToInt32(ByteVals, ColCnt * 2)
+                        CurByteVal = BitConverter.ToInt16(ByteVals, ColCnt * 2)
                         OutBuffer(BufferPos) = CurByteVal
                     Next
                     J = J + 1
@@ -713,13 +714,24 @@ NextRow:
                 Next RowCnt
             End If
 
-            Runtime.InteropServices.Marshal.Copy(OutBuffer, 0, CurBitmapAddress, BuffLen)
+            Dim GreyBytes(BuffLen - 1) As Byte
+            For K = 0 To BuffLen - 1
+                GreyBytes(K) = CByte(Math.Max(0, Math.Min(254, (OutBuffer(K) - RedStats.MinimumValue) / (RedStats.MaximumValue - RedStats.MinimumValue) * 254)))
+            Next
+            Runtime.InteropServices.Marshal.Copy(GreyBytes, 0, CurBitmapAddress, BuffLen)
             CurBitMap.UnlockBits(CurBMD)
+            Dim ImgPal As Imaging.ColorPalette = CurBitMap.Palette
+            For K = 0 To 255
+                ImgPal.Entries(K) = Color.FromArgb(K, K, K)
+            Next
+            CurBitMap.Palette = ImgPal
+            Ras.MinValue = RedStats.MinimumValue
+            Ras.MaxValue = RedStats.MaximumValue
 
             If CalcStats = True Then
                 With Ras.MBStats
-                    .RedMin = Convert.ToByte(RedStats.MinimumValue)
-                    .RedMax = Convert.ToByte(RedStats.MaximumValue)
+                    .RedMin = Convert.ToInt64(RedStats.MinimumValue)
+                    .RedMax = Convert.ToInt64(RedStats.MaximumValue)
                     .RedMean = RedStats.Mean
                     .RedStdDev = RedStats.StdDev
                 End With

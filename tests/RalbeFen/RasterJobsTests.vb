@@ -1,0 +1,404 @@
+Imports System.IO
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Xunit
+Imports RalbeFen
+
+''' <summary>
+''' The raster jobs of the map, each run through the MapDisplayControl member its menu or toolbar
+''' calls, on small rasters and drawing layers made here: rasterise a drawing, threshold, map math
+''' on several rasters and a quick script, query masks, crop to polygons, the boundary buffer,
+''' decimate by class, watersheds, a profile and buffers. Coordinates are UTM zone 14 metres.
+''' </summary>
+<Collection("RalbeFen readers")>
+Public Class RasterJobsTests
+    Implements IDisposable
+
+    Private Const NullCell As Single = 1.70141E+38F
+    Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "RasterJobsTests_" & Guid.NewGuid().ToString("N"))
+    Private IdleHandler As EventHandler
+
+    Public Sub New()
+        Directory.CreateDirectory(TempFolder)
+        CommonFunctions.mUTMZone = 14
+        CommonFunctions.UOMConvert = New UOM
+        GreyPalette()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If IdleHandler IsNot Nothing Then RemoveHandler Application.Idle, IdleHandler
+        Try
+            Directory.Delete(TempFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Function TempFile(ByVal Name As String) As String
+        Return Path.Combine(TempFolder, Name)
+    End Function
+
+    ' New layers take the default palette, found in the palette folder: a grey one here.
+    Private Sub GreyPalette()
+        WritePalette("grey.COL_TAB", Function(I) Color.FromArgb(I, I, I))
+        CommonFunctions.mPalPath = TempFolder & Path.DirectorySeparatorChar
+        CommonFunctions.mDefColorTable = TempFile("grey.COL_TAB")
+    End Sub
+
+    Private Sub WritePalette(ByVal Name As String, ByVal Entry As Func(Of Integer, Color))
+        Dim Pal As New List(Of Byte)(BitConverter.GetBytes(256))
+        For I As Integer = 0 To 255
+            Dim C As Color = Entry(I)
+            Pal.AddRange({C.R, C.G, C.B, CByte(0)})
+        Next
+        File.WriteAllBytes(TempFile(Name), Pal.ToArray())
+    End Sub
+
+    ' Runs Answer on the first shown form of type T, once, from the message loop of its ShowDialog.
+    Private Sub WhenShown(Of T As Form)(ByVal Answer As Action(Of T))
+        IdleHandler = Sub(s, e)
+                          For Each f As Form In Application.OpenForms
+                              Dim d As T = TryCast(f, T)
+                              If d IsNot Nothing AndAlso d.Visible Then
+                                  RemoveHandler Application.Idle, IdleHandler
+                                  IdleHandler = Nothing
+                                  Answer(d)
+                                  Exit For
+                              End If
+                          Next
+                      End Sub
+        AddHandler Application.Idle, IdleHandler
+    End Sub
+
+    ' A member of a form or control (most are Friend or Private), as its own buttons reach it.
+    Private Shared Function Member(ByVal Owner As Object, ByVal Name As String) As Object
+        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim Prop As Reflection.PropertyInfo = Owner.GetType().GetProperty(Name, Flags)
+        If Prop IsNot Nothing Then Return Prop.GetValue(Owner)
+        Return Owner.GetType().GetField(Name, Flags).GetValue(Owner)
+    End Function
+
+    Private Shared Sub Invoke(ByVal Owner As Object, ByVal Name As String, ParamArray Args() As Object)
+        Owner.GetType().GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Owner, Args)
+    End Sub
+
+    ' A raster of 10 m cells from (500000, 4000000) holding Vals(column, row), gridded from one sample per cell centre.
+    Private Shared Function GridOf(ByVal Name As String, ByVal Vals As Single(,)) As GK_RasterLayer
+        Dim W As Integer = Vals.GetLength(0), H As Integer = Vals.GetLength(1)
+        Dim X(W * H - 1) As Double, Y(W * H - 1) As Double, Z(W * H - 1) As Double
+        For C As Integer = 0 To W - 1
+            For R As Integer = 0 To H - 1
+                X(C * H + R) = 500005 + C * 10
+                Y(C * H + R) = 4000000 + H * 10 - 5 - R * 10
+                Z(C * H + R) = Vals(C, R)
+            Next
+        Next
+        Return New GKSurfacing.InverseDistance().GridDataInverseDistance(Name, 500000, 4000000 + H * 10, 500000 + W * 10, 4000000, 10, X, Y, Z, 2, Name, "", 2)
+    End Function
+
+    ' A Size x Size raster whose value is Offset + the column.
+    Private Function EastRamp(ByVal Name As String, Optional ByVal Size As Integer = 6, Optional ByVal Offset As Single = 0) As GK_RasterLayer
+        Dim Vals(Size - 1, Size - 1) As Single
+        For C As Integer = 0 To Size - 1
+            For R As Integer = 0 To Size - 1
+                Vals(C, R) = Offset + C
+            Next
+        Next
+        Return GridOf(TempFile(Name), Vals)
+    End Function
+
+    Private Shared Function Box(ByVal X As Double, ByVal Y As Double, ByVal Width As Double, ByVal Height As Double, ByVal Index As Integer) As GK_Polygon
+        Dim Poly As New GK_Polygon
+        Poly.Vertices = New Structures.PointZ() {
+            New Structures.PointZ With {.X = X, .Y = Y},
+            New Structures.PointZ With {.X = X + Width, .Y = Y},
+            New Structures.PointZ With {.X = X + Width, .Y = Y - Height},
+            New Structures.PointZ With {.X = X, .Y = Y - Height},
+            New Structures.PointZ With {.X = X, .Y = Y}}
+        Poly.ObjType = Structures.DrawObjectType.Polygon
+        Poly.Index = Index
+        Poly.CalcDrawingObjectExtents()
+        Return Poly
+    End Function
+
+    ' A drawing layer of the given objects with a "Rate" column, one row per object.
+    Private Function DrawingOf(ByVal Name As String, ByVal Objs As GK_DrawingObject(), ByVal Rates As Double()) As GK_DrawingLayer
+        Dim Layer As New GK_DrawingLayer(TempFile(Name))
+        Layer.LayerSource = Structures.LayerSource.SHPFile
+        Layer.LayerDataTable = New DataTable
+        Layer.LayerDataTable.Columns.Add("Rate", GetType(Double))
+        For I As Integer = 0 To Objs.Length - 1
+            Layer.Add(Objs(I))
+            Layer.LayerDataTable.Rows.Add(Rates(I))
+        Next
+        Return Layer
+    End Function
+
+    ' The value of the cell holding (E, N).
+    Private Shared Function CellAt(ByVal Ras As GK_RasterLayer, ByVal E As Double, ByVal N As Double) As Single
+        Return Ras.RasterVals(CInt(Math.Floor((E - Ras.UpperLeftX) / Ras.XResolution)), CInt(Math.Floor((Ras.UpperLeftY - N) / Ras.YResolution)))
+    End Function
+
+    ' Runs Action, closing the windows it shows from a timer on the same thread.
+    Private Shared Sub ClosingShownWindows(ByVal Action As Action)
+        Dim T As New Timer With {.Interval = 300}
+        AddHandler T.Tick, Sub()
+                               For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                   F.Close()
+                               Next
+                           End Sub
+        T.Start()
+        Try
+            Action()
+        Finally
+            T.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RasterisingADrawing_FillsEachPolygonWithItsRate()
+        Using Map As New MapDisplayControl
+            Dim Layer As GK_DrawingLayer = DrawingOf("zones.shp", {Box(500000, 4000100, 50, 100, 0), Box(500050, 4000100, 50, 100, 1)}, {10, 20})
+            Map.AddDrawingLayer(Layer)
+            Dim GridName As String = TempFile("zones.grd")
+
+            Assert.Equal(GridName, Map.CreateGridFromDrawing(Layer.LayerName, GridName, 10, "Rate", 1, "gal", "grey"))
+
+            Dim Grid As GK_RasterLayer = Map.GetAccessToRaster(GridName)
+            Assert.Equal(10.0F, CellAt(Grid, 500025, 4000050))
+            Assert.Equal(20.0F, CellAt(Grid, 500075, 4000050))
+            Assert.Equal(NullCell, CellAt(Grid, 500130, 4000050))
+            Assert.True(File.Exists(GridName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ThresholdDialog_DeletesTheCellsAboveTheValue()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
+            Map.AddRasterLayer(Ras)
+            WhenShown(Of DialogApplyThreshold)(Sub(d)
+                                                   CType(Member(d, "txtThreshVal"), TextBox).Text = "3"
+                                                   CType(Member(d, "CheckBox1"), CheckBox).Checked = True
+                                                   CType(Member(d, "btnApply"), Button).PerformClick()
+                                                   d.Close()
+                                               End Sub)
+
+            Map.UIApplyThreshold(Ras.LayerName)
+
+            Assert.Equal(3.0F, Ras.RasterVals(3, 2))
+            Assert.Equal(NullCell, Ras.RasterVals(4, 2))
+            Assert.Equal(3.0, Ras.MaxValue, 3)
+        End Using
+    End Sub
+
+    ' Opens the multi-raster map math window on the map as its toolbar does, with Body put before the script's Return.
+    Private Function MultMathForm(ByVal Map As MapDisplayControl, ByVal Body As String) As frmMapMathMult
+        ' The window keeps its recent scripts under the settings folder.
+        Map.SettingsFolder = TempFolder
+        Dim Frm As New frmMapMathMult
+        Frm.BoundMapControl = Map
+        Frm.MapExtents = Map.GetExtents()
+        Frm.Show()
+        Frm.InitForm(TempFolder & Path.DirectorySeparatorChar)
+        Dim Editor As Object = Member(Frm, "SyntaxEdit1")
+        Editor.Text = CStr(Editor.Text).Replace(vbTab & "Return OutVal", Body & vbCrLf & vbTab & "Return OutVal")
+        Return Frm
+    End Function
+
+    <Fact>
+    Public Sub MapMathOnTwoRasters_WritesTheirSum()
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(EastRamp("a.grd"))
+            Map.AddRasterLayer(EastRamp("b.grd", 6, 10))
+            Using Frm As frmMapMathMult = MultMathForm(Map, "OutVal(0) = Rasters(""a"").Value + Rasters(""b"").Value")
+                CType(Member(Frm, "btnCompile"), Button).PerformClick()
+                Assert.Contains("The Script Compiled without errors! :-)", CType(Member(Frm, "lbErrors"), ListBox).Items.Cast(Of Object).Select(Function(I) I.ToString()))
+                CType(Member(Frm, "cmbResolution"), ComboBox).Text = "10"
+                CType(Member(Frm, "btnRun"), Button).PerformClick()
+            End Using
+            Dim Output As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDataRasterList().Single(Function(N) N.EndsWith("NewLayerName.grd")))
+            ' The run samples each cell's upper left corner, so column 3 reads 3 and 13.
+            Assert.Equal(16.0F, Output.RasterVals(3, 2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QuickScript_RunsASavedMapMathDll()
+        Dim Dll As String = TempFile("double.dll")
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(EastRamp("a.grd"))
+            Using Frm As frmMapMathMult = MultMathForm(Map, "OutVal(0) = Rasters(""a"").Value * 2")
+                ' As Save Quick Script does, less its file dialog: compile to a file and copy it.
+                Invoke(Frm, "CompileScript", True)
+                File.Copy(CType(Member(Frm, "mAssembly"), Reflection.Assembly).Location, Dll)
+            End Using
+            Map.FieldFolder = TempFolder
+
+            Map.RunQuickScript(Dll)
+
+            Dim Output As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDataRasterList().Single(Function(N) N.EndsWith("NewLayerName.grd")))
+            ' A quick script runs on 3 m cells: column 5 starts at 500015, in the ramp's column 1.
+            Assert.Equal(3.0, Output.XResolution)
+            Assert.Equal(2.0F, Output.RasterVals(5, 1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueryMask_MarksTheCellsThatPass_UpToTheLastColumnAndRow()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd", 6, 1)
+            Map.AddRasterLayer(Ras)
+
+            ' Passing cells hold 0 in the mask, the others null; the values run 1 to 6 eastward.
+            Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 3.5, ">"))
+            Assert.Equal(New Single() {NullCell, NullCell, NullCell, 0, 0, 0}, Enumerable.Range(0, 6).Select(Function(C) Map.MaskRaster.RasterVals(C, 5)).ToArray())
+            ' Both clauses must hold: only the 3 and the 4 lie between 2.5 and 4.5.
+            Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 2.5, ">", 4.5, "<"))
+            Assert.Equal(New Single() {NullCell, NullCell, 0, 0, NullCell, NullCell}, Enumerable.Range(0, 6).Select(Function(C) Map.MaskRaster.RasterVals(C, 5)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CropToSelectedPolygons_NullsTheCellsOutside_AndTrimsTheRaster()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd", 10)
+            Map.AddRasterLayer(Ras)
+            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500020, 4000080, 40, 40, 0)}, {1})
+            Map.AddDrawingLayer(Field)
+            Map.SelectedObjectsAddAllFromLayer(Field.LayerName)
+
+            Map.CropDataRasterToSelectedPolys(Ras.LayerName)
+
+            ' The null cells around the field are trimmed off. The field's outline, drawn one pixel
+            ' wide, also takes the cells its east and south edges touch: 5 x 5 cells from column 2.
+            Dim Cropped As GK_RasterLayer = Map.GetAccessToRaster(Ras.LayerName)
+            Assert.Equal(New Double() {500020, 4000080, 5, 5}, New Double() {Cropped.UpperLeftX, Cropped.UpperLeftY, Cropped.RasterWidth, Cropped.RasterHeight})
+            Assert.Equal(New Single() {2, 3, 4, 5, 6}, Enumerable.Range(0, 5).Select(Function(C) Cropped.RasterVals(C, 4)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BoundaryBuffer_GivesTheStripInsideTheBoundaryTheValueFoundFurtherIn()
+        ' A ramp cropped to the field (columns 2 to 9, lines 2 to 9); the cells outside are null.
+        Dim Vals(11, 11) As Single
+        For C As Integer = 0 To 11
+            For R As Integer = 0 To 11
+                Vals(C, R) = If(C >= 2 AndAlso C <= 9 AndAlso R >= 2 AndAlso R <= 9, C, NullCell)
+            Next
+        Next
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
+            Map.AddRasterLayer(Ras)
+            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500020, 4000100, 80, 80, 0)}, {1})
+            Map.AddDrawingLayer(Field)
+            Map.SelectedObjectsAddAllFromLayer(Field.LayerName)
+            Map.BoundaryBufferDistance = 20
+
+            Map.RasterBufferWithBoundary(Map.GetAccessToRaster(Ras.LayerName), Nothing)
+
+            ' Across each edge, the cells within 20 m take the value two cells inside it.
+            Assert.Equal(New Single() {NullCell, NullCell, 4, 4, 4, 5, 6, 7, 8, 8, NullCell, NullCell}, Enumerable.Range(0, 12).Select(Function(C) Ras.RasterVals(C, 5)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DecimateByClass_GivesEachCellTheMeanOfItsColourClass()
+        ' Two colour classes: palette entries up to 127 red, the rest blue.
+        WritePalette("twoclass.COL_TAB", Function(I) If(I < 128, Color.Red, Color.Blue))
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd", 6, 1)
+            Map.AddRasterLayer(Ras)
+            Map.LoadColorPalette(TempFile("twoclass.COL_TAB"), Ras.LayerName)
+
+            Dim DecName As String = Map.RasterDecimate(Ras.LayerName, 1)
+
+            ' Values 1 to 3 are red and 4 to 6 blue; each class's mean lies below its maximum.
+            Dim Classes As List(Of ThemeRange) = Map.GetThematicRangesFromRaster(Ras).Ranges
+            Assert.True(Classes(0).RangeStats.Mean < Classes(0).RangeStats.MaximumValue - 0.5)
+            Dim Dec As GK_RasterLayer = Map.GetAccessToRaster(DecName)
+            Assert.Equal(CSng(Classes(0).RangeStats.Mean), Dec.RasterVals(0, 0), 3)
+            Assert.Equal(CSng(Classes(1).RangeStats.Mean), Dec.RasterVals(4, 0), 3)
+            Assert.True(File.Exists(DecName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Watersheds_SplitTwoBasinsAtTheirRidge()
+        ' Two valleys running south, with a ridge in column 4 between them.
+        Dim Dem(8, 8) As Single
+        For C As Integer = 0 To 8
+            For R As Integer = 0 To 8
+                Dem(C, R) = 100 + 3 * If(C < 4, Math.Abs(C - 2), If(C > 4, Math.Abs(C - 6), 4)) - R
+            Next
+        Next
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(GridOf(TempFile("dem.grd"), Dem))
+
+            Map.CreateWatershedsLayers(TempFile("dem.grd"), Structures.TopoZUnit.Feet, TempFolder, 1)
+
+            ' The layers are written in the output folder under their fixed names.
+            Dim Sheds As GK_RasterLayer = Map.GetAccessToRaster(TempFolder & "\Watersheds.grd")
+            Dim Row As Single() = Enumerable.Range(0, 9).Select(Function(C) Sheds.RasterVals(C, 4)).ToArray()
+            Assert.Equal(1, Row.Take(4).Distinct().Count())
+            Assert.Equal(1, Row.Skip(5).Distinct().Count())
+            Assert.NotEqual(Row(0), Row(8))
+            Assert.True(File.Exists(TempFolder & "\FlowAccumulation.grd"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BufferingASelectedPoint_SavesACircleOfTheRadius()
+        Using Map As New MapDisplayControl
+            Dim Pt As New GK_Point
+            Pt.ObjType = Structures.DrawObjectType.Point
+            Pt.Vertices = {New Structures.PointZ With {.X = 500050, .Y = 4000050}}
+            Pt.CalcDrawingObjectExtents()
+            Dim Points As GK_DrawingLayer = DrawingOf("well.shp", {Pt}, {1})
+            Map.AddDrawingLayer(Points)
+            Map.SelectedObjectsAddAllFromLayer(Points.LayerName)
+            Dim OutName As String = TempFile("well-buffer.shp")
+
+            ' Saving the shapefile shows its progress window.
+            ClosingShownWindows(Sub() Map.BufferSelectedItems(Points.LayerName, 10, OutName))
+
+            Dim Ring As GK_Polygon = CType(Map.GetAccessToDrawing(OutName).Single(), GK_Polygon)
+            ' A circle drawn with straight segments: a little under pi r squared.
+            Assert.InRange(Ring.Area, 300.0, Math.PI * 100)
+            Assert.InRange(Ring.UpperLeftX, 500039.9, 500040.1)
+            Assert.True(File.Exists(OutName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Profile_ReadsTheRasterAlongTheClickedLine()
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As New MapDisplayControl With {.Dock = DockStyle.Fill}
+            Host.Controls.Add(Map)
+            Host.Show()
+            Application.DoEvents()
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd", 10)
+            Map.AddRasterLayer(Ras)
+            Map.ScaleToExtents()
+            Map.DrawMap()
+            Dim Profile As GK_XYZLine = Nothing
+            AddHandler Map.ProfilePathCompleted, Sub(Line As GK_XYZLine, ByRef StartPt As PointF, ByRef EndPt As PointF) Profile = Line
+            Map.ProfileLayer = Ras.LayerName
+            Map.Profile = True
+
+            ' Click the two ends of a line across the ramp from west to east, then right click to finish.
+            Dim Picture As Object = Member(Map, "MapPicture")
+            For Each Click As Object() In {New Object() {MouseButtons.Left, 500005.0}, New Object() {MouseButtons.Left, 500095.0}, New Object() {MouseButtons.Right, 500095.0}}
+                Dim P As Point = CommonFunctions.ConvertToScreenCoord(CDbl(Click(1)), 4000050.0, Map.DrawParam)
+                Invoke(Map, "MapPicture_MouseDown", Picture, New MouseEventArgs(CType(Click(0), MouseButtons), 1, P.X, P.Y, 0))
+            Next
+
+            Assert.NotNull(Profile)
+            Assert.True(Profile.PointCount >= 10)
+            Assert.Equal(0.0, Profile.zVertices(0), 3)
+            Assert.Equal(9.0, Profile.zVertices(Profile.PointCount - 1), 3)
+            For I As Integer = 1 To Profile.PointCount - 1
+                Assert.True(Profile.zVertices(I) >= Profile.zVertices(I - 1))
+            Next
+        End Using
+    End Sub
+End Class

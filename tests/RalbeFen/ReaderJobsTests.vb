@@ -1,0 +1,401 @@
+Imports System.IO
+Imports System.Drawing
+Imports System.Drawing.Imaging
+Imports System.Text
+Imports System.Windows.Forms
+Imports Xunit
+Imports RalbeFen
+
+''' <summary>
+''' The map's readers and writers as the data tree calls them, on a MapDisplayControl hosted on a shown form with no
+''' licence key: ARX, world-file bitmaps, CSV and DBF points, NEZ survey text, MidTech job files, GKT yield files,
+''' application logs, 16-bit grey GeoTIFFs (built-in reader and GDAL), and saving a raster and a shapefile back
+''' through the map. Each test makes its small input file itself. Coordinates are UTM zone 14 metres.
+''' </summary>
+<Collection("RalbeFen map")>
+Public Class ReaderJobsTests
+    Implements IDisposable
+
+    Private Const NullCell As Single = 1.70141E+38F
+    Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "ReaderJobsTests_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Host As Form
+    Private ReadOnly Map As MapDisplayControl
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly IdleHandler As EventHandler
+
+    Public Sub New()
+        Directory.CreateDirectory(TempFolder)
+        CommonFunctions.mUTMZone = 14
+        CommonFunctions.UOMConvert = New UOM
+        CommonFunctions.mDefBackColor = Color.White
+        Host = New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+        Map = New MapDisplayControl With {.Dock = DockStyle.Fill}
+        Host.Controls.Add(Map)
+        Map.PalettePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Color Tables")
+        Map.DefaultColorTable = "Rainbow.COL_TAB"
+        Map.UTMZone = 14
+        Host.Show()
+        Application.DoEvents()
+        ' A message box the map shows is noted (Mono keeps its text in msgbox_text) and closed, as a user would.
+        IdleHandler = Sub(s, e)
+                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                              If f.Visible AndAlso f.GetType.Name = "MessageBoxForm" Then
+                                  Dim Field As Reflection.FieldInfo = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                  Messages.Add(If(Field Is Nothing, f.Text, CStr(Field.GetValue(f))))
+                                  f.Close()
+                              End If
+                          Next
+                      End Sub
+        AddHandler Application.Idle, IdleHandler
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.Idle, IdleHandler
+        Host.Close()
+        Host.Dispose()
+        Try
+            Directory.Delete(TempFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Function TempFile(ByVal Name As String) As String
+        Return Path.Combine(TempFolder, Name)
+    End Function
+
+    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
+        Dim Info As New ProcessStartInfo(Tool, Args) With {.UseShellExecute = False}
+        Using P As Process = Process.Start(Info)
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+    End Sub
+
+    Private Shared Function Utm(ByVal Lon As Double, ByVal Lat As Double) As Double()
+        CommonFunctions.ConvertGeotoUTM(Lon, Lat, 14)
+        Return {Lon, Lat}
+    End Function
+
+    ' The value the map reports at a world point of a raster layer.
+    Private Function ValueAt(ByVal Layer As String, ByVal X As Double, ByVal Y As Double) As Single
+        Dim Name As String = Nothing, Units As String = Nothing, Bands As Single() = Nothing
+        Return Map.GetAccessToRaster(Layer).GetRasterValue(X, Y, Name, Units, PixelFormat.Undefined, Bands)
+    End Function
+
+    <Fact>
+    Public Sub ArxRateMapLoadsOneValueLayerPerChannel()
+        ' One channel of 3 x 2 cells of 10 m from (500000, 4000020); cell indexes 0, 1, 2 hold the rates 10, 20, 30.
+        Dim ArxFile As String = TempFile("rates.ARX")
+        Using MS As New MemoryStream, BW As New BinaryWriter(MS)
+            BW.Write(CShort(1)) : BW.Write(CByte(0)) : BW.Write(CByte(1)) : BW.Write(32614) : BW.Write(CByte(1)) : BW.Write(13)
+            Dim Offsets As Long = MS.Position + 1
+            BW.Write(CByte(1)) : BW.Write(0) : BW.Write(0) : BW.Write(0)
+            BW.Write(15.0) : BW.Write(1) : BW.Write(4000020.0) : BW.Write(500000.0) : BW.Write(3) : BW.Write(2) : BW.Write(10.0) : BW.Write(10.0)
+            BW.Write(CByte(5)) : BW.Write(Encoding.ASCII.GetBytes("RATE")) : BW.Write(CByte(0))
+            BW.Write(CByte(6)) : BW.Write(Encoding.ASCII.GetBytes("lb/ac")) : BW.Write(CByte(0))
+            Dim ColTab As Integer = CInt(MS.Position)
+            For i As Integer = 0 To 254
+                BW.Write(New Byte() {CByte(i), CByte(255 - i), 0})
+            Next
+            Dim Rates As Integer = CInt(MS.Position)
+            For i As Integer = 0 To 254
+                BW.Write(If(i < 3, (i + 1) * 10.0, 0.0))
+            Next
+            Dim Bits As Integer = CInt(MS.Position)
+            BW.Write(New Byte() {0, 1, 2, 2, 0, 0})
+            MS.Position = Offsets
+            BW.Write(ColTab) : BW.Write(Rates) : BW.Write(Bits)
+            File.WriteAllBytes(ArxFile, MS.ToArray)
+        End Using
+
+        Map.Load_ARX(ArxFile)
+
+        Dim Layer As String = ArxFile & "-RATE"
+        Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(Layer)
+        Assert.Equal(Structures.LayerSource.ARXFile, Ras.RasterSource)
+        Assert.Equal({500000.0, 4000020.0, 500030.0, 4000000.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+        Assert.Equal(10.0, Ras.MinValue)
+        Assert.Equal(30.0, Ras.MaxValue)
+        Assert.Equal("lb/ac", Ras.Units)
+        Assert.Equal(20.0F, ValueAt(Layer, 500015, 4000015))
+        Assert.Equal(30.0F, ValueAt(Layer, 500005, 4000005))
+    End Sub
+
+    <Fact>
+    Public Sub WorldFileBitmapLoadsAsValueRasterAtItsWorldFilePlace()
+        ' 4 x 2 grey indexes; the .bpw maps index 0..254 onto 100..354 and puts the corner at (500000, 4000020).
+        Dim BmpFile As String = TempFile("soil.bmp")
+        Using Bmp As New Bitmap(4, 2, PixelFormat.Format8bppIndexed)
+            Dim Data As BitmapData = Bmp.LockBits(New Rectangle(0, 0, 4, 2), ImageLockMode.WriteOnly, PixelFormat.Format8bppIndexed)
+            Runtime.InteropServices.Marshal.Copy(New Byte() {0, 10, 20, 30}, 0, Data.Scan0, 4)
+            Runtime.InteropServices.Marshal.Copy(New Byte() {40, 50, 60, 255}, 0, Data.Scan0 + Data.Stride, 4)
+            Bmp.UnlockBits(Data)
+            Bmp.Save(BmpFile, ImageFormat.Bmp)
+        End Using
+        Call (New WorldFileSubs).CreateWorldFile(Path.ChangeExtension(BmpFile, ".bpw"), 4000020, 500000, 10, 10, 100, 354, "ppm", 1)
+
+        Map.LoadGeoBMP(BmpFile)
+
+        Assert.Empty(Messages)
+        Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(BmpFile)
+        Assert.Equal(Structures.LayerSource.BMPFile, Ras.RasterSource)
+        Assert.Equal({500000.0, 4000020.0, 500040.0, 4000000.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+        Assert.Equal("ppm", Ras.Units)
+        Assert.Equal(120.0F, ValueAt(BmpFile, 500025, 4000015))
+        Assert.Equal(150.0F, ValueAt(BmpFile, 500015, 4000005))
+        Assert.Equal(NullCell, ValueAt(BmpFile, 500035, 4000005))
+    End Sub
+
+    <Fact>
+    Public Sub CsvPointsInDegreesLoadInUtmWithTheirColumnsAndAYieldTheme()
+        Dim CsvFile As String = TempFile("harvest.csv")
+        File.WriteAllText(CsvFile, "Lon,Lat,Yield,Name" & vbLf & "-97.5,35.2,150.5,""A""" & vbLf & vbLf & "-97.499,35.201,160,""B""" & vbLf)
+        Dim Types As Type() = {GetType(Double), GetType(Double), GetType(Single), GetType(String)}
+
+        ' As the data tree calls it when the .GKT_VAF names the columns.
+        Map.LoadCSVFileAsPoints(CsvFile, {"Lon", "Lat", "Yield", "Name"}, Types, {8, 8, 1, 0}, 0, 1, 2, True)
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(CsvFile)
+        Assert.Equal(2, Layer.Count)
+        Assert.Equal(Utm(-97.499, 35.201), {Layer(1).Vertices(0).X, Layer(1).Vertices(0).Y})
+        Assert.Equal(150.5F, Layer.LayerDataTable.Rows(0)("Yield"))
+        Assert.Equal("B", Layer.LayerDataTable.Rows(1)("Name"))
+        Assert.Equal(2, Layer.LayerDataTable.Rows(1)("GKT_IDX"))
+        ' With no sidecar the layer's style is written: themed by Yield.
+        Dim Vaf As New DrawingAttributes
+        Vaf.GetFromFile(Path.ChangeExtension(CsvFile, ".GKT_VAF"))
+        Assert.True(Vaf.DrawThematic)
+        Assert.Equal("Yield", Vaf.ThematicColumn)
+    End Sub
+
+    <Fact>
+    Public Sub DbfTableWithLatLonColumnsLoadsAsUtmPoints()
+        Dim DbfFile As String = TempFile("samples.dbf")
+        Dim Table As New DataTable("samples")
+        Table.Columns.Add(New DataColumn("SAMPLE", GetType(String)) With {.MaxLength = 8})
+        Table.Columns.Add("LAT", GetType(Double))
+        Table.Columns.Add("LON", GetType(Double))
+        Table.Rows.Add("S1", 35.2, -97.5)
+        Table.Rows.Add("S2", 35.21, -97.49)
+        Assert.True((New dBaseIV).SaveDataTableToDBaseIV(DbfFile, Table, True))
+
+        Assert.True(Map.LoadDBFFileAsPoints(DbfFile, Nothing, Nothing, Nothing))
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(DbfFile)
+        Assert.Equal(2, Layer.Count)
+        ' The table's numbers pass through Single, which holds degrees to about 0.2 m here.
+        Dim Expected As Double() = Utm(-97.49, 35.21)
+        Assert.InRange(Layer(1).Vertices(0).X, Expected(0) - 0.5, Expected(0) + 0.5)
+        Assert.InRange(Layer(1).Vertices(0).Y, Expected(1) - 0.5, Expected(1) + 0.5)
+        Assert.Equal("S2", Layer.LayerDataTable.Rows(1)("SAMPLE"))
+    End Sub
+
+    <Fact>
+    Public Sub NezSurveyInUsFeetBecomesAPointZShapefileInMetres()
+        ' Fixed columns: number 0-7, northing 8-22, easting 23-39, altitude 40-51, attribute from 52.
+        Dim NezFile As String = TempFile("survey.txt")
+        Dim Line As String = "1".PadRight(8) & "13123333.3333".PadRight(15) & "1640416.6667".PadRight(17) & "328.0833".PadRight(12) & "CORNER"
+        File.WriteAllText(NezFile, Line & vbCrLf)
+
+        Call (New AGPSFileIO.AGPS_NEZFile).Import_NEZ({NezFile}, TempFolder, AGPSFileIO.AGPSCoordUnit.USSurvFeet, 14, False)
+
+        Dim ShpFile As String = TempFile("survey.shp")
+        Map.LoadSHP(ShpFile)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(ShpFile)
+        Assert.Equal(1, Layer.Count)
+        Assert.Equal(Structures.DrawObjectType.PointZ, Layer(0).ObjType)
+        Assert.Equal(500000.0, Layer(0).Vertices(0).X, 2)
+        Assert.Equal(4000000.0, Layer(0).Vertices(0).Y, 2)
+        Assert.Equal(100.0, Layer(0).Vertices(0).Z, 3)
+        Assert.Equal("CORNER", Layer.LayerDataTable.Rows(0)("Attribute"))
+    End Sub
+
+    <Fact>
+    Public Sub MidTechJobFileLoadsItsSprayLineAndMarkedPoint()
+        Dim RcdFile As String = TempFile("job.RCD")
+        File.WriteAllText(RcdFile, String.Join(vbCrLf,
+            "$FH___,""Springhill RCD File"",",
+            "$FV___,3",
+            "$SPL__,1,""WATER"",""13""",
+            "$PL___,0,35.2,-97.5,0,1",
+            "$PL___,0,35.201,-97.5,0,1",
+            "$PT___,0,35.2005,-97.4995,12.5,7,x,""ROCK""") & vbCrLf)
+
+        Map.Load_MidTech_RCDFile(RcdFile)
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(RcdFile)
+        Assert.Equal(2, Layer.Count)
+        Assert.Equal(Structures.DrawObjectType.PointZ, Layer(0).ObjType)
+        Assert.Equal(Utm(-97.4995, 35.2005), {Layer(0).Vertices(0).X, Layer(0).Vertices(0).Y})
+        Assert.Equal(Structures.DrawObjectType.PolyLine, Layer(1).ObjType)
+        Assert.Equal(Utm(-97.5, 35.201), {Layer(1).Vertices(1).X, Layer(1).Vertices(1).Y})
+        Assert.Equal({"WATER", "ROCK"}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("Attribute"))).ToArray)
+        Assert.Equal("13", Layer.LayerDataTable.Rows(0)("SprayWidth"))
+    End Sub
+
+    <Fact>
+    Public Sub GktBinaryYieldFileReadsBackItsHeaderLoadsAndRecords()
+        Dim ByfFile As String = TempFile("field.GKT_BYF")
+        Dim Out As New LorleVelObjects.GKT_BinaryYieldFile
+        Out.YieldFileInfo.FieldName = "North 40"
+        Out.YieldFileInfo.LoadCount = 1
+        Out.LoadsInfo.Add(New LorleVelObjects.GKT_BinaryYieldFile.GKT_Load With {.LoadID = 7, .LoadWeight = 5200})
+        For i As Integer = 0 To 2
+            Out.YldRecs.Add(New LorleVelObjects.GKT_BinaryYieldFile.GKT_BinaryYieldSite With {
+                .Latitude = 35.2 + i * 0.0001, .Longitude = -97.5, .Yield = 150.25F + i, .Moisture = 15, .Swath = 9.1F, .LoadID = "7"})
+        Next
+        Out.WriteToFile(ByfFile)
+
+        Dim Back As New LorleVelObjects.GKT_BinaryYieldFile
+        Back.ReadFromFile(ByfFile)
+        Assert.Equal("North 40", Back.YieldFileInfo.FieldName)
+        Assert.Equal(5200.0F, Back.LoadsInfo.Single.LoadWeight)
+        Assert.Equal(3, Back.YldRecs.Count)
+        Assert.Equal(35.2002, Back.YldRecs(2).Latitude, 6)
+        Assert.Equal(152.25F, Back.YldRecs(2).Yield)
+        Assert.Equal(9.1F, Back.YldRecs(0).Swath, 3)
+
+        ' The map's entry reads the same file without complaint.
+        Map.LoadBinaryYieldSitesFile(ByfFile)
+        Assert.Empty(Messages)
+    End Sub
+
+    <Fact>
+    Public Sub ApplicationLogWrittenWhileSprayingIsReadBackOntoAMap()
+        ' Written as a sprayer writes it: a vehicle with two booms, then one fix a second with the left boom on.
+        Dim LogFile As String = TempFile("spray.GKT_LOG")
+        Dim Writer As New AppLogFile With {.DestinationFolder = TempFolder, .FileName = "spray.GKT_LOG"}
+        Writer.Open(New MapDisplayControl)
+        Dim Vehicle As New AppLogFile.ALF_Vehicle With {.VehicleName = "Sprayer", .VehicleBoomCount = 2}
+        Vehicle.BoomSectionStarts(0) = -240 : Vehicle.BoomSectionEnds(0) = 0
+        Vehicle.BoomSectionStarts(1) = 0 : Vehicle.BoomSectionEnds(1) = 240
+        Writer.VehicleRecordWrite(Vehicle)
+        Dim Booms(29) As Boolean
+        Booms(0) = True
+        For i As Integer = 0 To 3
+            Dim Rec As New AppLogFile.ALF_AppLogRecord With {.Latitude = 35.2 + i * 0.0001, .Longitude = -97.5, .Heading = 0, .Speed = 5,
+                                                             .RecDateTime = New DateTime(2024, 5, 1, 10, 0, i), .BoomStatus = Booms}
+            Writer.AppLogRecordWrite(Rec, New MapDisplayControl.PositionObject, Nothing)
+        Next
+        Writer.Close()
+
+        ' As the data tree opens it.
+        Dim Reader As New AppLogFile With {.FileName = LogFile}
+        Reader.Open(Map)
+        Reader.ReadFileToMap(Map)
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(LogFile)
+        Assert.Equal(Structures.LayerSource.GKT_LOG, Layer.LayerSource)
+        Dim Tracks As GK_DrawingObject() = Layer.Cast(Of GK_DrawingObject).Where(Function(O) O.LineColor.ToArgb = Color.LimeGreen.ToArgb).ToArray
+        Dim BoomLines As GK_DrawingObject() = Layer.Cast(Of GK_DrawingObject).Where(Function(O) O.LineColor.ToArgb = Color.Red.ToArgb).ToArray
+        Assert.Equal(Layer.Count, Layer.LayerDataTable.Rows.Count)
+        Assert.Equal(3, Tracks.Length)
+        Assert.Equal(4, BoomLines.Length)
+        ' The first track runs north from the first fix; the left boom reaches 240 in (20 US survey feet) west of it.
+        Dim First As Double() = Utm(-97.5, 35.2)
+        Assert.Equal(First(0), Tracks(0).Vertices(0).X, 1)
+        Assert.Equal(First(1), Tracks(0).Vertices(0).Y, 1)
+        Assert.Equal(First(0) - 20 * 1200 / 3937, BoomLines(0).Vertices(0).X, 1)
+        Assert.Equal(First(0), BoomLines(0).Vertices(1).X, 1)
+        Assert.Equal("10", Layer.LayerDataTable.Rows(0)("BoomsOn"))
+        Assert.True(Map.IsMapScaled)
+    End Sub
+
+    ' A 4 x 2 UInt16 GeoTIFF in EPSG:32614 with 10 m cells from (500000, 4000020).
+    Private Function MakeGrey16Tiff(ByVal Name As String, ByVal Cells As UShort()) As String
+        Dim RawFile As String = TempFile(Name & ".bil")
+        File.WriteAllBytes(RawFile, Cells.SelectMany(Function(C) BitConverter.GetBytes(C)).ToArray)
+        File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "BYTEORDER I" & vbLf & "LAYOUT BIL" & vbLf & "NROWS 2" & vbLf & "NCOLS 4" & vbLf & "NBANDS 1" & vbLf & "NBITS 16" & vbLf)
+        Dim TifFile As String = TempFile(Name & ".tif")
+        RunGdal("gdal_translate", "-q -of GTiff -ot UInt16 -a_srs EPSG:32614 -a_ullr 500000 4000020 500040 4000000 """ & RawFile & """ """ & TifFile & """")
+        Return TifFile
+    End Function
+
+    <Fact>
+    Public Sub SixteenBitGreyGeoTiffLoadsThroughTheBuiltInReader()
+        Dim TifFile As String = MakeGrey16Tiff("dem", {1000, 1100, 1200, 1300, 1400, 1500, 1600, 1700})
+
+        Map.LoadGeoTIF(TifFile)
+
+        Assert.Empty(Messages)
+        Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(TifFile)
+        Assert.NotNull(Ras.emBitmap)
+        Assert.Equal(Structures.LayerSource.TIFFile, Ras.RasterSource)
+        Assert.Equal({500000.0, 4000020.0, 500040.0, 4000000.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+        Assert.Equal(4, Ras.emBitmap.Width)
+        ' Higher cells show brighter, and a cell reads back its value to one of 254 steps of the range.
+        Assert.True(Ras.emBitmap.GetPixel(3, 1).R > Ras.emBitmap.GetPixel(0, 0).R)
+        Assert.InRange(ValueAt(TifFile, 500025, 4000005), 1600 - 2.8F, 1600 + 2.8F)
+    End Sub
+
+    <Fact>
+    Public Sub SixteenBitGreyGeoTiffLoadsThroughGdalAsValueRaster()
+        Dim TifFile As String = MakeGrey16Tiff("dem", {1000, 1100, 1200, 1300, 1400, 1500, 1600, 1700})
+        ' This reader takes the value range from the world file's extra lines, as the map writes them.
+        Call (New WorldFileSubs).CreateWorldFile(Path.ChangeExtension(TifFile, ".tfw"), 4000020, 500000, 10, 10, 1000, 1700, "m", 0)
+        OSGeo.GDAL.Gdal.AllRegister()
+
+        Map.LoadGeoTIFWithGDAL(TifFile)
+
+        Assert.Empty(Messages)
+        Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(TifFile)
+        Assert.NotNull(Ras)
+        Assert.Equal(Structures.LayerSource.TIFFile, Ras.RasterSource)
+        Assert.Equal(500040.0, Ras.LowerRightX, 6)
+        Assert.True(Ras.emBitmap.GetPixel(3, 1).R > Ras.emBitmap.GetPixel(0, 0).R)
+        Assert.InRange(ValueAt(TifFile, 500025, 4000005), 1600 - 2.8F, 1600 + 2.8F)
+    End Sub
+
+    <Fact>
+    Public Sub EsriAsciiGridSavedThroughTheMapAsSurferGridReadsBackItsCells()
+        ' The ASCII reader takes its header from the first 141 characters, so the first row begins after them.
+        Dim AscFile As String = TempFile("yield.asc")
+        File.WriteAllText(AscFile, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf &
+                          "NODATA_value -9999" & vbLf & Space(150) & "10 20 30" & vbLf & "40 50 -9999" & vbLf)
+        Assert.True(Map.LoadESRI_ASCIIGrid(AscFile))
+        Dim GrdFile As String = TempFile("yield.grd")
+
+        Map.SaveSurfaceAsSurferGrid(AscFile, GrdFile)
+
+        Assert.True(File.Exists(Path.ChangeExtension(GrdFile, ".gdw")))
+        Dim Back As New MapDisplayControl
+        Assert.True(Back.LoadSurfurGrid(GrdFile))
+        Dim Ras As GK_RasterLayer = Back.GetAccessToRaster(GrdFile)
+        Assert.Equal(3, Ras.RasterWidth)
+        Assert.Equal(500000.0, Ras.UpperLeftX, 6)
+        Assert.Equal(4000020.0, Ras.UpperLeftY, 6)
+        Assert.Equal(20.0F, Ras.RasterVals(1, 0), 3)
+        Assert.Equal(50.0F, Ras.RasterVals(1, 1), 3)
+        Assert.Equal(NullCell, Ras.RasterVals(2, 1))
+    End Sub
+
+    <Fact>
+    Public Sub EditedShapefileIsWrittenBackThroughTheMapsSave()
+        Dim Csv As String = TempFile("fields.csv")
+        File.WriteAllText(Csv, "WKT,Name,Rate" & vbLf &
+                          """POLYGON((500000 4000000,500100 4000000,500100 4000100,500000 4000100,500000 4000000))"",North,12.5" & vbLf &
+                          """POLYGON((500200 4000000,500300 4000000,500300 4000050,500200 4000050,500200 4000000))"",South,7" & vbLf)
+        Dim ShpFile As String = TempFile("fields.shp")
+        RunGdal("ogr2ogr", "-q -f ""ESRI Shapefile"" -a_srs EPSG:32614 -oo GEOM_POSSIBLE_NAMES=WKT -oo KEEP_GEOM_COLUMNS=NO -oo AUTODETECT_TYPE=YES """ & ShpFile & """ """ & Csv & """")
+        Map.LoadSHP(ShpFile)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(ShpFile)
+        Layer.LayerDataTable.Rows(1)("Name") = "Dry"
+        Layer(1).Vertices(2).Y = 4000080
+        Layer.IsDirty = True
+
+        ' The save the map runs for a dirty shapefile layer.
+        Map.SaveDrawingLayerGeneric(Layer)
+
+        Assert.Empty(Messages)
+        ' It is written in degrees and read back in UTM, to about a centimetre.
+        Dim Back As New MapDisplayControl
+        Back.LoadSHP(ShpFile)
+        Dim Saved As GK_DrawingLayer = Back.GetAccessToDrawing(ShpFile)
+        Assert.Equal(2, Saved.Count)
+        Assert.Equal("Dry", Saved.LayerDataTable.Rows(1)("Name"))
+        Assert.Equal(12.5, Convert.ToDouble(Saved.LayerDataTable.Rows(0)("Rate")), 6)
+        Assert.Equal(4000080.0, Saved(1).Vertices.Max(Function(V) V.Y), 1)
+        Assert.Equal(500300.0, Saved(1).Vertices.Max(Function(V) V.X), 1)
+    End Sub
+
+End Class
