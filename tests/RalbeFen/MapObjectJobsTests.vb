@@ -151,7 +151,7 @@ Public Class MapObjectJobsTests
         AddHandler Map.LayerRemoved, Sub(Name) Removed.Add(Name)
         Map.ClearMap()
         Assert.Empty(Map.GetDrawingLayerList())
-        Assert.Equal({"red", "blue"}, Removed.OrderByDescending(Function(N) N = "red").ToArray)
+        Assert.Equal({"blue", "red"}, Removed.OrderBy(Function(N) N).ToArray)
         Assert.False(Map.IsMapScaled)
     End Sub
 #End Region
@@ -401,6 +401,41 @@ Public Class MapObjectJobsTests
     Private Shared Function MenuItem(ByVal Tree As ucDataTree, ByVal Name As String) As ToolStripMenuItem
         Return CType(GetType(ucDataTree).GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(Tree), ToolStripMenuItem)
     End Function
+
+    <Fact>
+    Public Sub ContourPolygonsFromTheDataTreeOutlineTheRasterClasses()
+        Dim AppFolder As String = AppDomain.CurrentDomain.BaseDirectory
+        GK_GDAL.GdalHelper.Configure(AppFolder)
+        Map.PalettePath = Path.Combine(AppFolder, "Color Tables")
+        Dim Tree As New ucDataTree With {.Dock = DockStyle.Left}
+        Host.Controls.Add(Tree)
+        Tree.DestMapControl = Map
+        ' A 10 x 10 grid of 10 m cells, low (10) in its west half and high (90) in its east half.
+        Dim Name As String = TempFolder & "\elev.asc"
+        Dim Grid As New System.Text.StringBuilder("ncols 10" & vbLf & "nrows 10" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
+        Grid.Append(Space(150) & vbLf)
+        For Row As Integer = 0 To 9
+            Grid.AppendLine(String.Join(" ", Enumerable.Range(0, 10).Select(Function(Col) If(Col < 5, "10", "90"))))
+        Next
+        File.WriteAllText(Name, Grid.ToString)
+        Assert.True(Map.LoadESRI_ASCIIGrid(Name))
+        CommonFunctions.mActiveLayer = Name
+        WhenShown(Of DialogGenContours)(Sub(d)
+                                            Find(Of RadioButton)(d, "radMax").Checked = True
+                                            Find(Of Button)(d, "OK_Button").PerformClick()
+                                        End Sub)
+
+        MenuItem(Tree, "CreateContourPolygonsToolStripMenuItem").PerformClick()
+
+        Dim Shp As String = Path.ChangeExtension(Name, ".shp")
+        Assert.True(File.Exists(Shp))
+        Dim Contours As GK_DrawingLayer = Map.GetAccessToDrawing(Shp)
+        Assert.NotNull(Contours)
+        Dim Values As Double() = Contours.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("elev"))).Distinct.OrderBy(Function(V) V).ToArray
+        Assert.Equal({10.0, 90.0}, Values)
+        ' The decimated grid was only a step.
+        Assert.Empty(Map.GetDataRasterList.Where(Function(L) L.EndsWith("-Dec.grd")))
+    End Sub
 
     <Fact>
     Public Sub AGeoTiffInLatLonIsReprojectedToTheMapZoneOnLoad()
