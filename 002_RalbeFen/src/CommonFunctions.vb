@@ -1975,4 +1975,23 @@ Public Module CommonFunctions
     End Structure
 #End Region
 
+    ''' <summary>
+    ''' Trims a data raster to its mean plus or minus three standard deviations (of the non-null cells):
+    ''' cells above or below are set to that limit (MapDisplayControl.ApplyThresholdToRaster), so a few
+    ''' outliers don't stretch the colour range; null cells stay null.
+    ''' </summary>
+    Public Sub TrimMinMaxValAt3SD(ByVal Map As MapDisplayControl, ByVal LayerName As String)
+        Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(LayerName)
+        If Ras Is Nothing OrElse Ras.RasterVals Is Nothing Then Exit Sub
+        Dim RasStats As New Stats
+        RasStats.IgnoreZeros = False
+        For Each v As Single In Ras.RasterVals
+            If v <> 1.70141E+38F Then RasStats.AddValue(v, 1.0)
+        Next
+        ' One value has no spread to trim by.
+        If RasStats.Area < 2 Then Exit Sub
+        Map.ApplyThresholdToRaster(LayerName, RasStats.Mean + 3 * RasStats.StdDev, Structures.ThresholdSet.Upper, False, False)
+        Map.ApplyThresholdToRaster(LayerName, RasStats.Mean - 3 * RasStats.StdDev, Structures.ThresholdSet.Lower, False, False)
+    End Sub
+
 End Module

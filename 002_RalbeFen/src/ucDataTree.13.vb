@@ -58,19 +58,7 @@ Partial Public Class ucDataTree
     ''' null. Used on the bands extracted from an image before they are smoothed and saved.
     ''' </summary>
     Private Sub TrimMinMaxValAt3SD(ByVal LayerName As String)
-        Dim Ras As GK_RasterLayer = _DestMapControl.GetAccessToRaster(LayerName)
-        If Ras Is Nothing OrElse Ras.RasterVals Is Nothing Then Exit Sub
-        Dim RasStats As New Stats
-        RasStats.IgnoreZeros = False
-        For Each v As Single In Ras.RasterVals
-            If v <> 1.70141E+38F Then RasStats.AddValue(v, 1.0)
-        Next
-        ' One value has no spread to trim by.
-        If RasStats.Area < 2 Then Exit Sub
-        Dim Mean As Double = RasStats.Mean
-        Dim SD As Double = RasStats.StdDev
-        _DestMapControl.ApplyThresholdToRaster(LayerName, Mean + 3 * SD, Structures.ThresholdSet.Upper, False, False)
-        _DestMapControl.ApplyThresholdToRaster(LayerName, Mean - 3 * SD, Structures.ThresholdSet.Lower, False, False)
+        CommonFunctions.TrimMinMaxValAt3SD(_DestMapControl, LayerName)
     End Sub
 
 #Region "Menu items of the node menus"

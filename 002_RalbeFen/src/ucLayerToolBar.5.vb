@@ -193,16 +193,7 @@ Partial Public Class ucLayerToolBar
     ''' null. The data tree trims its extracted bands the same way.
     ''' </summary>
     Private Sub TrimMinMaxValAt3SD(ByVal LayerName As String)
-        Dim Ras As GK_RasterLayer = mDestMapControl.GetAccessToRaster(LayerName)
-        If Ras Is Nothing OrElse Ras.RasterVals Is Nothing Then Exit Sub
-        Dim RasStats As New Stats
-        RasStats.IgnoreZeros = False
-        For Each v As Single In Ras.RasterVals
-            If v <> 1.70141E+38F Then RasStats.AddValue(v, 1.0)
-        Next
-        If RasStats.Area < 2 Then Exit Sub
-        mDestMapControl.ApplyThresholdToRaster(LayerName, RasStats.Mean + 3 * RasStats.StdDev, Structures.ThresholdSet.Upper, False, False)
-        mDestMapControl.ApplyThresholdToRaster(LayerName, RasStats.Mean - 3 * RasStats.StdDev, Structures.ThresholdSet.Lower, False, False)
+        CommonFunctions.TrimMinMaxValAt3SD(mDestMapControl, LayerName)
     End Sub
 
 End Class
