@@ -261,9 +261,14 @@ Partial Public Class MapDisplayControl
     ''' Shows the GPS cursor at the position (UTM). When the position lies off the view, the view
     ''' follows as GPSIndMovingOffScreenOperation says, unless PreventMapPanFromGPS is set. The map
     ''' drawn by DrawMap is restored first (so the last cursor goes), then the objects queued by
-    ''' ItemsToDrawOnCursorMove are drawn into it for good, then the cursor icon is drawn on top.
+    ''' ItemsToDrawOnCursorMove are drawn into it for good, then the cursor icon is drawn on top. A map
+    ''' not scaled yet (nothing loaded) is first scaled around the position.
     ''' </summary>
     Private Sub DrawGPSIndicatorPositon(ByVal Northing As Double, ByVal Easting As Double)
+        If Not mIsMapScaled Then
+            ScaleToExtents()
+            If mIsMapScaled Then DrawMap()
+        End If
         If Not mIsMapScaled Or OSB Is Nothing Then Exit Sub
 
         Dim ScrPt As Point = ConvertToScreenCoord(Easting, Northing, DrawParam)

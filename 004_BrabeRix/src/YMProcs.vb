@@ -925,6 +925,7 @@ Public Class YMProcs : Implements IDisposable
                 LoadInfoTA.Update(LoadMTData)
             End If
             m_LoadCount = m_LoadCount + 1 'Increment load counter
+            m_LoadID = m_LoadCount + 1 ' the rows that follow belong to the next load
             ' The pass counter also advances with every completed load.
             m_Pass = m_Pass + 1 ' increments the pass counter when a load is completed
             m_LoadWeight = 0

@@ -316,6 +316,8 @@ Public Class BrabeRixTests
         Assert.Equal("A", Trim(first("HarvesterID").ToString))
         Assert.True(frm.MDC1.GetAccessToDrawing("North_Beets_A_TCYM").Count >= rows)
         Assert.NotNull(frm.MDC1.Position)
+        ' A new field: the first fix scaled the empty map around the position, so the cursor and points draw.
+        Assert.True(frm.MDC1.IsMapScaled)
 
         ' J11: the load and the field statistics.
         frm.btnNextTruck.PerformClick()
@@ -324,8 +326,10 @@ Public Class BrabeRixTests
         Assert.Equal("T1", Trim(load.Rows(0)("TruckID").ToString))
         Assert.True(CSng(load.Rows(0)("Area")) > 0)
         Assert.Equal(1, CInt(Query("SELECT LoadCount FROM FieldStats WHERE FieldID = 'North'").Rows(0)(0)))
-        ' The next truck fills for a while, then the input stops.
+        ' The next truck fills for a while, then the input stops; its rows carry the next load's ID.
         Pump(3000)
+        Assert.Equal(2, CInt(Query("SELECT LoadID FROM [North_Beets_A_TCYM] ORDER BY ID DESC").Rows(0)(0)))
+        Assert.Equal("2", frm.lblLoadID.Text)
 
         ' A frame that doesn't parse counts as 0/0.
         running = False
