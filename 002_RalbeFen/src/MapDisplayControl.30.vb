@@ -307,8 +307,8 @@ Partial Public Class MapDisplayControl
 
         Dim Heading As Single = 0
         If CurrPos IsNot Nothing Then Heading = CurrPos.Heading
-        Using Icon As Bitmap = CType(GPSCurs.GetIcon(Heading), Bitmap)
-            ' The icon's white background is left out.
+        ' The icon comes without alpha (32bppRgb); an ARGB copy lets its white background be left out.
+        Using Src As Image = GPSCurs.GetIcon(Heading), Icon As New Bitmap(Src)
             Icon.MakeTransparent(Color.White)
             OSG.DrawImage(Icon, ScrPt.X - Icon.Width \ 2, ScrPt.Y - Icon.Height \ 2)
         End Using
