@@ -18,8 +18,8 @@ Public Class GK_GeoTagPhoto
     Private _PointSize As Single
     Private _GeoImage As Image
     ''' <summary>
-    ''' Draw paints this field, which only the ThumbNailImage setter assigns. The constructor fills
-    ''' _ThumnailImage.
+    ''' Only the ThumbNailImage setter assigns this field. The constructor fills _ThumnailImage,
+    ''' which Draw paints.
     ''' </summary>
     Private _ThumbNailImage As Image
     Private _ThumnailRegion As Region
@@ -171,9 +171,9 @@ Public Class GK_GeoTagPhoto
             ' The image is centred horizontally on the point, and its top edge sits half its
             ' height below it. For example, a 100x75 image at (200,300) is drawn at (150,338).
             Offsetx = CInt(Pts(0).X - (_ThumnailImage.Width / 2))
-            Offsety = CInt(Pts(0).Y + (_ThumbNailImage.Height / 2))
+            Offsety = CInt(Pts(0).Y + (_ThumnailImage.Height / 2))
 
-            DrawParam.DestGraphics.DrawImage(_ThumbNailImage, Offsetx, Offsety)
+            DrawParam.DestGraphics.DrawImage(_ThumnailImage, Offsetx, Offsety)
         End If
     End Sub
     Public Function HandlerMethod() As Object

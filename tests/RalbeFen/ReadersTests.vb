@@ -392,5 +392,12 @@ Public Class ReadersTests
         Assert.Equal(X, Photo.Vertices(0).X, 1)
         Assert.Equal(Y, Photo.Vertices(0).Y, 1)
         Assert.Equal(100, Photo.ThumnailImage.Width)
+        ' Drawn at a metre a pixel, its 100 x 100 thumbnail is centred across the point and starts half its height below.
+        Using Canvas As New Bitmap(300, 300), G As Graphics = Graphics.FromImage(Canvas)
+            G.Clear(Color.White)
+            Photo.Draw(New drawParameters With {.DestGraphics = G, .grScaleLeft = X - 150, .grScaleTop = Y + 100, .MetersPerGraphicsPixX = 1, .MetersPerGraphicsPixY = 1})
+            Assert.True(Canvas.GetPixel(150, 200).R < 50)
+            Assert.Equal(Color.White.ToArgb, Canvas.GetPixel(150, 120).ToArgb)
+        End Using
     End Sub
 End Class
