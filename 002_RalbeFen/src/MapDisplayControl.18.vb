@@ -231,9 +231,19 @@ Partial Public Class MapDisplayControl
         NewDataLayer.LayerDataTable.PrimaryKey = PrimaryKeyIndexArray
 
 
+        ' The layer goes on the map first (raising LayerAdded), so each record's point is added to it
+        ' by name. Records are numbered from 1 and sent as mappable, as OpenInYieldEditor does.
+        AddDrawingLayer(NewDataLayer)
+        Dim RecNo As Integer
         For Each BYTrack As LorleVelObjects.GKT_BinaryYieldFile.GKT_BinaryYieldSite In GKBYFIn.YldRecs
-
+            RecNo += 1
+            If AddPoint(GKBYFName, BYTrack.Longitude, BYTrack.Latitude, Color.Black, Color.Red, 1) >= 0 Then
+                NewDataTable.Rows.Add(BYTrack.Longitude, BYTrack.Latitude, BYTrack.Altitude, BYTrack.Swath, BYTrack.Distance, BYTrack.LbsPerSec,
+                                      BYTrack.Duration, BYTrack.Moisture, BYTrack.Yield, Nothing, Nothing, RecNo, 1, 0, BYTrack.Pass,
+                                      BYTrack.Flags, CInt(BYTrack.TimeOfFixAL), BYTrack.LoadID, BYTrack.DeletedCode, NewDataLayer.Count - 1)
+            End If
         Next
+        NewDataLayer.IsDirty = False
 
     End Sub
 

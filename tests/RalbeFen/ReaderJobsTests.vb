@@ -242,7 +242,8 @@ Public Class ReaderJobsTests
         Out.LoadsInfo.Add(New LorleVelObjects.GKT_BinaryYieldFile.GKT_Load With {.LoadID = 7, .LoadWeight = 5200})
         For i As Integer = 0 To 2
             Out.YldRecs.Add(New LorleVelObjects.GKT_BinaryYieldFile.GKT_BinaryYieldSite With {
-                .Latitude = 35.2 + i * 0.0001, .Longitude = -97.5, .Yield = 150.25F + i, .Moisture = 15, .Swath = 9.1F, .LoadID = "7"})
+                .Latitude = 35.2 + i * 0.0001, .Longitude = -97.5, .Yield = 150.25F + i, .Moisture = 15, .Swath = 9.1F, .LoadID = "7",
+                .TimeOfFix = New DateTime(2024, 9, 1, 10, 0, i)})
         Next
         Out.WriteToFile(ByfFile)
 
@@ -255,9 +256,16 @@ Public Class ReaderJobsTests
         Assert.Equal(152.25F, Back.YldRecs(2).Yield)
         Assert.Equal(9.1F, Back.YldRecs(0).Swath, 3)
 
-        ' The map's entry reads the same file without complaint.
+        ' The map's entry draws a point and a row a record.
+        Dim Added As New List(Of String)
+        AddHandler Map.LayerAdded, Sub(Name) Added.Add(Name)
         Map.LoadBinaryYieldSitesFile(ByfFile)
-        Assert.Empty(Messages)
+        Assert.Equal({ByfFile}, Added)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(ByfFile)
+        Assert.Equal(3, Layer.Count)
+        Assert.Equal(Utm(-97.5, 35.2002), {Layer(2).Vertices(0).X, Layer(2).Vertices(0).Y})
+        Assert.Equal(152.25, Layer.LayerDataTable.Rows(2)("WetYield"))
+        Assert.Equal("7", Layer.LayerDataTable.Rows(2)("LoadID"))
     End Sub
 
     <Fact>
