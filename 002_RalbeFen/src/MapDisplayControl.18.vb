@@ -310,7 +310,11 @@ Partial Public Class MapDisplayControl
         NewDrawingLayer.LayerName = FileName
 
         DrawingCollection.Add(NewDrawingLayer)
+        RaiseEvent LayerAdded(FileName)
         NewDrawingLayer.IsDirty = False
+        If Not IsMapScaled Then
+            ScaleToExtents()
+        End If
         DrawMap()
 
     End Sub

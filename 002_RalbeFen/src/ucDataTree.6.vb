@@ -479,9 +479,9 @@ Partial Public Class ucDataTree
 
                         Cursor.Current = Cursors.WaitCursor
 
-                        ' Both branches make the same calls, so the extension test does not change
-                        ' which loaders run. The secondary map is given Load_MidTech_RCDFile while
-                        ' the main map gets Load_SATLOC_JOBFILE.
+                        ' A .JOB file goes to Load_SATLOC_JOBFILE on the main map, while the
+                        ' secondary map is given Load_MidTech_RCDFile. .RCD and .EVP files go to
+                        ' Load_MidTech_RCDFile on both maps.
                         If strExtension.ToUpper = ".JOB" Then   'a satloc jobfile
 
                             _DestMapControl.Load_SATLOC_JOBFILE(strFullFilePath)
@@ -489,9 +489,9 @@ Partial Public Class ucDataTree
                                 _SecondaryMap.Load_MidTech_RCDFile(strFullFilePath)
                             End If
 
-                        Else    'a SatLoc .RCD or .EVP file
+                        Else    'a MidTech .RCD or .EVP file
 
-                            _DestMapControl.Load_SATLOC_JOBFILE(strFullFilePath)
+                            _DestMapControl.Load_MidTech_RCDFile(strFullFilePath)
                             If _SecondaryMap IsNot Nothing Then
                                 _SecondaryMap.Load_MidTech_RCDFile(strFullFilePath)
                             End If

@@ -82,6 +82,18 @@ Public Class ReaderJobsTests
         Return Map.GetAccessToRaster(Layer).GetRasterValue(X, Y, Name, Units, PixelFormat.Undefined, Bands)
     End Function
 
+    ' Ticks a file of the temp folder in a data tree bound to the map, as a user does; the tree names the layer
+    ' by its start folder, a backslash and the file.
+    Private Function Tick(ByVal Name As String) As String
+        Dim Tree As New ucDataTree With {.Dock = DockStyle.Left}
+        Host.Controls.Add(Tree)
+        Tree.DestMapControl = Map
+        Tree.TreeStartPath = TempFolder
+        Tree.LoadTreeView(TempFolder)
+        CType(Tree.Controls.Find("TreeView1", True).Single, TreeView).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = Name).Checked = True
+        Return TempFolder & "\" & Name
+    End Function
+
     <Fact>
     Public Sub ArxRateMapLoadsOneValueLayerPerChannel()
         ' One channel of 3 x 2 cells of 10 m from (500000, 4000020); cell indexes 0, 1, 2 hold the rates 10, 20, 30.
@@ -221,9 +233,11 @@ Public Class ReaderJobsTests
             "$PL___,0,35.201,-97.5,0,1",
             "$PT___,0,35.2005,-97.4995,12.5,7,x,""ROCK""") & vbCrLf)
 
-        Map.Load_MidTech_RCDFile(RcdFile)
+        Dim Added As New List(Of String)
+        AddHandler Map.LayerAdded, Sub(Name) Added.Add(Name)
 
-        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(RcdFile)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Tick("job.RCD"))
+        Assert.Equal({TempFolder & "\job.RCD"}, Added)
         Assert.Equal(2, Layer.Count)
         Assert.Equal(Structures.DrawObjectType.PointZ, Layer(0).ObjType)
         Assert.Equal(Utm(-97.4995, 35.2005), {Layer(0).Vertices(0).X, Layer(0).Vertices(0).Y})
@@ -231,6 +245,10 @@ Public Class ReaderJobsTests
         Assert.Equal(Utm(-97.5, 35.201), {Layer(1).Vertices(1).X, Layer(1).Vertices(1).Y})
         Assert.Equal({"WATER", "ROCK"}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("Attribute"))).ToArray)
         Assert.Equal("13", Layer.LayerDataTable.Rows(0)("SprayWidth"))
+        ' A host's call fits an empty map to the job.
+        Dim Other As New MapDisplayControl
+        Other.Load_MidTech_RCDFile(RcdFile)
+        Assert.True(Other.IsMapScaled)
     End Sub
 
     <Fact>
