@@ -267,13 +267,16 @@ Partial Public Class MapDisplayControl
 
         End If
 
-        ' With no attributes file, a thematic style on DryYield (or else Yield) is written out.
-        ' The next load of this file therefore takes the Else branch and reuses that style.
+        ' With no attributes file, a thematic style on DryYield (or else Yield) is written out, with
+        ' the coordinate columns the data tree reads back from it. The next load of this file
+        ' therefore takes the Else branch and reuses that style.
         If Not New FileInfo(Path.ChangeExtension(Filename, ".GKT_VAF")).Exists Then
             If PointsDT.Columns.Contains("DryYield") Then
                 Dim LeDrawAttributes As New DrawingAttributes
                 LeDrawAttributes.DrawThematic = True
                 LeDrawAttributes.ThematicColumn = "DryYield"
+                LeDrawAttributes.XCoordField = FieldNames(XCol)
+                LeDrawAttributes.YCoordField = FieldNames(YCol)
                 LeDrawAttributes.PointStyle = Structures.PointStyleEnum.Circle
                 LeDrawAttributes.DrawWithWorldSize = True
                 LeDrawAttributes.PointWorldSize = 10
@@ -288,6 +291,8 @@ Partial Public Class MapDisplayControl
                 Dim LeDrawAttributes As New DrawingAttributes
                 LeDrawAttributes.DrawThematic = True
                 LeDrawAttributes.ThematicColumn = "Yield"
+                LeDrawAttributes.XCoordField = FieldNames(XCol)
+                LeDrawAttributes.YCoordField = FieldNames(YCol)
                 LeDrawAttributes.PointStyle = Structures.PointStyleEnum.Circle
                 LeDrawAttributes.DrawWithWorldSize = True
                 LeDrawAttributes.PointWorldSize = 10

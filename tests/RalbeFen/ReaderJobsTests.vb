@@ -164,7 +164,7 @@ Public Class ReaderJobsTests
         File.WriteAllText(CsvFile, "Lon,Lat,Yield,Name" & vbLf & "-97.5,35.2,150.5,""A""" & vbLf & vbLf & "-97.499,35.201,160,""B""" & vbLf)
         Dim Types As Type() = {GetType(Double), GetType(Double), GetType(Single), GetType(String)}
 
-        ' As the data tree calls it when the .GKT_VAF names the columns.
+        ' As a host calls it, with no .GKT_VAF beside the file.
         Map.LoadCSVFileAsPoints(CsvFile, {"Lon", "Lat", "Yield", "Name"}, Types, {8, 8, 1, 0}, 0, 1, 2, True)
 
         Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(CsvFile)
@@ -178,6 +178,10 @@ Public Class ReaderJobsTests
         Vaf.GetFromFile(Path.ChangeExtension(CsvFile, ".GKT_VAF"))
         Assert.True(Vaf.DrawThematic)
         Assert.Equal("Yield", Vaf.ThematicColumn)
+
+        ' Removed and ticked in the data tree, it loads again by the columns that style names.
+        Map.RemoveLayer(CsvFile)
+        Assert.Equal(2, Map.GetAccessToDrawing(Tick("harvest.csv")).Count)
     End Sub
 
     <Fact>
