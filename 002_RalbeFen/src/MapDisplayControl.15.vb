@@ -600,7 +600,7 @@ Partial Public Class MapDisplayControl
         ' same path.
         Dim ResultsDT As DataTable = GetAccessToLayerDataTable(SelItem2)
         Dim Vexists As New IO.FileInfo(SelItem2)
-        If Vexists.Exists Then
+        If Vexists.Exists And SelItem2 = OutFileName Then
             WinAPI.Recycle(SelItem2)
         End If
         If Not ResultsDT Is Nothing Then

@@ -220,7 +220,7 @@ Partial Public Class MapDisplayControl
         '********************************************************************************************************************
 
         Select Case Drw.LayerSource
-            Case LayerSource.TXTFile
+            Case LayerSource.TXTFile, LayerSource.CSVFile
                 SaveLayerToCSV(Drw.LayerName, Drw.LayerName)
             Case LayerSource.SHPFile
                 SaveLayerAsSHP(Drw.LayerName, Drw.LayerName, False, False)

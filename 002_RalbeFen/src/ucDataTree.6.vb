@@ -942,7 +942,7 @@ Partial Public Class ucDataTree
                             If _SecondaryMap IsNot Nothing Then
                                 _SecondaryMap.DrawMap()
                             End If
-                        ElseIf e.Node.Checked <> _DestMapControl.IsLayerSetToVisible(strFullFilePath) Then
+                        Else
                             _DestMapControl.ScaleToExtents()
                             _DestMapControl.DrawMap()
                             If _SecondaryMap IsNot Nothing Then

@@ -195,15 +195,36 @@ Public Class ReaderJobsTests
         Table.Rows.Add("S2", 35.21, -97.49)
         Assert.True((New dBaseIV).SaveDataTableToDBaseIV(DbfFile, Table, True))
 
-        Assert.True(Map.LoadDBFFileAsPoints(DbfFile, Nothing, Nothing, Nothing))
-
-        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(DbfFile)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Tick("samples.dbf"))
         Assert.Equal(2, Layer.Count)
+        ' The empty map is fitted to the points.
+        Assert.True(Map.IsMapScaled)
+        Assert.InRange(Layer(1).Vertices(0).X, Map.DrawParam.grScaleLeft, Map.DrawParam.grScaleRight)
         ' The table's numbers pass through Single, which holds degrees to about 0.2 m here.
         Dim Expected As Double() = Utm(-97.49, 35.21)
         Assert.InRange(Layer(1).Vertices(0).X, Expected(0) - 0.5, Expected(0) + 0.5)
         Assert.InRange(Layer(1).Vertices(0).Y, Expected(1) - 0.5, Expected(1) + 0.5)
         Assert.Equal("S2", Layer.LayerDataTable.Rows(1)("SAMPLE"))
+
+        ' Saved to another file, the source stays.
+        Map.SaveLayerToDBF(Layer.LayerName, TempFile("copy.dbf"))
+        Assert.True(File.Exists(DbfFile))
+        Assert.True(Map.LoadDBFFileAsPoints(TempFile("copy.dbf"), Nothing, Nothing, Nothing))
+        Assert.Equal(2, Map.GetAccessToDrawing(TempFile("copy.dbf")).Count)
+    End Sub
+
+    <Fact>
+    Public Sub EditedCsvLayerIsWrittenBackThroughTheMapsSave()
+        Dim CsvFile As String = TempFile("rates.csv")
+        File.WriteAllText(CsvFile, "Lon,Lat,Rate" & vbLf & "-97.5,35.2,10" & vbLf)
+        Map.LoadCSVFileAsPoints(CsvFile, {"Lon", "Lat", "Rate"}, {GetType(Double), GetType(Double), GetType(Integer)}, {8, 8, 0}, 0, 1, 2, True)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(CsvFile)
+        Layer.LayerDataTable.Rows(0)("Rate") = 12
+        Layer.IsDirty = True
+
+        Map.SaveDrawingLayerGeneric(Layer)
+
+        Assert.Equal({"Lon,Lat,Rate", "-97.5,35.2,12"}, File.ReadAllLines(CsvFile))
     End Sub
 
     <Fact>
