@@ -257,6 +257,17 @@ Partial Public Class ucDataTree
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
+                    Case ".GKT_DRW"
+                        Dim fileNode = TreeView1.Nodes.Add(System.IO.Path.GetFileName(filePath))
+                        fileNode.Tag = Structures.LayerSource.GKT_DRW
+                        fileNode.ImageIndex = 3
+
+                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+
+                        If version <> -1 Then   'Layer is opened
+                            fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
+                        End If
+
                     Case ".RCD", ".EVP", ".JOB"
                         'Yield data
                         Dim fileNode = TreeView1.Nodes.Add(System.IO.Path.GetFileName(filePath))
@@ -568,6 +579,17 @@ Partial Public Class ucDataTree
             Case ".ARX"
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.ARXFile
+                fileNode.ImageIndex = 3
+
+                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+
+                If version <> -1 Then   'Layer is opened
+                    fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
+                End If
+
+            Case ".GKT_DRW"
+                Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
+                fileNode.Tag = Structures.LayerSource.GKT_DRW
                 fileNode.ImageIndex = 3
 
                 version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)

@@ -449,4 +449,16 @@ Public Class ReaderJobsTests
         Assert.Equal(500300.0, Saved(1).Vertices.Max(Function(V) V.X), 1)
     End Sub
 
+    <Fact>
+    Public Sub SavedDrawingIsListedInTheDataTreeAndLoadsWhenTicked()
+        Map.AddDrawingLayer("marks")
+        Map.AddPoint("marks", 500000, 4000000, Color.Black, Color.Red, 1)
+        Map.SaveDrawingToGKT_DRW(TempFile("marks.GKT_DRW"), "marks", False)
+        Map.RemoveLayer("marks")
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Tick("marks.GKT_DRW"))
+        Assert.Equal(1, Layer.Count)
+        Assert.Equal(4000000.0, Layer(0).Vertices(0).Y)
+    End Sub
+
 End Class
