@@ -82,6 +82,18 @@ Public Class ReaderJobsTests
         Return Map.GetAccessToRaster(Layer).GetRasterValue(X, Y, Name, Units, PixelFormat.Undefined, Bands)
     End Function
 
+    ' Ticks a file of the temp folder in a data tree bound to the map, as a user does; the tree names the layer
+    ' by its start folder, a backslash and the file.
+    Private Function Tick(ByVal Name As String) As String
+        Dim Tree As New ucDataTree With {.Dock = DockStyle.Left}
+        Host.Controls.Add(Tree)
+        Tree.DestMapControl = Map
+        Tree.TreeStartPath = TempFolder
+        Tree.LoadTreeView(TempFolder)
+        CType(Tree.Controls.Find("TreeView1", True).Single, TreeView).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = Name).Checked = True
+        Return TempFolder & "\" & Name
+    End Function
+
     <Fact>
     Public Sub ArxRateMapLoadsOneValueLayerPerChannel()
         ' One channel of 3 x 2 cells of 10 m from (500000, 4000020); cell indexes 0, 1, 2 hold the rates 10, 20, 30.
@@ -152,7 +164,7 @@ Public Class ReaderJobsTests
         File.WriteAllText(CsvFile, "Lon,Lat,Yield,Name" & vbLf & "-97.5,35.2,150.5,""A""" & vbLf & vbLf & "-97.499,35.201,160,""B""" & vbLf)
         Dim Types As Type() = {GetType(Double), GetType(Double), GetType(Single), GetType(String)}
 
-        ' As the data tree calls it when the .GKT_VAF names the columns.
+        ' As a host calls it, with no .GKT_VAF beside the file.
         Map.LoadCSVFileAsPoints(CsvFile, {"Lon", "Lat", "Yield", "Name"}, Types, {8, 8, 1, 0}, 0, 1, 2, True)
 
         Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(CsvFile)
@@ -166,6 +178,10 @@ Public Class ReaderJobsTests
         Vaf.GetFromFile(Path.ChangeExtension(CsvFile, ".GKT_VAF"))
         Assert.True(Vaf.DrawThematic)
         Assert.Equal("Yield", Vaf.ThematicColumn)
+
+        ' Removed and ticked in the data tree, it loads again by the columns that style names.
+        Map.RemoveLayer(CsvFile)
+        Assert.Equal(2, Map.GetAccessToDrawing(Tick("harvest.csv")).Count)
     End Sub
 
     <Fact>
@@ -179,15 +195,36 @@ Public Class ReaderJobsTests
         Table.Rows.Add("S2", 35.21, -97.49)
         Assert.True((New dBaseIV).SaveDataTableToDBaseIV(DbfFile, Table, True))
 
-        Assert.True(Map.LoadDBFFileAsPoints(DbfFile, Nothing, Nothing, Nothing))
-
-        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(DbfFile)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Tick("samples.dbf"))
         Assert.Equal(2, Layer.Count)
+        ' The empty map is fitted to the points.
+        Assert.True(Map.IsMapScaled)
+        Assert.InRange(Layer(1).Vertices(0).X, Map.DrawParam.grScaleLeft, Map.DrawParam.grScaleRight)
         ' The table's numbers pass through Single, which holds degrees to about 0.2 m here.
         Dim Expected As Double() = Utm(-97.49, 35.21)
         Assert.InRange(Layer(1).Vertices(0).X, Expected(0) - 0.5, Expected(0) + 0.5)
         Assert.InRange(Layer(1).Vertices(0).Y, Expected(1) - 0.5, Expected(1) + 0.5)
         Assert.Equal("S2", Layer.LayerDataTable.Rows(1)("SAMPLE"))
+
+        ' Saved to another file, the source stays.
+        Map.SaveLayerToDBF(Layer.LayerName, TempFile("copy.dbf"))
+        Assert.True(File.Exists(DbfFile))
+        Assert.True(Map.LoadDBFFileAsPoints(TempFile("copy.dbf"), Nothing, Nothing, Nothing))
+        Assert.Equal(2, Map.GetAccessToDrawing(TempFile("copy.dbf")).Count)
+    End Sub
+
+    <Fact>
+    Public Sub EditedCsvLayerIsWrittenBackThroughTheMapsSave()
+        Dim CsvFile As String = TempFile("rates.csv")
+        File.WriteAllText(CsvFile, "Lon,Lat,Rate" & vbLf & "-97.5,35.2,10" & vbLf)
+        Map.LoadCSVFileAsPoints(CsvFile, {"Lon", "Lat", "Rate"}, {GetType(Double), GetType(Double), GetType(Integer)}, {8, 8, 0}, 0, 1, 2, True)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(CsvFile)
+        Layer.LayerDataTable.Rows(0)("Rate") = 12
+        Layer.IsDirty = True
+
+        Map.SaveDrawingLayerGeneric(Layer)
+
+        Assert.Equal({"Lon,Lat,Rate", "-97.5,35.2,12"}, File.ReadAllLines(CsvFile))
     End Sub
 
     <Fact>
@@ -221,9 +258,11 @@ Public Class ReaderJobsTests
             "$PL___,0,35.201,-97.5,0,1",
             "$PT___,0,35.2005,-97.4995,12.5,7,x,""ROCK""") & vbCrLf)
 
-        Map.Load_MidTech_RCDFile(RcdFile)
+        Dim Added As New List(Of String)
+        AddHandler Map.LayerAdded, Sub(Name) Added.Add(Name)
 
-        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(RcdFile)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Tick("job.RCD"))
+        Assert.Equal({TempFolder & "\job.RCD"}, Added)
         Assert.Equal(2, Layer.Count)
         Assert.Equal(Structures.DrawObjectType.PointZ, Layer(0).ObjType)
         Assert.Equal(Utm(-97.4995, 35.2005), {Layer(0).Vertices(0).X, Layer(0).Vertices(0).Y})
@@ -231,6 +270,10 @@ Public Class ReaderJobsTests
         Assert.Equal(Utm(-97.5, 35.201), {Layer(1).Vertices(1).X, Layer(1).Vertices(1).Y})
         Assert.Equal({"WATER", "ROCK"}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("Attribute"))).ToArray)
         Assert.Equal("13", Layer.LayerDataTable.Rows(0)("SprayWidth"))
+        ' A host's call fits an empty map to the job.
+        Dim Other As New MapDisplayControl
+        Other.Load_MidTech_RCDFile(RcdFile)
+        Assert.True(Other.IsMapScaled)
     End Sub
 
     <Fact>
@@ -242,7 +285,8 @@ Public Class ReaderJobsTests
         Out.LoadsInfo.Add(New LorleVelObjects.GKT_BinaryYieldFile.GKT_Load With {.LoadID = 7, .LoadWeight = 5200})
         For i As Integer = 0 To 2
             Out.YldRecs.Add(New LorleVelObjects.GKT_BinaryYieldFile.GKT_BinaryYieldSite With {
-                .Latitude = 35.2 + i * 0.0001, .Longitude = -97.5, .Yield = 150.25F + i, .Moisture = 15, .Swath = 9.1F, .LoadID = "7"})
+                .Latitude = 35.2 + i * 0.0001, .Longitude = -97.5, .Yield = 150.25F + i, .Moisture = 15, .Swath = 9.1F, .LoadID = "7",
+                .TimeOfFix = New DateTime(2024, 9, 1, 10, 0, i)})
         Next
         Out.WriteToFile(ByfFile)
 
@@ -255,9 +299,16 @@ Public Class ReaderJobsTests
         Assert.Equal(152.25F, Back.YldRecs(2).Yield)
         Assert.Equal(9.1F, Back.YldRecs(0).Swath, 3)
 
-        ' The map's entry reads the same file without complaint.
+        ' The map's entry draws a point and a row a record.
+        Dim Added As New List(Of String)
+        AddHandler Map.LayerAdded, Sub(Name) Added.Add(Name)
         Map.LoadBinaryYieldSitesFile(ByfFile)
-        Assert.Empty(Messages)
+        Assert.Equal({ByfFile}, Added)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(ByfFile)
+        Assert.Equal(3, Layer.Count)
+        Assert.Equal(Utm(-97.5, 35.2002), {Layer(2).Vertices(0).X, Layer(2).Vertices(0).Y})
+        Assert.Equal(152.25, Layer.LayerDataTable.Rows(2)("WetYield"))
+        Assert.Equal("7", Layer.LayerDataTable.Rows(2)("LoadID"))
     End Sub
 
     <Fact>
@@ -396,6 +447,18 @@ Public Class ReaderJobsTests
         Assert.Equal(12.5, Convert.ToDouble(Saved.LayerDataTable.Rows(0)("Rate")), 6)
         Assert.Equal(4000080.0, Saved(1).Vertices.Max(Function(V) V.Y), 1)
         Assert.Equal(500300.0, Saved(1).Vertices.Max(Function(V) V.X), 1)
+    End Sub
+
+    <Fact>
+    Public Sub SavedDrawingIsListedInTheDataTreeAndLoadsWhenTicked()
+        Map.AddDrawingLayer("marks")
+        Map.AddPoint("marks", 500000, 4000000, Color.Black, Color.Red, 1)
+        Map.SaveDrawingToGKT_DRW(TempFile("marks.GKT_DRW"), "marks", False)
+        Map.RemoveLayer("marks")
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Tick("marks.GKT_DRW"))
+        Assert.Equal(1, Layer.Count)
+        Assert.Equal(4000000.0, Layer(0).Vertices(0).Y)
     End Sub
 
 End Class
