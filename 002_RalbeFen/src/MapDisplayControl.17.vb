@@ -149,7 +149,7 @@ Partial Public Class MapDisplayControl
                     tsArray = TempStr.Split(","c)
                     CommonFunctions.ShowProgress("Loading Log File", MapPicture)
                     'Read line by line
-                    While SR.BaseStream.Position < SR.BaseStream.Length - 10
+                    While Not SR.EndOfStream
                         ' Percent of bytes consumed. For example, position 5,000 of 20,000 gives
                         ' 25.
                         CommonFunctions.prgFrm.ProgressBar1.Value = Convert.ToInt32(SR.BaseStream.Position / SR.BaseStream.Length * 100)

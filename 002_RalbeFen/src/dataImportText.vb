@@ -224,7 +224,7 @@ Public Class dataImportText
 
                         RaiseEvent Progress(Prog)
                         prgFrm.ProgressBar1.Value = Prog
-                    Loop While ReqLength - CurrPos >= 10
+                    Loop Until SR.EndOfStream = True
                     SR.Close()
                     SR = Nothing
                     Fi = Nothing
@@ -983,7 +983,7 @@ Public Class dataImportText
 
                             CurrPos = SR.BaseStream.Position
                             prgFrm.ProgressBar1.Value = CType(CurrPos / ReqLength * 100, Integer)
-                        Loop While ReqLength - CurrPos >= 10
+                        Loop Until SR.EndOfStream = True
                         SHP.CloseSHPFiles()
                     End If
                 End If
