@@ -199,6 +199,9 @@ Public Class ReaderJobsTests
 
         Call (New AGPSFileIO.AGPS_NEZFile).Import_NEZ({NezFile}, TempFolder, AGPSFileIO.AGPSCoordUnit.USSurvFeet, 14, False)
 
+        ' The map keeps its zone for the imports that follow.
+        Assert.Equal(14, Map.UTMZone)
+
         Dim ShpFile As String = TempFile("survey.shp")
         Map.LoadSHP(ShpFile)
         Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(ShpFile)
@@ -396,6 +399,92 @@ Public Class ReaderJobsTests
         Assert.Equal(12.5, Convert.ToDouble(Saved.LayerDataTable.Rows(0)("Rate")), 6)
         Assert.Equal(4000080.0, Saved(1).Vertices.Max(Function(V) V.Y), 1)
         Assert.Equal(500300.0, Saved(1).Vertices.Max(Function(V) V.X), 1)
+    End Sub
+
+    <Fact>
+    Public Sub TextLogsAndImportsKeepTheirLastRecords()
+        ' A text PFR log of five fixes 11 m apart gives four segments, the last ending at the fifth fix.
+        Dim LogFile As String = TempFile("track.PFR_LOG")
+        File.WriteAllLines(LogFile, {"Longitude,Latitude,Altitude,Time,Status,HDOP,PDOP,VDOP"}.Concat(
+                           Enumerable.Range(0, 5).Select(Function(I) "-97.5,35.200" & I & ",300,2024-05-01 10:00:0" & I & ",2,0.9,1.5,1.2")))
+        Map.LoadPFRLogFile(LogFile, True, True, Nothing)
+        Dim Track As GK_DrawingLayer = Map.GetAccessToDrawing(LogFile)
+        Assert.Equal(4, Track.Count)
+        Dim Last As Double() = Utm(-97.5, 35.2004)
+        Assert.Equal(Last(1), Track(3).Vertices(1).Y, 3)
+
+        ' Five BeeLine P records and an AutoFarm log of four points below its header line.
+        Dim BeeFile As String = TempFile("bee.txt"), FarmFile As String = TempFile("farm.txt")
+        File.WriteAllLines(BeeFile, {"HH,Lat,Lon"}.Concat(Enumerable.Range(0, 5).Select(Function(I) "P,35.2" & I & ",-97.5,300,0.1,0.1,0.2,2300,36000,0,10,240,1")))
+        File.WriteAllLines(FarmFile, {"Lat Lon Alt North East"}.Concat(Enumerable.Range(0, 4).Select(Function(I) "35.2" & I & "  -97.5 300 0 0")))
+        Call (New dataImportText.BeeLineImport).ReadBeelineTextToSHP({BeeFile}, TempFolder, True, 1)
+        Call (New dataImportText.AutoFarm).Import_DataLogText({FarmFile}, TempFolder)
+
+        Map.LoadSHP(TempFile("bee.shp"))
+        Map.LoadSHP(TempFile("farm.shp"))
+        Assert.Equal(5, Map.GetAccessToDrawing(TempFile("bee.shp")).Count)
+        Assert.Equal(4, Map.GetAccessToDrawing(TempFile("farm.shp")).Count)
+        Assert.Equal(Utm(-97.5, 35.23)(1), Map.GetAccessToDrawing(TempFile("farm.shp"))(3).Vertices(0).Y, 2)
+    End Sub
+
+    <Fact>
+    Public Sub VerisFileWithAHeaderGivesEachReadingOnce()
+        Dim VerisFile As String = TempFile("ec.txt")
+        File.WriteAllLines(VerisFile, {"Long" & vbTab & "Lat" & vbTab & "EC_SH" & vbTab & "EC_DP"}.Concat(
+                           Enumerable.Range(0, 5).Select(Function(I) "-97.5" & vbTab & "35.2" & I & vbTab & (10 + I) & vbTab & "20")))
+
+        Call (New dataImportText.VerisImport).ReadVerisFileToSHPFile({VerisFile}, TempFile("ec.shp"))
+
+        Map.LoadSHP(TempFile("ec.shp"))
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(TempFile("ec.shp"))
+        Assert.Equal({10.0, 11.0, 12.0, 13.0, 14.0}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("Surface"))).ToArray)
+        Assert.Equal(Utm(-97.5, 35.24)(1), Layer(4).Vertices(0).Y, 1)
+    End Sub
+
+    <Fact>
+    Public Sub SurveyProLonLatPointsLandAtTheirPlace()
+        ' Point number, longitude, latitude, altitude, attribute.
+        Dim SpFile As String = TempFile("survey.txt")
+        File.WriteAllLines(SpFile, {"1,-97.5,35.2,300,GATE", "2,-97.499,35.201,301,WELL"})
+
+        Call (New dataImportText.SurveyProImport).Import_LLXYHHMMSSSS_Data(SpFile, TempFile("survey.shp"), False, ",")
+
+        Assert.Equal({"2 Points Imported"}, Messages)
+        Map.LoadSHP(TempFile("survey.shp"))
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(TempFile("survey.shp"))
+        Dim Expected As Double() = Utm(-97.499, 35.201)
+        Assert.Equal(Expected(0), Layer(1).Vertices(0).X, 2)
+        Assert.Equal(Expected(1), Layer(1).Vertices(0).Y, 2)
+    End Sub
+
+    <Fact>
+    Public Sub YieldSitesAreWrittenAsAgLeaderAdvancedText()
+        Dim TxtFile As String = TempFile("north.txt")
+        Dim Site As New YieldEditor.BinaryYieldSite With {.Longitude = -97.5, .Latitude = 35.2, .Flow = 12.5, .Time1970 = 1700000000, .Duration = 1,
+            .Distance = 70, .Swath = 360, .Moisture = 15.5, .Pass = 3, .LoadVar = "L7", .Elevation = 300}
+
+        Call (New YieldEditor).WriteYieldSitesAglAdvTextFormat(TxtFile, New List(Of YieldEditor.BinaryYieldSite) From {Site, Site})
+
+        Assert.Equal(Enumerable.Repeat("-97.5,35.2,12.5,1700000000,1,70,360,15.5,33,3,20030000,""F1:north"",""L1:L7"",""Sugarbeets"",7,0,300", 2), File.ReadAllLines(TxtFile))
+    End Sub
+
+    <Fact>
+    Public Sub LegacyYieldFileIsExportedAsAgLeaderAdvancedText()
+        ' Four records, each with its position, time and flow; the export pairs a position with the next record's flow.
+        Dim YldFile As String = TempFile("north_2024.yld")
+        Using BW As New BinaryWriter(File.Create(YldFile))
+            For I As Integer = 0 To 3
+                BW.Write(35.2 + I * 0.0001) : BW.Write(-97.5) : BW.Write(4.5F) : BW.Write(0.0F) : BW.Write(300.0) : BW.Write(CLng(1700000000 + I)) : BW.Write(0.9F) : BW.Write(True)
+                BW.Write(500.0F) : BW.Write(1200) : BW.Write(1) : BW.Write("L1") : BW.Write(150.0F) : BW.Write(CSng(10 + I)) : BW.Write(70.0F) : BW.Write(CShort(360)) : BW.Write(0.0F)
+            Next
+        End Using
+        Dim Reader As New LorleVelObjects.GKLegacyYieldReader With {.LorleVelFileName = YldFile, .OutputFileName = TempFile("north.txt"), .StartOfPassDelay = 1}
+
+        Reader.ExportGKTYLDFIletoALAdvancedTxt()
+
+        Dim Lines As String() = File.ReadAllLines(TempFile("north.txt"))
+        Assert.Equal(2, Lines.Length)
+        Assert.Equal({"-97.5", "35.2", "11", "1700000000"}, Lines(0).Split(","c).Take(4))
     End Sub
 
 End Class

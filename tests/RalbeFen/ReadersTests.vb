@@ -318,7 +318,9 @@ Public Class ReadersTests
     Public Sub WinMobileYieldLogGivesOnePointPerInnerRecord()
         Dim LogFile As String = TempFile("field.GKT_YLD")
         Using BW As New BinaryWriter(File.Create(LogFile))
-            For I As Integer = 0 To 4
+            For I As Integer = 0 To 7
+                ' Five stray bytes break the fifth record; reading goes on from the sixth.
+                If I = 4 Then BW.Write(New Byte() {1, 2, 3, 4, 5})
                 BW.Write(35.2 + I * 0.0001) : BW.Write(-97.5)
                 BW.Write(4.5F) : BW.Write(90.0F) : BW.Write(300.0) : BW.Write(CLng(1700000000 + I)) : BW.Write(0.9F) : BW.Write(True)
                 BW.Write(500.0F) : BW.Write(1200) : BW.Write(1) : BW.Write("L1") : BW.Write(CSng(150 + I)) : BW.Write(3.5F) : BW.Write(6.0F) : BW.Write(360) : BW.Write(1.0F)
@@ -327,12 +329,15 @@ Public Class ReadersTests
 
         Dim Layer As GK_DrawingLayer = (New LorleVelObjects.WinMobileYieldLogReader).ReadYieldFile(LogFile, False, 0, 0, New Panel)
         ' With no delay the first and last records give no point.
-        Assert.Equal(3, Layer.Count)
-        Assert.Equal(151.0F, CSng(Layer.LayerDataTable.Rows(0)("Yield")))
+        Assert.Equal({151.0F, 152, 153, 155, 156}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CSng(R("Yield"))))
+        Assert.Equal(300.0F, CSng(Layer.LayerDataTable.Rows(3)("Altitude")))
         Dim X As Double = -97.5, Y As Double = 35.2001
         CommonFunctions.ConvertGeotoUTM(X, Y, 14)
         Assert.Equal(Y, Layer(0).Vertices(0).Y, 0)
         Assert.Equal(X, Layer(0).Vertices(0).X, 0)
+        ' The sites handed to the yield editor take the same records.
+        Dim Sites As List(Of YieldEditor.BinaryYieldSite) = (New LorleVelObjects.WinMobileYieldLogReader).GetBinaryYieldSites(LogFile)
+        Assert.Equal({1700000000, 1700000001, 1700000002, 1700000003, 1700000005, 1700000006, 1700000007}, Sites.Select(Function(S) S.Time1970))
     End Sub
 
     <Fact>
