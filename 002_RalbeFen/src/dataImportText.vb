@@ -447,6 +447,7 @@ Public Class dataImportText
                         ' After detection the reader goes back to the start. When a header was
                         ' found, one line is read here so the data loops begin at the first
                         ' data row.
+                        SR.DiscardBufferedData()
                         If FeetThere = True Then
                             SR.BaseStream.Seek(0, SeekOrigin.Begin)
                             Hdrs = SR.ReadLine
@@ -824,6 +825,7 @@ Public Class dataImportText
                         'Export file is different than X and Y Need to be swapped
                         Lon1 = Lat
                         Lat1 = Lon
+                        ConvertGeotoUTM(Lat1, Lon1, mUTMZone)
                         ReDim SHPZpoint.Vertices(0)
                         SHPZpoint.Vertices(0).X = Lat1
                         SHPZpoint.Vertices(0).Y = Lon1
