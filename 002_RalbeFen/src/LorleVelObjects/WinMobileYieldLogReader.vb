@@ -49,11 +49,16 @@ Partial Public Class WinMobileYieldLogReader
                     'if we get here need to see if we need to re-sync
                     'we may be off in the weeds so let's move ahead looking for a match 
                     ResyncWithFile(br)
-                    ' After ResyncWithFile only the position is read again, without the range
-                    ' check. Speed, heading, altitude, time, HDOP and DiffStatus keep their
-                    ' defaults of 0 and False for this record.
+                    ' After ResyncWithFile the whole position block is read again, without the
+                    ' range check.
                     aPosRec.GPSLat = .ReadDouble
                     aPosRec.GPSLon = .ReadDouble
+                    aPosRec.Speed = .ReadSingle
+                    aPosRec.Heading = .ReadSingle
+                    aPosRec.Alt = .ReadDouble
+                    aPosRec.TimeofFix = .ReadInt64
+                    aPosRec.HDOP = .ReadSingle
+                    aPosRec.DiffStatus = .ReadBoolean
                 End If
             End With
             PosRecs.Add(aPosRec)
@@ -281,10 +286,14 @@ Partial Public Class WinMobileYieldLogReader
                     'if we get here need to see if we need to re-sync
                     'we may be off in the weeds so let's move ahead looking for a match 
                     ResyncWithFile(br)
-                    ' Fields not re-read stay 0, so Elevation and Time1970 are 0 for a record read
-                    ' after a resync.
                     aPosRec.GPSLat = .ReadDouble
                     aPosRec.GPSLon = .ReadDouble
+                    aPosRec.Speed = .ReadSingle
+                    aPosRec.Heading = .ReadSingle
+                    aPosRec.Alt = .ReadDouble
+                    aPosRec.TimeofFix = .ReadInt64
+                    aPosRec.HDOP = .ReadSingle
+                    aPosRec.DiffStatus = .ReadBoolean
                 End If
             End With
 
