@@ -79,8 +79,8 @@ Public Class AGPSFileIO
                 OutFileStr = OutSHPFileDir & System.IO.Path.GetFileNameWithoutExtension(CurrNEZFile) & ".shp"
                 ' 11 is the shapefile PointZ shape type, which matches the WritePointZ calls
                 ' below.
-                theSHPFile.CreateSHPFile(OutFileStr, 11, DBFieldNames, DBFieldTypes, DBFieldWidths, DBDecimalPoints, True, 0)
-                theSHPFile.OpenSHPFile(OutFileStr, 0, True)
+                theSHPFile.CreateSHPFile(OutFileStr, 11, DBFieldNames, DBFieldTypes, DBFieldWidths, DBDecimalPoints, True, UTMZoneNum)
+                theSHPFile.OpenSHPFile(OutFileStr, UTMZoneNum, True)
 
 
                 If theFileObj.Exists Then

@@ -76,6 +76,7 @@ Partial Public Class SHPFileOps
     Private mFileExtents As BoundBox
     Private mSHPType As Integer
     Private mSaveProjected As Boolean
+    Private mUTMZone As Integer
     Private mSHPFile As String
     Private mSHXFile As String
     Private mDBFFile As String
