@@ -588,7 +588,7 @@ Partial Public Class GKLegacyYieldReader
                 YLDPoint.Swath = YldLines(i + Delay).Swath
                 YLDPoint.Tare = YldLines(i + Delay).Tare
                 Dim ptDateTime As DateTime
-                ptDateTime = Convert.ToDateTime("#" & YLDPoint.TimeofFix & "#")
+                ptDateTime = DateTimeFixRef.AddSeconds(YLDPoint.TimeofFix)
                 Dim intTimeOffset As Integer
                 intTimeOffset = CInt(DateDiff(DateInterval.Second, DateTimeFixRef, ptDateTime))
                 If LastPass <> YLDPoint.Pass Then
