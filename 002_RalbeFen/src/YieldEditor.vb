@@ -161,8 +161,25 @@ Public Class YieldEditor
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the sites in the fixed-column layout of the legacy reader's advanced text export
+    ''' (GKLegacyYieldReader.ExportGKTYLDFIletoALAdvancedTxt), one line a site with no header row. The
+    ''' field is named after the output file; the columns the sites don't hold are its constants.
+    ''' </summary>
     Public Sub WriteYieldSitesAglAdvTextFormat(ByVal FileName As String, ByVal BYFIn As List(Of BinaryYieldSite))
-
+        Dim swOUT As New StreamWriter(FileName)
+        Dim strOut As String
+        Dim strFieldName As String = Path.GetFileNameWithoutExtension(FileName)
+        For Each Bin As BinaryYieldSite In BYFIn
+            With Bin
+                strOut = .Longitude & "," & .Latitude & "," & .Flow & "," & .Time1970 & "," & .Duration & "," & .Distance & ","
+                strOut = strOut & .Swath & "," & .Moisture & ",33," & .Pass & ",20030000," & """F1:" & strFieldName & ""","
+                strOut = strOut & """L1:" & Trim(.LoadVar) & """,""Sugarbeets"""
+                strOut = strOut & ",7,0," & .Elevation
+            End With
+            swOUT.WriteLine(strOut)
+        Next
+        swOUT.Close()
     End Sub
 
 
