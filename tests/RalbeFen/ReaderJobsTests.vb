@@ -9,8 +9,8 @@ Imports RalbeFen
 ''' <summary>
 ''' The map's readers and writers as the data tree calls them, on a MapDisplayControl hosted on a shown form with no
 ''' licence key: ARX, world-file bitmaps, CSV and DBF points, NEZ survey text, MidTech job files, GKT yield files,
-''' application logs, 16-bit grey GeoTIFFs (built-in reader and GDAL), and saving a raster and a shapefile back
-''' through the map. Each test makes its small input file itself. Coordinates are UTM zone 14 metres.
+''' application logs, 16-bit grey GeoTIFFs (built-in reader and GDAL), text PFR logs, the BeeLine, AutoFarm, Veris and
+''' SurveyPro imports, the advanced yield text exports, and saving a raster and a shapefile back through the map. Each test makes its small input file itself. Coordinates are UTM zone 14 metres.
 ''' </summary>
 <Collection("RalbeFen map")>
 Public Class ReaderJobsTests
