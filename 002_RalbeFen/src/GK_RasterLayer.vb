@@ -1688,9 +1688,7 @@ Partial Public Class GK_RasterLayer
         ' The bitmap is rebuilt from the range seen in the filtered cells (StartVal to endval), so
         ' palette indexes may now stand for different values than before.
         mBitmap = Create8BitBitmapFromSingleArray(mRasterVals, StartVal, endval, False)
-        ' _HistogramData must already exist, since this method does not create it. Reading the
-        ' HistogramData property once beforehand creates it.
-        _HistogramData.CalculateHistogram()
+        HistogramData.CalculateHistogram()
         mBitmap.Palette = mypal
     End Sub
     ''' <summary>
@@ -1833,8 +1831,7 @@ Partial Public Class GK_RasterLayer
         _IsDirty = True
         mRasterVals = newVals
         mBitmap = Create8BitBitmapFromSingleArray(mRasterVals, StartVal, endval, False)
-        ' Same precondition as the 3x3 median: _HistogramData has to exist already.
-        _HistogramData.CalculateHistogram()
+        HistogramData.CalculateHistogram()
         mBitmap.Palette = mypal
 
     End Sub
@@ -1946,8 +1943,7 @@ Partial Public Class GK_RasterLayer
             ' are overwritten with the range of the smoothed grid.
             mBitmap = Create8BitBitmapFromSingleArray(mRasterVals, MinValue, MaxValue, True)
             mBitmap.Palette = mypal
-            ' _HistogramData must already exist when CreateBitmap is True.
-            _HistogramData.CalculateHistogram()
+            HistogramData.CalculateHistogram()
         End If
 
     End Sub
@@ -2110,7 +2106,7 @@ Partial Public Class GK_RasterLayer
             mBitmap = Me.Create8BitBitmapFromSingleArray(mRasterVals, _MinValue, _MaxValue, True)
             mBitmap.Palette = mypal
 
-            _HistogramData.CalculateHistogram()
+            HistogramData.CalculateHistogram()
         End If
 
     End Sub
@@ -2187,8 +2183,6 @@ Partial Public Class GK_RasterLayer
         Call CalcImageValueArray(StartVal, endval)
         _IsDirty = True
         mBitmap = Create8BitBitmapFromSingleArray(mRasterVals, StartVal, endval, False)
-        ' Unlike the filters and the arithmetic, this path creates the histogram if none exists
-        ' yet.
         If _HistogramData Is Nothing Then
             _HistogramData = New HistogramData()
             _HistogramData.SourceRasterLayer = Me
@@ -2201,7 +2195,7 @@ Partial Public Class GK_RasterLayer
     ''' Applies one arithmetic operation with a constant to every non-null cell, then rebuilds the
     ''' range, the value table and the bitmap. The result is computed in Double and narrowed back to
     ''' Single. A zero divisor is not rejected: cells become infinite (NaN for a zero cell), and
-    ''' those values enter the range.
+    ''' those values enter the range. Replace sets every non-null cell to the constant.
     ''' </summary>
     Public Sub PerformMathOperationOnLayer(ByVal OperatorToUse As Structures.MathOperator, ByVal OperatorValue As Double)
         Dim i As Integer
@@ -2228,6 +2222,8 @@ Partial Public Class GK_RasterLayer
                             OldVals = OldVals * OperatorValue
                         Case MathOperator.Divide
                             OldVals = OldVals / OperatorValue
+                        Case MathOperator.Replace
+                            OldVals = OperatorValue
                     End Select
                     StartVal = System.Math.Min(OldVals, StartVal)
                     endval = System.Math.Max(OldVals, endval)
@@ -2241,8 +2237,7 @@ Partial Public Class GK_RasterLayer
         _MaxValue = endval
         Call CalcImageValueArray(StartVal, endval)
         mBitmap = Create8BitBitmapFromSingleArray(mRasterVals, StartVal, endval, False)
-        ' _HistogramData must already exist here.
-        _HistogramData.CalculateHistogram()
+        HistogramData.CalculateHistogram()
         mBitmap.Palette = mypal
         _IsDirty = True
 

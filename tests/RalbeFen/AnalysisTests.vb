@@ -274,6 +274,31 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub AutoZoneOfAnNrgImageIsItsSmoothedNdvi()
+        ' A 12 x 10 image of 10 m cells, bands NIR (100 + 10 x column), red (50) and green, named so in its world file.
+        Dim Raw As New List(Of Byte)
+        For Band As Integer = 0 To 2
+            For I As Integer = 0 To 119
+                Raw.Add(CByte({100 + 10 * (I Mod 12), 50, 0}(Band)))
+            Next
+        Next
+        File.WriteAllBytes(Path.Combine(TempFolder, "nrg.bsq"), Raw.ToArray())
+        File.WriteAllText(Path.Combine(TempFolder, "nrg.hdr"), "NROWS 10" & vbLf & "NCOLS 12" & vbLf & "NBANDS 3" & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        Using P As Process = Process.Start(New ProcessStartInfo("gdal_translate", "-q -co PHOTOMETRIC=RGB -a_ullr 500000 4000100 500120 4000000 nrg.bsq nrg.tif") With {.UseShellExecute = False, .WorkingDirectory = TempFolder})
+            P.WaitForExit()
+        End Using
+        Dim Tif As String = Path.Combine(TempFolder, "nrg.tif")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.ChangeExtension(Tif, ".tfw"), 4000100, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        GreyPalette()
+        Using Map As New MapDisplayControl
+            Map.LoadGeoTIF(Tif)
+            Dim Zones As GK_RasterLayer = Map.ExtractAutoZoneFromRGBBitmap("zones.grd", Tif, New Extents(500000, 4000100, 500120, 4000000), 10, 5, Structures.VegIndexSelection.NDVIRed)
+            ' Cell (5, 5) takes the mean of 100 x (NIR - red) / (NIR + red) over columns 3 to 7.
+            Assert.Equal(Enumerable.Range(3, 5).Average(Function(C) 100 * (50.0 + 10 * C) / (150 + 10 * C)), Zones.RasterVals(5, 5), 2)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ConcaveHullFollowsTheNotchOfAnLShapedField()
         ' Points every 10 m over 100 x 100 m, less the 50 x 50 m north-east corner.
         Dim Samples As New List(Of Double())

@@ -58,7 +58,7 @@ Public Class DialogsTests
 
     ' A data surface of Values (column, line) with its upper left corner at (500000, 4000040) and 10 m cells, read as
     ' the tree reads an ESRI ASCII grid (NullCell is written as no data). The reader takes the header from the first
-    ' 141 characters, so the first data line is padded past them. Its histogram is built as the map's display does.
+    ' 141 characters, so the first data line is padded past them.
     Private Function MakeSurface(ByVal Name As String, ByVal Values(,) As Single) As GK_RasterLayer
         Dim Cols As Integer = Values.GetLength(0), Lines As Integer = Values.GetLength(1)
         Dim Asc As New System.Text.StringBuilder
@@ -72,9 +72,7 @@ Public Class DialogsTests
         Next
         Dim AscFile As String = TempFile(Name)
         File.WriteAllText(AscFile, Asc.ToString())
-        Dim Ras As GK_RasterLayer = (New imgBILSupport).Read_ESRI_ASCIIGridToRaster(AscFile)
-        Assert.NotNull(Ras.HistogramData)
-        Return Ras
+        Return (New imgBILSupport).Read_ESRI_ASCIIGridToRaster(AscFile)
     End Function
 
     Private Shared Function Box(ByVal X As Double, ByVal Y As Double, ByVal Width As Double, ByVal Height As Double, ByVal Index As Integer) As GK_Polygon
@@ -113,19 +111,25 @@ Public Class DialogsTests
     <Fact>
     Public Sub RasterMath_AppliesTheChosenOperatorAndValue_AndLeavesNullCells()
         Dim Map As New MapDisplayControl
+        ' A grid just loaded, as the tree loads it: nothing has read its histogram yet.
         Dim Ras As GK_RasterLayer = MakeSurface("n.asc", New Single(,) {{1, 2}, {3, NullCell}})
         Map.AddRasterLayer(Ras)
-        WhenShown(Of DialogIntraLayerMath)(Sub(d)
-                                               Find(Of ComboBox)(d, "cboOperator").SelectedIndex = Structures.MathOperator.Multiply
-                                               Find(Of TextBox)(d, "txtValue").Text = "2.5"
-                                               Find(Of Button)(d, "OK_Button").PerformClick()
-                                           End Sub)
+        For Each Op As Structures.MathOperator In {Structures.MathOperator.Multiply, Structures.MathOperator.Replace}
+            WhenShown(Of DialogIntraLayerMath)(Sub(d)
+                                                   Find(Of ComboBox)(d, "cboOperator").SelectedIndex = Op
+                                                   Find(Of TextBox)(d, "txtValue").Text = "2.5"
+                                                   Find(Of Button)(d, "OK_Button").PerformClick()
+                                               End Sub)
 
-        Map.UI_PerformMathOperationToRaster(Ras.LayerName)
+            Map.UI_PerformMathOperationToRaster(Ras.LayerName)
 
-        Assert.Equal(Structures.MathOperator.Multiply, CommonFunctions.CurrentMathOp)
-        Assert.Equal(New Single() {2.5F, 5.0F, 7.5F}, New Single() {Ras.RasterVals(0, 0), Ras.RasterVals(0, 1), Ras.RasterVals(1, 0)})
-        Assert.Equal(NullCell, Ras.RasterVals(1, 1))
+            Assert.Equal(Op, CommonFunctions.CurrentMathOp)
+            Dim Expected As Single() = If(Op = Structures.MathOperator.Multiply, {2.5F, 5.0F, 7.5F}, {2.5F, 2.5F, 2.5F})
+            Assert.Equal(Expected, New Single() {Ras.RasterVals(0, 0), Ras.RasterVals(0, 1), Ras.RasterVals(1, 0)})
+            Assert.Equal(NullCell, Ras.RasterVals(1, 1))
+            ' The range and the histogram follow the new values.
+            Assert.Equal(CDbl(Expected.Max), Ras.HistogramData.MaxValue, 3)
+        Next
     End Sub
 
     <Fact>
