@@ -703,7 +703,7 @@ Partial Public Class MapDisplayControl
             Marshal.Copy(MaskedScan0, MaskedPixels, 0, MaskedSize)
 
             'Now Read some pixels then!
-            MaskRaster.RasterVals = New Single(_MaskRaster.RasterWidth, _MaskRaster.RasterHeight) {}
+            MaskRaster.RasterVals = New Single(_MaskRaster.RasterWidth - 1, _MaskRaster.RasterHeight - 1) {}
             For ypos = 0 To MaskBitData.Height - 1 Step 1
                 'Stepping through the Pixels
                 For Xpos = 0 To MaskedBitData.Width - 1 Step 1
@@ -822,7 +822,7 @@ Partial Public Class MapDisplayControl
             Marshal.Copy(MaskedScan0, MaskedPixels, 0, MaskedSize)
 
             'Now Read some pixels then!
-            MaskRaster.RasterVals = New Single(MaskRaster.RasterWidth, MaskRaster.RasterHeight) {}
+            MaskRaster.RasterVals = New Single(MaskRaster.RasterWidth - 1, MaskRaster.RasterHeight - 1) {}
             For ypos = 0 To MaskBitData.Height - 1 Step 1
                 'Stepping through the Pixels
                 For Xpos = 0 To MaskedBitData.Width - 1 Step 1

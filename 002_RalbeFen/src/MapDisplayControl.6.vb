@@ -800,13 +800,15 @@ Partial Public Class MapDisplayControl
         Dim OutLayer As GK_RasterLayer
         refLayer = RasterCollection(OutLayerName)
         If refLayer Is Nothing Then
-            ' A missing output layer is cloned from MaskedRaster and its RasterVals are
-            ' re-dimensioned, which sets every cell to 0.0. Because 0.0 is not the no-data value,
-            ' such cells only change when OverwriteDestVals is true.
+            ' A missing output layer is cloned from MaskedRaster and starts with every cell
+            ' no-data, so the mask alone decides which cells take DestValue.
             OutLayer = CType(MaskedRaster.Clone, GK_RasterLayer)
             OutLayer.LayerName = OutLayerName
             RasterCollection.Add(OutLayer)
             ReDim OutLayer.RasterVals(OutLayer.RasterWidth - 1, OutLayer.RasterHeight - 1)
+            For i As Integer = 0 To OutLayer.RasterVals.Length - 1
+                OutLayer.RasterVals(i Mod OutLayer.RasterWidth, i \ OutLayer.RasterWidth) = 1.70141E+38F
+            Next
         Else
             OutLayer = refLayer
         End If

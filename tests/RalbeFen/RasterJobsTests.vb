@@ -244,17 +244,32 @@ Public Class RasterJobsTests
     End Sub
 
     <Fact>
-    Public Sub QueryMask_MarksTheCellsThatPass_UpToTheLastColumnAndRow()
+    Public Sub QueryMask_MarksTheCellsThatPass_AndSavesThemAsAMaskGrid()
         Using Map As New MapDisplayControl
-            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd", 6, 1)
+            ' 12 x 10 cells holding column + 10 x row.
+            Dim Vals(11, 9) As Single
+            For C As Integer = 0 To 11
+                For R As Integer = 0 To 9
+                    Vals(C, R) = C + 10 * R
+                Next
+            Next
+            Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
             Map.AddRasterLayer(Ras)
 
-            ' Passing cells hold 0 in the mask, the others null; the values run 1 to 6 eastward.
-            Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 3.5, ">"))
-            Assert.Equal(New Single() {NullCell, NullCell, NullCell, 0, 0, 0}, Enumerable.Range(0, 6).Select(Function(C) Map.MaskRaster.RasterVals(C, 5)).ToArray())
-            ' Both clauses must hold: only the 3 and the 4 lie between 2.5 and 4.5.
-            Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 2.5, ">", 4.5, "<"))
-            Assert.Equal(New Single() {NullCell, NullCell, 0, 0, NullCell, NullCell}, Enumerable.Range(0, 6).Select(Function(C) Map.MaskRaster.RasterVals(C, 5)).ToArray())
+            ' Passing cells hold 0 in the mask, the others null; the mask has the raster's size.
+            Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 30.5, ">"))
+            Assert.Equal({12, 10}, {Map.MaskRaster.RasterVals.GetLength(0), Map.MaskRaster.RasterVals.GetLength(1)})
+            Assert.Equal(New Single() {NullCell, 0, 0}, New Single() {Map.MaskRaster.RasterVals(0, 3), Map.MaskRaster.RasterVals(1, 3), Map.MaskRaster.RasterVals(11, 9)})
+            ' Both clauses must hold; the saved mask grid gives the passing cells the value asked for.
+            Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 30.5, ">", 59.5, "<"))
+            Assert.Equal({12, 10}, {Map.MaskRaster.RasterVals.GetLength(0), Map.MaskRaster.RasterVals.GetLength(1)})
+            Map.SaveMaskRaster(1, TempFile("mask.grd"), False)
+            Dim Saved As GK_RasterLayer = (New SurferOperations.SurfurLib).LoadSurfurGrid(TempFile("mask.grd"))
+            For C As Integer = 0 To 11
+                For R As Integer = 0 To 9
+                    Assert.Equal(If(Vals(C, R) > 30.5 AndAlso Vals(C, R) < 59.5, 1.0F, NullCell), Saved.RasterVals(C, R))
+                Next
+            Next
         End Using
     End Sub
 
