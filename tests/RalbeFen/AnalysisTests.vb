@@ -269,6 +269,8 @@ Public Class AnalysisTests
                     Threading.Thread.Sleep(50)
                 Loop
                 Assert.Equal(Path.Combine(TempFolder, "points_Yield_Kriging.grd"), Map.GetDataRasterList()(0))
+                ' Kriged at the Kriging Resolution (30 m by default) and written at the Output Resolution.
+                Assert.Equal(10.0, Map.GetAccessToRaster(Map.GetDataRasterList()(0)).XResolution, 3)
             End Using
         End Using
     End Sub

@@ -559,7 +559,7 @@ Namespace GeoStatisticalTool
             Dim pixresG As Double = Convert.ToDouble(ComboBoxPixRes.Text)
             Dim pixres As Double = Convert.ToDouble(TextBoxKrigingRes.Text)
             newGrid = dataK.Surface(ext, _
-                                    pixresG, pixres, CommonFunctions.mUTMZone, -32768, IO.Path.Combine(OutPutPath, CurrLayer + ".grd"), _bw)
+                                    pixres, pixresG, CommonFunctions.mUTMZone, -32768, IO.Path.Combine(OutPutPath, CurrLayer + ".grd"), _bw)
         End Sub
 
         Private Sub InitBW()
