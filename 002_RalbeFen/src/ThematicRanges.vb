@@ -165,7 +165,7 @@ End Class
         Return mWeightedAverageSum / mArea
     End Function
     Public Function StdDev() As Double
-        Dim result = Math.Sqrt(mCount * mSumX2 - mSumX * mSumX) / (mCount * (mCount - 1)) * mCount
+        Dim result = Math.Sqrt((mCount * mSumX2 - mSumX * mSumX) / (mCount * (mCount - 1)))
         Return result
     End Function
     Public Function Mean() As Double

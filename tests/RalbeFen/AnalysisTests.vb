@@ -301,6 +301,26 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub TrimAt3SDClampsTheOutlierToTheMeanPlusThreeDeviations()
+        ' 12 x 10 cells holding column + 10 x row, with 5000 in the first.
+        Dim Vals(11, 9) As Single
+        For C As Integer = 0 To 11
+            For R As Integer = 0 To 9
+                Vals(C, R) = C + 10 * R
+            Next
+        Next
+        Vals(0, 0) = 5000
+        GreyPalette()
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(GridOf("yield.grd", Vals))
+            CommonFunctions.TrimMinMaxValAt3SD(Map, "yield.grd")
+            ' Mean 92.167 plus three sample standard deviations of 452.696.
+            Assert.Equal(1450.254, Map.GetAccessToRaster("yield.grd").RasterVals(0, 0), 2)
+            Assert.Equal(101.0F, Map.GetAccessToRaster("yield.grd").RasterVals(11, 9))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ConcaveHullFollowsTheNotchOfAnLShapedField()
         ' Points every 10 m over 100 x 100 m, less the 50 x 50 m north-east corner.
         Dim Samples As New List(Of Double())
