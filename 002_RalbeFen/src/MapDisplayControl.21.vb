@@ -828,7 +828,6 @@ lExit:
         ClearSelectedObjects()
 
         myDrawingLayer = Me.DrawingCollection(InputDrawing)
-        atrr.GetFromFile(myDrawingLayer.LayerName)
 
         Dim PointCount As Integer
         Dim XResolution As Integer
@@ -841,8 +840,6 @@ lExit:
 
         Dim outDir As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(OutputGridPath))
         If outDir.Exists = False Then outDir.Create()
-
-        Dim OutPutColumn As String = atrr.ThematicColumn
 
         Dim outGrdinfo As New System.IO.FileInfo(OutputGridPath)
         ' Choosing No returns before any surfacing starts or the progress form is shown. Choosing
@@ -857,6 +854,8 @@ lExit:
         End If
 
         If Not myDrawingLayer Is Nothing Then
+            atrr.GetFromFile(myDrawingLayer.LayerName)
+            Dim OutPutColumn As String = atrr.ThematicColumn
             srfTrianglulation = New GKSurfacing.Triangulation
             ReDim pt(myDrawingLayer.Count - 1)
             PointCount = myDrawingLayer.Count

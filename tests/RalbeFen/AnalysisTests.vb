@@ -321,6 +321,28 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub TinGridFromALayerNotInTheMapSaysSo()
+        Dim Messages As New List(Of String)
+        Dim Closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                             If f.Visible AndAlso f.GetType.Name = "MessageBoxForm" Then
+                                                 Messages.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                                 f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Closer
+        Try
+            Using Map As New MapDisplayControl
+                Map.CreateGridFromTriangluation(Path.Combine(TempFolder, "none.shp"), Path.Combine(TempFolder, "tin.grd"), 10, 0, 2, "ft", "grey")
+            End Using
+        Finally
+            RemoveHandler Application.Idle, Closer
+        End Try
+        Assert.Equal({"Specified Input Drawing Layer Not Found"}, Messages)
+    End Sub
+
+    <Fact>
     Public Sub ConcaveHullFollowsTheNotchOfAnLShapedField()
         ' Points every 10 m over 100 x 100 m, less the 50 x 50 m north-east corner.
         Dim Samples As New List(Of Double())
