@@ -269,8 +269,77 @@ Public Class AnalysisTests
                     Threading.Thread.Sleep(50)
                 Loop
                 Assert.Equal(Path.Combine(TempFolder, "points_Yield_Kriging.grd"), Map.GetDataRasterList()(0))
+                ' Kriged at the Kriging Resolution (30 m by default) and written at the Output Resolution.
+                Assert.Equal(10.0, Map.GetAccessToRaster(Map.GetDataRasterList()(0)).XResolution, 3)
             End Using
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoZoneOfAnNrgImageIsItsSmoothedNdvi()
+        ' A 12 x 10 image of 10 m cells, bands NIR (100 + 10 x column), red (50) and green, named so in its world file.
+        Dim Raw As New List(Of Byte)
+        For Band As Integer = 0 To 2
+            For I As Integer = 0 To 119
+                Raw.Add(CByte({100 + 10 * (I Mod 12), 50, 0}(Band)))
+            Next
+        Next
+        File.WriteAllBytes(Path.Combine(TempFolder, "nrg.bsq"), Raw.ToArray())
+        File.WriteAllText(Path.Combine(TempFolder, "nrg.hdr"), "NROWS 10" & vbLf & "NCOLS 12" & vbLf & "NBANDS 3" & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        Using P As Process = Process.Start(New ProcessStartInfo("gdal_translate", "-q -co PHOTOMETRIC=RGB -a_ullr 500000 4000100 500120 4000000 nrg.bsq nrg.tif") With {.UseShellExecute = False, .WorkingDirectory = TempFolder})
+            P.WaitForExit()
+        End Using
+        Dim Tif As String = Path.Combine(TempFolder, "nrg.tif")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.ChangeExtension(Tif, ".tfw"), 4000100, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        GreyPalette()
+        Using Map As New MapDisplayControl
+            Map.LoadGeoTIF(Tif)
+            Dim Zones As GK_RasterLayer = Map.ExtractAutoZoneFromRGBBitmap("zones.grd", Tif, New Extents(500000, 4000100, 500120, 4000000), 10, 5, Structures.VegIndexSelection.NDVIRed)
+            ' Cell (5, 5) takes the mean of 100 x (NIR - red) / (NIR + red) over columns 3 to 7.
+            Assert.Equal(Enumerable.Range(3, 5).Average(Function(C) 100 * (50.0 + 10 * C) / (150 + 10 * C)), Zones.RasterVals(5, 5), 2)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrimAt3SDClampsTheOutlierToTheMeanPlusThreeDeviations()
+        ' 12 x 10 cells holding column + 10 x row, with 5000 in the first.
+        Dim Vals(11, 9) As Single
+        For C As Integer = 0 To 11
+            For R As Integer = 0 To 9
+                Vals(C, R) = C + 10 * R
+            Next
+        Next
+        Vals(0, 0) = 5000
+        GreyPalette()
+        Using Map As New MapDisplayControl
+            Map.AddRasterLayer(GridOf("yield.grd", Vals))
+            CommonFunctions.TrimMinMaxValAt3SD(Map, "yield.grd")
+            ' Mean 92.167 plus three sample standard deviations of 452.696.
+            Assert.Equal(1450.254, Map.GetAccessToRaster("yield.grd").RasterVals(0, 0), 2)
+            Assert.Equal(101.0F, Map.GetAccessToRaster("yield.grd").RasterVals(11, 9))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TinGridFromALayerNotInTheMapSaysSo()
+        Dim Messages As New List(Of String)
+        Dim Closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                             If f.Visible AndAlso f.GetType.Name = "MessageBoxForm" Then
+                                                 Messages.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                                 f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Closer
+        Try
+            Using Map As New MapDisplayControl
+                Map.CreateGridFromTriangluation(Path.Combine(TempFolder, "none.shp"), Path.Combine(TempFolder, "tin.grd"), 10, 0, 2, "ft", "grey")
+            End Using
+        Finally
+            RemoveHandler Application.Idle, Closer
+        End Try
+        Assert.Equal({"Specified Input Drawing Layer Not Found"}, Messages)
     End Sub
 
     <Fact>
