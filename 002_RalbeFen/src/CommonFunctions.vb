@@ -488,9 +488,9 @@ Public Module CommonFunctions
         ' NaN returns Nothing. 45.7625 gives {45, 45, 45}, and the seconds are not rounded.
         If Not Double.IsNaN(Deg) Then
             Dim sgn As Int32 = Math.Sign(Deg)
-            Deg = Math.Abs(Deg)
-            Dim c As Double = (Deg - Int(Deg)) * 60
-            degminsec(0) = sgn * Int(Deg)
+            Dim deg1 As Double = Math.Abs(Deg)
+            Dim c As Double = (deg1 - Int(deg1)) * 60
+            degminsec(0) = sgn * Int(deg1)
             degminsec(1) = Int(c)
             degminsec(2) = (c - Int(c)) * 60
             Return degminsec
@@ -500,9 +500,9 @@ Public Module CommonFunctions
 
     Public Function degminsectodeg(ByRef degminsec() As Double) As Double
         Dim sgn As Int32 = Math.Sign(degminsec(0))
-        Dim deg As Double = Math.Abs(degminsec(1))
-        Dim min As Double = degminsec(2)
-        Dim sec As Double = degminsec(3)
+        Dim deg As Double = Math.Abs(degminsec(0))
+        Dim min As Double = degminsec(1)
+        Dim sec As Double = degminsec(2)
         Return sgn * (deg + min / 60 + sec / 3600)
     End Function
 

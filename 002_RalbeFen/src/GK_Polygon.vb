@@ -168,11 +168,11 @@
     End Property
 
     ''' <summary>
-    ''' Recomputed on every read from the cached _Area, so read Area first if the vertices changed.
+    ''' Recomputed on every read, with the area of the vertices as they stand.
     ''' </summary>
     Public ReadOnly Property Centroid() As Structures.PointZ
         Get
-            _Centroid = PolygonCentroid(Me.Vertices.Count, Me.Vertices, _Area)
+            _Centroid = PolygonCentroid(Me.Vertices.Count, Me.Vertices, Area)
             Return _Centroid
         End Get
     End Property

@@ -6,11 +6,51 @@ Imports System.Collections.Generic
 
 Public Class NetTopologyInterface
     '-------------------------------------------------------------------
+    ''' <summary>
+    ''' Each polygon to clip, intersected with each boundary polygon, becomes one object of a new
+    ''' layer with a copy of its row: a polygon when one ring is left, a poly-polygon when the
+    ''' intersection has more rings (parts or holes). Polygons outside the boundary are left out.
+    ''' </summary>
     Public Function PolygonsClipToFieldBoundary(ByVal FieldBoundaryLayer As GK_DrawingLayer, ByVal PolygonsToClip As GK_DrawingLayer) As GK_DrawingLayer
+        Dim ClippedLayer As New GK_DrawingLayer
+        ClippedLayer.LayerSource = Structures.LayerSource.SHPFile
+        ClippedLayer.LayerDataTable = PolygonsToClip.LayerDataTable.Clone
         For Each FieldBoundaryPoly As GK_DrawingObject In FieldBoundaryLayer
-
+            Dim Boundary As Geometry = ConvertGKDrawObjectToGeometry(FieldBoundaryPoly)
+            For Each PolyToClip As GK_DrawingObject In PolygonsToClip
+                Dim Clipped As Geometry = ConvertGKDrawObjectToGeometry(PolyToClip).Intersection(Boundary)
+                ' Every ring of every polygon part, shell before holes; NumPointsPerPoly holds
+                ' the start of each ring.
+                Dim Verts As New List(Of Structures.PointZ)
+                Dim Starts As New List(Of Integer)
+                For PartIdx As Integer = 0 To Clipped.NumGeometries - 1
+                    Dim Part As Polygon = TryCast(Clipped.GetGeometryN(PartIdx), Polygon)
+                    If Part Is Nothing OrElse Part.IsEmpty Then Continue For
+                    For Each Ring As LineString In New LineString() {Part.Shell}.Concat(Part.Holes)
+                        Starts.Add(Verts.Count)
+                        Verts.AddRange(Ring.Coordinates.Select(Function(c) New Structures.PointZ With {.X = c.X, .Y = c.Y, .Z = If(Double.IsNaN(c.Z), 0, c.Z)}))
+                    Next
+                Next
+                If Starts.Count = 0 Then Continue For
+                Dim ClippedObj As GK_DrawingObject
+                If Starts.Count = 1 Then
+                    ClippedObj = New GK_Polygon With {.ObjType = Structures.DrawObjectType.Polygon}
+                Else
+                    ClippedObj = New GK_PolyPolygon With {.ObjType = Structures.DrawObjectType.PolyPolygon, .NumPointsPerPoly = Starts.ToArray}
+                End If
+                With ClippedObj
+                    .Vertices = Verts.ToArray
+                    .LineColor = PolyToClip.LineColor
+                    .FillColor = PolyToClip.FillColor
+                    .PenWidth = PolyToClip.PenWidth
+                    .FillPolys = PolyToClip.FillPolys
+                    .CalcDrawingObjectExtents()
+                End With
+                ClippedLayer.Add(ClippedObj)
+                ClippedLayer.LayerDataTable.ImportRow(PolygonsToClip.LayerDataTable.Rows(PolyToClip.Index))
+            Next
         Next
-        Return Nothing
+        Return ClippedLayer
     End Function
     Public Function ConvertGKDrawObjectToGeometry(ByVal DrawObjectIn As GK_DrawingObject) As Geometry
         Dim TempVertices() As Structures.PointZ = DrawObjectIn.Vertices

@@ -135,6 +135,44 @@ Public Class MapCoreTests
     End Sub
 
     <Fact>
+    Public Sub ANewPolygonHasItsCentroid()
+        Dim Poly As New GK_Polygon With {.Vertices = Square(0, 0, 10)}
+        Assert.Equal(5.0, Poly.Centroid.X, 9)
+        Assert.Equal(5.0, Poly.Centroid.Y, 9)
+    End Sub
+
+    <Fact>
+    Public Sub PolygonsAreClippedToTheFieldBoundaryInANewLayer()
+        Map.AddDrawingLayer("field")
+        Map.AddPolygon("field", Square(500000, 4000000, 100), Color.Black, Color.Red, 1)
+        Map.AddDrawingLayer("zones")
+        Map.AddPolygon("zones", Square(500050, 4000050, 100), Color.Black, Color.Red, 1)
+        Map.AddPolygon("zones", Square(500200, 4000000, 50), Color.Black, Color.Red, 1)
+        Dim Zones As GK_DrawingLayer = Map.GetAccessToDrawing("zones")
+        Zones.LayerDataTable.Columns.Add("Zone")
+        Zones.LayerDataTable.Rows.Add("inside")
+        Zones.LayerDataTable.Rows.Add("outside")
+
+        Dim Clipped As GK_DrawingLayer = New NetTopologyInterface().PolygonsClipToFieldBoundary(Map.GetAccessToDrawing("field"), Zones)
+
+        ' Only the overlap, the 50 m square at the field's north-east corner, with its row.
+        Assert.Equal(1, Clipped.Count)
+        Assert.Equal(2500, Math.Abs(CType(Clipped(0), GK_Polygon).Area), 6)
+        Assert.Equal({500050.0, 500100.0, 4000050.0, 4000100.0}, {Clipped(0).UpperLeftX, Clipped(0).LowerRightX, Clipped(0).LowerRightY, Clipped(0).UpperLeftY})
+        Assert.Equal("inside", Clipped.LayerDataTable.Rows(0)("Zone"))
+    End Sub
+
+    <Fact>
+    Public Sub DegreesMinutesSecondsGoBothWaysAndLeaveTheCallersValue()
+        Dim Lon As Double = -93.5125
+        Dim DMS As Double() = CommonFunctions.degtodegminsec(Lon)
+        Assert.Equal(-93.5125, Lon)
+        Assert.Equal({-93.0, 30.0}, {DMS(0), DMS(1)})
+        Assert.Equal(45.0, DMS(2), 6)
+        Assert.Equal(-93.5125, CommonFunctions.degminsectodeg(DMS), 9)
+    End Sub
+
+    <Fact>
     Public Sub AMeasureLineKeepsItsLengthAndExtents()
         Dim Line As New GK_XYZLine(Map.DrawParam)
         Map.LinearMeasure = UOM.LinearMeasureUnit.Meter
