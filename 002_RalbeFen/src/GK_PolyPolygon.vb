@@ -266,14 +266,18 @@ Imports OSGeo.OSR
     End Function
 
     ''' <summary>
-    ''' Needs a row at Me.Index and the columns GKT_IDX, GKT_Area and GKT_Length in the layer
-    ''' table. The multi-ring object's own row stays in place; each ring gets a copy of its
-    ''' attribute values.
+    ''' Needs a row at Me.Index; the columns GKT_IDX, GKT_Area and GKT_Length are added to the
+    ''' layer table where missing. The multi-ring object's own row stays in place; each ring gets a
+    ''' copy of its attribute values.
     ''' </summary>
     Public Sub ExplodeToCurrentLayer(ByVal ParentLayer As GK_DrawingLayer)
         Dim Polys As List(Of GK_Polygon) = Me.GetExteriorPolysFromPolyPolygon()
         Dim InteriorPolys As List(Of GK_Polygon) = Me.GetInteriorPolysFromPolyPolygon()
         Dim ParentLayerPolyPolyDataRow As DataRow = ParentLayer.LayerDataTable.Rows(Me.Index)
+        ' A layer made by AddDrawingLayer starts without the columns a loaded shapefile has.
+        For Each ColName As String In {"GKT_IDX", "GKT_Area", "GKT_Length"}
+            If Not ParentLayer.LayerDataTable.Columns.Contains(ColName) Then ParentLayer.LayerDataTable.Columns.Add(ColName, If(ColName = "GKT_IDX", GetType(Integer), GetType(Double)))
+        Next
         For Each Poly As GK_Polygon In Polys
             Dim NewRow As DataRow = ParentLayer.LayerDataTable.NewRow
             Poly.LineColor = Me.LineColor

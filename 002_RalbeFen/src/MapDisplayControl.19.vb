@@ -542,7 +542,7 @@ Partial Public Class MapDisplayControl
 
             'Now we need to remove the input layers from the map
             For Each s In Dcoll
-                RemoveLayer(s)
+                If DrawingCollection(s).Visible Then RemoveLayer(s)
             Next
 
             RaiseEvent LayerAdded(OL.LayerName)

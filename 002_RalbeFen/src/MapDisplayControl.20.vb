@@ -191,10 +191,12 @@ Partial Public Class MapDisplayControl
                         CurPoint.Z = Convert.ToDouble(CurRow.Item(ZColIdx))
                         Call ConvertUTMtoGEO(CurPoint.X, CurPoint.Y, mUTMZone)
                         Call CalcDistanceandBearingGeodesy(BasePoint.X, BasePoint.Y, CurPoint.X, CurPoint.Y, BasePtDist, BasePtAngle)
-                        ' The output position is the base point's false easting/northing moved by
-                        ' this point's geodesic distance and bearing from the base, so the file
-                        ' keeps the relative layout but not the real coordinates.
-                        Call CalcOffsetPosLatLon(FalseEasting, FalseNorthing, BasePtDist, BasePtAngle, OffsetPoint.Y, OffsetPoint.X)
+                        ' The output position is the base point's false easting/northing moved on
+                        ' the local plane by this point's geodesic distance (feet) and bearing from
+                        ' the base, so the file keeps the relative layout but not the real
+                        ' coordinates.
+                        OffsetPoint.X = FalseEasting + BasePtDist * Math.Sin(Rad(BasePtAngle))
+                        OffsetPoint.Y = FalseNorthing + BasePtDist * Math.Cos(Rad(BasePtAngle))
                         ' Elevation is relative to the base point plus the false elevation, e.g.
                         ' base Z 100.00, point Z 101.25, false elevation 500 gives 501.25. The
                         ' base point itself always gets exactly the false elevation.
@@ -297,11 +299,12 @@ Partial Public Class MapDisplayControl
 
         'Offset position of GPS Point to boom position..
         'first find new boom position from current lat/long (offset by distance and bearing
-        Call CalcOffsetPosLatLon(Lon, Lat, BoomOffsetDistanceFeet, BoomOffsetHeading - 180, BoomPoint.Y, BoomPoint.X)
+        ' The bearings turn with the vehicle: its heading plus the boom's offset heading.
+        Call CalcOffsetPosLatLon(Lon, Lat, BoomOffsetDistanceFeet, CurrPos.Heading + BoomOffsetHeading - 180, BoomPoint.Y, BoomPoint.X)
 
         'Then find positions 1/2 boom length from there
-        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, HalfWidth / 2, BoomOffsetHeading - 90, BoomPointO1.Y, BoomPointO1.X)
-        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, HalfWidth / 2, BoomOffsetHeading + 90, BoomPointO2.Y, BoomPointO2.X)
+        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, HalfWidth / 2, CurrPos.Heading + BoomOffsetHeading - 90, BoomPointO1.Y, BoomPointO1.X)
+        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, HalfWidth / 2, CurrPos.Heading + BoomOffsetHeading + 90, BoomPointO2.Y, BoomPointO2.X)
 
         'convert geographic coords (lat/lon) to UTM so we can plot on the screen (screen coordinate system relates to/is same as UTM (n/e in meters)
         Call ConvertGeotoUTM(GPSPoint.X, GPSPoint.Y, mUTMZone)
@@ -473,7 +476,8 @@ Partial Public Class MapDisplayControl
                     Dim DataRow2 As DataRow = SelectedLayer.LayerDataTable.NewRow()
                     DataRow2.ItemArray = DataRow1.ItemArray
                     SelectedLayer.LayerDataTable.Rows.Add(DataRow2)
-                    SelectedLayer.Add(ThisGKDrawingObj)
+                    ' A copy joins the new layer, so the source objects keep their indexes.
+                    SelectedLayer.Add(CType(CType(ThisGKDrawingObj, ICloneable).Clone, GK_DrawingObject))
                 End If
             Next
             SelectedLayer.ReIndex()

@@ -190,6 +190,11 @@ Partial Public Class MapDisplayControl
         Dim DPPoly As GK_PolyPolygon
         Dim cnt As Integer
         Dim FieldExists As Boolean
+        ' A layer made by AddDrawingLayer starts without the index and measure columns a loaded
+        ' shapefile has; they are added as its shape type needs them.
+        If DT.Columns("GKT_IDX") Is Nothing Then DT.Columns.Add("GKT_IDX", GetType(Integer))
+        If DObj.ObjType <> DrawObjectType.Point And DObj.ObjType <> DrawObjectType.PointZ And DT.Columns("GKT_Length") Is Nothing Then DT.Columns.Add("GKT_Length", GetType(Double))
+        If (DObj.ObjType = DrawObjectType.Polygon Or DObj.ObjType = DrawObjectType.PolyPolygon) And DT.Columns("GKT_Area") Is Nothing Then DT.Columns.Add("GKT_Area", GetType(Double))
         ' Point layers get their GPS attribute columns on demand. Other shape types use the table
         ' as it stands.
         If DObj.ObjType = DrawObjectType.Point Or DObj.ObjType = DrawObjectType.PointZ Then
@@ -258,7 +263,7 @@ Partial Public Class MapDisplayControl
 
         ' GKT_IDX is one more than the row count before the add. For example, 4 existing rows give
         ' 5. It follows the count, not the largest stored index, so after rows are removed it can
-        ' repeat a value. The column must already exist, or the DataRow indexer throws.
+        ' repeat a value.
         DR("GKT_IDX") = DT.Rows.Count + 1
         Select Case DObj.ObjType
             Case DrawObjectType.Point, DrawObjectType.PointZ
@@ -448,6 +453,8 @@ Partial Public Class MapDisplayControl
                 If Sset.Exists = False Then
                     Sset.Create()
                 End If
+                ' The new-layer dialog lists its templates from here.
+                Directory.CreateDirectory(CommonFunctions.mSettingsFolder + "Templates\")
 
                 ' FileMode.Open below throws FileNotFoundException if the file is still absent, so
                 ' this branch depends on DialogMapUnits.SaveAndClose writing MapUnitLabels.xml.

@@ -43,6 +43,12 @@ Partial Public Class MapDisplayControl
                     ' 100 gives 1000 - 50 = 950.
                     y = DrawParam.grScaleTop - e.Y / DrawParam.MetersPerGraphicsPixY
 
+                    ' The selected objects follow the mouse from here to where the button is released.
+                    If _MoveSelectedObjectWithMouse = True Then
+                        MoveStartX = x
+                        MoveStartY = y
+                    End If
+
                     'Handle moving vert for currently editing objects
                     If _EditPoint IsNot Nothing AndAlso _EditPoint.VertToEdit > -1 Then
                         ' Only flags the vertex as moving. The new position is written on MouseUp.
@@ -596,6 +602,23 @@ Partial Public Class MapDisplayControl
             End If
             _EditPolyPolygon.Draw(DrawParam)
             Me.Invalidate()
+        End If
+
+        If _MoveSelectedObjectWithMouse = True Then
+            ' Every vertex of each selected object moves by the drag, as AdjustDrawingGeoReference
+            ' moves a layer; the extents follow and the layers are marked as changed.
+            For Each SelObj As KeyValuePair(Of Integer, SelectedDrawingObject) In ObjectsToMoveWithMouse
+                Dim MoveLayer As GK_DrawingLayer = DrawingCollection(SelObj.Value.LayerName)
+                Dim MoveObj As GK_DrawingObject = MoveLayer(SelObj.Value.DrawingIndex)
+                For PointIDX As Integer = 0 To MoveObj.Vertices.Count - 1
+                    MoveObj.Vertices(PointIDX).X += x - MoveStartX
+                    MoveObj.Vertices(PointIDX).Y += y - MoveStartY
+                Next
+                MoveObj.CalcDrawingObjectExtents()
+                MoveLayer.CalcLayerExtents(MoveObj)
+                MoveLayer.IsDirty = True
+            Next
+            DrawMap()
         End If
 
         If POC = True And PSP = True Then

@@ -478,7 +478,10 @@ Partial Public Class MapDisplayControl
             TempPolyPolygon.ObjType = DrawObjectType.PolyPolygon
             TempPolyPolygon.Vertices = Points
             TempPolyPolygon.IslandBrushColor = IslandBrushColor
-            TempPolyPolygon.FillPolys = TempLayer.FillPolys
+            TempPolyPolygon.FillPolys = Fill
+            TempPolyPolygon.FillColor = FillBrushColor
+            TempPolyPolygon.LineColor = LinePen.Color
+            TempPolyPolygon.PenWidth = LinePen.Width
             TempPolyPolygon.CalcDrawingObjectExtents()
 
             TempLayer.Add(TempPolyPolygon)

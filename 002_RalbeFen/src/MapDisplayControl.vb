@@ -138,6 +138,8 @@ Partial Public Class MapDisplayControl
 
     Private _MoveSelectedObjectWithMouse As Boolean
     Private ObjectsToMoveWithMouse As SelectedDrawingsCollection
+    Private MoveStartX As Double
+    Private MoveStartY As Double
     Private ModKey As Keys
     Private mSelectMode As Structures.ObjectSelectionOperator
     Private mSelectionFilter As Structures.ObjectSelectionFilter

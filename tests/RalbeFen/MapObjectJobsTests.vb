@@ -160,11 +160,8 @@ Public Class MapObjectJobsTests
     <Fact>
     Public Sub APolygonDrawnByClicksJoinsTheDestinationLayerWithItsRow()
         Dim Dest As String = TempFile("drawn.shp")
+        ' A layer made by AddDrawingLayer, without the columns a loaded shapefile has.
         AddSquareLayer(Dest, 500000, 4000000, 400, Color.Yellow)
-        ' GKT_IDX as loading a shapefile adds it, and the measure columns a drawn shape fills.
-        For Each Col As String In {"GKT_IDX", "GKT_Length", "GKT_Area"}
-            Map.GetAccessToDrawing(Dest).LayerDataTable.Columns.Add(Col, GetType(Double))
-        Next
         Map.AreaMeasure = UOM.AreaMeasureUnit.SquareMeters
         File.WriteAllText(Dest, "")
         Map.ScaleToExtents()
@@ -221,6 +218,30 @@ Public Class MapObjectJobsTests
         Assert.Equal(DP.grScaleTop - (Corner.Y + 20) / DP.MetersPerGraphicsPixY, V.Y, 3)
         ' The other corners stay.
         Assert.Equal({Before(0), Before(1), Before(3)}, {Poly.Vertices(0), Poly.Vertices(1), Poly.Vertices(3)})
+    End Sub
+
+    <Fact>
+    Public Sub SelectedObjectsMoveWithTheMouseByTheDrag()
+        AddSquareLayer("field", 500000, 4000000, 300, Color.Yellow)
+        AddSquareLayer("other", 500400, 4000000, 100, Color.Blue)
+        Map.ScaleToExtents()
+        Map.DrawMap()
+        Map.GetAccessToDrawing("field").IsDirty = False
+        Map.UpdateSelectedObjects("field", 0, 0)
+        Map.MoveSelectedObjectWithMouse = True
+
+        Dim From As Point = ScreenPt(500150, 4000150)
+        Mouse("OnMouseDown", MouseButtons.Left, From.X, From.Y)
+        Mouse("OnMouseMove", MouseButtons.Left, From.X + 24, From.Y - 10)
+        Mouse("OnMouseUp", MouseButtons.Left, From.X + 24, From.Y - 10)
+
+        Dim Field As GK_DrawingLayer = Map.GetAccessToDrawing("field")
+        Dim DP As drawParameters = Map.DrawParam
+        Assert.Equal(500000 + 24 / DP.MetersPerGraphicsPixX, Field(0).Vertices(0).X, 3)
+        Assert.Equal(4000300 + 10 / DP.MetersPerGraphicsPixY, Field(0).Vertices(2).Y, 3)
+        Assert.Equal(500300 + 24 / DP.MetersPerGraphicsPixX, Field(0).LowerRightX, 3)
+        Assert.True(Field.IsDirty)
+        Assert.Equal(500400, Map.GetAccessToDrawing("other")(0).Vertices(0).X)
     End Sub
 #End Region
 
@@ -346,28 +367,35 @@ Public Class MapObjectJobsTests
 
 #Region "Dialog jobs"
     <Fact>
-    Public Sub LANDRAINExportGivesEachPointItsOffsetFromTheBasePoint()
+    Public Sub LANDRAINExportFromTheDataTreeGivesEachPointItsOffsetFromTheBasePoint()
+        Dim Tree As New ucDataTree With {.Dock = DockStyle.Left}
+        Host.Controls.Add(Tree)
+        Tree.DestMapControl = Map
         Dim Name As String = TempFile("survey.shp")
-        AddPointLayer(Name, {{500000, 4000000, 100.0}, {500000, 4000100, 101.25}})
+        AddPointLayer(Name, {{500000, 4000000, 100.0}, {500000, 4000100, 101.25}, {500100, 4000000, 99.5}})
         Map.UpdateSelectedObjects(Name, 0, 0)
+        CommonFunctions.mActiveLayer = Name
         Dim Out As String = TempFile("survey-base.txt")
         WhenShown(Of frmLANDRAIN)(Sub(d)
-                                      Find(Of TextBox)(d, "txtFalseNorthing").Text = "5000"
-                                      Find(Of TextBox)(d, "txtFalseEasting").Text = "1000"
+                                      Find(Of TextBox)(d, "txtFalseNorthing").Text = "1000"
+                                      Find(Of TextBox)(d, "txtFalseEasting").Text = "2000"
                                       Find(Of TextBox)(d, "txtFalseElevation").Text = "500"
                                       Find(Of CheckBox)(d, "chkLANDDRAIN").Checked = True
                                       Find(Of TextBox)(d, "txtFileName").Text = Out
                                       Find(Of Button)(d, "OK_Button").PerformClick()
                                   End Sub)
 
-        Map.ExportPointDrawingToBasePointFile(Name)
+        MenuItem(Tree, "ExportPointFileToLocalProjectionToolStripMenuItem").PerformClick()
 
-        Dim Lines As String() = File.ReadAllLines(Out)
-        Assert.Equal(2, Lines.Length)
-        ' Point, tab, elevation from the base point's plus the false elevation, tab, point type.
-        Dim Base As String() = Lines(0).Split(vbTab(0)), North As String() = Lines(1).Split(vbTab(0))
-        Assert.Equal({"500", "TP"}, {Base(2), Base(3)})
-        Assert.Equal({"501.25", "TP"}, {North(2), North(3)})
+        ' Northing, easting (feet from the base point on the local plane), elevation from the base
+        ' point's plus the false elevation, point type; 100 m is 328.2 ft on the ground here.
+        Dim Lines As String()() = File.ReadAllLines(Out).Select(Function(L) L.Split(vbTab(0))).ToArray
+        Assert.Equal({"1000", "2000", "500", "TP"}, Lines(0))
+        Assert.InRange(CDbl(Lines(1)(0)), 1328, 1328.4)
+        Assert.InRange(CDbl(Lines(1)(1)), 1999.9, 2000.1)
+        Assert.Equal("501.25", Lines(1)(2))
+        Assert.InRange(CDbl(Lines(2)(0)), 999.9, 1000.1)
+        Assert.InRange(CDbl(Lines(2)(1)), 2328, 2328.4)
     End Sub
 
     <Fact>
@@ -494,6 +522,109 @@ Public Class MapObjectJobsTests
         Dim Vaf As New DrawingAttributes
         Vaf.GetFromFile(Path.ChangeExtension(Csv, ".GKT_VAF"))
         Assert.Equal({"East", "North", "Yield"}, {Vaf.XCoordField, Vaf.YCoordField, Vaf.ThematicColumn})
+    End Sub
+
+    <Fact>
+    Public Sub SavingTheSelectionToANewLayerLeavesTheSourceLayerAsItWas()
+        Dim Name As String = TempFile("wells.shp")
+        Dim Layer As GK_DrawingLayer = AddPointLayer(Name, {{500000, 4000000, 1}, {500100, 4000000, 2}, {500200, 4000100, 3}, {500300, 4000000, 4}, {500400, 4000100, 5}, {500500, 4000000, 6}})
+        Layer.LayerDataTable.Columns.Add("GKT_IDX", GetType(Integer))
+        Map.ScaleToExtents()
+        Map.SelectObjectInPolygon(Name, New GK_Polygon With {.Vertices = Square(499950, 4000050, 600)})
+        Dim Out As String = TempFile("wells-north.shp")
+
+        Assert.True(Map.SaveSelectedObjectsToNewSHP(Out))
+
+        Assert.Equal({0, 1, 2, 3, 4, 5}, Layer.Cast(Of GK_DrawingObject).Select(Function(O) O.Index).ToArray)
+        Dim Saved As GK_DrawingLayer = Map.GetAccessToDrawing(Out)
+        Assert.Equal({500200.0, 500400.0}, Saved.Cast(Of GK_DrawingObject).Select(Function(O) O.Vertices(0).X).ToArray)
+        Map.UpdateSelectedObjects(Name, 0, 0)
+        CommonFunctions.mActiveLayer = Name
+        Map.InvertSelectedObjects()
+        Assert.Equal(5, Map.GetSelectedObjectIdsInLayer(Name).Count)
+    End Sub
+
+    <Fact>
+    Public Sub MergingTheVisibleLayersKeepsTheHiddenOnes()
+        Dim Names As String() = {TempFile("a.shp"), TempFile("b.shp"), TempFile("hidden.shp")}
+        For i As Integer = 0 To 2
+            AddPointLayer(Names(i), {{500000 + i * 100, 4000000, i}, {500000 + i * 100, 4000100, i}})
+            Map.GetAccessToDrawing(Names(i)).IsDirty = False
+        Next
+        Map.GetAccessToDrawing(Names(2)).Visible = False
+        Dim Out As String = TempFile("merged.shp")
+
+        Map.MergeAllVisibleIdenticalSHPS(Out)
+
+        Assert.Equal({Names(2), Out}, Map.GetDrawingLayerList.ToArray)
+        Assert.Equal(4, Map.GetAccessToDrawing(Out).Count)
+    End Sub
+
+    <Fact>
+    Public Sub TheNewLayerDialogWritesAndLoadsAPolygonShapefileInAFreshSettingsFolder()
+        Map.SettingsFolder = TempFile("settings")
+        CommonFunctions.mFieldFolder = TempFolder
+        WhenShown(Of DialogCreateNewSHP)(Sub(d)
+                                             Find(Of TextBox)(d, "txtNewLayerName").Text = "zones"
+                                             Find(Of RadioButton)(d, "radArea").Checked = True
+                                             d.AddField("Yield", dbaseDataTypes.xNumeric, 10, 2)
+                                             Find(Of Button)(d, "btnCreateLayer").PerformClick()
+                                         End Sub)
+
+        Map.UI_CreateNewSHPFile()
+
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Map.GetDrawingLayerList.Single)
+        Assert.True(File.Exists(TempFile("zones.SHP")))
+        Assert.Equal(Structures.DrawObjectType.Polygon, Map.GetSHPType(TempFile("zones.SHP")))
+        Assert.True(Layer.LayerDataTable.Columns.Contains("Yield"))
+    End Sub
+
+    <Fact>
+    Public Sub APolyPolygonTakesItsPenAndFillAndExplodesInANewLayer()
+        Map.AreaMeasure = UOM.AreaMeasureUnit.SquareMeters
+        Map.AddDrawingLayer("parts")
+        ' Two clockwise rings, 300 m and 100 m squares.
+        Dim Rings As Structures.PointZ() = Square(500000, 4000000, 300).Reverse.Concat(Square(500400, 4000000, 100).Reverse).ToArray
+        Dim Idx As Integer = Map.AddPolyPolygon("parts", Rings, New Pen(Color.Blue, 3), True, Color.Green, Color.White)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing("parts")
+        Dim Parts As GK_PolyPolygon = CType(Layer(Idx), GK_PolyPolygon)
+        Parts.NumPointsPerPoly = {0, 5}
+        Layer.LayerDataTable.Rows.Add()
+        Map.ScaleToExtents()
+        Map.DrawMap()
+        Assert.Equal({Color.Blue.ToArgb, Color.Green.ToArgb}, {Parts.LineColor.ToArgb, Parts.FillColor.ToArgb})
+        Assert.Equal(3.0F, Parts.PenWidth)
+        Assert.Equal(Color.Green.ToArgb, PixelAt(500150, 4000150).ToArgb)
+
+        Map.UpdateSelectedObjects("parts", 0, 0)
+        Assert.True(Map.ExplodePolyPolygonToSameLayer())
+
+        Assert.Equal(2, Layer.Count)
+        Assert.All(Layer.Cast(Of GK_DrawingObject), Sub(O) Assert.Equal(Structures.DrawObjectType.Polygon, O.ObjType))
+        Assert.Equal({90000.0, 10000.0}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("GKT_Area"))).ToArray)
+    End Sub
+#End Region
+
+#Region "GPS"
+    <Fact>
+    Public Sub TheBoomLiesAcrossTheHeading()
+        AddPointLayer("points", {{499900, 3999900, 0}, {500100, 4000100, 0}})
+        Map.ScaleToExtents()
+        Map.DrawMap()
+        Map.DrawBoomsWithGPSCursor = True
+        Map.BoomWidthsFeet = {400}
+        Dim Fix As New MapDisplayControl.PositionObject With {.GPSEasting = 500000, .GPSNorthing = 4000000, .Heading = 90,
+                                                              .PositionMeetsQualityCriteria = True, .GoodGPS = True}
+        Dim Lon As Double = 500000, Lat As Double = 4000000
+        CommonFunctions.ConvertUTMtoGEO(Lon, Lat, 14)
+        Fix.GPSLon = Lon : Fix.GPSLat = Lat
+
+        Map.Position = Fix
+
+        ' Heading east: the 400 ft boom runs 61 m north and south of the receiver.
+        Assert.Equal(Color.Red.ToArgb, PixelAt(500000, 4000040).ToArgb)
+        Assert.Equal(Color.Red.ToArgb, PixelAt(500000, 3999960).ToArgb)
+        Assert.NotEqual(Color.Red.ToArgb, PixelAt(500040, 4000000).ToArgb)
     End Sub
 #End Region
 
