@@ -281,18 +281,15 @@ Public Class GdalRaster
     Public Shared Function ReadRasterBand(selBand As Band) As Double()
         Dim Width As Integer = selBand.XSize
         Dim Height As Integer = selBand.YSize
-        ' Sized at four Doubles per pixel; for a 100 x 50 band that is 20000 Doubles (160000
-        ' bytes).
-        Dim myDblArray(Width * Height * 4 - 1) As Double
+        ' One Double per pixel; for a 100 x 50 band that is 5000 Doubles (40000 bytes).
+        Dim myDblArray(Width * Height - 1) As Double
         ' The array is pinned because ReadRaster writes through a raw pointer and the garbage
         ' collector must not move it meanwhile.
         Dim handle As GCHandle = GCHandle.Alloc(myDblArray, GCHandleType.Pinned)
         Try
             Dim ptr As IntPtr = handle.AddrOfPinnedObject()
-            ' Pixels are read in the band's own data type, so only a Float64 band fills the
-            ' Doubles with pixel values directly; other types leave their native bytes packed at
-            ' the front of the buffer.
-            selBand.ReadRaster(0, 0, Width, Height, ptr, Width, Height, selBand.DataType, 0, 0)
+            ' GDAL converts the pixels of any band type to Float64 as it reads them.
+            selBand.ReadRaster(0, 0, Width, Height, ptr, Width, Height, DataType.GDT_Float64, 0, 0)
         Finally
             If handle.IsAllocated Then
                 handle.Free()

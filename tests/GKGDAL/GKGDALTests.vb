@@ -221,6 +221,15 @@ Public Class GKGDALTests
     End Sub
 
     <Fact>
+    Public Sub ReadRasterBand_GivesTheValuesOfAByteBand()
+        Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Path.Combine(TempFolder, "byte.tif"), 3, 2, 1, DataType.GDT_Byte, Nothing)
+        DS.WriteRaster(0, 0, 3, 2, New Single() {1, 2, 3, 40, 50, 255}, 3, 2, 1, New Integer() {1}, 0, 0, 0)
+
+        Assert.Equal(New Double() {1, 2, 3, 40, 50, 255}, GdalRaster.ReadRasterBand(DS.GetRasterBand(1)))
+        DS.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub PaintChannelsToBitmap_PutsTheThreeBandsIntoTheThumbnail()
         Dim Src As String = Path.Combine(TempFolder, "rgb.tif")
         Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 3, DataType.GDT_Byte, Nothing)
