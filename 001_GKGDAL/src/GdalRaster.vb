@@ -526,25 +526,63 @@ Public Class GdalRaster
 
         End If
 
-        For Each item As Single In myDblArray
+        Dim minX As Double = System.Double.MaxValue
+        Dim minY As Double = System.Double.MaxValue
+        Dim maxX As Double = System.Double.MinValue
+        Dim maxY As Double = System.Double.MinValue
 
+        ' Zero cells become no data; the others give the extent of the data.
+        For counter As Integer = 0 To myDblArray.Length - 1
+            x = rasterMinX + (counter Mod xSizeOrig) * xResolution
+            y = rasterMaxY + (counter \ xSizeOrig) * yResolution
+            reading = myDblArray(counter)
+
+            If reading = 0 Then
+                myDblArray(counter) = fltNoData
+            Else
+                minX = Math.Min(minX, x) : maxX = Math.Max(maxX, x)
+                minY = Math.Min(minY, y) : maxY = Math.Max(maxY, y)
+            End If
         Next
 
-        Dim driver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(name)))
-        ' The file is recreated as a single Float32 band with the original size and transform.
-        Dim ds2 As Dataset = driver.Create(name, xSizeOrig, ySizeOrig, 1, DataType.GDT_Float32, New String() {})
-        Dim b1 As Band = ds2.GetRasterBand(1)
+        ' Pads the data extent by four cells on every side, as CropNullValuesAGIMultiBand does.
+        maxY -= yResolution * 4
+        minX -= xResolution * 4
 
-        Dim handle As GCHandle = GCHandle.Alloc(myDblArray, GCHandleType.Pinned)
+        minY += yResolution * 4
+        maxX += xResolution * 4
+
+        Dim newxSizeOrig As Integer = CInt((maxX - minX) / xResolution)
+        Dim newySizeOrig As Integer = CInt((minY - maxY) / yResolution)
+        Dim xminIdx As Integer = CInt((minX - rasterMinX) / xResolution)
+        Dim ymaxIdx As Integer = CInt((maxY - rasterMaxY) / yResolution)
+
+        ' Padding cells outside the source raster are no data too.
+        Dim newraster(newxSizeOrig * newySizeOrig - 1) As Single
+        For j As Integer = 0 To newySizeOrig - 1
+            For i As Integer = 0 To newxSizeOrig - 1
+                Dim row As Integer = ymaxIdx + j, col As Integer = xminIdx + i
+                newraster(j * newxSizeOrig + i) = If(row < 0 OrElse col < 0 OrElse row >= ySizeOrig OrElse col >= xSizeOrig, fltNoData, myDblArray(row * xSizeOrig + col))
+            Next i
+        Next j
+
+        Dim driver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(name)))
+        ' The file is recreated as a single Float32 band of the cropped size, its no data value set.
+        Dim ds2 As Dataset = driver.Create(name, newxSizeOrig, newySizeOrig, 1, DataType.GDT_Float32, New String() {})
+        Dim b1 As Band = ds2.GetRasterBand(1)
+        b1.SetNoDataValue(fltNoData)
+
+        Dim handle As GCHandle = GCHandle.Alloc(newraster, GCHandleType.Pinned)
         Try
             Dim ptr As IntPtr = handle.AddrOfPinnedObject()
-            b1.WriteRaster(0, 0, xSizeOrig, ySizeOrig, ptr, xSizeOrig, ySizeOrig, DataType.GDT_Float32, 0, 0)
+            b1.WriteRaster(0, 0, newxSizeOrig, newySizeOrig, ptr, newxSizeOrig, newySizeOrig, DataType.GDT_Float32, 0, 0)
         Finally
             If handle.IsAllocated Then
                 handle.Free()
             End If
         End Try
-        ds2.SetGeoTransform(geoTransform)
+        ' The new origin is the padded top-left corner; cell size and rotation are kept.
+        ds2.SetGeoTransform({minX, geoTransform(1), geoTransform(2), maxY, geoTransform(4), geoTransform(5)})
 
         ds2.FlushCache()
         ds2.Dispose()

@@ -221,6 +221,33 @@ Public Class GKGDALTests
     End Sub
 
     <Fact>
+    Public Sub CropNullValuesAGIMultiBandNew_CropsAsItsTwinAndMarksTheZerosAsNoData()
+        Dim Values(19, 19) As Single
+        For R As Integer = 8 To 11
+            For C As Integer = 8 To 12
+                Values(R, C) = R * 100 + C
+            Next
+        Next
+        Dim Grid As String = MakeRaster("crop.tif", Values, 32614, 0, 20, 1)
+
+        GdalRaster.CropNullValuesAGIMultiBandNew(Grid)
+
+        ' As CropNullValuesAGIMultiBand gives for this grid: 12 x 11 from (4, 16), all 20 data cells kept.
+        Dim XSize, YSize, EPSG As Integer
+        Assert.Equal(New Double() {4, 1, 0, 16, 0, -1}, Describe(Grid, XSize, YSize, EPSG))
+        Assert.Equal({12, 11}, {XSize, YSize})
+        Dim Cropped As Single() = ReadBand(Grid, 1)
+        Assert.Equal(1112.0F, Cropped(7 * 12 + 8))
+        Assert.Equal(20, Cropped.Count(Function(V) V <> 1.70141E+38F))
+        Dim DS As Dataset = Gdal.Open(Grid, Access.GA_ReadOnly)
+        Dim NoData As Double, HasNoData As Integer
+        DS.GetRasterBand(1).GetNoDataValue(NoData, HasNoData)
+        DS.Dispose()
+        Assert.Equal(1, HasNoData)
+        Assert.Equal(1.70141E+38F, CSng(NoData))
+    End Sub
+
+    <Fact>
     Public Sub ReadRasterBand_GivesTheValuesOfAByteBand()
         Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Path.Combine(TempFolder, "byte.tif"), 3, 2, 1, DataType.GDT_Byte, Nothing)
         DS.WriteRaster(0, 0, 3, 2, New Single() {1, 2, 3, 40, 50, 255}, 3, 2, 1, New Integer() {1}, 0, 0, 0)
