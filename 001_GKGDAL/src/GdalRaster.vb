@@ -699,9 +699,14 @@ Public Class GdalRaster
             Dim src As Dataset = Gdal.Open(src_filename, Access.GA_ReadOnly)
             Dim dType As DataType = src.GetRasterBand(1).DataType
 
+            Dim geoTransform(5) As Double
+            src.GetGeoTransform(geoTransform)
+
             Dim dstDriver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(dst_filename)))
-            ' The destination keeps the source's pixel dimensions and has a single band.
-            Dim dstDS As Dataset = dstDriver.Create(dst_filename, src.RasterXSize, src.RasterYSize, 1, dType, New String() {})
+            ' The destination covers the source's extent at the target cell size and has a single
+            ' band: 20 x 15 cells of 10 m become 40 x 30 cells of 5 m.
+            Dim dstDS As Dataset = dstDriver.Create(dst_filename, CInt(src.RasterXSize * geoTransform(1) / outResolution), CInt(src.RasterYSize * -geoTransform(5) / outResolution), 1, dType, New String() {})
+            dstDS.SetGeoTransform({geoTransform(0), outResolution, 0, geoTransform(3), 0, -outResolution})
 
             ' Set projection
             Dim Wkt As String = ""
@@ -716,7 +721,7 @@ Public Class GdalRaster
 
             ' The same WKT is used on both sides, so no reprojection takes place, only cubic
             ' resampling.
-            Gdal.ReprojectImage(src, dstDS, Wkt, Wkt, resample_type.Cubic, 0, 0, Nothing, message)
+            Dim err As Integer = Gdal.ReprojectImage(src, dstDS, Wkt, Wkt, resample_type.Cubic, 0, 0, Nothing, message)
 
             dstDS.FlushCache()
 
@@ -726,6 +731,8 @@ Public Class GdalRaster
             src.FlushCache()
             ' destroy the dataset and free resources
             src.Dispose()
+            ' A failed warp returns False.
+            If err <> 0 Then Return False
             If createWF = True Then
                 Call CreateWorldFile(dst_filename)
             End If

@@ -257,6 +257,28 @@ Public Class GKGDALTests
     End Sub
 
     <Fact>
+    Public Sub ResampleRaster_WritesTheGridAtTheNewCellSize()
+        ' 20 x 15 cells of 10 m, 1 in the west half and 9 in the east half, resampled to 5 m.
+        Dim Values(14, 19) As Single
+        For R As Integer = 0 To 14
+            For C As Integer = 0 To 19
+                Values(R, C) = If(C < 10, 1, 9)
+            Next
+        Next
+        Dim Src As String = MakeRaster("10m.tif", Values, 32614, 500000, 4000000, 10)
+        Dim Dst As String = Path.Combine(TempFolder, "5m.tif")
+
+        Assert.True(GdalRaster.ResampleRaster(Src, Dst, 32614, 5))
+
+        Dim XSize, YSize, EPSG As Integer
+        Assert.Equal(New Double() {500000, 5, 0, 4000000, 0, -5}, Describe(Dst, XSize, YSize, EPSG))
+        Assert.Equal({40, 30, 32614}, {XSize, YSize, EPSG})
+        Dim Cells As Single() = ReadBand(Dst, 1)
+        Assert.Equal(1.0, Cells(15 * 40 + 5), 4)
+        Assert.Equal(9.0, Cells(15 * 40 + 34), 4)
+    End Sub
+
+    <Fact>
     Public Sub PaintChannelsToBitmap_PutsTheThreeBandsIntoTheThumbnail()
         Dim Src As String = Path.Combine(TempFolder, "rgb.tif")
         Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 3, DataType.GDT_Byte, Nothing)
