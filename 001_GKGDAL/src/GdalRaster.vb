@@ -800,7 +800,7 @@ Public Class GdalRaster
                 Dim b As Band = ds.GetRasterBand(bnd)
                 Dim xSize As Integer = b.XSize
                 Dim ySize As Integer = b.YSize
-                Dim dType As DataType = GetByteSize(b.DataType)
+                Dim dType As DataType = b.DataType
 
                 ' The order of these checks matters: "NDVIRE" also ends with "RE", so it has to be
                 ' tested first.

@@ -184,15 +184,17 @@ Public Class GKGDALTests
     <Fact>
     Public Sub UnstackBands_WritesOneGridPerBandWithZerosAsNoData()
         Dim Src As String = Path.Combine(TempFolder, "agi.tif")
-        Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 3, DataType.GDT_Byte, Nothing)
+        Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 4, DataType.GDT_Float32, Nothing)
         DS.SetGeoTransform(New Double() {500000, 1, 0, 4000000, 0, -1})
-        DS.WriteRaster(0, 0, 2, 2, New Single() {0, 10, 20, 30, 0, 11, 21, 31, 0, 12, 22, 32}, 2, 2, 3, New Integer() {1, 2, 3}, 0, 0, 0)
+        DS.WriteRaster(0, 0, 2, 2, New Single() {0.5, 1.5, 2.5, 3.5, 0, 10, 20, 30, 0, 11, 21, 31, 0, 12, 22, 32}, 2, 2, 4, New Integer() {1, 2, 3, 4}, 0, 0, 0)
         DS.Dispose()
 
-        GdalRaster.UnstackBands(Path.Combine(TempFolder, "out"), Src, New String() {"fieldNIR", "fieldRE", "fieldNDVI"}, ".tif")
+        GdalRaster.UnstackBands(Path.Combine(TempFolder, "out"), Src, New String() {"fieldB", "fieldNIR", "fieldRE", "fieldNDVI"}, ".tif")
 
-        ' Names ending in NIR, RE or NDVI become .grd grids, zero cells holding the no-data sentinel.
+        ' A band of another name keeps its type and the given extension; names ending in NIR, RE or NDVI
+        ' become .grd grids, zero cells holding the no-data sentinel.
         Dim Out As String = Path.Combine(TempFolder, "out")
+        Assert.Equal(New Single() {0.5, 1.5, 2.5, 3.5}, ReadBand(Path.Combine(Out, "fieldB.tif"), 1))
         Assert.Equal(New Single() {1.70141E+38F, 11, 21, 31}, ReadBand(Path.Combine(Out, "fieldRE.grd"), 1))
         Assert.True(File.Exists(Path.Combine(Out, "fieldNDVI.grd")))
         Dim XSize, YSize, EPSG As Integer
