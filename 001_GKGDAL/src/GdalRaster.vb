@@ -977,7 +977,10 @@ Public Class GdalRaster
 
     End Sub
 
+    ''' <summary>
+    ''' GDAL's progress callback: a non-zero result lets the operation go on (0 would stop it).
+    ''' </summary>
     Public Shared Function Progress(CompletionProg As Double, Message As IntPtr, Data As IntPtr) As Integer
-        Return 0
+        Return 1
     End Function
 End Class

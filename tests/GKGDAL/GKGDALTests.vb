@@ -98,7 +98,7 @@ Public Class GKGDALTests
         Dim Src As String = MakeRaster("wgs84.tif", Values, 4326, -99, 36.01, 0.001)
         Dim Dst As String = Path.Combine(TempFolder, "utm.tif")
 
-        Dim Affine As Double() = GdalRaster.ReprojectRaster(Src, Dst, 4326, 32614, Nothing, False, 30, GdalRaster.resample_type.NearestNeightbor)
+        Dim Affine As Double() = GdalRaster.ReprojectRaster(Src, Dst, 4326, 32614, AddressOf GdalRaster.Progress, False, 30, GdalRaster.resample_type.NearestNeightbor)
 
         ' (-99, 36.01) is (500000, 3985057.60) in UTM zone 14; the far corner (-98.99, 36) is (500901.28, 3983948.50).
         Assert.Equal(500000, Affine(0), 2)
