@@ -972,9 +972,40 @@ Public Class GdalRaster
         End If
     End Function
 
+    '<summary>
+    'Contour lines of band 1 written by GDAL into a shapefile beside the raster (name-Contours.shp),
+    'at a round interval near a tenth of the band's range, e.g. 10 for values from 5 to 105
+    ' </summary>
+    ' <param name="InputLayer">raster + path</param>
     Public Shared Sub CreateContours(InputLayer As String)
+        Dim ds As Dataset = Gdal.Open(InputLayer, Access.GA_ReadOnly)
+        Dim band1 As Band = ds.GetRasterBand(1)
+        Dim min, max, mean, stddev, noData As Double
+        Dim hasNoData As Integer
+        band1.ComputeStatistics(False, min, max, mean, stddev, Nothing, Nothing)
+        band1.GetNoDataValue(noData, hasNoData)
+        Dim step10 As Double = Math.Pow(10, Math.Floor(Math.Log10((max - min) / 10)))
+        Dim interval As Double = Math.Round((max - min) / 10 / step10) * step10
 
+        Dim wkt As String = ds.GetProjectionRef()
+        Dim srs As OSGeo.OSR.SpatialReference = Nothing
+        If Not String.IsNullOrEmpty(wkt) Then srs = New OSGeo.OSR.SpatialReference(wkt)
+        Dim shpName As String = System.IO.Path.GetFileNameWithoutExtension(InputLayer) & "-Contours"
+        Dim dst_ds As OSGeo.OGR.DataSource = OSGeo.OGR.Ogr.GetDriverByName("ESRI Shapefile").CreateDataSource(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(InputLayer), shpName & ".shp"), New String() {})
+        Dim dst_layer As OSGeo.OGR.Layer = dst_ds.CreateLayer(shpName, srs, OSGeo.OGR.wkbGeometryType.wkbLineString, New String() {})
+        Dim fldID As New OSGeo.OGR.FieldDefn("ID", OSGeo.OGR.FieldType.OFTInteger)
+        Dim fldElev As New OSGeo.OGR.FieldDefn("ELEV", OSGeo.OGR.FieldType.OFTReal)
+        dst_layer.CreateField(fldID, 1)
+        dst_layer.CreateField(fldElev, 1)
+        fldID.Dispose()
+        fldElev.Dispose()
 
+        ' ID takes each line's number and ELEV its level; no data cells are left out.
+        Gdal.ContourGenerate(band1, interval, 0, 0, Nothing, hasNoData, noData, dst_layer, 0, 1, Nothing, Nothing)
+
+        ' closing the data source writes the shapefile out
+        dst_ds.Dispose()
+        ds.Dispose()
     End Sub
 
     ''' <summary>

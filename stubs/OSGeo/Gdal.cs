@@ -38,6 +38,9 @@ namespace OSGeo.GDAL
             GDALProgressFuncDelegate progress, [MarshalAs(U8.LPUTF8Str)] string progressArg, IntPtr options);
         [DllImport(Native.Lib)] static extern int GDALPolygonize(IntPtr srcBand, IntPtr maskBand, IntPtr outLayer, int pixValField,
             IntPtr options, GDALProgressFuncDelegate progress, [MarshalAs(U8.LPUTF8Str)] string progressArg);
+        [DllImport(Native.Lib)] static extern int GDALContourGenerate(IntPtr srcBand, double interval, double contourBase, int fixedLevelCount,
+            [In] double[] fixedLevels, int useNoData, double noDataValue, IntPtr outLayer, int idField, int elevField,
+            GDALProgressFuncDelegate progress, [MarshalAs(U8.LPUTF8Str)] string progressArg);
 
         public static void AllRegister() { GDALAllRegister(); }
 
@@ -77,6 +80,16 @@ namespace OSGeo.GDAL
                 GC.KeepAlive(callback);
                 return err;
             }
+        }
+
+        public static int ContourGenerate(Band srcBand, double contourInterval, double contourBase, int fixedLevelCount, double[] fixedLevels,
+            int useNoData, double noDataValue, OSGeo.OGR.Layer dstLayer, int idField, int elevField,
+            GDALProgressFuncDelegate callback, string callback_data)
+        {
+            int err = GDALContourGenerate(srcBand.Handle, contourInterval, contourBase, fixedLevelCount, fixedLevels, useNoData, noDataValue,
+                dstLayer.Handle, idField, elevField, callback, callback_data);
+            GC.KeepAlive(callback);
+            return err;
         }
     }
 

@@ -281,6 +281,24 @@ Public Class GKGDALTests
     End Sub
 
     <Fact>
+    Public Sub CreateContours_WritesTheContourLinesBesideTheGrid()
+        ' Rising 10 a column from 5 to 105, west to east.
+        Dim Values(9, 10) As Single
+        For R As Integer = 0 To 9
+            For C As Integer = 0 To 10
+                Values(R, C) = C * 10 + 5
+            Next
+        Next
+        Dim Grid As String = MakeRaster("dem.tif", Values, 32614, 500000, 4000000, 10)
+
+        GdalRaster.CreateContours(Grid)
+
+        Dim Dbf As Byte() = File.ReadAllBytes(Path.Combine(TempFolder, "dem-Contours.dbf"))
+        Assert.Equal(10, BitConverter.ToInt32(Dbf, 4))
+        Assert.Equal("ELEV", Text.Encoding.ASCII.GetString(Dbf, 64, 4))
+    End Sub
+
+    <Fact>
     Public Sub PaintChannelsToBitmap_PutsTheThreeBandsIntoTheThumbnail()
         Dim Src As String = Path.Combine(TempFolder, "rgb.tif")
         Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 3, DataType.GDT_Byte, Nothing)
