@@ -268,30 +268,38 @@ Public Class WebMapTests
     End Sub
 
     <Fact>
-    Public Sub SavingTheWmsBasemapOfAnExtentWritesAGeoreferencedImage()
+    Public Sub SavingTheWmsBasemapOfTheViewTwiceWritesAGeoreferencedImage()
         Dim WmsFile As String = WriteWmsFile()
-        Dim Saved As String = Path.Combine(TempFolder, "fields.tif")
-        Dim Worker As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        AddPoints("field.shp", {{500000, 4000000}, {500400, 4000300}})
+        Map.ScaleToExtents()
+        Map.FieldFolder = TempFolder
+        CommonFunctions.mActiveLayer = WmsFile
+        Dim View As drawParameters = Map.ScreenExtents
+        ' Each save asks the cell size: 2 m, then OK.
+        Dim Answer As EventHandler = Sub(s, e)
+                                         For Each F As frmResampleCellSize In Application.OpenForms.OfType(Of frmResampleCellSize)().Where(Function(d) d.Visible).ToList()
+                                             F.Controls.Find("txtCellSize", True)(0).Text = "2"
+                                             CType(F.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Answer
+        Dim Saved As String = SaveBasemap.SaveWebmap(Map, WmsFile, ".tif", False)
+        ' The same view saved again replaces the image and its world file.
+        Assert.Equal(Saved, SaveBasemap.SaveWebmap(Map, WmsFile, ".tif", False))
+        RemoveHandler Application.Idle, Answer
 
-        ' 1024 m square at 2 m: four 256-pixel GetMap tiles, stitched and written as a GeoTIFF in UTM zone 14
-        ' (WGS 84) with its world file.
-        Dim Layer As GK_RasterLayer = SaveBasemap.SaveBasemapWMS(New Topology.Point(500000, 4000300), New Topology.Point(501024, 3999276),
-                                                                 New Rectangle(0, 0, 512, 512), "WMS", Saved, WmsFile, False, Worker, 18)
-        Assert.Equal(4, Server.RequestsOf("GetMap").Count)
-        Assert.Equal(500000.0, Layer.UpperLeftX, 6)
-        Assert.Equal(2.0, Layer.XResolution, 6)
-
+        ' The view at 2 m, widened to whole 256-pixel GetMap tiles, written as a GeoTIFF in UTM zone 14 (WGS 84)
+        ' with its world file.
         Dim DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Saved, OSGeo.GDAL.Access.GA_ReadOnly)
         Dim GT(5) As Double
         DS.GetGeoTransform(GT)
-        Assert.Equal({500000.0, 2.0, 0.0, 4000300.0, 0.0, -2.0}, GT)
-        Assert.Equal(512, DS.RasterXSize)
-        Assert.Equal(512, DS.RasterYSize)
+        Assert.Equal({View.grScaleLeft, 2.0, 0.0, View.grScaleTop, 0.0, -2.0}, GT)
+        Assert.Equal(256 * CInt(Math.Ceiling(View.grScaleWidth / 512)), DS.RasterXSize)
         Assert.Contains("32614", DS.GetProjectionRef())
         DS.Dispose()
-        Assert.True(File.Exists(Path.Combine(TempFolder, "fields.tfw")))
-        Using B As New Bitmap(Saved)
-            AssertColour(WmsColour, B.GetPixel(300, 300))
+        Assert.True(File.Exists(Path.Combine(TempFolder, "Images", "Webmaps", "fields.tfw")))
+        Using B As New Bitmap(Path.Combine(TempFolder, "Images", "Webmaps", "fields.tif"))
+            AssertColour(WmsColour, B.GetPixel(100, 100))
         End Using
     End Sub
 

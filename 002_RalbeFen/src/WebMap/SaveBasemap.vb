@@ -593,7 +593,8 @@ Namespace WebMap
                     f = New FileInfo(WrldFile)
                     Dim dest As String = Path.Combine(Path.GetDirectoryName(imageFilename), System.IO.Path.GetFileName(WrldFile))
                     ' The world file was written beside the temp TIFF and is moved next to the
-                    ' output. FileInfo.MoveTo throws if a file of that name already exists there.
+                    ' output, replacing the one an earlier save of the same name left there.
+                    If File.Exists(dest) Then File.Delete(dest)
                     If f.Exists Then f.MoveTo(dest)
 
                 End If
