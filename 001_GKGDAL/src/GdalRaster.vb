@@ -281,18 +281,15 @@ Public Class GdalRaster
     Public Shared Function ReadRasterBand(selBand As Band) As Double()
         Dim Width As Integer = selBand.XSize
         Dim Height As Integer = selBand.YSize
-        ' Sized at four Doubles per pixel; for a 100 x 50 band that is 20000 Doubles (160000
-        ' bytes).
-        Dim myDblArray(Width * Height * 4 - 1) As Double
+        ' One Double per pixel; for a 100 x 50 band that is 5000 Doubles (40000 bytes).
+        Dim myDblArray(Width * Height - 1) As Double
         ' The array is pinned because ReadRaster writes through a raw pointer and the garbage
         ' collector must not move it meanwhile.
         Dim handle As GCHandle = GCHandle.Alloc(myDblArray, GCHandleType.Pinned)
         Try
             Dim ptr As IntPtr = handle.AddrOfPinnedObject()
-            ' Pixels are read in the band's own data type, so only a Float64 band fills the
-            ' Doubles with pixel values directly; other types leave their native bytes packed at
-            ' the front of the buffer.
-            selBand.ReadRaster(0, 0, Width, Height, ptr, Width, Height, selBand.DataType, 0, 0)
+            ' GDAL converts the pixels of any band type to Float64 as it reads them.
+            selBand.ReadRaster(0, 0, Width, Height, ptr, Width, Height, DataType.GDT_Float64, 0, 0)
         Finally
             If handle.IsAllocated Then
                 handle.Free()
@@ -529,25 +526,63 @@ Public Class GdalRaster
 
         End If
 
-        For Each item As Single In myDblArray
+        Dim minX As Double = System.Double.MaxValue
+        Dim minY As Double = System.Double.MaxValue
+        Dim maxX As Double = System.Double.MinValue
+        Dim maxY As Double = System.Double.MinValue
 
+        ' Zero cells become no data; the others give the extent of the data.
+        For counter As Integer = 0 To myDblArray.Length - 1
+            x = rasterMinX + (counter Mod xSizeOrig) * xResolution
+            y = rasterMaxY + (counter \ xSizeOrig) * yResolution
+            reading = myDblArray(counter)
+
+            If reading = 0 Then
+                myDblArray(counter) = fltNoData
+            Else
+                minX = Math.Min(minX, x) : maxX = Math.Max(maxX, x)
+                minY = Math.Min(minY, y) : maxY = Math.Max(maxY, y)
+            End If
         Next
 
-        Dim driver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(name)))
-        ' The file is recreated as a single Float32 band with the original size and transform.
-        Dim ds2 As Dataset = driver.Create(name, xSizeOrig, ySizeOrig, 1, DataType.GDT_Float32, New String() {})
-        Dim b1 As Band = ds2.GetRasterBand(1)
+        ' Pads the data extent by four cells on every side, as CropNullValuesAGIMultiBand does.
+        maxY -= yResolution * 4
+        minX -= xResolution * 4
 
-        Dim handle As GCHandle = GCHandle.Alloc(myDblArray, GCHandleType.Pinned)
+        minY += yResolution * 4
+        maxX += xResolution * 4
+
+        Dim newxSizeOrig As Integer = CInt((maxX - minX) / xResolution)
+        Dim newySizeOrig As Integer = CInt((minY - maxY) / yResolution)
+        Dim xminIdx As Integer = CInt((minX - rasterMinX) / xResolution)
+        Dim ymaxIdx As Integer = CInt((maxY - rasterMaxY) / yResolution)
+
+        ' Padding cells outside the source raster are no data too.
+        Dim newraster(newxSizeOrig * newySizeOrig - 1) As Single
+        For j As Integer = 0 To newySizeOrig - 1
+            For i As Integer = 0 To newxSizeOrig - 1
+                Dim row As Integer = ymaxIdx + j, col As Integer = xminIdx + i
+                newraster(j * newxSizeOrig + i) = If(row < 0 OrElse col < 0 OrElse row >= ySizeOrig OrElse col >= xSizeOrig, fltNoData, myDblArray(row * xSizeOrig + col))
+            Next i
+        Next j
+
+        Dim driver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(name)))
+        ' The file is recreated as a single Float32 band of the cropped size, its no data value set.
+        Dim ds2 As Dataset = driver.Create(name, newxSizeOrig, newySizeOrig, 1, DataType.GDT_Float32, New String() {})
+        Dim b1 As Band = ds2.GetRasterBand(1)
+        b1.SetNoDataValue(fltNoData)
+
+        Dim handle As GCHandle = GCHandle.Alloc(newraster, GCHandleType.Pinned)
         Try
             Dim ptr As IntPtr = handle.AddrOfPinnedObject()
-            b1.WriteRaster(0, 0, xSizeOrig, ySizeOrig, ptr, xSizeOrig, ySizeOrig, DataType.GDT_Float32, 0, 0)
+            b1.WriteRaster(0, 0, newxSizeOrig, newySizeOrig, ptr, newxSizeOrig, newySizeOrig, DataType.GDT_Float32, 0, 0)
         Finally
             If handle.IsAllocated Then
                 handle.Free()
             End If
         End Try
-        ds2.SetGeoTransform(geoTransform)
+        ' The new origin is the padded top-left corner; cell size and rotation are kept.
+        ds2.SetGeoTransform({minX, geoTransform(1), geoTransform(2), maxY, geoTransform(4), geoTransform(5)})
 
         ds2.FlushCache()
         ds2.Dispose()
@@ -664,9 +699,14 @@ Public Class GdalRaster
             Dim src As Dataset = Gdal.Open(src_filename, Access.GA_ReadOnly)
             Dim dType As DataType = src.GetRasterBand(1).DataType
 
+            Dim geoTransform(5) As Double
+            src.GetGeoTransform(geoTransform)
+
             Dim dstDriver As Driver = Gdal.GetDriverByName(GetDriverCode(System.IO.Path.GetExtension(dst_filename)))
-            ' The destination keeps the source's pixel dimensions and has a single band.
-            Dim dstDS As Dataset = dstDriver.Create(dst_filename, src.RasterXSize, src.RasterYSize, 1, dType, New String() {})
+            ' The destination covers the source's extent at the target cell size and has a single
+            ' band: 20 x 15 cells of 10 m become 40 x 30 cells of 5 m.
+            Dim dstDS As Dataset = dstDriver.Create(dst_filename, CInt(src.RasterXSize * geoTransform(1) / outResolution), CInt(src.RasterYSize * -geoTransform(5) / outResolution), 1, dType, New String() {})
+            dstDS.SetGeoTransform({geoTransform(0), outResolution, 0, geoTransform(3), 0, -outResolution})
 
             ' Set projection
             Dim Wkt As String = ""
@@ -681,7 +721,7 @@ Public Class GdalRaster
 
             ' The same WKT is used on both sides, so no reprojection takes place, only cubic
             ' resampling.
-            Gdal.ReprojectImage(src, dstDS, Wkt, Wkt, resample_type.Cubic, 0, 0, Nothing, message)
+            Dim err As Integer = Gdal.ReprojectImage(src, dstDS, Wkt, Wkt, resample_type.Cubic, 0, 0, Nothing, message)
 
             dstDS.FlushCache()
 
@@ -691,6 +731,8 @@ Public Class GdalRaster
             src.FlushCache()
             ' destroy the dataset and free resources
             src.Dispose()
+            ' A failed warp returns False.
+            If err <> 0 Then Return False
             If createWF = True Then
                 Call CreateWorldFile(dst_filename)
             End If
@@ -758,7 +800,7 @@ Public Class GdalRaster
                 Dim b As Band = ds.GetRasterBand(bnd)
                 Dim xSize As Integer = b.XSize
                 Dim ySize As Integer = b.YSize
-                Dim dType As DataType = GetByteSize(b.DataType)
+                Dim dType As DataType = b.DataType
 
                 ' The order of these checks matters: "NDVIRE" also ends with "RE", so it has to be
                 ' tested first.
@@ -930,12 +972,46 @@ Public Class GdalRaster
         End If
     End Function
 
+    '<summary>
+    'Contour lines of band 1 written by GDAL into a shapefile beside the raster (name-Contours.shp),
+    'at a round interval near a tenth of the band's range, e.g. 10 for values from 5 to 105
+    ' </summary>
+    ' <param name="InputLayer">raster + path</param>
     Public Shared Sub CreateContours(InputLayer As String)
+        Dim ds As Dataset = Gdal.Open(InputLayer, Access.GA_ReadOnly)
+        Dim band1 As Band = ds.GetRasterBand(1)
+        Dim min, max, mean, stddev, noData As Double
+        Dim hasNoData As Integer
+        band1.ComputeStatistics(False, min, max, mean, stddev, Nothing, Nothing)
+        band1.GetNoDataValue(noData, hasNoData)
+        Dim step10 As Double = Math.Pow(10, Math.Floor(Math.Log10((max - min) / 10)))
+        Dim interval As Double = Math.Round((max - min) / 10 / step10) * step10
 
+        Dim wkt As String = ds.GetProjectionRef()
+        Dim srs As OSGeo.OSR.SpatialReference = Nothing
+        If Not String.IsNullOrEmpty(wkt) Then srs = New OSGeo.OSR.SpatialReference(wkt)
+        Dim shpName As String = System.IO.Path.GetFileNameWithoutExtension(InputLayer) & "-Contours"
+        Dim dst_ds As OSGeo.OGR.DataSource = OSGeo.OGR.Ogr.GetDriverByName("ESRI Shapefile").CreateDataSource(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(InputLayer), shpName & ".shp"), New String() {})
+        Dim dst_layer As OSGeo.OGR.Layer = dst_ds.CreateLayer(shpName, srs, OSGeo.OGR.wkbGeometryType.wkbLineString, New String() {})
+        Dim fldID As New OSGeo.OGR.FieldDefn("ID", OSGeo.OGR.FieldType.OFTInteger)
+        Dim fldElev As New OSGeo.OGR.FieldDefn("ELEV", OSGeo.OGR.FieldType.OFTReal)
+        dst_layer.CreateField(fldID, 1)
+        dst_layer.CreateField(fldElev, 1)
+        fldID.Dispose()
+        fldElev.Dispose()
 
+        ' ID takes each line's number and ELEV its level; no data cells are left out.
+        Gdal.ContourGenerate(band1, interval, 0, 0, Nothing, hasNoData, noData, dst_layer, 0, 1, Nothing, Nothing)
+
+        ' closing the data source writes the shapefile out
+        dst_ds.Dispose()
+        ds.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' GDAL's progress callback: a non-zero result lets the operation go on (0 would stop it).
+    ''' </summary>
     Public Shared Function Progress(CompletionProg As Double, Message As IntPtr, Data As IntPtr) As Integer
-        Return 0
+        Return 1
     End Function
 End Class

@@ -98,7 +98,7 @@ Public Class GKGDALTests
         Dim Src As String = MakeRaster("wgs84.tif", Values, 4326, -99, 36.01, 0.001)
         Dim Dst As String = Path.Combine(TempFolder, "utm.tif")
 
-        Dim Affine As Double() = GdalRaster.ReprojectRaster(Src, Dst, 4326, 32614, Nothing, False, 30, GdalRaster.resample_type.NearestNeightbor)
+        Dim Affine As Double() = GdalRaster.ReprojectRaster(Src, Dst, 4326, 32614, AddressOf GdalRaster.Progress, False, 30, GdalRaster.resample_type.NearestNeightbor)
 
         ' (-99, 36.01) is (500000, 3985057.60) in UTM zone 14; the far corner (-98.99, 36) is (500901.28, 3983948.50).
         Assert.Equal(500000, Affine(0), 2)
@@ -184,15 +184,17 @@ Public Class GKGDALTests
     <Fact>
     Public Sub UnstackBands_WritesOneGridPerBandWithZerosAsNoData()
         Dim Src As String = Path.Combine(TempFolder, "agi.tif")
-        Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 3, DataType.GDT_Byte, Nothing)
+        Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Src, 2, 2, 4, DataType.GDT_Float32, Nothing)
         DS.SetGeoTransform(New Double() {500000, 1, 0, 4000000, 0, -1})
-        DS.WriteRaster(0, 0, 2, 2, New Single() {0, 10, 20, 30, 0, 11, 21, 31, 0, 12, 22, 32}, 2, 2, 3, New Integer() {1, 2, 3}, 0, 0, 0)
+        DS.WriteRaster(0, 0, 2, 2, New Single() {0.5, 1.5, 2.5, 3.5, 0, 10, 20, 30, 0, 11, 21, 31, 0, 12, 22, 32}, 2, 2, 4, New Integer() {1, 2, 3, 4}, 0, 0, 0)
         DS.Dispose()
 
-        GdalRaster.UnstackBands(Path.Combine(TempFolder, "out"), Src, New String() {"fieldNIR", "fieldRE", "fieldNDVI"}, ".tif")
+        GdalRaster.UnstackBands(Path.Combine(TempFolder, "out"), Src, New String() {"fieldB", "fieldNIR", "fieldRE", "fieldNDVI"}, ".tif")
 
-        ' Names ending in NIR, RE or NDVI become .grd grids, zero cells holding the no-data sentinel.
+        ' A band of another name keeps its type and the given extension; names ending in NIR, RE or NDVI
+        ' become .grd grids, zero cells holding the no-data sentinel.
         Dim Out As String = Path.Combine(TempFolder, "out")
+        Assert.Equal(New Single() {0.5, 1.5, 2.5, 3.5}, ReadBand(Path.Combine(Out, "fieldB.tif"), 1))
         Assert.Equal(New Single() {1.70141E+38F, 11, 21, 31}, ReadBand(Path.Combine(Out, "fieldRE.grd"), 1))
         Assert.True(File.Exists(Path.Combine(Out, "fieldNDVI.grd")))
         Dim XSize, YSize, EPSG As Integer
@@ -218,6 +220,82 @@ Public Class GKGDALTests
         Dim Cropped As Single() = ReadBand(Grid, 1)
         Assert.Equal(808.0F, Cropped(4 * 11 + 4))
         Assert.Equal(0.0F, Cropped(0))
+    End Sub
+
+    <Fact>
+    Public Sub CropNullValuesAGIMultiBandNew_CropsAsItsTwinAndMarksTheZerosAsNoData()
+        Dim Values(19, 19) As Single
+        For R As Integer = 8 To 11
+            For C As Integer = 8 To 12
+                Values(R, C) = R * 100 + C
+            Next
+        Next
+        Dim Grid As String = MakeRaster("crop.tif", Values, 32614, 0, 20, 1)
+
+        GdalRaster.CropNullValuesAGIMultiBandNew(Grid)
+
+        ' As CropNullValuesAGIMultiBand gives for this grid: 12 x 11 from (4, 16), all 20 data cells kept.
+        Dim XSize, YSize, EPSG As Integer
+        Assert.Equal(New Double() {4, 1, 0, 16, 0, -1}, Describe(Grid, XSize, YSize, EPSG))
+        Assert.Equal({12, 11}, {XSize, YSize})
+        Dim Cropped As Single() = ReadBand(Grid, 1)
+        Assert.Equal(1112.0F, Cropped(7 * 12 + 8))
+        Assert.Equal(20, Cropped.Count(Function(V) V <> 1.70141E+38F))
+        Dim DS As Dataset = Gdal.Open(Grid, Access.GA_ReadOnly)
+        Dim NoData As Double, HasNoData As Integer
+        DS.GetRasterBand(1).GetNoDataValue(NoData, HasNoData)
+        DS.Dispose()
+        Assert.Equal(1, HasNoData)
+        Assert.Equal(1.70141E+38F, CSng(NoData))
+    End Sub
+
+    <Fact>
+    Public Sub ReadRasterBand_GivesTheValuesOfAByteBand()
+        Dim DS As Dataset = Gdal.GetDriverByName("GTiff").Create(Path.Combine(TempFolder, "byte.tif"), 3, 2, 1, DataType.GDT_Byte, Nothing)
+        DS.WriteRaster(0, 0, 3, 2, New Single() {1, 2, 3, 40, 50, 255}, 3, 2, 1, New Integer() {1}, 0, 0, 0)
+
+        Assert.Equal(New Double() {1, 2, 3, 40, 50, 255}, GdalRaster.ReadRasterBand(DS.GetRasterBand(1)))
+        DS.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ResampleRaster_WritesTheGridAtTheNewCellSize()
+        ' 20 x 15 cells of 10 m, 1 in the west half and 9 in the east half, resampled to 5 m.
+        Dim Values(14, 19) As Single
+        For R As Integer = 0 To 14
+            For C As Integer = 0 To 19
+                Values(R, C) = If(C < 10, 1, 9)
+            Next
+        Next
+        Dim Src As String = MakeRaster("10m.tif", Values, 32614, 500000, 4000000, 10)
+        Dim Dst As String = Path.Combine(TempFolder, "5m.tif")
+
+        Assert.True(GdalRaster.ResampleRaster(Src, Dst, 32614, 5))
+
+        Dim XSize, YSize, EPSG As Integer
+        Assert.Equal(New Double() {500000, 5, 0, 4000000, 0, -5}, Describe(Dst, XSize, YSize, EPSG))
+        Assert.Equal({40, 30, 32614}, {XSize, YSize, EPSG})
+        Dim Cells As Single() = ReadBand(Dst, 1)
+        Assert.Equal(1.0, Cells(15 * 40 + 5), 4)
+        Assert.Equal(9.0, Cells(15 * 40 + 34), 4)
+    End Sub
+
+    <Fact>
+    Public Sub CreateContours_WritesTheContourLinesBesideTheGrid()
+        ' Rising 10 a column from 5 to 105, west to east.
+        Dim Values(9, 10) As Single
+        For R As Integer = 0 To 9
+            For C As Integer = 0 To 10
+                Values(R, C) = C * 10 + 5
+            Next
+        Next
+        Dim Grid As String = MakeRaster("dem.tif", Values, 32614, 500000, 4000000, 10)
+
+        GdalRaster.CreateContours(Grid)
+
+        Dim Dbf As Byte() = File.ReadAllBytes(Path.Combine(TempFolder, "dem-Contours.dbf"))
+        Assert.Equal(10, BitConverter.ToInt32(Dbf, 4))
+        Assert.Equal("ELEV", Text.Encoding.ASCII.GetString(Dbf, 64, 4))
     End Sub
 
     <Fact>
