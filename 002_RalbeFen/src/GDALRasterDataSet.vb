@@ -202,7 +202,8 @@ Public Class GDALRasterDataSet
                 .CenterY = .LowerRightY - RasterHeight * 0.5
 
                 ' Single-value layers (indexed or 16-bit gray) can be queried per pixel. Their
-                ' value range comes from the .tfw extras when present, otherwise from 1 to 254.
+                ' value range comes from the .tfw extras when present, otherwise from the table
+                ' the band loader built, or the index itself where it built none.
                 If .emBitmap.PixelFormat = Imaging.PixelFormat.Format8bppIndexed Or
                         .emBitmap.PixelFormat = Imaging.PixelFormat.Format16bppGrayScale Then
                     .CanGetValue = True
@@ -213,8 +214,8 @@ Public Class GDALRasterDataSet
                         Dim WFS As New WorldFileSubs
                         WFS.ReadWorldFile(WorldFileName, .UpperLeftY, .UpperLeftX, .XResolution, .YResolution, ImageMin, ImageMax, .Units, .DecimalPrecision)
                         .CalcImageValueArray(ImageMin, ImageMax)
-                    Else
-                        .CalcImageValueArray(1, 254)
+                    ElseIf .ImageValues Is Nothing Then
+                        .CalcImageValueArray(0, 254)
                     End If
                 Else
                     ' Every other format is treated as a multi-band picture. CalcImageStats locks
@@ -503,9 +504,8 @@ Public Class GDALRasterDataSet
 
         Dim Raster(X * Y - 1) As Single
         RasterBand1.ReadRaster(0, 0, X, Y, Raster, X, Y, 0, 0)
-        ' Single.MinValue is set as the band's no-data before statistics are computed, and the
-        ' pixel loop below also tests it.
-        RasterBand1.SetNoDataValue(Single.MinValue)
+        ' The file's own no-data value stays out of the statistics; the pixel loop below also
+        ' tests Single.MinValue.
 
         Dim Min As Double, Max As Double, Mean As Double, StdDev As Double
         Dim NoDataValue As Double
@@ -612,7 +612,7 @@ Public Class GDALRasterDataSet
             Bands(0) = 1
             Bands(1) = 2
             Bands(2) = 3
-            BandSel.InitBandSel(FileName, 4, Bands, BandNames, False, InterpMode)
+            BandSel.InitBandSel(FileName, _OutRas.BandCount, Bands, BandNames, False, InterpMode)
             BandSel.ShowDialog()
 
             ' Now recreate the world file
@@ -738,7 +738,7 @@ Public Class GDALRasterDataSet
             Bands(1) = 2
             Bands(2) = 3
 
-            BandSel.InitBandSel(FileName, 4, Bands, BandNames, False, InterpMode)
+            BandSel.InitBandSel(FileName, _OutRas.BandCount, Bands, BandNames, False, InterpMode)
             BandSel.ShowDialog()
 
             ' Now recreate the world file
@@ -872,7 +872,7 @@ Public Class GDALRasterDataSet
             Bands(0) = 1
             Bands(1) = 2
             Bands(2) = 3
-            BandSel.InitBandSel(FileName, 4, Bands, BandNames, False, InterpMode)
+            BandSel.InitBandSel(FileName, _OutRas.BandCount, Bands, BandNames, False, InterpMode)
             BandSel.ShowDialog()
 
             ' Now recreate the world file
@@ -975,7 +975,7 @@ Public Class GDALRasterDataSet
             Bands(0) = 1
             Bands(1) = 2
             Bands(2) = 3
-            BandSel.InitBandSel(FileName, 4, Bands, BandNames, False, InterpMode)
+            BandSel.InitBandSel(FileName, _OutRas.BandCount, Bands, BandNames, False, InterpMode)
             BandSel.ShowDialog()
 
             ' Now recreate the world file

@@ -56,6 +56,22 @@ Public Class ReadersTests
         Return TifFile
     End Function
 
+    ' A grid of 10 m cells from (500000, 4000000), its rows (top first, -9999 for no data) written as ESRI ASCII and
+    ' turned by gdal_translate with the options given into the file named.
+    Private Function GdalGrid(ByVal Name As String, ByVal Rows As String(), ByVal Options As String) As String
+        Dim SrcFile As String = TempFile(Name & ".src.asc")
+        File.WriteAllText(SrcFile, "ncols " & Rows(0).Split(" "c).Length & vbLf & "nrows " & Rows.Length & vbLf & "xllcorner 500000" & vbLf &
+                          "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & String.Join(vbLf, Rows) & vbLf)
+        RunGdal("gdal_translate", "-q " & Options & " """ & SrcFile & """ """ & TempFile(Name) & """")
+        Return TempFile(Name)
+    End Function
+
+    ' The value a map reports at a world point of one of its raster layers (as its status bar shows it).
+    Private Shared Function ValueAt(ByVal Map As MapDisplayControl, ByVal Layer As String, ByVal X As Double, ByVal Y As Double) As Single
+        Dim Name As String = Nothing, Units As String = Nothing, Bands As Single() = Nothing
+        Return Map.GetAccessToRaster(Layer).GetRasterValue(X, Y, Name, Units, Imaging.PixelFormat.Undefined, Bands)
+    End Function
+
     Private Shared Function Square(ByVal X As Double, ByVal Y As Double, ByVal Size As Double) As GK_Polygon
         Dim Poly As New GK_Polygon
         Poly.Vertices = New Structures.PointZ() {
@@ -172,31 +188,54 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
-    Public Sub GdalRasterDataSetOpensGreyGeoTiff()
-        Dim TifFile As String = MakeGeoTiff("gdalgrey", 4, 2, New Byte()() {New Byte() {10, 20, 30, 40, 50, 60, 70, 80}})
+    Public Sub GeoTiffsLoadedThroughGdalWithoutWorldFileReadBackTheirCells()
+        Dim ByteTif As String = GdalGrid("byte.tif", {"23 100 200", "0 7 254"}, "-ot Byte -a_nodata none -a_srs EPSG:32614")
+        Dim UIntTif As String = GdalGrid("uint.tif", {"2500 1000 3540", "1500 2000 3000"}, "-ot UInt16 -a_nodata none -a_srs EPSG:32614")
+        Dim FloatTif As String = GdalGrid("float.tif", {"3.5 1 3.54", "1.5 2.5 -9999"}, "-ot Float32 -a_srs EPSG:32614")
         OSGeo.GDAL.Gdal.AllRegister()
-        Dim Reader As New GDALRasterDataSet
-        Reader.OutRas = New GK_RasterLayer
-        Assert.True(Reader.OpenDataset(TifFile))
-        Assert.Equal(4, Reader.OutRas.RasterWidth)
-        Assert.Equal(500000, Reader.OutRas.UpperLeftX, 6)
-        Assert.Equal(10, Reader.OutRas.XResolution, 6)
-        Assert.NotNull(Reader.OutRas.emBitmap)
+        Using Map As New MapDisplayControl
+            For Each TifFile In {ByteTif, UIntTif, FloatTif}
+                Map.LoadGeoTIFWithGDAL(TifFile)
+            Next
+            Assert.Equal(500000, Map.GetAccessToRaster(ByteTif).UpperLeftX, 6)
+            Assert.Equal(23.0F, ValueAt(Map, ByteTif, 500005, 4000015))
+            Assert.Equal(254.0F, ValueAt(Map, ByteTif, 500025, 4000005))
+            ' 16-bit and float cells read back to one of 254 steps of their range.
+            Assert.Equal(2500.0F, ValueAt(Map, UIntTif, 500005, 4000015), 1)
+            Assert.Equal(3.5F, ValueAt(Map, FloatTif, 500005, 4000015), 3)
+            Assert.Equal(1.0F, ValueAt(Map, FloatTif, 500015, 4000015), 3)
+            Assert.Equal(NullCell, ValueAt(Map, FloatTif, 500025, 4000005))
+        End Using
     End Sub
 
     <Fact>
-    Public Sub GdalRasterDataSetOpensRgbGeoTiffWithTheBandsOfItsWorldFile()
+    Public Sub RgbGeoTiffLoadedThroughGdalTakesTheBandsChosenInItsDialog()
         Dim TifFile As String = MakeGeoTiff("gdalrgb", 4, 2, New Byte()() {New Byte() {200, 201, 202, 203, 204, 205, 206, 207},
                                                                          New Byte() {100, 101, 102, 103, 104, 105, 106, 107},
                                                                          New Byte() {10, 11, 12, 13, 14, 15, 16, 17}})
-        ' Without a world file the reader asks for the bands in a dialog; this one shows blue, green, red.
-        Call (New WorldFileSubs).CreateWorldFile24(Path.ChangeExtension(TifFile, ".tfw"), 4000020, 500000, 10, 10, New Integer() {3, 2, 1}, New String() {"BLUE", "GREEN", "RED"})
+        ' Without a world file the map asks for the bands in its dialog: blue, green, red here.
+        Dim Label As String = Nothing
+        Dim Answer As EventHandler = Sub(s, e)
+                                         Dim D As DialogBandSel = Application.OpenForms.OfType(Of DialogBandSel).FirstOrDefault(Function(F) F.Visible)
+                                         If D Is Nothing OrElse Label IsNot Nothing Then Return
+                                         Label = D.Controls.Find("lblBandCount", True)(0).Text
+                                         D.Controls.Find("cmbRed", True)(0).Text = "3"
+                                         D.Controls.Find("cmbBlue", True)(0).Text = "1"
+                                         CType(D.Controls.Find("btnApply", True)(0), Button).PerformClick()
+                                     End Sub
+        AddHandler Application.Idle, Answer
         OSGeo.GDAL.Gdal.AllRegister()
-        Dim Reader As New GDALRasterDataSet
-        Reader.OutRas = New GK_RasterLayer
-        Assert.True(Reader.OpenDataset(TifFile))
-        Assert.Equal(Structures.LayerSource.MB_TIFFile, Reader.OutRas.RasterSource)
-        Assert.Equal(Color.FromArgb(16, 106, 206).ToArgb(), Reader.OutRas.emBitmap.GetPixel(2, 1).ToArgb())
+        Try
+            Using Map As New MapDisplayControl
+                Map.LoadGeoTIFWithGDAL(TifFile)
+                Assert.Equal("Number of Bands=3", Label)
+                Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(TifFile)
+                Assert.Equal(Structures.LayerSource.MB_TIFFile, Ras.RasterSource)
+                Assert.Equal(Color.FromArgb(16, 106, 206).ToArgb(), Ras.emBitmap.GetPixel(2, 1).ToArgb())
+            End Using
+        Finally
+            RemoveHandler Application.Idle, Answer
+        End Try
     End Sub
 
     <Fact>
