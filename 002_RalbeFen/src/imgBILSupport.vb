@@ -28,8 +28,7 @@ Partial Public Class imgBILSupport
 
     ''' <summary>
     ''' Expects six header lines in fixed order (columns, rows, lower-left X, lower-left Y, cell
-    ''' size, NoData), each value taken after the line's last space. Numbers parse with the
-    ''' current culture.
+    ''' size, NoData), each value the line's last word. Numbers parse with the current culture.
     ''' </summary>
     Public Function Read_ESRI_ASCIIGridToRaster(ByVal ASCFile As String) As GK_RasterLayer
         Dim Ras As New GK_RasterLayer
@@ -42,61 +41,36 @@ Partial Public Class imgBILSupport
 
 
         Dim sr As New IO.StreamReader(ASCFile, System.Text.Encoding.ASCII)
-        Dim TChar() As Char = Nothing
-        ReDim TChar(0 To 140)
-        ' The whole header must fit in these 141 characters. EPos marks the last line break
-        ' inside them.
-        sr.Read(TChar, 0, 141) 'Only read the Header
-
-        sr.Close()
-        Dim AllTxt As String = CStr(TChar)
-        Dim TStr() As String = Nothing
-
-        Dim CPos As Integer
-        Dim EPos As Integer = AllTxt.LastIndexOf(CChar(vbLf))
-        TStr = AllTxt.Split(CChar(vbLf))
+        ' The header is the first six lines, each a keyword and its value apart by white space.
+        Dim TStr(5) As String
+        For I As Integer = 0 To 5
+            Dim Words() As String = sr.ReadLine.Split(New Char() {}, StringSplitOptions.RemoveEmptyEntries)
+            TStr(I) = Words(Words.Length - 1)
+        Next
 
         '# Get NCols
-        Dim DString As String = TStr(0)
-        CPos = DString.LastIndexOf(" ")
-        TCCnt = CInt(DString.Substring(CPos, DString.Length - CPos))
+        TCCnt = CInt(TStr(0))
 
         '# Get NRows
-        DString = TStr(1)
-        CPos = DString.LastIndexOf(" ")
-        TRCnt = CInt(DString.Substring(CPos, DString.Length - CPos))
+        TRCnt = CInt(TStr(1))
 
         '# Get LLX
-        DString = TStr(2)
-        CPos = DString.LastIndexOf(" ")
-        SewEast = CSng(DString.Substring(CPos, DString.Length - CPos))
+        SewEast = CSng(TStr(2))
 
         '# Get LLY
-        DString = TStr(3)
-        CPos = DString.LastIndexOf(" ")
-        SewNorth = CSng(DString.Substring(CPos, DString.Length - CPos))
+        SewNorth = CSng(TStr(3))
 
         '# Get CellSize
-        DString = TStr(4)
-        CPos = DString.LastIndexOf(" ")
-        CellSize = CSng(DString.Substring(CPos, DString.Length - CPos))
+        CellSize = CSng(TStr(4))
 
         '# Get NoData
-        DString = TStr(5)
-        CPos = DString.LastIndexOf(" ")
-        NoDat = CInt(DString.Substring(CPos, DString.Length - CPos))
+        NoDat = CInt(TStr(5))
 
-
-        Dim sr1 As New IO.StreamReader(ASCFile, System.Text.Encoding.ASCII)
-        ReDim TChar(0 To EPos)
-        ' Skips the first EPos characters so the second reader starts at the data. The data is
-        ' then split on spaces and line breaks, so rows written with a leading space (as GDAL
-        ' writes them) give no empty tokens.
-        sr1.Read(TChar, 0, EPos)
-
+        ' The same reader goes on at the data. The data is split on spaces and line breaks, so
+        ' rows written with a leading space (as GDAL writes them) give no empty tokens.
         ShowProgress("Loading ASCII Grid")
 
-        Dim AData() As String = sr1.ReadToEnd.Split(New Char() {" "c, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim AData() As String = sr.ReadToEnd.Split(New Char() {" "c, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         ' The progress form is already showing here, so it is hidden before throwing.
         If TCCnt < 0 OrElse TRCnt < 0 OrElse CLng(TCCnt) * TRCnt > AData.Length Then
             Call HideProgress()
@@ -170,10 +144,9 @@ Partial Public Class imgBILSupport
     End Function
 
     ''' <summary>
-    ''' Reads key-value pairs from the .HDR file beside the BIL file. Each line is split on LF
-    ''' and its last character dropped, so lines are expected to end in CRLF; lines of one
-    ''' character or less are skipped. Keys match case-insensitively, and unknown keys are
-    ''' ignored.
+    ''' Reads key-value pairs from the .HDR file beside the BIL file. Each line is split on LF,
+    ''' trimmed and split on spaces and tabs; lines of one character or less are skipped. Keys
+    ''' match case-insensitively, and unknown keys are ignored.
     ''' </summary>
     Private Function ReadHDRFIle(ByVal BilFile As String, ByVal DestRas As GK_RasterLayer) As Boolean
 
@@ -206,8 +179,8 @@ Partial Public Class imgBILSupport
                     ReDim Preserve Values(0 To bits.Length - 1)
                 End If
 
-                AllString = bits(ci).Substring(0, bits(ci).Length - 1)
-                SSepck = " "
+                AllString = bits(ci).Trim
+                SSepck = " " & vbTab
 
                 LineParts = ParseLine(AllString, SSepck)
 

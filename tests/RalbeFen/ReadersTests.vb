@@ -239,46 +239,32 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
-    Public Sub BilFileReadsHeaderAndSixteenBitCells()
-        Dim BilFile As String = TempFile("dem.bil")
-        Dim Cells As Short() = {1, 2, 3, 4, 5, 600}
-        Dim Bytes As New List(Of Byte)
-        For Each C In Cells
-            Bytes.AddRange(BitConverter.GetBytes(C))
-        Next
-        File.WriteAllBytes(BilFile, Bytes.ToArray())
-        ' ULXMAP/ULYMAP name the centre of the upper left cell; lines end in CRLF as the reader expects.
-        File.WriteAllText(Path.ChangeExtension(BilFile, ".hdr"), String.Join(vbCrLf, "BYTEORDER I", "LAYOUT BIL", "NROWS 2", "NCOLS 3", "NBANDS 1", "NBITS 16",
-                                                                           "ULXMAP 500005", "ULYMAP 4000015", "XDIM 10", "YDIM 10") & vbCrLf)
-        Dim Ras As GK_RasterLayer = (New imgBILSupport).LoadBilFIle(BilFile, "")
-        Assert.Equal(3, Ras.RasterWidth)
-        Assert.Equal(500000, Ras.UpperLeftX, 6)
-        Assert.Equal(4000020, Ras.UpperLeftY, 6)
-        Assert.Equal(4000000, Ras.LowerRightY, 6)
-        Assert.Equal(600.0F, Ras.RasterVals(2, 1))
-        Assert.Equal(2.0F, Ras.RasterVals(1, 0))
-        Assert.Equal(1.0, Ras.MinValue, 6)
-        Assert.Equal(600.0, Ras.MaxValue, 6)
+    Public Sub BilFileWithGdalHeaderReadsItsSixteenBitCells()
+        ' The .hdr lines end in LF and pad their keys with spaces, as GDAL writes them.
+        Dim BilFile As String = GdalGrid("dem.bil", {"1 2 3", "4 5 600"}, "-of EHdr -ot Int16")
+        Using Map As New MapDisplayControl
+            Map.LoadBILFile(BilFile, "")
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(BilFile)
+            Assert.Equal(3, Ras.RasterWidth)
+            Assert.Equal({500000.0, 4000020.0, 500030.0, 4000000.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+            Assert.Equal(600.0F, Ras.RasterVals(2, 1))
+            Assert.Equal(2.0F, Ras.RasterVals(1, 0))
+        End Using
     End Sub
 
     <Fact>
-    Public Sub EsriAsciiGridWithRowsInGdalStyleReadsWithNoDataCells()
-        ' The reader takes its header from the first 141 characters, so the grid is wide enough that the first row
-        ' begins after them; each row starts with a space, as gdal_translate writes them.
-        Dim AscFile As String = TempFile("grid.asc")
-        Dim Text As New StringBuilder("ncols 30" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
-        Text.Append(" -9999" & String.Concat(Enumerable.Repeat(" 12.5", 29)) & vbLf)
-        Text.Append(String.Concat(Enumerable.Repeat(" 7", 30)) & vbLf)
-        File.WriteAllText(AscFile, Text.ToString())
-
-        Dim Ras As GK_RasterLayer = (New imgBILSupport).Read_ESRI_ASCIIGridToRaster(AscFile)
-        Assert.Equal(30, Ras.RasterWidth)
-        Assert.Equal(4000020, Ras.UpperLeftY, 6)
-        Assert.Equal(NullCell, Ras.RasterVals(0, 0))
-        Assert.Equal(12.5F, Ras.RasterVals(1, 0))
-        Assert.Equal(7.0F, Ras.RasterVals(29, 1))
-        Assert.Equal(7.0, Ras.MinValue, 6)
-        Assert.Equal(12.5, Ras.MaxValue, 6)
+    Public Sub EsriAsciiGridWrittenByGdalReadsWithNoDataCells()
+        Dim AscFile As String = GdalGrid("grid.asc", {"-9999 12.5 12.5", "7 7 7"}, "-of AAIGrid")
+        Using Map As New MapDisplayControl
+            Assert.True(Map.LoadESRI_ASCIIGrid(AscFile))
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(AscFile)
+            Assert.Equal(3, Ras.RasterWidth)
+            Assert.Equal(4000020, Ras.UpperLeftY, 6)
+            Assert.Equal(NullCell, Ras.RasterVals(0, 0))
+            Assert.Equal(12.5F, Ras.RasterVals(1, 0))
+            Assert.Equal(7.0F, Ras.RasterVals(2, 1))
+            Assert.Equal(7.0, Ras.MinValue, 6)
+        End Using
     End Sub
 
     <Fact>
