@@ -901,6 +901,11 @@ Partial Public Class MapDisplayControl
 
         RaiseEvent LayerAdded(Rast.LayerName)
 
+        ' As the other loaders do, the first grid in an empty map fits the view to it.
+        If IsMapScaled = False Then
+            ScaleToExtents()
+        End If
+
         Return True
 
     End Function

@@ -268,24 +268,52 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
-    Public Sub Surfer6GridReadsCellsTopRowFirst()
-        Dim SrcFile As String = TempFile("surf.asc")
-        File.WriteAllText(SrcFile, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "1 2 3" & vbLf & "4 5 6" & vbLf)
-        Dim GrdFile As String = TempFile("surf.grd")
-        RunGdal("gdal_translate", "-q -of GSBG """ & SrcFile & """ """ & GrdFile & """")
-        ' Its palette beside it (count, then red, green, blue, reserved per entry), so no default palette is looked up.
-        Using BW As New BinaryWriter(File.Create(Path.ChangeExtension(GrdFile, ".COL_TAB")))
-            BW.Write(256)
-            For I As Integer = 0 To 255
-                BW.Write(New Byte() {CByte(I), CByte(I), CByte(I), 0})
+    Public Sub SurferGridsLoadIntoAnEmptyMapAtTheirNodesAndSaveWhereGdalFindsThem()
+        Dim Rows As String() = {"1 2 3", "4 5 -9999"}
+        Dim Grids As String() = {GdalGrid("six.grd", Rows, "-of GSBG"), GdalGrid("seven.grd", Rows, "-of GS7BG")}
+        Using Map As New MapDisplayControl
+            Map.PalettePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Color Tables")
+            Map.DefaultColorTable = "Rainbow.COL_TAB"
+            Assert.True(Map.LoadSurfurGrid(Grids(0)))
+            Assert.True(Map.IsMapScaled)
+            Assert.True(Map.LoadSurfurGrid(Grids(1)))
+            ' The files hold the first and last cell centres.
+            For Each GrdFile In Grids
+                Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(GrdFile)
+                Assert.Equal({500000.0, 4000020.0, 500030.0, 4000000.0, 10.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY, Ras.XResolution})
+                Assert.Equal({1.0F, 3.0F, 5.0F, NullCell}, {Ras.RasterVals(0, 0), Ras.RasterVals(2, 0), Ras.RasterVals(1, 1), Ras.RasterVals(2, 1)})
             Next
-        End Using
 
-        Dim Ras As GK_RasterLayer = (New SurferOperations.SurfurLib).LoadSurfurGrid(GrdFile)
-        Assert.Equal(3, Ras.RasterWidth)
-        Assert.Equal(2, Ras.RasterHeight)
-        Assert.Equal(1.0F, Ras.RasterVals(0, 0))
-        Assert.Equal(6.0F, Ras.RasterVals(2, 1))
+            Dim Saved As String = TempFile("saved.grd")
+            Map.SaveSurfaceAsSurferGrid(Grids(0), Saved)
+            OSGeo.GDAL.Gdal.AllRegister()
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Saved, OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({500000.0, 10.0, 4000020.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SurferGridOfPointsHasItsNodesAtTheCellCentres()
+        Dim DatFile As String = TempFile("points.dat")
+        File.WriteAllText(DatFile, "500005,4000015,1" & vbLf & "500025,4000005,9" & vbLf)
+        Dim GrdFile As String = TempFile("points.grd")
+
+        Assert.True((New SurferOperations.SurfurLib).CreateGridFromSurfer(DatFile, GrdFile, 500000, 4000020, 3, 2, 10, 10, Surfer.SrfGridAlgorithm.srfInverseDistance))
+
+        OSGeo.GDAL.Gdal.AllRegister()
+        Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(GrdFile, OSGeo.GDAL.Access.GA_ReadOnly)
+            Dim GT(5) As Double
+            DS.GetGeoTransform(GT)
+            Assert.Equal({500000.0, 10.0, 4000020.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
+            ' The corner nodes fall on the points.
+            Dim Cells(5) As Single
+            DS.GetRasterBand(1).ReadRaster(0, 0, 3, 2, Cells, 3, 2, 0, 0)
+            Assert.Equal(1.0F, Cells(0))
+            Assert.Equal(9.0F, Cells(5))
+        End Using
     End Sub
 
     ' A LAS 1.2 file of point format 0 with scale 0.01 and offset (500000, 4000000, 0), bounds 500000..500020 and

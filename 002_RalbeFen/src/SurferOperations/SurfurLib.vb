@@ -161,7 +161,7 @@ Namespace SurferOperations
                 Dim InputGridName As String = OutFileName
 
                 Try
-                    SurferApp.GridData(NewGridName, 0, 0, 0, , , , , Width, Height, ULX, ULX + Width * xRes, ULY - Height * yRes, ULY, Algorith, , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , InputGridName, Surfer.SrfGridFormat.srfGridFmtBinary, , , , , , )
+                    SurferApp.GridData(NewGridName, 0, 0, 0, , , , , Width, Height, ULX + xRes / 2, ULX + (Width - 0.5) * xRes, ULY - (Height - 0.5) * yRes, ULY - yRes / 2, Algorith, , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , InputGridName, Surfer.SrfGridFormat.srfGridFmtBinary, , , , , , )
                     CreateGridFromSurfer = True
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
@@ -244,11 +244,14 @@ Namespace SurferOperations
                 Dim xSpan As Double = .LowerRightX - .UpperLeftX
                 Dim ySpan As Double = .UpperLeftY - .LowerRightY
 
-                .XResolution = xSpan / tRas.RasterWidth
-                .YResolution = ySpan / tRas.RasterHeight
+                ' The header holds the first and last nodes (cell centres).
+                .XResolution = xSpan / (tRas.RasterWidth - 1)
+                .YResolution = ySpan / (tRas.RasterHeight - 1)
 
-                .UpperLeftX += .XResolution / 2 ' Fit Value to center of cell
-                .UpperLeftY -= .YResolution / 2
+                .UpperLeftX -= .XResolution / 2 ' From the centre out to the edge of the cell
+                .UpperLeftY += .YResolution / 2
+                xSpan += .XResolution
+                ySpan += .YResolution
 
                 .LowerRightX = .UpperLeftX + xSpan
                 .LowerRightY = .UpperLeftY - ySpan
@@ -434,8 +437,9 @@ Namespace SurferOperations
                         .RasterSource = Structures.LayerSource.Surfer7Grid
                         tGridSec.ReadGridSection(SR)
 
-                        .UpperLeftX = tGridSec.xLowerLeft
-                        .LowerRightY = tGridSec.yLowerLeft
+                        ' The lower left node is the centre of its cell.
+                        .UpperLeftX = tGridSec.xLowerLeft - tGridSec.xSize / 2
+                        .LowerRightY = tGridSec.yLowerLeft - tGridSec.ySize / 2
                         .XResolution = tGridSec.xSize
                         .YResolution = tGridSec.ySize
 
@@ -532,13 +536,14 @@ Namespace SurferOperations
             Dim ImageVal As Single
 
             ShowProgress("Loading Surfer Grid")
+            tTag.ReadTagCurrPos(SR) ' The DATA tag before the values
             For cellrow As Integer = tRas.RasterHeight - 1 To 0 Step -1
                 For cellcol As Integer = 0 To tRas.RasterWidth - 1
                     Dim tPtr As System.IntPtr = FS.Position
                     ImageVal = SR.ReadDouble
                     ImgVals(cellcol, cellrow) = ImageVal
 
-                    If ImageVal = tVal Then
+                    If ImageVal = tGridSec.BlankValue Then
                         FillValue = 255
                         Dim ct1dex As Integer = cellrow * tBMData.Stride + cellcol
                         tpixelVals(ct1dex) = FillValue
@@ -612,10 +617,10 @@ Namespace SurferOperations
                 SW.Write(tHeadID)
                 SW.Write(Convert.ToInt16(.RasterWidth))
                 SW.Write(Convert.ToInt16(.RasterHeight))
-                SW.Write(.UpperLeftX)
-                SW.Write(.LowerRightX)
-                SW.Write(.LowerRightY)
-                SW.Write(.UpperLeftY)
+                SW.Write(.UpperLeftX + .XResolution / 2) ' The first and last nodes (cell centres)
+                SW.Write(.LowerRightX - .XResolution / 2)
+                SW.Write(.LowerRightY + .YResolution / 2)
+                SW.Write(.UpperLeftY - .YResolution / 2)
 
                 SW.Write(.MinValue)
                 SW.Write(.MaxValue)
@@ -692,10 +697,10 @@ Namespace SurferOperations
                 SW.Write(tHeadID)
                 SW.Write(Convert.ToInt16(.RasterWidth))
                 SW.Write(Convert.ToInt16(.RasterHeight))
-                SW.Write(.UpperLeftX)
-                SW.Write(.LowerRightX)
-                SW.Write(.LowerRightY)
-                SW.Write(.UpperLeftY)
+                SW.Write(.UpperLeftX + .XResolution / 2) ' The first and last nodes (cell centres)
+                SW.Write(.LowerRightX - .XResolution / 2)
+                SW.Write(.LowerRightY + .YResolution / 2)
+                SW.Write(.UpperLeftY - .YResolution / 2)
 
                 SW.Write(.MinValue)
                 SW.Write(.MaxValue)
@@ -751,10 +756,10 @@ Namespace SurferOperations
                 SW.Write(tHeadID)
                 SW.Write(Convert.ToInt16(.RasterWidth))
                 SW.Write(Convert.ToInt16(.RasterHeight))
-                SW.Write(.UpperLeftX)
-                SW.Write(.LowerRightX)
-                SW.Write(.LowerRightY)
-                SW.Write(.UpperLeftY)
+                SW.Write(.UpperLeftX + .XResolution / 2) ' The first and last nodes (cell centres)
+                SW.Write(.LowerRightX - .XResolution / 2)
+                SW.Write(.LowerRightY + .YResolution / 2)
+                SW.Write(.UpperLeftY - .YResolution / 2)
 
                 SW.Write(.MinValue)
                 SW.Write(.MaxValue)
