@@ -172,6 +172,32 @@ Public Class RasterJobsTests
     End Sub
 
     <Fact>
+    Public Sub GriddingPointsWithSurfer_PutsNodesOfTheResolutionAtTheCellCentres()
+        Using Map As New MapDisplayControl
+            Dim Points As New GK_DrawingLayer(TempFile("wells.shp"))
+            For Each P As Double() In {New Double() {500005, 4000015, 1}, New Double() {500105, 4000115, 9}}
+                Dim Pt As New GK_PointZ With {.ObjType = Structures.DrawObjectType.PointZ, .Vertices = {New Structures.PointZ With {.X = P(0), .Y = P(1), .Z = P(2)}}}
+                Pt.CalcDrawingObjectExtents()
+                Points.Add(Pt)
+            Next
+            Map.AddDrawingLayer(Points)
+            Dim GridName As String = TempFile("wells.grd")
+
+            Map.CreateGridWithSurfer(Points.LayerName, GridName, 10, 0, 1, "m", Surfer.SrfGridAlgorithm.srfInverseDistance)
+
+            ' The grid reaches 50 m past the points on every side; GDAL reads its nodes at the same places.
+            Dim Grid As GK_RasterLayer = Map.GetAccessToRaster(GridName)
+            Assert.Equal({499955.0, 4000165.0, 10.0}, {Grid.UpperLeftX, Grid.UpperLeftY, Grid.XResolution})
+            OSGeo.GDAL.Gdal.AllRegister()
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(GridName, OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({499955.0, 10.0, 4000165.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ThresholdDialog_DeletesTheCellsAboveTheValue()
         Using Map As New MapDisplayControl
             Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")

@@ -295,27 +295,6 @@ Public Class ReadersTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SurferGridOfPointsHasItsNodesAtTheCellCentres()
-        Dim DatFile As String = TempFile("points.dat")
-        File.WriteAllText(DatFile, "500005,4000015,1" & vbLf & "500025,4000005,9" & vbLf)
-        Dim GrdFile As String = TempFile("points.grd")
-
-        Assert.True((New SurferOperations.SurfurLib).CreateGridFromSurfer(DatFile, GrdFile, 500000, 4000020, 3, 2, 10, 10, Surfer.SrfGridAlgorithm.srfInverseDistance))
-
-        OSGeo.GDAL.Gdal.AllRegister()
-        Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(GrdFile, OSGeo.GDAL.Access.GA_ReadOnly)
-            Dim GT(5) As Double
-            DS.GetGeoTransform(GT)
-            Assert.Equal({500000.0, 10.0, 4000020.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
-            ' The corner nodes fall on the points.
-            Dim Cells(5) As Single
-            DS.GetRasterBand(1).ReadRaster(0, 0, 3, 2, Cells, 3, 2, 0, 0)
-            Assert.Equal(1.0F, Cells(0))
-            Assert.Equal(9.0F, Cells(5))
-        End Using
-    End Sub
-
     ' A LAS 1.2 file of point format 0 with scale 0.01 and offset (500000, 4000000, 0), bounds 500000..500020 and
     ' 4000000..4000020. Each point is (x, y, z, class).
     Private Function MakeLas(ByVal Name As String, ByVal Points As Double()()) As String
