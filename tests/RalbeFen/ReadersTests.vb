@@ -56,6 +56,22 @@ Public Class ReadersTests
         Return TifFile
     End Function
 
+    ' A grid of 10 m cells from (500000, 4000000), its rows (top first, -9999 for no data) written as ESRI ASCII and
+    ' turned by gdal_translate with the options given into the file named.
+    Private Function GdalGrid(ByVal Name As String, ByVal Rows As String(), ByVal Options As String) As String
+        Dim SrcFile As String = TempFile(Name & ".src.asc")
+        File.WriteAllText(SrcFile, "ncols " & Rows(0).Split(" "c).Length & vbLf & "nrows " & Rows.Length & vbLf & "xllcorner 500000" & vbLf &
+                          "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & String.Join(vbLf, Rows) & vbLf)
+        RunGdal("gdal_translate", "-q " & Options & " """ & SrcFile & """ """ & TempFile(Name) & """")
+        Return TempFile(Name)
+    End Function
+
+    ' The value a map reports at a world point of one of its raster layers (as its status bar shows it).
+    Private Shared Function ValueAt(ByVal Map As MapDisplayControl, ByVal Layer As String, ByVal X As Double, ByVal Y As Double) As Single
+        Dim Name As String = Nothing, Units As String = Nothing, Bands As Single() = Nothing
+        Return Map.GetAccessToRaster(Layer).GetRasterValue(X, Y, Name, Units, Imaging.PixelFormat.Undefined, Bands)
+    End Function
+
     Private Shared Function Square(ByVal X As Double, ByVal Y As Double, ByVal Size As Double) As GK_Polygon
         Dim Poly As New GK_Polygon
         Poly.Vertices = New Structures.PointZ() {
@@ -172,95 +188,111 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
-    Public Sub GdalRasterDataSetOpensGreyGeoTiff()
-        Dim TifFile As String = MakeGeoTiff("gdalgrey", 4, 2, New Byte()() {New Byte() {10, 20, 30, 40, 50, 60, 70, 80}})
+    Public Sub GeoTiffsLoadedThroughGdalWithoutWorldFileReadBackTheirCells()
+        Dim ByteTif As String = GdalGrid("byte.tif", {"23 100 200", "0 7 254"}, "-ot Byte -a_nodata none -a_srs EPSG:32614")
+        Dim UIntTif As String = GdalGrid("uint.tif", {"2500 1000 3540", "1500 2000 3000"}, "-ot UInt16 -a_nodata none -a_srs EPSG:32614")
+        Dim FloatTif As String = GdalGrid("float.tif", {"3.5 1 3.54", "1.5 2.5 -9999"}, "-ot Float32 -a_srs EPSG:32614")
         OSGeo.GDAL.Gdal.AllRegister()
-        Dim Reader As New GDALRasterDataSet
-        Reader.OutRas = New GK_RasterLayer
-        Assert.True(Reader.OpenDataset(TifFile))
-        Assert.Equal(4, Reader.OutRas.RasterWidth)
-        Assert.Equal(500000, Reader.OutRas.UpperLeftX, 6)
-        Assert.Equal(10, Reader.OutRas.XResolution, 6)
-        Assert.NotNull(Reader.OutRas.emBitmap)
+        Using Map As New MapDisplayControl
+            For Each TifFile In {ByteTif, UIntTif, FloatTif}
+                Map.LoadGeoTIFWithGDAL(TifFile)
+            Next
+            Assert.Equal(500000, Map.GetAccessToRaster(ByteTif).UpperLeftX, 6)
+            Assert.Equal(23.0F, ValueAt(Map, ByteTif, 500005, 4000015))
+            Assert.Equal(254.0F, ValueAt(Map, ByteTif, 500025, 4000005))
+            ' 16-bit and float cells read back to one of 254 steps of their range.
+            Assert.Equal(2500.0F, ValueAt(Map, UIntTif, 500005, 4000015), 1)
+            Assert.Equal(3.5F, ValueAt(Map, FloatTif, 500005, 4000015), 3)
+            Assert.Equal(1.0F, ValueAt(Map, FloatTif, 500015, 4000015), 3)
+            Assert.Equal(NullCell, ValueAt(Map, FloatTif, 500025, 4000005))
+        End Using
     End Sub
 
     <Fact>
-    Public Sub GdalRasterDataSetOpensRgbGeoTiffWithTheBandsOfItsWorldFile()
+    Public Sub RgbGeoTiffLoadedThroughGdalTakesTheBandsChosenInItsDialog()
         Dim TifFile As String = MakeGeoTiff("gdalrgb", 4, 2, New Byte()() {New Byte() {200, 201, 202, 203, 204, 205, 206, 207},
                                                                          New Byte() {100, 101, 102, 103, 104, 105, 106, 107},
                                                                          New Byte() {10, 11, 12, 13, 14, 15, 16, 17}})
-        ' Without a world file the reader asks for the bands in a dialog; this one shows blue, green, red.
-        Call (New WorldFileSubs).CreateWorldFile24(Path.ChangeExtension(TifFile, ".tfw"), 4000020, 500000, 10, 10, New Integer() {3, 2, 1}, New String() {"BLUE", "GREEN", "RED"})
+        ' Without a world file the map asks for the bands in its dialog: blue, green, red here.
+        Dim Label As String = Nothing
+        Dim Answer As EventHandler = Sub(s, e)
+                                         Dim D As DialogBandSel = Application.OpenForms.OfType(Of DialogBandSel).FirstOrDefault(Function(F) F.Visible)
+                                         If D Is Nothing OrElse Label IsNot Nothing Then Return
+                                         Label = D.Controls.Find("lblBandCount", True)(0).Text
+                                         D.Controls.Find("cmbRed", True)(0).Text = "3"
+                                         D.Controls.Find("cmbBlue", True)(0).Text = "1"
+                                         CType(D.Controls.Find("btnApply", True)(0), Button).PerformClick()
+                                     End Sub
+        AddHandler Application.Idle, Answer
         OSGeo.GDAL.Gdal.AllRegister()
-        Dim Reader As New GDALRasterDataSet
-        Reader.OutRas = New GK_RasterLayer
-        Assert.True(Reader.OpenDataset(TifFile))
-        Assert.Equal(Structures.LayerSource.MB_TIFFile, Reader.OutRas.RasterSource)
-        Assert.Equal(Color.FromArgb(16, 106, 206).ToArgb(), Reader.OutRas.emBitmap.GetPixel(2, 1).ToArgb())
+        Try
+            Using Map As New MapDisplayControl
+                Map.LoadGeoTIFWithGDAL(TifFile)
+                Assert.Equal("Number of Bands=3", Label)
+                Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(TifFile)
+                Assert.Equal(Structures.LayerSource.MB_TIFFile, Ras.RasterSource)
+                Assert.Equal(Color.FromArgb(16, 106, 206).ToArgb(), Ras.emBitmap.GetPixel(2, 1).ToArgb())
+            End Using
+        Finally
+            RemoveHandler Application.Idle, Answer
+        End Try
     End Sub
 
     <Fact>
-    Public Sub BilFileReadsHeaderAndSixteenBitCells()
-        Dim BilFile As String = TempFile("dem.bil")
-        Dim Cells As Short() = {1, 2, 3, 4, 5, 600}
-        Dim Bytes As New List(Of Byte)
-        For Each C In Cells
-            Bytes.AddRange(BitConverter.GetBytes(C))
-        Next
-        File.WriteAllBytes(BilFile, Bytes.ToArray())
-        ' ULXMAP/ULYMAP name the centre of the upper left cell; lines end in CRLF as the reader expects.
-        File.WriteAllText(Path.ChangeExtension(BilFile, ".hdr"), String.Join(vbCrLf, "BYTEORDER I", "LAYOUT BIL", "NROWS 2", "NCOLS 3", "NBANDS 1", "NBITS 16",
-                                                                           "ULXMAP 500005", "ULYMAP 4000015", "XDIM 10", "YDIM 10") & vbCrLf)
-        Dim Ras As GK_RasterLayer = (New imgBILSupport).LoadBilFIle(BilFile, "")
-        Assert.Equal(3, Ras.RasterWidth)
-        Assert.Equal(500000, Ras.UpperLeftX, 6)
-        Assert.Equal(4000020, Ras.UpperLeftY, 6)
-        Assert.Equal(4000000, Ras.LowerRightY, 6)
-        Assert.Equal(600.0F, Ras.RasterVals(2, 1))
-        Assert.Equal(2.0F, Ras.RasterVals(1, 0))
-        Assert.Equal(1.0, Ras.MinValue, 6)
-        Assert.Equal(600.0, Ras.MaxValue, 6)
-    End Sub
-
-    <Fact>
-    Public Sub EsriAsciiGridWithRowsInGdalStyleReadsWithNoDataCells()
-        ' The reader takes its header from the first 141 characters, so the grid is wide enough that the first row
-        ' begins after them; each row starts with a space, as gdal_translate writes them.
-        Dim AscFile As String = TempFile("grid.asc")
-        Dim Text As New StringBuilder("ncols 30" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
-        Text.Append(" -9999" & String.Concat(Enumerable.Repeat(" 12.5", 29)) & vbLf)
-        Text.Append(String.Concat(Enumerable.Repeat(" 7", 30)) & vbLf)
-        File.WriteAllText(AscFile, Text.ToString())
-
-        Dim Ras As GK_RasterLayer = (New imgBILSupport).Read_ESRI_ASCIIGridToRaster(AscFile)
-        Assert.Equal(30, Ras.RasterWidth)
-        Assert.Equal(4000020, Ras.UpperLeftY, 6)
-        Assert.Equal(NullCell, Ras.RasterVals(0, 0))
-        Assert.Equal(12.5F, Ras.RasterVals(1, 0))
-        Assert.Equal(7.0F, Ras.RasterVals(29, 1))
-        Assert.Equal(7.0, Ras.MinValue, 6)
-        Assert.Equal(12.5, Ras.MaxValue, 6)
-    End Sub
-
-    <Fact>
-    Public Sub Surfer6GridReadsCellsTopRowFirst()
-        Dim SrcFile As String = TempFile("surf.asc")
-        File.WriteAllText(SrcFile, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "1 2 3" & vbLf & "4 5 6" & vbLf)
-        Dim GrdFile As String = TempFile("surf.grd")
-        RunGdal("gdal_translate", "-q -of GSBG """ & SrcFile & """ """ & GrdFile & """")
-        ' Its palette beside it (count, then red, green, blue, reserved per entry), so no default palette is looked up.
-        Using BW As New BinaryWriter(File.Create(Path.ChangeExtension(GrdFile, ".COL_TAB")))
-            BW.Write(256)
-            For I As Integer = 0 To 255
-                BW.Write(New Byte() {CByte(I), CByte(I), CByte(I), 0})
-            Next
+    Public Sub BilFileWithGdalHeaderReadsItsSixteenBitCells()
+        ' The .hdr lines end in LF and pad their keys with spaces, as GDAL writes them.
+        Dim BilFile As String = GdalGrid("dem.bil", {"1 2 3", "4 5 600"}, "-of EHdr -ot Int16")
+        Using Map As New MapDisplayControl
+            Map.LoadBILFile(BilFile, "")
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(BilFile)
+            Assert.Equal(3, Ras.RasterWidth)
+            Assert.Equal({500000.0, 4000020.0, 500030.0, 4000000.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+            Assert.Equal(600.0F, Ras.RasterVals(2, 1))
+            Assert.Equal(2.0F, Ras.RasterVals(1, 0))
         End Using
+    End Sub
 
-        Dim Ras As GK_RasterLayer = (New SurferOperations.SurfurLib).LoadSurfurGrid(GrdFile)
-        Assert.Equal(3, Ras.RasterWidth)
-        Assert.Equal(2, Ras.RasterHeight)
-        Assert.Equal(1.0F, Ras.RasterVals(0, 0))
-        Assert.Equal(6.0F, Ras.RasterVals(2, 1))
+    <Fact>
+    Public Sub EsriAsciiGridWrittenByGdalReadsWithNoDataCells()
+        Dim AscFile As String = GdalGrid("grid.asc", {"-9999 12.5 12.5", "7 7 7"}, "-of AAIGrid")
+        Using Map As New MapDisplayControl
+            Assert.True(Map.LoadESRI_ASCIIGrid(AscFile))
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(AscFile)
+            Assert.Equal(3, Ras.RasterWidth)
+            Assert.Equal(4000020, Ras.UpperLeftY, 6)
+            Assert.Equal(NullCell, Ras.RasterVals(0, 0))
+            Assert.Equal(12.5F, Ras.RasterVals(1, 0))
+            Assert.Equal(7.0F, Ras.RasterVals(2, 1))
+            Assert.Equal(7.0, Ras.MinValue, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SurferGridsLoadIntoAnEmptyMapAtTheirNodesAndSaveWhereGdalFindsThem()
+        Dim Rows As String() = {"1 2 3", "4 5 -9999"}
+        Dim Grids As String() = {GdalGrid("six.grd", Rows, "-of GSBG"), GdalGrid("seven.grd", Rows, "-of GS7BG")}
+        Using Map As New MapDisplayControl
+            Map.PalettePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Color Tables")
+            Map.DefaultColorTable = "Rainbow.COL_TAB"
+            Assert.True(Map.LoadSurfurGrid(Grids(0)))
+            Assert.True(Map.IsMapScaled)
+            Assert.True(Map.LoadSurfurGrid(Grids(1)))
+            ' The files hold the first and last cell centres.
+            For Each GrdFile In Grids
+                Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(GrdFile)
+                Assert.Equal({500000.0, 4000020.0, 500030.0, 4000000.0, 10.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY, Ras.XResolution})
+                Assert.Equal({1.0F, 3.0F, 5.0F, NullCell}, {Ras.RasterVals(0, 0), Ras.RasterVals(2, 0), Ras.RasterVals(1, 1), Ras.RasterVals(2, 1)})
+            Next
+
+            Dim Saved As String = TempFile("saved.grd")
+            Map.SaveSurfaceAsSurferGrid(Grids(0), Saved)
+            OSGeo.GDAL.Gdal.AllRegister()
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Saved, OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({500000.0, 10.0, 4000020.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
+            End Using
+        End Using
     End Sub
 
     ' A LAS 1.2 file of point format 0 with scale 0.01 and offset (500000, 4000000, 0), bounds 500000..500020 and
