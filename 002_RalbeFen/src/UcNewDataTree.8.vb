@@ -169,9 +169,9 @@ Partial Public Class UcNewDataTree
                 .Path = value
                 .IncludeSubdirectories = True
                 .Filter = ""
-                ' Including LastAccess means reading a file can also raise Changed, and each
-                ' Changed event rebuilds the tree.
-                .NotifyFilter = NotifyFilters.DirectoryName Or NotifyFilters.FileName Or NotifyFilters.LastAccess Or NotifyFilters.LastWrite
+                ' Each Changed event rebuilds the tree, and the rebuild and a load read the files
+                ' and write beside them, so only names are watched, not access or write times.
+                .NotifyFilter = NotifyFilters.DirectoryName Or NotifyFilters.FileName
                 .EnableRaisingEvents = True
             End With
 

@@ -168,4 +168,30 @@ Public Class HostTests
         Assert.Equal("Radius:" & Format(Radius, "##,###,##0.0") & " " & UOM.LinearMeasureUnit.Meter.ToString, StatusText("ToolStripStatusLabel5"))
     End Sub
 
+    <Fact>
+    Public Sub TheNewDataTreeListsTheFolderOnceAndLoadsTheTickedFiles()
+        ' The new tree in the old one's place; it names a file by its start folder and the node's path.
+        Host.Controls.Remove(Tree)
+        Tree.DestMapControl = Nothing
+        Dim NewTree As New UcNewDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
+        Host.Controls.Add(NewTree)
+        NewTree.TreeStartPath = DataFolder & "/"
+        NewTree.UpdateTree()
+        Dim View As TreeView = Part(Of TreeView)(NewTree, "TreeView1")
+        Dim Listed As TreeNode() = View.Nodes.Cast(Of TreeNode).ToArray
+
+        View.Nodes(1).Checked = True
+        View.Nodes(0).Checked = True
+        ' The folder watcher's events (the files read, the layer's settings written) come in.
+        Dim Until As Date = Now.AddSeconds(2)
+        While Now < Until
+            Application.DoEvents()
+        End While
+
+        Assert.Equal(Listed, View.Nodes.Cast(Of TreeNode).ToArray)
+        Assert.Equal({"elevation.tif", "fields.shp"}, Listed.Select(Function(N) N.Text).ToArray)
+        Assert.Equal({DataFolder & "/fields.shp"}, Map.GetDrawingLayerList())
+        Assert.NotNull(Map.GetAccessToRaster(DataFolder & "/elevation.tif"))
+    End Sub
+
 End Class
