@@ -758,7 +758,7 @@ Partial Public Class MapDisplayControl
         Dim DisplayDBTbl As frmDBEdit
         DisplayDBTbl = New frmDBEdit                          'Begin routines to display the component table
         MyParent = Me.FindForm()
-        MyParent.AddOwnedForm(frmDBDisp)
+        MyParent.AddOwnedForm(DisplayDBTbl)
 
 
         If Not DrawingCollection.Item(LoadedLayer) Is Nothing Then

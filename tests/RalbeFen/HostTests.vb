@@ -143,6 +143,20 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheLayerToolBarShowsTheActiveLayersTable()
+        Map.LoadSHP(ShpFile)
+        Map.ActiveLayer = ShpFile
+
+        Part(Of ToolStrip)(LayerBar, "tsDrawing").Items("tsbShowTable").PerformClick()
+
+        Dim Table As frmDBEdit = Host.OwnedForms.OfType(Of frmDBEdit).Single
+        Assert.True(Table.Visible)
+        Dim Rows As DataGridViewRowCollection = Part(Of DataGridView)(Table, "DataGridView1").Rows
+        Assert.Equal({"North", "South"}, Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells("Name").Value)).ToArray)
+        Table.Close()
+    End Sub
+
+    <Fact>
     Public Sub TheStatusBarShowsTheCursorCoordinatesAndTheCircleRadius()
         Map.LoadSHP(ShpFile)
         Map.ScaleToExtents()
