@@ -459,7 +459,7 @@ Partial Public Class MapDisplayControl
 
   ''' <summary>
   ''' This covers the shapefile set: .shp, .shx, .dbf and their companion files. The blocking
-  ''' existence check looks only at the first three.
+  ''' existence checks (all three at the source, none at the destination) look only at the first three.
   ''' </summary>
   Public Function MoveSHPFileSet(ByVal OldFileName As String, ByVal NewFileName As String) As Boolean
     Dim Folder As String
@@ -500,6 +500,7 @@ Partial Public Class MapDisplayControl
     bOldFilesExist = bOldFilesExist And finfOld.Exists
     finfOld = New IO.FileInfo(OldShpd)
     bOldFilesExist = bOldFilesExist And finfOld.Exists
+    If Not bOldFilesExist Then Return False
 
     finfNew = New IO.FileInfo(NewShpb)
     bNewFilesExist = finfNew.Exists
@@ -608,6 +609,7 @@ Partial Public Class MapDisplayControl
     OldFilesExist = OldFilesExist And finfOld.Exists
     finfOld = New IO.FileInfo(OldShpd)
     OldFilesExist = OldFilesExist And finfOld.Exists
+    If Not OldFilesExist Then Return False
 
 
     finfNew = New IO.FileInfo(NewShpb)
@@ -673,7 +675,7 @@ Partial Public Class MapDisplayControl
 
   End Function
   ''' <summary>
-  ''' The destination is checked first. Files are then copied one by one, and a file already present
+  ''' The source and the destination are checked first. Files are then copied one by one, and a file already present
   ''' at the destination is left unchanged.
   ''' </summary>
   Public Function CopySHPFileSet(ByVal SourceFileName As String, ByVal DestFileName As String) As Boolean
@@ -717,6 +719,7 @@ Partial Public Class MapDisplayControl
     OldFilesExist = OldFilesExist And finfOld.Exists
     finfOld = New IO.FileInfo(fOldShpd)
     OldFilesExist = OldFilesExist And finfOld.Exists
+    If Not OldFilesExist Then Return False
 
     finfNew = New IO.FileInfo(fNewShpb)
     NewFilesExist = finfNew.Exists

@@ -157,6 +157,17 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheShapefileSetIsNotCopiedRenamedOrMovedFromAMissingSource()
+        Dim Missing As String = Path.Combine(DataFolder, "gone.shp"), Dest As String = Path.Combine(TempFolder, "dest.shp")
+
+        Assert.False(Map.CopySHPFileSet(Missing, Dest))
+        Assert.False(Map.RenameSHPFileSet(Missing, Dest))
+        Assert.False(Map.MoveSHPFileSet(Missing, Dest))
+        Assert.True(Map.CopySHPFileSet(Path.Combine(DataFolder, "fields.shp"), Dest))
+        Assert.True(File.Exists(Path.ChangeExtension(Dest, ".dbf")))
+    End Sub
+
+    <Fact>
     Public Sub TheStatusBarShowsTheCursorCoordinatesAndTheCircleRadius()
         Map.LoadSHP(ShpFile)
         Map.ScaleToExtents()
