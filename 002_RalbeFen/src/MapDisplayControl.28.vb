@@ -640,6 +640,7 @@ Partial Public Class MapDisplayControl
         If MapPicture.Width > 1 And MapPicture.Height > 1 Then
             If mIsMapScaled Then
                 'resize the opening scale
+                MapPicture.Image = Nothing
                 InitDisplay(MapPicture.Width, MapPicture.Height)
                 ScaleMapDisplay(DrawParam.grScaleLeft, DrawParam.grScaleTop, MapPicture.Width / DrawParam.MetersPerGraphicsPixX, MapPicture.Height / DrawParam.MetersPerGraphicsPixY)
                 DrawMap()

@@ -168,6 +168,33 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub AResizedScaledMapShowsTheLicenceMessageAndRedrawsOnZoomExtents()
+        Map.LoadSHP(ShpFile)
+        Map.ScaleToExtents()
+        Map.DrawMap()
+        Dim Picture As PictureBox = Part(Of PictureBox)(Map, "MapPicture")
+        ' The licence message is closed from the message loop, which repaints the map meanwhile.
+        Dim Messages As New List(Of String)
+        Dim Closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Visible AndAlso m.GetType.Name = "MessageBoxForm").ToArray
+                                             Messages.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Closer
+        Tree.Width = 100
+        Application.DoEvents()
+        RemoveHandler Application.Idle, Closer
+
+        Assert.Equal({"Incorrect Control Licence"}, Messages)
+        ' The map paints again (a disposed image would throw here), and Zoom Extents redraws it at its new size.
+        Picture.DrawToBitmap(New Bitmap(Picture.Width, Picture.Height), Picture.ClientRectangle)
+        Part(Of ToolStrip)(Host.Controls.OfType(Of ucMapToolBar).Single, "ToolStrip1").Items("ToolStripZoomExtents").PerformClick()
+        Assert.True(Map.IsMapScaled)
+        Assert.Equal(Picture.Size, Picture.Image.Size)
+    End Sub
+
+    <Fact>
     Public Sub TheStatusBarShowsTheCursorCoordinatesAndTheCircleRadius()
         Map.LoadSHP(ShpFile)
         Map.ScaleToExtents()
