@@ -29,9 +29,8 @@ Imports System.Xml.Serialization
     Public Sub SaveToFile(ByVal FileName As String)
         Dim SaveFile As New Xml.Serialization.XmlSerializer(GetType(FieldInfo))
         Dim TempStreamWriter As New IO.StreamWriter(FileName)
-        ' This writes CommonFunctions.FieldInfoDoc, not the instance this is called on.
-        ' StreamWriter replaces any existing file.
-        SaveFile.Serialize(TempStreamWriter, CommonFunctions.FieldInfoDoc)
+        ' This writes the instance this is called on. StreamWriter replaces any existing file.
+        SaveFile.Serialize(TempStreamWriter, Me)
         TempStreamWriter.Close()
     End Sub
 

@@ -195,6 +195,24 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub ChoosingAFieldWritesItsFieldInfoWithTheBoundary()
+        Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
+        Directory.CreateDirectory(FieldFolder)
+        RunGdal("ogr2ogr", "-q """ & Path.Combine(FieldFolder, "Boundary.shp") & """ """ & Path.Combine(DataFolder, "fields.shp") & """")
+        Dim Chooser As New ucClientFarmField With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\"}
+        Host.Controls.Add(Chooser)
+
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+
+        Assert.Equal("Field1", Chooser.FieldInfoDoc.FieldName)
+        Dim Saved As RalbeFen.FieldInfo = New RalbeFen.FieldInfo().ReadFromFile(Path.Combine(FieldFolder, "FieldInfo.xml"))
+        Assert.Equal({"Client1", "Farm1", "Field1"}, {Saved.GrowerName, Saved.FarmName, Saved.FieldName})
+        Assert.Equal(Chooser.FieldInfoDoc.FieldGUID, Saved.FieldGUID)
+        Assert.Equal(2, Saved.BoundaryPolygons.Count)
+    End Sub
+
+    <Fact>
     Public Sub TheStatusBarShowsTheCursorCoordinatesAndTheCircleRadius()
         Map.LoadSHP(ShpFile)
         Map.ScaleToExtents()
