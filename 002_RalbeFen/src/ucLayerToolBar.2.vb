@@ -230,13 +230,16 @@ Partial Public Class ucLayerToolBar
                             ' ShowExtractButtons.
                             tbbExtractSingle.Visible = False
                             tbbExtractRedNDVI.Visible = False
+                            tsbAutoZone.Visible = False
                         Else
                             If mShowExtractButtons = True Then
                                 tbbExtractSingle.Visible = True
                                 tbbExtractRedNDVI.Visible = True
+                                tsbAutoZone.Visible = True
                             Else
                                 tbbExtractSingle.Visible = False
                                 tbbExtractRedNDVI.Visible = False
+                                tsbAutoZone.Visible = False
                             End If
                         End If
 
@@ -360,6 +363,7 @@ Partial Public Class ucLayerToolBar
                         ' Set toolbar visibility
                         tbbExtractSingle.Visible = False
                         tbbExtractRedNDVI.Visible = False
+                        tsbAutoZone.Visible = False
                         tsSurface.Visible = False
                         tsDrawing.Visible = False
                         tsRGBImage.Visible = True

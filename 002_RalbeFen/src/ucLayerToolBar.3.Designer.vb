@@ -20,6 +20,7 @@ Partial Class ucLayerToolBar
     Friend WithEvents cboTransparencyImg As System.Windows.Forms.ToolStripComboBox
     Friend WithEvents tbbExtractSingle As System.Windows.Forms.ToolStripDropDownButton
     Friend WithEvents tbbExtractRedNDVI As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents tsbAutoZone As System.Windows.Forms.ToolStripButton
     Friend WithEvents RedNDVIToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GreenNDVIToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents VisibleVIToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

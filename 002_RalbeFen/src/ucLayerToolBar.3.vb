@@ -372,7 +372,7 @@ Partial Public Class ucLayerToolBar
     End Sub
 
     'Extract a grid from image colors to bring out vegetative characteristics.
-    Private Sub tsbAutoZone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsbAutoZone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbAutoZone.Click
         Dim ext As New Extents
         Dim SamplePrefix As String
         Dim sLayerName As String = Path.GetFileNameWithoutExtension(mActiveLayer)

@@ -68,6 +68,7 @@ Partial Class ucLayerToolBar
         Me.tsbBrighten = New System.Windows.Forms.ToolStripButton()
         Me.tbbExtractSingle = New System.Windows.Forms.ToolStripDropDownButton()
         Me.tbbExtractRedNDVI = New System.Windows.Forms.ToolStripDropDownButton()
+        Me.tsbAutoZone = New System.Windows.Forms.ToolStripButton()
         Me.RedNDVIToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.GreenNDVIToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.VisibleVIToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -563,7 +564,7 @@ Partial Class ucLayerToolBar
         'tsRGBImage
         '
         Me.tsRGBImage.ImageScalingSize = New System.Drawing.Size(28, 28)
-        Me.tsRGBImage.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbRGBProperties, Me.tsbArrangeLayers, Me.tsbImageEqualize, Me.tsbResetColorBalance, Me.tsbDarken, Me.tsbBrighten, Me.tbbExtractSingle, Me.tbbExtractRedNDVI, Me.ToolStripButtonExtractSID, Me.cmbInterpImg, Me.cboTransparencyImg})
+        Me.tsRGBImage.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbRGBProperties, Me.tsbArrangeLayers, Me.tsbImageEqualize, Me.tsbResetColorBalance, Me.tsbDarken, Me.tsbBrighten, Me.tbbExtractSingle, Me.tbbExtractRedNDVI, Me.tsbAutoZone, Me.ToolStripButtonExtractSID, Me.cmbInterpImg, Me.cboTransparencyImg})
         Me.tsRGBImage.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.HorizontalStackWithOverflow
         Me.tsRGBImage.Location = New System.Drawing.Point(238, 0)
         Me.tsRGBImage.Name = "tsRGBImage"
@@ -644,6 +645,15 @@ Partial Class ucLayerToolBar
         Me.tbbExtractRedNDVI.Name = "tbbExtractRedNDVI"
         Me.tbbExtractRedNDVI.Size = New System.Drawing.Size(50, 37)
         Me.tbbExtractRedNDVI.ToolTipText = "Extract Veg Index Surface"
+        '
+        'tsbAutoZone
+        '
+        Me.tsbAutoZone.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.tsbAutoZone.Image = My.Resources.Resources.EVI
+        Me.tsbAutoZone.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.tsbAutoZone.Name = "tsbAutoZone"
+        Me.tsbAutoZone.Size = New System.Drawing.Size(32, 37)
+        Me.tsbAutoZone.ToolTipText = "Extract Auto Zone Surface"
         '
         'RedNDVIToolStripMenuItem
         '

@@ -213,6 +213,20 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnRgbImageAndStartsTheExtraction()
+        ' A three-band image of the grid, ticked in the tree.
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
+        Tree.LoadTreeView(DataFolder)
+        Part(Of TreeView)(Tree, "TreeView1").Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "photo.tif").Checked = True
+
+        Dim AutoZone As ToolStripItem = Part(Of ToolStrip)(LayerBar, "tsRGBImage").Items("tsbAutoZone")
+        Assert.True(AutoZone.Available)
+        ' The extraction itself is the map's (ExtractAutoZoneFromRGBBitmap); the button starts it.
+        Record.Exception(Sub() AutoZone.PerformClick())
+        Assert.Equal(Structures.ImageExtractionType.AUTOZONE, Map.ImageExtractionType)
+    End Sub
+
+    <Fact>
     Public Sub TheStatusBarShowsTheCursorCoordinatesAndTheCircleRadius()
         Map.LoadSHP(ShpFile)
         Map.ScaleToExtents()
