@@ -1,9 +1,10 @@
 Imports System.IO
 
 ''' <summary>
-''' The host's part of RalbeFen: a MapDisplayControl with a data tree, the layer and map toolbars and
-''' the status bar bound to it, GDAL configured once and the map's host settings made. The licence
-''' key is not set, so zooming and panning stay behind the map's licence check.
+''' The host's part of RalbeFen: a MapDisplayControl with a data tree, the web basemap picker, the
+''' layer and map toolbars and the status bar bound to it, GDAL configured once and the map's host
+''' settings made. The licence key is not set, so zooming and panning stay behind the map's licence
+''' check.
 ''' Start: MapHost.exe [data folder] [UTM zone]
 ''' </summary>
 Public Class MapHostForm
@@ -38,7 +39,15 @@ Public Class MapHostForm
         ' The tree lists the data folder; ticking a file loads it on the map.
         ucDataTree1.TreeStartPath = DataFolder
         ucDataTree1.LoadTreeView(DataFolder)
-        Me.Text = "MapHost - " & DataFolder
+        ' The basemap picker, bound to the map and the tree before its path is set: setting it gives
+        ' the tree its web-map link, which a ticked .wms file loads through. Its WMS entry offers
+        ' the .wms files of the data folder.
+        ucWebMaps1.DestMapControl = MapDisplayControl1
+        ucWebMaps1.BoundDataTree = ucDataTree1
+        ucWebMaps1.ImageryPath = DataFolder
+        ' The web basemap names its snapshot file after the map's parent's text: the folder's name
+        ' stands there, not its path.
+        Me.Text = "MapHost - " & Path.GetFileName(DataFolder)
     End Sub
 
 End Class

@@ -6,7 +6,7 @@ Imports RalbeFen
 
 ''' <summary>
 ''' RalbeFen's controls joined as a host joins them (examples/MapHost): a MapDisplayControl with a
-''' ucDataTree, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured and the
+''' ucDataTree, ucWebMaps, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured and the
 ''' host settings made, with no licence key. The data folder holds a polygon shapefile and a grey
 ''' GeoTIFF in UTM zone 14 made with GDAL's tools.
 ''' </summary>
@@ -42,13 +42,14 @@ Public Class HostTests
         File.WriteAllText(Asc, Grid.ToString)
         RunGdal("gdal_translate", "-q -of GTiff -ot Byte -a_srs EPSG:32614 """ & Asc & """ """ & Path.Combine(DataFolder, "elevation.tif") & """")
 
-        Host = New Form With {.ClientSize = New Size(900, 600), .ShowInTaskbar = False}
+        Host = New Form With {.ClientSize = New Size(900, 600), .ShowInTaskbar = False, .Text = "HostTests"}
         Map = New MapDisplayControl With {.Dock = DockStyle.Fill}
         Tree = New ucDataTree With {.Dock = DockStyle.Left}
         LayerBar = New ucLayerToolBar With {.Dock = DockStyle.Top}
         Dim MapBar As New ucMapToolBar With {.Dock = DockStyle.Top}
         StatusBar = New ucStatusBar With {.Dock = DockStyle.Bottom}
-        Host.Controls.AddRange({Map, Tree, LayerBar, MapBar, StatusBar})
+        Dim WebMaps As New ucWebMaps With {.Dock = DockStyle.Top}
+        Host.Controls.AddRange({Map, Tree, WebMaps, LayerBar, MapBar, StatusBar})
 
         Dim AppFolder As String = AppDomain.CurrentDomain.BaseDirectory
         GK_GDAL.GdalHelper.Configure(AppFolder)
@@ -61,6 +62,9 @@ Public Class HostTests
         StatusBar.BoundMap = Map
         Tree.TreeStartPath = DataFolder
         Tree.LoadTreeView(DataFolder)
+        WebMaps.DestMapControl = Map
+        WebMaps.BoundDataTree = Tree
+        WebMaps.ImageryPath = DataFolder
         Host.Show()
         Application.DoEvents()
     End Sub
@@ -125,6 +129,49 @@ Public Class HostTests
         Assert.Equal(ShpFile, Map.ActiveLayer)
         Assert.True(Map.IsMapScaled)
         Assert.Empty(Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+    End Sub
+
+    <Fact>
+    Public Sub TickingAWmsFileInTheTreeLoadsItsLayerThroughTheWebMaps()
+        ' A WMS server of one's own on 127.0.0.1: layer "fields" in EPSG:32614, every map blank.
+        Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Probe.Start()
+        Dim Url As String = "http://127.0.0.1:" & CType(Probe.LocalEndpoint, Net.IPEndPoint).Port & "/wms/"
+        Probe.Stop()
+        Using Server As New Net.HttpListener
+            Server.Prefixes.Add(Url)
+            Server.Start()
+            Dim Answer As AsyncCallback = Nothing
+            Answer = Sub(Result)
+                         Try
+                             Dim C As Net.HttpListenerContext = Server.EndGetContext(Result)
+                             Server.BeginGetContext(Answer, Nothing)
+                             Dim Body As Byte() = Text.Encoding.UTF8.GetBytes("<WMT_MS_Capabilities><Capability><Layer><Name>fields</Name><BoundingBox SRS=""EPSG:32614"" minx=""499000"" miny=""3999000"" maxx=""501000"" maxy=""4001000"" /></Layer></Capability></WMT_MS_Capabilities>")
+                             If C.Request.QueryString("REQUEST") = "GetMap" Then
+                                 Using B As New Bitmap(256, 256), M As New MemoryStream
+                                     B.Save(M, Imaging.ImageFormat.Png)
+                                     Body = M.ToArray
+                                 End Using
+                             End If
+                             C.Response.OutputStream.Write(Body, 0, Body.Length)
+                             C.Response.Close()
+                         Catch ex As Exception
+                         End Try
+                     End Sub
+            Server.BeginGetContext(Answer, Nothing)
+            File.WriteAllText(Path.Combine(DataFolder, "fields.wms"), "<WMSServers><Server Url=""" & Url & """ Layer=""fields"" CRS=""EPSG:32614"" /></WMSServers>")
+            Tree.LoadTreeView(DataFolder)
+            Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
+            View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "fields.shp").Checked = True
+
+            View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "fields.wms").Checked = True
+
+            Dim Until As Date = Now.AddSeconds(30)
+            While Not Map.GetTagRasterList.Contains("BasemapLayer") AndAlso Now < Until
+                Application.DoEvents()
+            End While
+        End Using
+        Assert.Equal(DataFolder & "\fields.wms", Map.GetAccessToRasterByTag("BasemapLayer").LayerName)
     End Sub
 
     <Fact>
