@@ -101,6 +101,15 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheExampleHostFitsTheReadmesScreen()
+        Using Example As New MapHost.MapHostForm(DataFolder, 14)
+            Example.Show()
+            Assert.InRange(Example.Width, 1, 1280)
+            Assert.InRange(Example.Height, 1, 1024)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheMapLoadsAShapefileAndAGeoTiffWithTheirExtents()
         Map.LoadSHP(ShpFile)
         Map.LoadGeoTIFWithGDAL(TifFile)
