@@ -20,7 +20,9 @@ Imports System.Xml.Serialization
     Public Property ExtNAIPNWY As Double
     Public Property ExtNAIPResX As Double
     Public Property ExtNAIPResY As Double
-    Public Property ExtractedNAIP As Drawing.Bitmap = Nothing
+    ' A Bitmap has no XML form (it has no parameterless constructor), so the image stays in memory
+    ' and the file keeps its corner and cell size above.
+    <XmlIgnore()> Public Property ExtractedNAIP As Drawing.Bitmap = Nothing
     Public Property FieldExtents As Extents = Nothing
     Public Property BoundaryPolygons As List(Of GK_Polygon) = Nothing
     Public Property BoundaryPolyPolygons As List(Of GK_PolyPolygon) = Nothing

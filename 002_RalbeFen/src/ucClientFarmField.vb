@@ -435,14 +435,14 @@ Public Class ucClientFarmField
         RaiseEvent FieldChanged()
 
         ' FieldInfo.xml is read or created only when a map is bound, because the UTM zone and the
-        ' boundary search use it. An existing file is read as it is and never rewritten, while a
-        ' new one gets a fresh GUID. With "Z All Fields" selected, _FieldPath is the farm folder,
-        ' so the file is read or written there.
+        ' boundary search use it. An existing file is read as it is (only the field-option buttons
+        ' below rewrite it), while a new one gets a fresh GUID. With "Z All Fields" selected,
+        ' _FieldPath is the farm folder, so the file is read or written there.
         If BoundMap IsNot Nothing Then
             FieldInfoDoc = New FieldInfo
             Dim fiFieldInfo As New FileInfo(_FieldPath & "FieldInfo.xml")
             If fiFieldInfo.Exists Then
-                FieldInfoDoc.ReadFromFile(fiFieldInfo.FullName)
+                FieldInfoDoc = FieldInfoDoc.ReadFromFile(fiFieldInfo.FullName)
             Else
                 With FieldInfoDoc
                     .FieldGUID = System.Guid.NewGuid
@@ -533,22 +533,65 @@ Public Class ucClientFarmField
 
     End Sub
 
+    ''' <summary>
+    ''' The polygons and polypolygons selected on the bound map become the field's boundary in its
+    ''' FieldInfo.xml; other selected objects are left out. With nothing selected the boundary is
+    ''' kept.
+    ''' </summary>
     Private Sub tsbSetActiveBoundary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbSetActiveBoundary.Click
-
+        Dim Selected() As GK_DrawingObject = _BoundMap.GetSelectedObjects()
+        If Selected Is Nothing Then Exit Sub
+        Dim Polygonlist As New List(Of GK_Polygon)
+        Dim PolyPolyList As New List(Of GK_PolyPolygon)
+        For Each DrawObj As GK_DrawingObject In Selected
+            If TypeOf DrawObj Is GK_Polygon Then
+                Polygonlist.Add(CType(DrawObj, GK_Polygon))
+            ElseIf TypeOf DrawObj Is GK_PolyPolygon Then
+                PolyPolyList.Add(CType(DrawObj, GK_PolyPolygon))
+            End If
+        Next
+        FieldInfoDoc.BoundaryPolygons = Polygonlist
+        FieldInfoDoc.BoundaryPolyPolygons = PolyPolyList
+        FieldInfoDoc.SaveToFile(_FieldPath & "FieldInfo.xml")
     End Sub
 
+    ''' <summary>
+    ''' The bound map's active image becomes the field's background image: its bitmap, its
+    ''' north-west corner and its cell size. FieldInfo.xml keeps the corner and the cell size.
+    ''' </summary>
     Private Sub tsbSetBackgroundImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbSetBackgroundImage.Click
-
+        Dim Image As GK_RasterLayer = _BoundMap.GetAccessToRaster(_BoundMap.ActiveLayer)
+        If Image Is Nothing Then Exit Sub
+        With FieldInfoDoc
+            .ExtractedNAIP = Image.emBitmap
+            .ExtNAIPNWX = Image.UpperLeftX
+            .ExtNAIPNWY = Image.UpperLeftY
+            .ExtNAIPResX = Image.XResolution
+            .ExtNAIPResY = Image.YResolution
+            .SaveToFile(_FieldPath & "FieldInfo.xml")
+        End With
     End Sub
 
+    ''' <summary>
+    ''' Loads the layout that Save View as Default left in the field folder (DefaultView.GKT_MAP)
+    ''' through the map's own layout loader: its layers and, past the licence check, its view.
+    ''' </summary>
     Private Sub tsbLoadDefaultView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbLoadDefaultView.Click
-
+        _BoundMap.LoadMapLayout(_FieldPath & "DefaultView")
     End Sub
 
+    ''' <summary>
+    ''' The map's loaded layers become the field's DefaultLayerList in FieldInfo.xml, and the map
+    ''' saves its own layout (layers, their visibility, the view) beside it as DefaultView.GKT_MAP.
+    ''' </summary>
     Private Sub tsbSaveDefaultView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbSaveDefaultView.Click
-
+        FieldInfoDoc.DefaultLayerList = _BoundMap.GetDrawingLayerList.Concat(_BoundMap.GetDataRasterList).Concat(_BoundMap.GetDisplayRasterList).ToList
+        FieldInfoDoc.SaveToFile(_FieldPath & "FieldInfo.xml")
+        _BoundMap.SaveMapLayout(_FieldPath & "DefaultView")
     End Sub
 
+    ' Upload Changes and Download Changes (hidden in the designer): nothing in the code names a
+    ' place to upload to or download from, so these two do nothing.
     Private Sub tsbCommitChanges_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbCommitChanges.Click
 
     End Sub

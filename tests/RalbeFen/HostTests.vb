@@ -95,6 +95,23 @@ Public Class HostTests
         Return Part(Of StatusStrip)(StatusBar, "StatusStrip1").Items(Name).Text
     End Function
 
+    ' Runs Act and closes each message box it shows, as a user would (Mono keeps the text in
+    ' msgbox_text); returns their texts.
+    Private Shared Function Answered(ByVal Act As Action) As List(Of String)
+        Dim Messages As New List(Of String)
+        Dim Closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Visible AndAlso m.GetType.Name = "MessageBoxForm").ToArray
+                                             Messages.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Closer
+        Act()
+        Application.DoEvents()
+        RemoveHandler Application.Idle, Closer
+        Return Messages
+    End Function
+
     Private Sub Mouse(ByVal Handler As String, ByVal X As Integer, ByVal Y As Integer)
         Dim Picture As Control = Part(Of Control)(Map, "MapPicture")
         GetType(Control).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Picture, {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
@@ -230,19 +247,7 @@ Public Class HostTests
         Map.DrawMap()
         Dim Picture As PictureBox = Part(Of PictureBox)(Map, "MapPicture")
         ' The licence message is closed from the message loop, which repaints the map meanwhile.
-        Dim Messages As New List(Of String)
-        Dim Closer As EventHandler = Sub(s, e)
-                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Visible AndAlso m.GetType.Name = "MessageBoxForm").ToArray
-                                             Messages.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                             f.Close()
-                                         Next
-                                     End Sub
-        AddHandler Application.Idle, Closer
-        Tree.Width = 100
-        Application.DoEvents()
-        RemoveHandler Application.Idle, Closer
-
-        Assert.Equal({"Incorrect Control Licence"}, Messages)
+        Assert.Equal({"Incorrect Control Licence"}, Answered(Sub() Tree.Width = 100))
         ' The map paints again (a disposed image would throw here), and Zoom Extents redraws it at its new size.
         Picture.DrawToBitmap(New Bitmap(Picture.Width, Picture.Height), Picture.ClientRectangle)
         Part(Of ToolStrip)(Host.Controls.OfType(Of ucMapToolBar).Single, "ToolStrip1").Items("ToolStripZoomExtents").PerformClick()
@@ -280,6 +285,44 @@ Public Class HostTests
         ' The extraction itself is the map's (ExtractAutoZoneFromRGBBitmap); the button starts it.
         Record.Exception(Sub() AutoZone.PerformClick())
         Assert.Equal(Structures.ImageExtractionType.AUTOZONE, Map.ImageExtractionType)
+    End Sub
+
+    <Fact>
+    Public Sub TheFieldOptionButtonsKeepTheBoundaryBackgroundAndDefaultViewOfTheField()
+        Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
+        Directory.CreateDirectory(FieldFolder)
+        Dim Chooser As New ucClientFarmField With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\", .FieldOptionsToolBarVisible = True}
+        Host.Controls.Add(Chooser)
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+        Dim Buttons As ToolStripItemCollection = Part(Of ToolStrip)(Chooser, "ToolStripFieldOptions").Items
+        Map.LoadSHP(ShpFile)
+        Map.LoadGeoTIFWithGDAL(TifFile)
+        Map.ScaleToExtents()
+
+        Map.SelectedObjectsAddAllFromLayer(ShpFile)
+        Buttons("tsbSetActiveBoundary").PerformClick()
+        Map.ActiveLayer = TifFile
+        Buttons("tsbSetBackgroundImage").PerformClick()
+        Buttons("tsbSaveDefaultView").PerformClick()
+
+        ' Choosing the field again reads what the buttons wrote.
+        Dim Again As New ucClientFarmField With {.BoundMap = Map, .BaseFolder = Chooser.BaseFolder}
+        Host.Controls.Add(Again)
+        Again.LoadClientCombo()
+        Part(Of ComboBox)(Again, "cmbClient").SelectedIndex = 0
+        Dim Saved As RalbeFen.FieldInfo = Again.FieldInfoDoc
+        Assert.Equal("Field1", Saved.FieldName)
+        Assert.Equal(2, Saved.BoundaryPolygons.Count)
+        Assert.Equal({500000.0, 4000400.0, 10.0, 10.0}, {Saved.ExtNAIPNWX, Saved.ExtNAIPNWY, Saved.ExtNAIPResX, Saved.ExtNAIPResY})
+        Assert.Equal({ShpFile, TifFile}, Saved.DefaultLayerList)
+
+        ' The default view loads the layers again (its view stays behind the licence check).
+        Map.RemoveLayer(ShpFile)
+        Map.RemoveLayer(TifFile)
+        Assert.Equal({"Incorrect Control Licence"}, Answered(Sub() Buttons("tsbLoadDefaultView").PerformClick()))
+        Assert.Equal({ShpFile}, Map.GetDrawingLayerList())
+        Assert.NotNull(Map.GetAccessToRaster(TifFile))
     End Sub
 
     <Fact>
