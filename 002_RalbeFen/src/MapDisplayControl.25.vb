@@ -459,7 +459,8 @@ Partial Public Class MapDisplayControl
 
   ''' <summary>
   ''' This covers the shapefile set: .shp, .shx, .dbf and their companion files. The blocking
-  ''' existence checks (all three at the source, none at the destination) look only at the first three.
+  ''' existence checks (all three at the source, none at the destination) look only at the first
+  ''' three.
   ''' </summary>
   Public Function MoveSHPFileSet(ByVal OldFileName As String, ByVal NewFileName As String) As Boolean
     Dim Folder As String
@@ -675,8 +676,8 @@ Partial Public Class MapDisplayControl
 
   End Function
   ''' <summary>
-  ''' The source and the destination are checked first. Files are then copied one by one, and a file already present
-  ''' at the destination is left unchanged.
+  ''' The source and the destination are checked first. Files are then copied one by one, and a
+  ''' file already present at the destination is left unchanged.
   ''' </summary>
   Public Function CopySHPFileSet(ByVal SourceFileName As String, ByVal DestFileName As String) As Boolean
     Dim sFolder, OldShpFolder, NewShpFolder As String
