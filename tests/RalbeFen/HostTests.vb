@@ -6,9 +6,10 @@ Imports RalbeFen
 
 ''' <summary>
 ''' RalbeFen's controls joined as a host joins them (examples/MapHost): a MapDisplayControl with a
-''' ucDataTree, ucWebMaps, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured and the
-''' host settings made, with no licence key. The data folder holds a polygon shapefile and a grey
-''' GeoTIFF in UTM zone 14 made with GDAL's tools.
+''' ucDataTree, ucWebMaps, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured
+''' and the host settings made, with no licence key; some tests add the new data tree or the field
+''' chooser. The data folder holds a polygon shapefile and a grey GeoTIFF in UTM zone 14 made with
+''' GDAL's tools.
 ''' </summary>
 <Collection("RalbeFen map")>
 Public Class HostTests
