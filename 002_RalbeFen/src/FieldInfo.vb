@@ -20,7 +20,9 @@ Imports System.Xml.Serialization
     Public Property ExtNAIPNWY As Double
     Public Property ExtNAIPResX As Double
     Public Property ExtNAIPResY As Double
-    Public Property ExtractedNAIP As Drawing.Bitmap = Nothing
+    ' A Bitmap has no XML form (it has no parameterless constructor), so the image stays in memory
+    ' and the file keeps its corner and cell size above.
+    <XmlIgnore()> Public Property ExtractedNAIP As Drawing.Bitmap = Nothing
     Public Property FieldExtents As Extents = Nothing
     Public Property BoundaryPolygons As List(Of GK_Polygon) = Nothing
     Public Property BoundaryPolyPolygons As List(Of GK_PolyPolygon) = Nothing
@@ -29,9 +31,8 @@ Imports System.Xml.Serialization
     Public Sub SaveToFile(ByVal FileName As String)
         Dim SaveFile As New Xml.Serialization.XmlSerializer(GetType(FieldInfo))
         Dim TempStreamWriter As New IO.StreamWriter(FileName)
-        ' This writes CommonFunctions.FieldInfoDoc, not the instance this is called on.
-        ' StreamWriter replaces any existing file.
-        SaveFile.Serialize(TempStreamWriter, CommonFunctions.FieldInfoDoc)
+        ' This writes the instance this is called on. StreamWriter replaces any existing file.
+        SaveFile.Serialize(TempStreamWriter, Me)
         TempStreamWriter.Close()
     End Sub
 

@@ -6,9 +6,10 @@ Imports RalbeFen
 
 ''' <summary>
 ''' RalbeFen's controls joined as a host joins them (examples/MapHost): a MapDisplayControl with a
-''' ucDataTree, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured and the
-''' host settings made, with no licence key. The data folder holds a polygon shapefile and a grey
-''' GeoTIFF in UTM zone 14 made with GDAL's tools.
+''' ucDataTree, ucWebMaps, ucLayerToolBar, ucMapToolBar and ucStatusBar bound to it, GDAL configured
+''' and the host settings made, with no licence key; some tests add the new data tree or the field
+''' chooser. The data folder holds a polygon shapefile and a grey GeoTIFF in UTM zone 14 made with
+''' GDAL's tools.
 ''' </summary>
 <Collection("RalbeFen map")>
 Public Class HostTests
@@ -42,13 +43,14 @@ Public Class HostTests
         File.WriteAllText(Asc, Grid.ToString)
         RunGdal("gdal_translate", "-q -of GTiff -ot Byte -a_srs EPSG:32614 """ & Asc & """ """ & Path.Combine(DataFolder, "elevation.tif") & """")
 
-        Host = New Form With {.ClientSize = New Size(900, 600), .ShowInTaskbar = False}
+        Host = New Form With {.ClientSize = New Size(900, 600), .ShowInTaskbar = False, .Text = "HostTests"}
         Map = New MapDisplayControl With {.Dock = DockStyle.Fill}
         Tree = New ucDataTree With {.Dock = DockStyle.Left}
         LayerBar = New ucLayerToolBar With {.Dock = DockStyle.Top}
         Dim MapBar As New ucMapToolBar With {.Dock = DockStyle.Top}
         StatusBar = New ucStatusBar With {.Dock = DockStyle.Bottom}
-        Host.Controls.AddRange({Map, Tree, LayerBar, MapBar, StatusBar})
+        Dim WebMaps As New ucWebMaps With {.Dock = DockStyle.Top}
+        Host.Controls.AddRange({Map, Tree, WebMaps, LayerBar, MapBar, StatusBar})
 
         Dim AppFolder As String = AppDomain.CurrentDomain.BaseDirectory
         GK_GDAL.GdalHelper.Configure(AppFolder)
@@ -61,6 +63,9 @@ Public Class HostTests
         StatusBar.BoundMap = Map
         Tree.TreeStartPath = DataFolder
         Tree.LoadTreeView(DataFolder)
+        WebMaps.DestMapControl = Map
+        WebMaps.BoundDataTree = Tree
+        WebMaps.ImageryPath = DataFolder
         Host.Show()
         Application.DoEvents()
     End Sub
@@ -91,9 +96,35 @@ Public Class HostTests
         Return Part(Of StatusStrip)(StatusBar, "StatusStrip1").Items(Name).Text
     End Function
 
+    ' Runs Act and closes each message box it shows, as a user would (Mono keeps the text in
+    ' msgbox_text); returns their texts.
+    Private Shared Function Answered(ByVal Act As Action) As List(Of String)
+        Dim Messages As New List(Of String)
+        Dim Closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Visible AndAlso m.GetType.Name = "MessageBoxForm").ToArray
+                                             Messages.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Closer
+        Act()
+        Application.DoEvents()
+        RemoveHandler Application.Idle, Closer
+        Return Messages
+    End Function
+
     Private Sub Mouse(ByVal Handler As String, ByVal X As Integer, ByVal Y As Integer)
         Dim Picture As Control = Part(Of Control)(Map, "MapPicture")
         GetType(Control).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Picture, {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub TheExampleHostFitsTheReadmesScreen()
+        Using Example As New MapHost.MapHostForm(DataFolder, 14)
+            Example.Show()
+            Assert.InRange(Example.Width, 1, 1280)
+            Assert.InRange(Example.Height, 1, 1024)
+        End Using
     End Sub
 
     <Fact>
@@ -128,6 +159,49 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TickingAWmsFileInTheTreeLoadsItsLayerThroughTheWebMaps()
+        ' A WMS server of one's own on 127.0.0.1: layer "fields" in EPSG:32614, every map blank.
+        Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Probe.Start()
+        Dim Url As String = "http://127.0.0.1:" & CType(Probe.LocalEndpoint, Net.IPEndPoint).Port & "/wms/"
+        Probe.Stop()
+        Using Server As New Net.HttpListener
+            Server.Prefixes.Add(Url)
+            Server.Start()
+            Dim Answer As AsyncCallback = Nothing
+            Answer = Sub(Result)
+                         Try
+                             Dim C As Net.HttpListenerContext = Server.EndGetContext(Result)
+                             Server.BeginGetContext(Answer, Nothing)
+                             Dim Body As Byte() = Text.Encoding.UTF8.GetBytes("<WMT_MS_Capabilities><Capability><Layer><Name>fields</Name><BoundingBox SRS=""EPSG:32614"" minx=""499000"" miny=""3999000"" maxx=""501000"" maxy=""4001000"" /></Layer></Capability></WMT_MS_Capabilities>")
+                             If C.Request.QueryString("REQUEST") = "GetMap" Then
+                                 Using B As New Bitmap(256, 256), M As New MemoryStream
+                                     B.Save(M, Imaging.ImageFormat.Png)
+                                     Body = M.ToArray
+                                 End Using
+                             End If
+                             C.Response.OutputStream.Write(Body, 0, Body.Length)
+                             C.Response.Close()
+                         Catch ex As Exception
+                         End Try
+                     End Sub
+            Server.BeginGetContext(Answer, Nothing)
+            File.WriteAllText(Path.Combine(DataFolder, "fields.wms"), "<WMSServers><Server Url=""" & Url & """ Layer=""fields"" CRS=""EPSG:32614"" /></WMSServers>")
+            Tree.LoadTreeView(DataFolder)
+            Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
+            View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "fields.shp").Checked = True
+
+            View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "fields.wms").Checked = True
+
+            Dim Until As Date = Now.AddSeconds(30)
+            While Not Map.GetTagRasterList.Contains("BasemapLayer") AndAlso Now < Until
+                Application.DoEvents()
+            End While
+        End Using
+        Assert.Equal(DataFolder & "\fields.wms", Map.GetAccessToRasterByTag("BasemapLayer").LayerName)
+    End Sub
+
+    <Fact>
     Public Sub TheLayerToolBarRemovesTheActiveLayer()
         Map.LoadSHP(ShpFile)
         Map.LoadGeoTIFWithGDAL(TifFile)
@@ -139,6 +213,116 @@ Public Class HostTests
 
         Assert.Equal(ShpFile, Removed)
         Assert.Empty(Map.GetDrawingLayerList())
+        Assert.NotNull(Map.GetAccessToRaster(TifFile))
+    End Sub
+
+    <Fact>
+    Public Sub TheLayerToolBarShowsTheActiveLayersTable()
+        Map.LoadSHP(ShpFile)
+        Map.ActiveLayer = ShpFile
+
+        Part(Of ToolStrip)(LayerBar, "tsDrawing").Items("tsbShowTable").PerformClick()
+
+        Dim Table As frmDBEdit = Host.OwnedForms.OfType(Of frmDBEdit).Single
+        Assert.True(Table.Visible)
+        Dim Rows As DataGridViewRowCollection = Part(Of DataGridView)(Table, "DataGridView1").Rows
+        Assert.Equal({"North", "South"}, Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells("Name").Value)).ToArray)
+        Table.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TheShapefileSetIsNotCopiedRenamedOrMovedFromAMissingSource()
+        Dim Missing As String = Path.Combine(DataFolder, "gone.shp"), Dest As String = Path.Combine(TempFolder, "dest.shp")
+
+        Assert.False(Map.CopySHPFileSet(Missing, Dest))
+        Assert.False(Map.RenameSHPFileSet(Missing, Dest))
+        Assert.False(Map.MoveSHPFileSet(Missing, Dest))
+        Assert.True(Map.CopySHPFileSet(Path.Combine(DataFolder, "fields.shp"), Dest))
+        Assert.True(File.Exists(Path.ChangeExtension(Dest, ".dbf")))
+    End Sub
+
+    <Fact>
+    Public Sub AResizedScaledMapShowsTheLicenceMessageAndRedrawsOnZoomExtents()
+        Map.LoadSHP(ShpFile)
+        Map.ScaleToExtents()
+        Map.DrawMap()
+        Dim Picture As PictureBox = Part(Of PictureBox)(Map, "MapPicture")
+        ' The licence message is closed from the message loop, which repaints the map meanwhile.
+        Assert.Equal({"Incorrect Control Licence"}, Answered(Sub() Tree.Width = 100))
+        ' The map paints again (a disposed image would throw here), and Zoom Extents redraws it at its new size.
+        Picture.DrawToBitmap(New Bitmap(Picture.Width, Picture.Height), Picture.ClientRectangle)
+        Part(Of ToolStrip)(Host.Controls.OfType(Of ucMapToolBar).Single, "ToolStrip1").Items("ToolStripZoomExtents").PerformClick()
+        Assert.True(Map.IsMapScaled)
+        Assert.Equal(Picture.Size, Picture.Image.Size)
+    End Sub
+
+    <Fact>
+    Public Sub ChoosingAFieldWritesItsFieldInfoWithTheBoundary()
+        Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
+        Directory.CreateDirectory(FieldFolder)
+        RunGdal("ogr2ogr", "-q """ & Path.Combine(FieldFolder, "Boundary.shp") & """ """ & Path.Combine(DataFolder, "fields.shp") & """")
+        Dim Chooser As New ucClientFarmField With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\"}
+        Host.Controls.Add(Chooser)
+
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+
+        Assert.Equal("Field1", Chooser.FieldInfoDoc.FieldName)
+        Dim Saved As RalbeFen.FieldInfo = New RalbeFen.FieldInfo().ReadFromFile(Path.Combine(FieldFolder, "FieldInfo.xml"))
+        Assert.Equal({"Client1", "Farm1", "Field1"}, {Saved.GrowerName, Saved.FarmName, Saved.FieldName})
+        Assert.Equal(Chooser.FieldInfoDoc.FieldGUID, Saved.FieldGUID)
+        Assert.Equal(2, Saved.BoundaryPolygons.Count)
+    End Sub
+
+    <Fact>
+    Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnRgbImageAndStartsTheExtraction()
+        ' A three-band image of the grid, ticked in the tree.
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
+        Tree.LoadTreeView(DataFolder)
+        Part(Of TreeView)(Tree, "TreeView1").Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "photo.tif").Checked = True
+
+        Dim AutoZone As ToolStripItem = Part(Of ToolStrip)(LayerBar, "tsRGBImage").Items("tsbAutoZone")
+        Assert.True(AutoZone.Available)
+        ' The extraction itself is the map's (ExtractAutoZoneFromRGBBitmap); the button starts it.
+        Record.Exception(Sub() AutoZone.PerformClick())
+        Assert.Equal(Structures.ImageExtractionType.AUTOZONE, Map.ImageExtractionType)
+    End Sub
+
+    <Fact>
+    Public Sub TheFieldOptionButtonsKeepTheBoundaryBackgroundAndDefaultViewOfTheField()
+        Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
+        Directory.CreateDirectory(FieldFolder)
+        Dim Chooser As New ucClientFarmField With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\", .FieldOptionsToolBarVisible = True}
+        Host.Controls.Add(Chooser)
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+        Dim Buttons As ToolStripItemCollection = Part(Of ToolStrip)(Chooser, "ToolStripFieldOptions").Items
+        Map.LoadSHP(ShpFile)
+        Map.LoadGeoTIFWithGDAL(TifFile)
+        Map.ScaleToExtents()
+
+        Map.SelectedObjectsAddAllFromLayer(ShpFile)
+        Buttons("tsbSetActiveBoundary").PerformClick()
+        Map.ActiveLayer = TifFile
+        Buttons("tsbSetBackgroundImage").PerformClick()
+        Buttons("tsbSaveDefaultView").PerformClick()
+
+        ' Choosing the field again reads what the buttons wrote.
+        Dim Again As New ucClientFarmField With {.BoundMap = Map, .BaseFolder = Chooser.BaseFolder}
+        Host.Controls.Add(Again)
+        Again.LoadClientCombo()
+        Part(Of ComboBox)(Again, "cmbClient").SelectedIndex = 0
+        Dim Saved As RalbeFen.FieldInfo = Again.FieldInfoDoc
+        Assert.Equal("Field1", Saved.FieldName)
+        Assert.Equal(2, Saved.BoundaryPolygons.Count)
+        Assert.Equal({500000.0, 4000400.0, 10.0, 10.0}, {Saved.ExtNAIPNWX, Saved.ExtNAIPNWY, Saved.ExtNAIPResX, Saved.ExtNAIPResY})
+        Assert.Equal({ShpFile, TifFile}, Saved.DefaultLayerList)
+
+        ' The default view loads the layers again (its view stays behind the licence check).
+        Map.RemoveLayer(ShpFile)
+        Map.RemoveLayer(TifFile)
+        Assert.Equal({"Incorrect Control Licence"}, Answered(Sub() Buttons("tsbLoadDefaultView").PerformClick()))
+        Assert.Equal({ShpFile}, Map.GetDrawingLayerList())
         Assert.NotNull(Map.GetAccessToRaster(TifFile))
     End Sub
 
@@ -166,6 +350,32 @@ Public Class HostTests
 
         Dim Radius As Double = 60 / DP.MetersPerGraphicsPixX
         Assert.Equal("Radius:" & Format(Radius, "##,###,##0.0") & " " & UOM.LinearMeasureUnit.Meter.ToString, StatusText("ToolStripStatusLabel5"))
+    End Sub
+
+    <Fact>
+    Public Sub TheNewDataTreeListsTheFolderOnceAndLoadsTheTickedFiles()
+        ' The new tree in the old one's place; it names a file by its start folder and the node's path.
+        Host.Controls.Remove(Tree)
+        Tree.DestMapControl = Nothing
+        Dim NewTree As New UcNewDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
+        Host.Controls.Add(NewTree)
+        NewTree.TreeStartPath = DataFolder & "/"
+        NewTree.UpdateTree()
+        Dim View As TreeView = Part(Of TreeView)(NewTree, "TreeView1")
+        Dim Listed As TreeNode() = View.Nodes.Cast(Of TreeNode).ToArray
+
+        View.Nodes(1).Checked = True
+        View.Nodes(0).Checked = True
+        ' The folder watcher's events (the files read, the layer's settings written) come in.
+        Dim Until As Date = Now.AddSeconds(2)
+        While Now < Until
+            Application.DoEvents()
+        End While
+
+        Assert.Equal(Listed, View.Nodes.Cast(Of TreeNode).ToArray)
+        Assert.Equal({"elevation.tif", "fields.shp"}, Listed.Select(Function(N) N.Text).ToArray)
+        Assert.Equal({DataFolder & "/fields.shp"}, Map.GetDrawingLayerList())
+        Assert.NotNull(Map.GetAccessToRaster(DataFolder & "/elevation.tif"))
     End Sub
 
 End Class
