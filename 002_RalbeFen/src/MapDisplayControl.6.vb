@@ -288,7 +288,8 @@ Partial Public Class MapDisplayControl
             Lyr8Bit.Save(TempTif, EncoderInfo, Params)
             Lyr8Bit.Dispose()
         Else
-            LyrClone.emBitmap.Save(TempTif, EncoderInfo, Params)
+            ' libgdiplus writes no 8-bit TIFF: the 8-bit bitmap goes to GDAL as a BMP, which it reads by its content.
+            LyrClone.emBitmap.Save(TempTif, System.Drawing.Imaging.ImageFormat.Bmp)
         End If
 
         ' Only the UTM branch below raises LayerAdded. This branch never does.

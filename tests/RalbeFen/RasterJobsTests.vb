@@ -401,4 +401,24 @@ Public Class RasterJobsTests
             Next
         End Using
     End Sub
+    <Fact>
+    Public Sub SavingAnEightBitRasterAsGeoTiff_WritesItInTheMapZone()
+        GK_GDAL.GdalHelper.Configure(AppDomain.CurrentDomain.BaseDirectory)
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
+            Map.AddRasterLayer(Ras)
+            Dim Tif As String = TempFile("ramp.tif")
+
+            Map.SaveSurfaceAsGeoTiff(Ras.LayerName, 8, True, 32614, Tif)
+
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Tif, OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({500000.0, 10.0, 0.0, 4000060.0, 0.0, -10.0}, GT)
+                Assert.Contains("32614", DS.GetProjectionRef())
+                Assert.Equal(1, DS.RasterCount)
+                Assert.Equal(OSGeo.GDAL.DataType.GDT_Byte, DS.GetRasterBand(1).DataType)
+            End Using
+        End Using
+    End Sub
 End Class
