@@ -266,6 +266,8 @@ Public Class frmExpRastersAsSHP
             OutData.Rows.Add(DR)
         Next
 
+        ' A layer of this name from an earlier export goes first: the map finds layers by name.
+        BoundMap.RemoveLayer(OutLayer.LayerName)
         BoundMap.AddDrawingLayer(OutLayer)
         BoundMap.SaveLayerAsSHP(OutLayer.LayerName, OutLayer.LayerName, False, False)
         BoundMap.DrawMap()
@@ -294,6 +296,8 @@ Public Class frmExpRastersAsSHP
                 Dim pt As Structures.PointZ
                 pt.X = c.X
                 pt.Y = c.Y
+                ' The cells' WKT is in lat/lon (GK_Polygon.GetOpenGIS_WKT): back to the map's UTM.
+                CommonFunctions.ConvertGeotoUTM(pt, CommonFunctions.mUTMZone)
                 Verts.Add(pt)
             Next
         Next

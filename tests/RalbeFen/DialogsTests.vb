@@ -246,26 +246,62 @@ Public Class DialogsTests
         Assert.Equal(0.0, CDbl(Row1("elevCNT")))
     End Sub
 
+    ' Answers the export window as a user does: ticks the one surface as master, presses Save and types SHP in the
+    ' save dialog (Mono's file dialog, reached through its form's owner).
+    Private Sub AnswerExportWindow(ByVal SHP As String)
+        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        WhenShown(Of frmExpRastersAsSHP)(Sub(d)
+                                             Dim Row As DataRow = CType(Find(Of DataGrid)(d, "DataGrid1").DataSource, DataTable).Rows(0)
+                                             Row("Export") = True
+                                             Row("Master") = True
+                                             IdleHandler = Sub(s, e)
+                                                               Dim Dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "DialogForm")
+                                                               If Dlg Is Nothing Then Return
+                                                               RemoveHandler Application.Idle, IdleHandler
+                                                               IdleHandler = Nothing
+                                                               Dim Owner As Object = Dlg.GetType.GetField("owner", Flags).GetValue(Dlg)
+                                                               CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(Owner), ComboBox).Text = SHP
+                                                               CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(Owner), Button).PerformClick()
+                                                           End Sub
+                                             AddHandler Application.Idle, IdleHandler
+                                             Find(Of Button)(d, "Button1").PerformClick()
+                                         End Sub)
+    End Sub
+
     <Fact>
-    Public Sub RastersToSHP_GroupsCellsIntoRateZones_WithTheirMeanRate()
+    Public Sub RastersToSHP_GroupsCellsIntoRateZones_WithTheirMeanRate_ThenWithRateLimits()
         Dim Map As New MapDisplayControl
         ' Left column low rates, right column high: two zones, the low one first.
         Dim Ras As GK_RasterLayer = MakeSurface("nrate.asc", New Single(,) {{100, 110}, {200, 210}})
         Map.AddRasterLayer(Ras)
-        Dim Frm As New frmExpRastersAsSHP
-        Frm.BoundMapControl = Map
-        Frm.Show()
         Dim SHP As String = TempFile("nrate-Rx.shp")
+        AnswerExportWindow(SHP)
 
-        Dim Count As Integer = Frm.ExportRastersAsSHP(New String() {Ras.LayerName}, New String() {"NRATE"}, SHP, 10, 2)
-        Frm.Close()
+        Map.UI_SaveRastersAsSHP(2, 10)
 
-        Assert.Equal(2, Count)
         Dim Out As GK_DrawingLayer = Map.GetAccessToDrawing(SHP)
-        Dim Low As Double = Out.LayerDataTable.Rows(0)("NRATE"), High As Double = Out.LayerDataTable.Rows(1)("NRATE")
+        Assert.Equal(2, Out.Count)
+        Dim Low As Double = Out.LayerDataTable.Rows(0)("nrate"), High As Double = Out.LayerDataTable.Rows(1)("nrate")
         Assert.InRange(Low, 100, 160)
         Assert.InRange(High, 160, 210)
-        Assert.True(File.Exists(SHP))
+        ' The zones lie on the surface in the map (UTM) and, in the file, near 99 W, 36.1 N.
+        Assert.InRange(Out(0).UpperLeftX, 499980, 500020)
+        Assert.InRange(Out(1).LowerRightY, 3999990, 4000040)
+        Dim Header As Byte() = File.ReadAllBytes(SHP)
+        Assert.Equal(New Double() {-99.0, 36.1, -99.0, 36.1}, Enumerable.Range(0, 4).Select(Function(I) Math.Round(BitConverter.ToDouble(Header, 36 + 8 * I), 1)).ToArray())
+
+        ' Again with rates limited to 120 to 180, to the same file: its old copy goes, so no overwrite question.
+        File.Delete(SHP)
+        AnswerExportWindow(SHP)
+        Map.UI_SaveRastersAsSHPWithMinMax(2, 10, New Dictionary(Of String, Structures.MinMax) From {{"nrate", New Structures.MinMax With {.MinAppRate = 120, .MaxAppRate = 180}}})
+
+        Dim Check As New dBaseIV
+        Check.OpenDatabase(Path.ChangeExtension(SHP, ".dbf"))
+        Dim Table As DataTable = Check.GetDataTable(True)
+        Check.CloseDatabase()
+        ' The unlimited zones' high rate was above 200.
+        Assert.Equal(2, Table.Rows.Count)
+        Assert.All(Table.Rows.Cast(Of DataRow), Sub(R) Assert.InRange(CDbl(R("nrate")), 120, 180))
     End Sub
 
     <Fact>
