@@ -531,12 +531,12 @@ Partial Public Class MapDisplayControl
 
 
         For Y = 0 To Lines
-            YPos = UpperLeftY - (Y * YRes) + YRes
+            YPos = UpperLeftY - (Y * YRes)
             For X = 0 To Columns
                 ' Each pass samples five points for every band: the cell centre at half a
                 ' resolution step in, then the four corners. Samples equal to 1.70141E+38, the
                 ' no-data value, are left out of the count, sum, min and max.
-                XPos = UpperLeftX + (X * XRes) - YRes
+                XPos = UpperLeftX + (X * XRes)
                 For bandnum = 0 To bandCount
                     Dim value1 As Single = MapLyrs(bandnum).GetRasterValue(XPos + DistIn_X, YPos - DistInY, PixelSrc, PixelVal, bmPix, GridVals)
                     Dim minVal1 As Single = value1

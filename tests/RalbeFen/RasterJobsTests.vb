@@ -421,4 +421,27 @@ Public Class RasterJobsTests
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub SavingAsBIPFloatGrid_WritesEachCellAtTheOriginOfItsInfoFile()
+        Dim Vals(5, 5) As Single
+        For C As Integer = 0 To 5
+            For R As Integer = 0 To 5
+                Vals(C, R) = C + 10 * R
+            Next
+        Next
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = GridOf(TempFile("grid.grd"), Vals)
+            Map.AddRasterLayer(Ras)
+            Dim Flt As String = TempFile("grid.flt")
+
+            Map.SaveRastersAsBIPFloatGrid({Ras.LayerName}, {"grid"}, Flt, 10, 10, MapDisplayControl.CellMergeMethod.Minimum)
+
+            Dim Info As String() = File.ReadAllLines(Path.ChangeExtension(Flt, ".txt"))
+            Assert.Contains("UpperLeft Y=4000060", Info)
+            Assert.Contains("UpperLeft X=500000", Info)
+            ' 7 values a line; with Minimum, each cell takes its own value (its corners reach the cells east and south).
+            Dim Bytes As Byte() = File.ReadAllBytes(Flt)
+            Assert.Equal(New Single() {20, 21, 22, 23, 24, 25}, Enumerable.Range(0, 6).Select(Function(C) BitConverter.ToSingle(Bytes, (2 * 7 + C) * 4)).ToArray())
+        End Using
+    End Sub
 End Class
