@@ -157,9 +157,11 @@ Public Class DialogRasterAtts
 
         SELSAVIO = BoundMap.GetAccessToRaster(RasterFile)
 
-        ' The layer takes the position held in the fields, which is the last one loaded, nudged or
-        ' updated. Text typed since then reaches the side file through WriteWorld below, but not
-        ' the layer.
+        ' The layer takes the position and resolution typed in the text boxes.
+        North = Convert.ToDouble(txtNorthing.Text)
+        East = Convert.ToDouble(txtEasting.Text)
+        xRes = Convert.ToDouble(txtXRes.Text)
+        yRes = Convert.ToDouble(txtYRes.Text)
         SELSAVIO.UpperLeftX = East
         SELSAVIO.UpperLeftY = North
         SELSAVIO.XResolution = xRes

@@ -401,6 +401,7 @@ Public Class RasterJobsTests
             Next
         End Using
     End Sub
+
     <Fact>
     Public Sub SavingAnEightBitRasterAsGeoTiff_WritesItInTheMapZone()
         GK_GDAL.GdalHelper.Configure(AppDomain.CurrentDomain.BaseDirectory)
@@ -421,6 +422,7 @@ Public Class RasterJobsTests
             End Using
         End Using
     End Sub
+
     <Fact>
     Public Sub SavingAsBIPFloatGrid_WritesEachCellAtTheOriginOfItsInfoFile()
         Dim Vals(5, 5) As Single
@@ -442,6 +444,25 @@ Public Class RasterJobsTests
             ' 7 values a line; with Minimum, each cell takes its own value (its corners reach the cells east and south).
             Dim Bytes As Byte() = File.ReadAllBytes(Flt)
             Assert.Equal(New Single() {20, 21, 22, 23, 24, 25}, Enumerable.Range(0, 6).Select(Function(C) BitConverter.ToSingle(Bytes, (2 * 7 + C) * 4)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RasterAttributesApply_MovesTheLayerToTheTypedCorner()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
+            Map.AddRasterLayer(Ras)
+            ' The dialog works on a grid saved with its world file.
+            Map.SaveRasterLayerGeneric(Ras)
+            Map.SetRasterAttributes(Ras.LayerName)
+            Dim Dlg As Form = Application.OpenForms.OfType(Of DialogRasterAtts).Single
+            CType(Member(Dlg, "txtEasting"), TextBox).Text = "500100"
+            CType(Member(Dlg, "txtNorthing"), TextBox).Text = "4000200"
+
+            CType(Member(Dlg, "btnApply"), Button).PerformClick()
+
+            Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+            Assert.Equal(5.0F, CellAt(Map.GetAccessToRaster(Ras.LayerName), 500155, 4000145))
         End Using
     End Sub
 End Class
