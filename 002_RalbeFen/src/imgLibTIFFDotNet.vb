@@ -393,7 +393,8 @@ Public Class imgLibTiffDotNet
 
     ''' <summary>
     ''' Stretches single-sample 32-bit float data to 8-bit indexed grey. The value range comes from
-    ''' the histogram min and max in the sidecar file; without the sidecar, both bounds stay 0.
+    ''' the histogram min and max in the sidecar file, or its statistics where it holds no histogram; without the
+    ''' sidecar, both bounds stay 0.
     ''' </summary>
     Private Function Load32BitFloatPointAs8BitGrayscale(ByVal tif As Tiff) As Bitmap
         Dim width, height As Integer
@@ -414,8 +415,16 @@ Public Class imgLibTiffDotNet
 
 
             'Take the min/max range from the histogram statistics
-            RangeMin = Convert.ToSingle(AUXXMLDoc.PAMRasterBand.Histograms.HistItem.HistMin)
-            RangeMax = Convert.ToSingle(AUXXMLDoc.PAMRasterBand.Histograms.HistItem.HistMax)
+            If AUXXMLDoc.PAMRasterBand.Histograms IsNot Nothing Then
+                RangeMin = Convert.ToSingle(AUXXMLDoc.PAMRasterBand.Histograms.HistItem.HistMin)
+                RangeMax = Convert.ToSingle(AUXXMLDoc.PAMRasterBand.Histograms.HistItem.HistMax)
+            Else
+                ' Without a histogram the band's statistics give the range.
+                For Each Item As PAMDatasetPAMRasterBandMDI In AUXXMLDoc.PAMRasterBand.Metadata
+                    If Item.key = "STATISTICS_MINIMUM" Then RangeMin = Convert.ToSingle(Item.Value, Globalization.CultureInfo.InvariantCulture)
+                    If Item.key = "STATISTICS_MAXIMUM" Then RangeMax = Convert.ToSingle(Item.Value, Globalization.CultureInfo.InvariantCulture)
+                Next
+            End If
         End If
 
         Dim DivideValue As Single
@@ -513,38 +522,34 @@ Public Class imgLibTiffDotNet
             Next
 
         Else
+            ' One lock for the whole bitmap: libgdiplus mixes up the rows of an 8-bit bitmap locked a row at a time.
+            Dim rect As New Rectangle(0, 0, bmp.Width, bmp.Height)
+            Dim bmData As BitmapData = bmp.LockBits(rect, _
+                ImageLockMode.ReadWrite, Imaging.PixelFormat.Format8bppIndexed)
             For i As Integer = 0 To bmp.Height - 1
                 ' Read the image data, which will be clamped to 0-255 for our purposes
-                Dim rect As New Rectangle(0, i, bmp.Width, 1)
-                Dim bmData As BitmapData = bmp.LockBits(rect, _
-                    ImageLockMode.ReadWrite, Imaging.PixelFormat.Format8bppIndexed)
-
                 Dim bufferSize As Integer = tif.ScanlineSize
                 Dim bits(bmData.Stride - 1), buffer(bufferSize - 1) As Byte
-                Dim rimage16(bmp.Width - 1) As Short
                 tif.ReadScanline(buffer, i)
 
 
                 For j As Integer = 0 To bmp.Width - 1
 
                     Dim CurrentPixelValue As Single = BitConverter.ToSingle(buffer, j * 4)
-                    ' A stored 0 always becomes 0, whatever the range.
-                    If CurrentPixelValue <> 0 Then
-                        rimage16(j) = ((CurrentPixelValue - RangeMin) / DivideValue) * 256
+                    ' As in the tiled branch: one byte a pixel, values outside the range (no data) 255.
+                    If CurrentPixelValue >= RangeMin And CurrentPixelValue <= RangeMax Then
+                        bits(j) = CByte(((CurrentPixelValue - RangeMin) / DivideValue) * 255)
                     Else
-                        rimage16(j) = 0
+                        bits(j) = 255
                     End If
 
                 Next
 
 
-                Tiff.ShortsToByteArray(rimage16, 0, rimage16.Count, bits, 0)
-
-                System.Runtime.InteropServices.Marshal.Copy(bits, 0, bmData.Scan0, bits.Length)
-
-                bmp.UnlockBits(bmData)
+                System.Runtime.InteropServices.Marshal.Copy(bits, 0, bmData.Scan0 + i * bmData.Stride, bits.Length)
 
             Next
+            bmp.UnlockBits(bmData)
         End If
 
         ' Bitmap.Palette returns a copy, so the grey ramp takes effect only when it is assigned

@@ -138,6 +138,15 @@ Public Class RasterJobsTests
         Return Ras.RasterVals(CInt(Math.Floor((E - Ras.UpperLeftX) / Ras.XResolution)), CInt(Math.Floor((Ras.UpperLeftY - N) / Ras.YResolution)))
     End Function
 
+    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
+        Dim Info As New ProcessStartInfo(Tool, Args)
+        Info.UseShellExecute = False
+        Using P As Process = Process.Start(Info)
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+    End Sub
+
     ' Runs Action, closing the windows it shows from a timer on the same thread.
     Private Shared Sub ClosingShownWindows(ByVal Action As Action)
         Dim T As New Timer With {.Interval = 300}
@@ -464,5 +473,24 @@ Public Class RasterJobsTests
             Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
             Assert.Equal(5.0F, CellAt(Map.GetAccessToRaster(Ras.LayerName), 500155, 4000145))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReadingAFloatTif_StretchesItsRangeToGrey_FromAHistogramOrFromStatisticsAlone()
+        ' 4 x 2 Float32 cells of 10 to 70 and a no-data cell (-9999) in the lower right.
+        File.WriteAllText(TempFile("f.asc"), "ncols 4" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & "10 20 30 40" & vbLf & "50 60 70 -9999" & vbLf)
+        For Each Opt As String In {"-hist", "-stats"}
+            Dim Tif As String = TempFile("f" & Opt & ".tif")
+            RunGdal("gdal_translate", "-q -ot Float32 """ & TempFile("f.asc") & """ """ & Tif & """")
+            ' gdalinfo leaves the band's histogram, or its statistics alone, in the .tif.aux.xml.
+            RunGdal("gdalinfo", Opt & " """ & Tif & """")
+
+            Using Img As Bitmap = CType(New imgLibTiffDotNet().ReadTif(Tif), Bitmap)
+                Assert.InRange(Img.GetPixel(0, 0).R, 0, 1)
+                Assert.InRange(Img.GetPixel(3, 0).R, 126, 129)
+                Assert.InRange(Img.GetPixel(2, 1).R, 253, 255)
+                Assert.Equal(255, Img.GetPixel(3, 1).R)
+            End Using
+        Next
     End Sub
 End Class
