@@ -330,6 +330,11 @@ Public Class GK_MBImage
         NewBand.BandID = BandDataID
         NewBand.BandData = BandData
         _ImageBands.Add(NewBand)
+        ' The header lists each band; its offset is known once WriteToDisk places it.
+        _BandID.Add(NewBand.BandID)
+        _BandContents.Add(Nothing)
+        _BandOffsets.Add(0)
+        _BandCount = _ImageBands.Count
 
     End Sub
 
@@ -338,6 +343,15 @@ Public Class GK_MBImage
 
 
         WriteHeaderToStream(FileName)
+        ' The bands follow the header, which is written again with their offsets.
+        For a As Int32 = 0 To BandCount - 1
+            _BandOffsets(a) = Convert.ToInt32(BW.BaseStream.Position)
+            _ImageBands(a).WriteToStream(BW)
+        Next
+        WriteHeaderToStream(FileName)
+        BW.Close()
+        BW = Nothing
+        FIO = Nothing
 
     End Sub
 

@@ -493,4 +493,35 @@ Public Class RasterJobsTests
             End Using
         Next
     End Sub
+
+    ' A 3-band 4 x 2 GeoTIFF of 10 m cells from (500000, 4000020), Interleave PIXEL or BAND; band b (1 to 3) holds
+    ' 10 * b + the pixel's index along the lines.
+    Private Function ThreeBandTif(ByVal Interleave As String) As String
+        Dim Raw As String = TempFile("rgb.bsq"), Tif As String = TempFile("rgb-" & Interleave & ".tif")
+        File.WriteAllBytes(Raw, Enumerable.Range(0, 24).Select(Function(I) CByte(10 * (I \ 8 + 1) + I Mod 8)).ToArray())
+        File.WriteAllText(Path.ChangeExtension(Raw, ".hdr"), "NROWS 2" & vbLf & "NCOLS 4" & vbLf & "NBANDS 3" & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        RunGdal("gdal_translate", "-q -co INTERLEAVE=" & Interleave & " -a_srs EPSG:32614 -a_ullr 500000 4000020 500040 4000000 """ & Raw & """ """ & Tif & """")
+        Return Tif
+    End Function
+
+    <Fact>
+    Public Sub MultiBandTifToMBImage_WritesTheHeaderAndEachBand()
+        For Each Interleave As String In {"PIXEL", "BAND"}
+            Dim Tif As String = ThreeBandTif(Interleave)
+            Using Map As New MapDisplayControl
+                Map.GK_MBImageCreateFromMultiBandTif(Tif)
+            End Using
+
+            ' The 4096-byte header: band count at byte 8, then from byte 88 each band's ID, content and offset. A band
+            ' is a 200-byte record and its cells, column index fastest, over bounds 0 to 4 and 0 to 2.
+            Dim Bytes As Byte() = File.ReadAllBytes(Path.ChangeExtension(Tif, ".GKT_MBI"))
+            Assert.Equal(3, BitConverter.ToInt32(Bytes, 8))
+            For B As Integer = 0 To 2
+                Dim Offset As Integer = BitConverter.ToInt32(Bytes, 88 + 12 * B + 8)
+                Assert.Equal(4096 + B * (200 + 15), Offset)
+                Assert.Equal(New Byte() {CByte(10 * B + 10), CByte(10 * B + 13), CByte(10 * B + 14)}, New Byte() {Bytes(Offset + 200), Bytes(Offset + 203), Bytes(Offset + 205)})
+            Next
+            Assert.Equal(4096 + 3 * 215, Bytes.Length)
+        Next
+    End Sub
 End Class

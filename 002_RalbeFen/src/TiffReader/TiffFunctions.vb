@@ -2753,7 +2753,7 @@ NextRow:
 
                         For J = 0 To ImgWidth - 1
                             For Band = 1 To SamplesPerPixel
-                                Ras(Band).BandData(J, CurPosition) = ImgBytes(J * SamplesPerPixel + (Band - 1))
+                                Ras(Band - 1).BandData(J, CurPosition) = ImgBytes(J * SamplesPerPixel + (Band - 1))
                             Next
 
                         Next
@@ -2774,7 +2774,7 @@ NextRow:
                     'Fan off the Byte Strream into the bands of the image
                     For I = 0 To ImgWidth - 1
                         For Band = 1 To SamplesPerPixel
-                            Ras(Band).BandData(I, CurPosition) = ImgBytes(I * SamplesPerPixel + (Band - 1))
+                            Ras(Band - 1).BandData(I, CurPosition) = ImgBytes(I * SamplesPerPixel + (Band - 1))
                         Next
                     Next
                     CurPosition = CurPosition + 1
