@@ -494,20 +494,20 @@ Public Class RasterJobsTests
         Next
     End Sub
 
-    ' A 3-band 4 x 2 GeoTIFF of 10 m cells from (500000, 4000020), Interleave PIXEL or BAND; band b (1 to 3) holds
-    ' 10 * b + the pixel's index along the lines.
-    Private Function ThreeBandTif(ByVal Interleave As String) As String
+    ' A 3-band GeoTIFF of Cols x Rows cells of Cell metres from (500000, 4000000 + Rows * Cell), Interleave PIXEL or
+    ' BAND; band b (1 to 3) holds 10 * b + the pixel's index along the lines.
+    Private Function ThreeBandTif(ByVal Interleave As String, ByVal Cols As Integer, ByVal Rows As Integer, ByVal Cell As Integer) As String
         Dim Raw As String = TempFile("rgb.bsq"), Tif As String = TempFile("rgb-" & Interleave & ".tif")
-        File.WriteAllBytes(Raw, Enumerable.Range(0, 24).Select(Function(I) CByte(10 * (I \ 8 + 1) + I Mod 8)).ToArray())
-        File.WriteAllText(Path.ChangeExtension(Raw, ".hdr"), "NROWS 2" & vbLf & "NCOLS 4" & vbLf & "NBANDS 3" & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
-        RunGdal("gdal_translate", "-q -co INTERLEAVE=" & Interleave & " -a_srs EPSG:32614 -a_ullr 500000 4000020 500040 4000000 """ & Raw & """ """ & Tif & """")
+        File.WriteAllBytes(Raw, Enumerable.Range(0, 3 * Cols * Rows).Select(Function(I) CByte(10 * (I \ (Cols * Rows) + 1) + I Mod (Cols * Rows))).ToArray())
+        File.WriteAllText(Path.ChangeExtension(Raw, ".hdr"), "NROWS " & Rows & vbLf & "NCOLS " & Cols & vbLf & "NBANDS 3" & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        RunGdal("gdal_translate", "-q -co BLOCKYSIZE=3 -co INTERLEAVE=" & Interleave & " -a_srs EPSG:32614 -a_ullr 500000 " & (4000000 + Rows * Cell) & " " & (500000 + Cols * Cell) & " 4000000 """ & Raw & """ """ & Tif & """")
         Return Tif
     End Function
 
     <Fact>
     Public Sub MultiBandTifToMBImage_WritesTheHeaderAndEachBand()
         For Each Interleave As String In {"PIXEL", "BAND"}
-            Dim Tif As String = ThreeBandTif(Interleave)
+            Dim Tif As String = ThreeBandTif(Interleave, 4, 2, 10)
             Using Map As New MapDisplayControl
                 Map.GK_MBImageCreateFromMultiBandTif(Tif)
             End Using
@@ -523,5 +523,35 @@ Public Class RasterJobsTests
             Next
             Assert.Equal(4096 + 3 * 215, Bytes.Length)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub ExtractFromTifInTheTree_CutsTheAreaAroundTheSelection_FromEitherInterleave()
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As New MapDisplayControl With {.Dock = DockStyle.Fill}
+            Dim Tree As New ucDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
+            Host.Controls.AddRange({Map, Tree})
+            Host.Show()
+            ' The tree widens the selection's extents by 240 m: a box of 100 m from (500400, 4000600) takes cells 1 to 7.
+            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500400, 4000600, 100, 100, 0)}, {1})
+            Map.AddDrawingLayer(Field)
+            Map.SelectedObjectsAddAllFromLayer(Field.LayerName)
+            For Each Interleave As String In {"PIXEL", "BAND"}
+                ' 10 x 10 cells of 100 m, from (500000, 4001000).
+                Dim Tif As String = ThreeBandTif(Interleave, 10, 10, 100)
+                Tree.LoadTreeView(TempFolder)
+                Tree.TreeStartPath = TempFolder
+                Dim View As TreeView = CType(Member(Tree, "TreeView1"), TreeView)
+                View.SelectedNode = View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = Path.GetFileName(Tif))
+
+                CType(Member(Tree, "mnuExtractFromTIF"), ToolStripMenuItem).PerformClick()
+
+                Dim Cut As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDisplayRasterList().Single(Function(N) N.EndsWith(Interleave & "_Extract.tif")))
+                Assert.Equal(New Double() {500100, 4000900, 7, 7}, New Double() {Cut.UpperLeftX, Cut.UpperLeftY, Cut.emBitmap.Width, Cut.emBitmap.Height})
+                ' Its pixel (0, 0) is the image's (1, 1), index 11; (6, 6) is (7, 7), index 77.
+                Assert.Equal(Color.FromArgb(21, 31, 41).ToArgb, Cut.emBitmap.GetPixel(0, 0).ToArgb)
+                Assert.Equal(Color.FromArgb(87, 97, 107).ToArgb, Cut.emBitmap.GetPixel(6, 6).ToArgb)
+            Next
+        End Using
     End Sub
 End Class

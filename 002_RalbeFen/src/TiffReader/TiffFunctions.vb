@@ -2473,7 +2473,8 @@ NextRow:
         Dim StripBTag As TiffFunctions.ImgFileDirectory.TifTag = TifTags(279)
 
         StripCount = Convert.ToInt32(RowsPerStrip.Values(0))
-        StripSize = Convert.ToInt32(Math.Floor((ImgHeight + StripCount - 1) / (StripCount)))
+        ' The strips hold the whole source image, not the clip.
+        StripSize = Convert.ToInt32(Math.Floor((SrcRasterHeight + StripCount - 1) / (StripCount)))
 
         'Figure the number of strips stored for each Color Band in the image
         'In Planar TIF formats each band is stored in it's onw set of strips following the same order as in a band interleaved Image
@@ -2482,7 +2483,7 @@ NextRow:
         Dim ValCount As Integer
         'Figure the total number of ImgBytes to place into the ImgBytes Array
         'The Number of Arrays, Size of each Array
-        ValCount = CInt(StripsPerBand * Ras.RasterHeight)
+        ValCount = CInt(StripsPerBand * SrcRasterHeight)
 
         Dim CurBitmapAddress As IntPtr
 
@@ -2519,11 +2520,12 @@ NextRow:
             For Strip = Band * StripSize To (Band * StripSize) + StripSize - 2
                 TIFR.BaseStream.Seek(Convert.ToInt64(ImgFileDirTag.Values(Strip)), IO.SeekOrigin.Begin)
                 For k = 0 To StripCount - 1
+                    ' Every line is read, so the stream stays on the line the count names.
+                    Dim CurBytes() As Byte = TIFR.ReadBytes(SrcRasterWidth)
                     If LineCnt >= NWY And LineCnt < SEY Then
-                        Dim CurBytes() As Byte = TIFR.ReadBytes(SrcRasterWidth - 1)
                         For col = NWX To SEX - 1
                             If Not RasLen = -1 Then
-                                BufferPos = (LineCnt - NWY) * CurBMD.Stride + (col * 3) + RasLen
+                                BufferPos = (LineCnt - NWY) * CurBMD.Stride + ((col - NWX) * 3) + RasLen
                                 OutBuffer(BufferPos) = CurBytes(col)
                                 If CurBytes(col) > 0 Then
                                     Select Case RasLen
@@ -2550,11 +2552,11 @@ NextRow:
             'Read the last Strip into the array
             TIFR.BaseStream.Seek(Convert.ToInt64(ImgFileDirTag.Values(Strip)), IO.SeekOrigin.Begin)
             For k = 0 To SrcRasterHeight - LineCnt - 1
+                Dim CurBytes() As Byte = TIFR.ReadBytes(SrcRasterWidth)
                 If LineCnt >= NWY And LineCnt < SEY Then
-                    Dim CurBytes() As Byte = TIFR.ReadBytes(SrcRasterWidth - 1)
                     For col = NWX To SEX - 1
                         If Not RasLen = -1 Then
-                            BufferPos = ((LineCnt - NWY) * CurBMD.Stride) + (col * 3) + RasLen
+                            BufferPos = ((LineCnt - NWY) * CurBMD.Stride) + ((col - NWX) * 3) + RasLen
                             OutBuffer(BufferPos) = CurBytes(col)
                             If CurBytes(col) > 0 Then
                                 Select Case RasLen
