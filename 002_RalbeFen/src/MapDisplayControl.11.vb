@@ -182,8 +182,8 @@ Partial Public Class MapDisplayControl
                     Dim TmpWorldFileSubs As New WorldFileSubs
                     ' The .bpw world file is written before extraction, using the extractor's
                     ' resolution scaled by Mag. Example: XRes 0.5 with Mag 2 gives 1 unit per
-                    ' output pixel.
-                    TmpWorldFileSubs.CreateWorldFile(System.IO.Path.ChangeExtension(DestFileName, ".bpw"), tmpHeight, tmpWidth, Ext.XRes * Mag, Ext.YRes * Mag, 0, 254, "", 0)
+                    ' output pixel. The writer negates the Y pixel size, so it is passed positive.
+                    TmpWorldFileSubs.CreateWorldFile(System.IO.Path.ChangeExtension(DestFileName, ".bpw"), tmpHeight, tmpWidth, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), 0, 254, "", 0)
                     Cursor.Current = Cursors.WaitCursor
                     Ext.Extract(tmpWidth, tmpHeight, LRXPoint, LRYPoint, Mag)
                     Cursor.Current = Cursors.Default
@@ -218,7 +218,7 @@ Partial Public Class MapDisplayControl
                     Ext.Bitmap.Dispose()
                     Cursor.Current = Cursors.Default
                     Dim TmpWorldFileSubs As New WorldFileSubs
-                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), tmpHeight, tmpWidth, Ext.XRes * Mag, Ext.YRes * Mag, {1, 2, 3}, NoData, False, 0, 1)
+                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), tmpHeight, tmpWidth, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, NoData, False, 0, 1)
                     If DestFileName.ToUpper.EndsWith("TIF") Then
                         ' 32600 + zone is the EPSG code for WGS 84 / UTM north in that zone, for
                         ' example zone 17 gives 32617. The Y pixel size is passed as a positive

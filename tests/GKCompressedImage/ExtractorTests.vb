@@ -1,7 +1,9 @@
 Imports System.IO
 Imports System.Drawing.Imaging
+Imports System.Windows.Forms
 Imports Xunit
 Imports GKCompressedImage
+Imports RalbeFen
 
 ''' <summary>
 ''' The Extractor over small JPEG 2000 files made by gdal_translate: 16 x 16 pixels of 2 units from (1000, 2000),
@@ -126,6 +128,45 @@ Public Class ExtractorTests
     Public Sub OpeningMissingFileRaisesExtractorError()
         Using Ext As New Extractor
             Assert.Throws(Of ExtractorErrorsException)(Sub() Ext.OpenJP2(Path.Combine(TempFolder, "missing.jp2")))
+        End Using
+    End Sub
+
+    ' A shown form holding a map (and the data tree, when asked), set up as the example host sets it.
+    Private Shared Function HostedMap(ByVal Host As Form, Optional ByVal Tree As ucDataTree = Nothing) As MapDisplayControl
+        GK_GDAL.GdalHelper.Configure(AppDomain.CurrentDomain.BaseDirectory)
+        CommonFunctions.mUTMZone = 14
+        Dim Map As New MapDisplayControl With {.Dock = DockStyle.Fill}
+        Host.Controls.Add(Map)
+        If Tree IsNot Nothing Then
+            Tree.Dock = DockStyle.Left
+            Tree.DestMapControl = Map
+            Host.Controls.Add(Tree)
+        End If
+        Host.Show()
+        Return Map
+    End Function
+
+    <Fact>
+    Public Sub ExtractingTheViewOfAJP2_WritesWorldFilesWithANegativeYPixelSize()
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As MapDisplayControl = HostedMap(Host)
+            Dim JP2 As String = MakeJP2(3)
+            ' Loading fits the view to the image.
+            Map.LoadJP2File(JP2)
+
+            For Each Ext As String In {".bmp", ".tif"}
+                Dim Out As String = Path.Combine(TempFolder, "view" & Ext)
+                Map.ExtractFromSid(JP2, Out, Map.ScaleLeft, Map.ScaleTop, Map.ScaleLeft + Map.ScaleWidth, Map.ScaleTop - Map.ScaleHeight, 1)
+
+                Dim World As String() = File.ReadAllLines(New WorldFileSubs().GetWorldFileName(Out))
+                Assert.Equal({"2", "-2"}, {World(0), World(3)})
+            Next
+            ' GDAL sees the image north up.
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Path.Combine(TempFolder, "view.bmp"), OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({2.0, -2.0}, {GT(1), GT(5)})
+            End Using
         End Using
     End Sub
 End Class
