@@ -52,11 +52,14 @@ namespace LizardTech
 			return GDALGetDriverByName(name) != IntPtr.Zero;
 		}
 
-		/// <summary>Opens an image; null when it can't be read (LastError tells why).</summary>
+		/// <summary>Opens an image; null when it can't be read (LastError tells why). GDAL is native code that MONO_IOMAP
+		/// doesn't reach, so the callers' Windows backslashes become slashes on Linux.</summary>
 		public static LTIImageFilter* Open(string path)
 		{
 			Initialize();
 			CPLErrorReset();
+			if (path != null && System.IO.Path.DirectorySeparatorChar != '\\')
+				path = path.Replace('\\', '/');
 			IntPtr dataset = GDALOpen(path, GA_ReadOnly);
 			if (dataset == IntPtr.Zero)
 				return null;

@@ -169,4 +169,23 @@ Public Class ExtractorTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AJP2TickedInTheDataTree_LoadsOnTheMap()
+        Directory.CreateDirectory(Path.Combine(TempFolder, "imgs"))
+        File.Move(MakeJP2(3), Path.Combine(TempFolder, "imgs", "img.jp2"))
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Tree As New ucDataTree
+            Dim Map As MapDisplayControl = HostedMap(Host, Tree)
+            Tree.LoadTreeView(TempFolder)
+            Dim View As TreeView = DirectCast(Tree.Controls.Find("TreeView1", True)(0), TreeView)
+            Dim Folder As TreeNode = View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "imgs")
+            Folder.Expand()
+
+            Folder.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "img.jp2").Checked = True
+
+            Dim Layer As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDisplayRasterList().Single())
+            Assert.Equal({1000.0, 2000.0, 1032.0, 1968.0}, {Layer.UpperLeftX, Layer.UpperLeftY, Layer.LowerRightX, Layer.LowerRightY})
+        End Using
+    End Sub
 End Class
