@@ -7,7 +7,7 @@ Imports RalbeFen
 
 ''' <summary>
 ''' The Extractor over small JPEG 2000 files made by gdal_translate: 16 x 16 pixels of 2 units from (1000, 2000),
-''' each quarter one colour per band.
+''' each quarter one colour per band; and the map's jobs on them (the data tree's tick, the view extracted to a file).
 ''' </summary>
 Public Class ExtractorTests
     Implements IDisposable
