@@ -138,6 +138,15 @@ Public Class RasterJobsTests
         Return Ras.RasterVals(CInt(Math.Floor((E - Ras.UpperLeftX) / Ras.XResolution)), CInt(Math.Floor((Ras.UpperLeftY - N) / Ras.YResolution)))
     End Function
 
+    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
+        Dim Info As New ProcessStartInfo(Tool, Args)
+        Info.UseShellExecute = False
+        Using P As Process = Process.Start(Info)
+            P.WaitForExit()
+            Assert.Equal(0, P.ExitCode)
+        End Using
+    End Sub
+
     ' Runs Action, closing the windows it shows from a timer on the same thread.
     Private Shared Sub ClosingShownWindows(ByVal Action As Action)
         Dim T As New Timer With {.Interval = 300}
@@ -439,6 +448,150 @@ Public Class RasterJobsTests
             Assert.Equal(9.0, Profile.zVertices(Profile.PointCount - 1), 3)
             For I As Integer = 1 To Profile.PointCount - 1
                 Assert.True(Profile.zVertices(I) >= Profile.zVertices(I - 1))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavingAnEightBitRasterAsGeoTiff_WritesItInTheMapZone()
+        GK_GDAL.GdalHelper.Configure(AppDomain.CurrentDomain.BaseDirectory)
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
+            Map.AddRasterLayer(Ras)
+            Dim Tif As String = TempFile("ramp.tif")
+
+            Map.SaveSurfaceAsGeoTiff(Ras.LayerName, 8, True, 32614, Tif)
+
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Tif, OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({500000.0, 10.0, 0.0, 4000060.0, 0.0, -10.0}, GT)
+                Assert.Contains("32614", DS.GetProjectionRef())
+                Assert.Equal(1, DS.RasterCount)
+                Assert.Equal(OSGeo.GDAL.DataType.GDT_Byte, DS.GetRasterBand(1).DataType)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavingAsBIPFloatGrid_WritesEachCellAtTheOriginOfItsInfoFile()
+        Dim Vals(5, 5) As Single
+        For C As Integer = 0 To 5
+            For R As Integer = 0 To 5
+                Vals(C, R) = C + 10 * R
+            Next
+        Next
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = GridOf(TempFile("grid.grd"), Vals)
+            Map.AddRasterLayer(Ras)
+            Dim Flt As String = TempFile("grid.flt")
+
+            Map.SaveRastersAsBIPFloatGrid({Ras.LayerName}, {"grid"}, Flt, 10, 10, MapDisplayControl.CellMergeMethod.Minimum)
+
+            Dim Info As String() = File.ReadAllLines(Path.ChangeExtension(Flt, ".txt"))
+            Assert.Contains("UpperLeft Y=4000060", Info)
+            Assert.Contains("UpperLeft X=500000", Info)
+            ' 7 values a line; with Minimum, each cell takes its own value (its corners reach the cells east and south).
+            Dim Bytes As Byte() = File.ReadAllBytes(Flt)
+            Assert.Equal(New Single() {20, 21, 22, 23, 24, 25}, Enumerable.Range(0, 6).Select(Function(C) BitConverter.ToSingle(Bytes, (2 * 7 + C) * 4)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RasterAttributesApply_MovesTheLayerToTheTypedCorner()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
+            Map.AddRasterLayer(Ras)
+            ' The dialog works on a grid saved with its world file.
+            Map.SaveRasterLayerGeneric(Ras)
+            Map.SetRasterAttributes(Ras.LayerName)
+            Dim Dlg As Form = Application.OpenForms.OfType(Of DialogRasterAtts).Single
+            CType(Member(Dlg, "txtEasting"), TextBox).Text = "500100"
+            CType(Member(Dlg, "txtNorthing"), TextBox).Text = "4000200"
+
+            CType(Member(Dlg, "btnApply"), Button).PerformClick()
+
+            Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+            Assert.Equal(5.0F, CellAt(Map.GetAccessToRaster(Ras.LayerName), 500155, 4000145))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReadingAFloatTif_StretchesItsRangeToGrey_FromAHistogramOrFromStatisticsAlone()
+        ' 4 x 2 Float32 cells of 10 to 70 and a no-data cell (-9999) in the lower right.
+        File.WriteAllText(TempFile("f.asc"), "ncols 4" & vbLf & "nrows 2" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & "10 20 30 40" & vbLf & "50 60 70 -9999" & vbLf)
+        For Each Opt As String In {"-hist", "-stats"}
+            Dim Tif As String = TempFile("f" & Opt & ".tif")
+            RunGdal("gdal_translate", "-q -ot Float32 """ & TempFile("f.asc") & """ """ & Tif & """")
+            ' gdalinfo leaves the band's histogram, or its statistics alone, in the .tif.aux.xml.
+            RunGdal("gdalinfo", Opt & " """ & Tif & """")
+
+            Using Img As Bitmap = CType(New imgLibTiffDotNet().ReadTif(Tif), Bitmap)
+                Assert.InRange(Img.GetPixel(0, 0).R, 0, 1)
+                Assert.InRange(Img.GetPixel(3, 0).R, 126, 129)
+                Assert.InRange(Img.GetPixel(2, 1).R, 253, 255)
+                Assert.Equal(255, Img.GetPixel(3, 1).R)
+            End Using
+        Next
+    End Sub
+
+    ' A 3-band GeoTIFF of Cols x Rows cells of Cell metres from (500000, 4000000 + Rows * Cell), Interleave PIXEL or
+    ' BAND; band b (1 to 3) holds 10 * b + the pixel's index along the lines.
+    Private Function ThreeBandTif(ByVal Interleave As String, ByVal Cols As Integer, ByVal Rows As Integer, ByVal Cell As Integer) As String
+        Dim Raw As String = TempFile("rgb.bsq"), Tif As String = TempFile("rgb-" & Interleave & ".tif")
+        File.WriteAllBytes(Raw, Enumerable.Range(0, 3 * Cols * Rows).Select(Function(I) CByte(10 * (I \ (Cols * Rows) + 1) + I Mod (Cols * Rows))).ToArray())
+        File.WriteAllText(Path.ChangeExtension(Raw, ".hdr"), "NROWS " & Rows & vbLf & "NCOLS " & Cols & vbLf & "NBANDS 3" & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        RunGdal("gdal_translate", "-q -co BLOCKYSIZE=3 -co INTERLEAVE=" & Interleave & " -a_srs EPSG:32614 -a_ullr 500000 " & (4000000 + Rows * Cell) & " " & (500000 + Cols * Cell) & " 4000000 """ & Raw & """ """ & Tif & """")
+        Return Tif
+    End Function
+
+    <Fact>
+    Public Sub MultiBandTifToMBImage_WritesTheHeaderAndEachBand()
+        For Each Interleave As String In {"PIXEL", "BAND"}
+            Dim Tif As String = ThreeBandTif(Interleave, 4, 2, 10)
+            Using Map As New MapDisplayControl
+                Map.GK_MBImageCreateFromMultiBandTif(Tif)
+            End Using
+
+            ' The 4096-byte header: band count at byte 8, then from byte 88 each band's ID, content and offset. A band
+            ' is a 200-byte record and its cells, column index fastest, over bounds 0 to 4 and 0 to 2.
+            Dim Bytes As Byte() = File.ReadAllBytes(Path.ChangeExtension(Tif, ".GKT_MBI"))
+            Assert.Equal(3, BitConverter.ToInt32(Bytes, 8))
+            For B As Integer = 0 To 2
+                Dim Offset As Integer = BitConverter.ToInt32(Bytes, 88 + 12 * B + 8)
+                Assert.Equal(4096 + B * (200 + 15), Offset)
+                Assert.Equal(New Byte() {CByte(10 * B + 10), CByte(10 * B + 13), CByte(10 * B + 14)}, New Byte() {Bytes(Offset + 200), Bytes(Offset + 203), Bytes(Offset + 205)})
+            Next
+            Assert.Equal(4096 + 3 * 215, Bytes.Length)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ExtractFromTifInTheTree_CutsTheAreaAroundTheSelection_FromEitherInterleave()
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As New MapDisplayControl With {.Dock = DockStyle.Fill}
+            Dim Tree As New ucDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
+            Host.Controls.AddRange({Map, Tree})
+            Host.Show()
+            ' The tree widens the selection's extents by 240 m: a box of 100 m from (500400, 4000600) takes cells 1 to 7.
+            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500400, 4000600, 100, 100, 0)}, {1})
+            Map.AddDrawingLayer(Field)
+            Map.SelectedObjectsAddAllFromLayer(Field.LayerName)
+            For Each Interleave As String In {"PIXEL", "BAND"}
+                ' 10 x 10 cells of 100 m, from (500000, 4001000).
+                Dim Tif As String = ThreeBandTif(Interleave, 10, 10, 100)
+                Tree.LoadTreeView(TempFolder)
+                Tree.TreeStartPath = TempFolder
+                Dim View As TreeView = CType(Member(Tree, "TreeView1"), TreeView)
+                View.SelectedNode = View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = Path.GetFileName(Tif))
+
+                CType(Member(Tree, "mnuExtractFromTIF"), ToolStripMenuItem).PerformClick()
+
+                Dim Cut As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDisplayRasterList().Single(Function(N) N.EndsWith(Interleave & "_Extract.tif")))
+                Assert.Equal(New Double() {500100, 4000900, 7, 7}, New Double() {Cut.UpperLeftX, Cut.UpperLeftY, Cut.emBitmap.Width, Cut.emBitmap.Height})
+                ' Its pixel (0, 0) is the image's (1, 1), index 11; (6, 6) is (7, 7), index 77.
+                Assert.Equal(Color.FromArgb(21, 31, 41).ToArgb, Cut.emBitmap.GetPixel(0, 0).ToArgb)
+                Assert.Equal(Color.FromArgb(87, 97, 107).ToArgb, Cut.emBitmap.GetPixel(6, 6).ToArgb)
             Next
         End Using
     End Sub
