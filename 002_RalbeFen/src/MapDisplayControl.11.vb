@@ -112,8 +112,8 @@ Partial Public Class MapDisplayControl
         Dim ImageWidth As Integer
         Dim ImageHeight As Integer
         Dim TmpFileName As String = System.IO.Path.GetTempPath
-        If TmpFileName.EndsWith("\") = False Then
-            TmpFileName = TmpFileName & "\"
+        If TmpFileName.EndsWith(System.IO.Path.DirectorySeparatorChar) = False Then
+            TmpFileName = TmpFileName & System.IO.Path.DirectorySeparatorChar
         End If
         TmpFileName &= System.IO.Path.GetFileName(DestFileName)
         Dim DestWorkingDirectory As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(DestFileName))

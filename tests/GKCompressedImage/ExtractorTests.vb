@@ -158,6 +158,7 @@ Public Class ExtractorTests
                 Dim Out As String = Path.Combine(TempFolder, "view" & Ext)
                 Map.ExtractFromSid(JP2, Out, Map.ScaleLeft, Map.ScaleTop, Map.ScaleLeft + Map.ScaleWidth, Map.ScaleTop - Map.ScaleHeight, 1)
 
+                Assert.True(File.Exists(Out), Out)
                 Dim World As String() = File.ReadAllLines(New WorldFileSubs().GetWorldFileName(Out))
                 Assert.Equal({"2", "-2"}, {World(0), World(3)})
             Next
