@@ -275,17 +275,23 @@ Public Class HostTests
     End Sub
 
     <Fact>
-    Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnRgbImageAndStartsTheExtraction()
-        ' A three-band image of the grid, ticked in the tree.
-        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
+    Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnImageAndSavesItsZoneGrid()
+        ' A three-band image of the grid.
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
         Tree.LoadTreeView(DataFolder)
+        ' Its bands named in its world file (near infrared, red, green), ticked in the tree.
+        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "photo.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
         Part(Of TreeView)(Tree, "TreeView1").Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "photo.tif").Checked = True
 
         Dim AutoZone As ToolStripItem = Part(Of ToolStrip)(LayerBar, "tsRGBImage").Items("tsbAutoZone")
         Assert.True(AutoZone.Available)
-        ' The extraction itself is the map's (ExtractAutoZoneFromRGBBitmap); the button starts it.
-        Record.Exception(Sub() AutoZone.PerformClick())
+        Map.FieldFolder = DataFolder
+        AutoZone.PerformClick()
+        ' The zone grid of the view is extracted at 3 m and saved in the field folder.
         Assert.Equal(Structures.ImageExtractionType.AUTOZONE, Map.ImageExtractionType)
+        Dim Zones As GK_RasterLayer = Map.GetAccessToRaster(DataFolder & "\photo_AutoZone.grd")
+        Assert.Equal(3.0, Zones.XResolution, 6)
+        Assert.True(File.Exists(Path.Combine(DataFolder, "photo_AutoZone.grd")))
     End Sub
 
     <Fact>
