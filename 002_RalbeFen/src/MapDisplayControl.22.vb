@@ -341,6 +341,27 @@ Partial Public Class MapDisplayControl
 #Region "Public Properties and Control Variables"
 
     ''' <summary>
+    ''' Asks for the contour interval, offering a round number near a tenth of the raster's range, and
+    ''' builds the contour lines from the first multiple of it above the minimum up to the maximum.
+    ''' </summary>
+    Public Sub UI_CreateContourLines(ByVal InputRaster As String)
+        Dim Ras As GK_RasterLayer = GetAccessToRaster(InputRaster)
+        If Ras Is Nothing Then Exit Sub
+        Dim MinV As Double = Ras.MinValue, MaxV As Double = Ras.MaxValue
+        If Not MaxV > MinV Then Exit Sub
+        Dim Step10 As Double = Math.Pow(10, Math.Floor(Math.Log10((MaxV - MinV) / 10)))
+        Dim DefInterval As Double = Math.Round((MaxV - MinV) / 10 / Step10) * Step10
+        Dim dlg As New DialogInputBox
+        dlg.SetCaptions("Contour Interval (range " & MinV.ToString("0.###") & " to " & MaxV.ToString("0.###") & ")", "Create Contours", DefInterval.ToString(Globalization.CultureInfo.InvariantCulture), True, False)
+        If dlg.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+        Dim Interval As Double
+        If Not Double.TryParse(dlg.Value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Interval) OrElse Interval <= 0 Then Exit Sub
+        Dim StartLevel As Double = Math.Ceiling(MinV / Interval) * Interval
+        Dim Levels As Integer = CInt(Math.Floor((MaxV - StartLevel) / Interval)) + 1
+        CreateContourLines(InputRaster, CSng(StartLevel), CSng(Interval), Levels)
+    End Sub
+
+    ''' <summary>
     ''' Builds a contour layer named "&lt;raster name&gt;-Contours.shp" in the raster's folder, with
     ''' NumberOfLevels levels starting at StartLevel and spaced by Interval.
     ''' </summary>

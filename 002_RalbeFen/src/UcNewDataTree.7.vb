@@ -1013,22 +1013,7 @@ Partial Public Class UcNewDataTree
     End Sub
 
     Private Sub CreateContoursMenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateContoursMenuItem9.Click
-        ' Contour lines at a round interval the user confirms, from the first multiple of it above
-        ' the surface's minimum up to its maximum (MapDisplayControl.CreateContourLines).
-        Dim Ras As GK_RasterLayer = _DestMapControl.GetAccessToRaster(mActiveLayer)
-        If Ras Is Nothing Then Exit Sub
-        Dim MinV As Double = Ras.MinValue, MaxV As Double = Ras.MaxValue
-        If Not MaxV > MinV Then Exit Sub
-        Dim Step10 As Double = Math.Pow(10, Math.Floor(Math.Log10((MaxV - MinV) / 10)))
-        Dim DefInterval As Double = Math.Round((MaxV - MinV) / 10 / Step10) * Step10
-        Dim dlg As New DialogInputBox
-        dlg.SetCaptions("Contour Interval (range " & MinV.ToString("0.###") & " to " & MaxV.ToString("0.###") & ")", "Create Contours", DefInterval.ToString(Globalization.CultureInfo.InvariantCulture), True, False)
-        If dlg.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
-        Dim Interval As Double
-        If Not Double.TryParse(dlg.Value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Interval) OrElse Interval <= 0 Then Exit Sub
-        Dim StartLevel As Double = Math.Ceiling(MinV / Interval) * Interval
-        Dim Levels As Integer = CInt(Math.Floor((MaxV - StartLevel) / Interval)) + 1
-        _DestMapControl.CreateContourLines(mActiveLayer, CSng(StartLevel), CSng(Interval), Levels)
+        _DestMapControl.UI_CreateContourLines(mActiveLayer)
     End Sub
 
     Private Sub AttributesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttributesToolStripMenuItem.Click

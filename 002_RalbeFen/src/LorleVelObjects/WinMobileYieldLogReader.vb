@@ -39,27 +39,20 @@ Partial Public Class WinMobileYieldLogReader
                 'Check to make sure that this is the correct location for the start of the record
                 If (aPosRec.GPSLat > -90 And aPosRec.GPSLat < 90 And Not aPosRec.GPSLat = 0) And (aPosRec.GPSLon > -180 And aPosRec.GPSLon < 180 And Not aPosRec.GPSLat = 0) Then
                     'this appears to be right
-                    aPosRec.Speed = .ReadSingle
-                    aPosRec.Heading = .ReadSingle
-                    aPosRec.Alt = .ReadDouble
-                    aPosRec.TimeofFix = .ReadInt64
-                    aPosRec.HDOP = .ReadSingle
-                    aPosRec.DiffStatus = .ReadBoolean
                 Else
                     'if we get here need to see if we need to re-sync
                     'we may be off in the weeds so let's move ahead looking for a match 
                     ResyncWithFile(br)
-                    ' After ResyncWithFile the whole position block is read again, without the
-                    ' range check.
+                    ' After ResyncWithFile the position is read again, without the range check.
                     aPosRec.GPSLat = .ReadDouble
                     aPosRec.GPSLon = .ReadDouble
-                    aPosRec.Speed = .ReadSingle
-                    aPosRec.Heading = .ReadSingle
-                    aPosRec.Alt = .ReadDouble
-                    aPosRec.TimeofFix = .ReadInt64
-                    aPosRec.HDOP = .ReadSingle
-                    aPosRec.DiffStatus = .ReadBoolean
                 End If
+                aPosRec.Speed = .ReadSingle
+                aPosRec.Heading = .ReadSingle
+                aPosRec.Alt = .ReadDouble
+                aPosRec.TimeofFix = .ReadInt64
+                aPosRec.HDOP = .ReadSingle
+                aPosRec.DiffStatus = .ReadBoolean
             End With
             PosRecs.Add(aPosRec)
 
@@ -276,25 +269,19 @@ Partial Public Class WinMobileYieldLogReader
                 'Check to make sure that this is the correct location for the start of the record
                 If (aPosRec.GPSLat > -90 And aPosRec.GPSLat < 90 And Not aPosRec.GPSLat = 0) And (aPosRec.GPSLon > -180 And aPosRec.GPSLon < 180 And Not aPosRec.GPSLat = 0) Then
                     'this appears to be right
-                    aPosRec.Speed = .ReadSingle
-                    aPosRec.Heading = .ReadSingle
-                    aPosRec.Alt = .ReadDouble
-                    aPosRec.TimeofFix = .ReadInt64
-                    aPosRec.HDOP = .ReadSingle
-                    aPosRec.DiffStatus = .ReadBoolean
                 Else
                     'if we get here need to see if we need to re-sync
                     'we may be off in the weeds so let's move ahead looking for a match 
                     ResyncWithFile(br)
                     aPosRec.GPSLat = .ReadDouble
                     aPosRec.GPSLon = .ReadDouble
-                    aPosRec.Speed = .ReadSingle
-                    aPosRec.Heading = .ReadSingle
-                    aPosRec.Alt = .ReadDouble
-                    aPosRec.TimeofFix = .ReadInt64
-                    aPosRec.HDOP = .ReadSingle
-                    aPosRec.DiffStatus = .ReadBoolean
                 End If
+                aPosRec.Speed = .ReadSingle
+                aPosRec.Heading = .ReadSingle
+                aPosRec.Alt = .ReadDouble
+                aPosRec.TimeofFix = .ReadInt64
+                aPosRec.HDOP = .ReadSingle
+                aPosRec.DiffStatus = .ReadBoolean
             End With
 
             With br
