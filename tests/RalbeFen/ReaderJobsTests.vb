@@ -534,7 +534,8 @@ Public Class ReaderJobsTests
     <Fact>
     Public Sub LegacyYieldFileIsExportedAsAgLeaderAdvancedText()
         ' Four records, each with its position, time and flow; the export pairs a position with the next record's flow.
-        Dim YldFile As String = TempFile("north_2024.yld")
+        Directory.CreateDirectory(TempFile("my_fields"))
+        Dim YldFile As String = TempFile("my_fields/north20_2024.YLD")
         Using BW As New BinaryWriter(File.Create(YldFile))
             For I As Integer = 0 To 3
                 BW.Write(35.2 + I * 0.0001) : BW.Write(-97.5) : BW.Write(4.5F) : BW.Write(0.0F) : BW.Write(300.0) : BW.Write(CLng(1700000000 + I)) : BW.Write(0.9F) : BW.Write(True)
@@ -548,6 +549,7 @@ Public Class ReaderJobsTests
         Dim Lines As String() = File.ReadAllLines(TempFile("north.txt"))
         Assert.Equal(2, Lines.Length)
         Assert.Equal({"-97.5", "35.2", "11", "1700000000"}, Lines(0).Split(","c).Take(4))
+        Assert.All(Lines, Sub(L) Assert.Equal("""F1:north20""", L.Split(","c)(11)))
     End Sub
 
 End Class

@@ -485,13 +485,12 @@ Partial Public Class GKLegacyYieldReader
 
         ReDim YldLines(Delay * 2 - 1)
 
-        Dim intLastIndex As Integer
         Dim strFieldName As String
-        intLastIndex = InputFile.LastIndexOf("\")
-        ' The field name is the text between the last backslash and the first underscore.
-        ' "C:\Data\North40_2003.yld" gives "North40". The name must contain an underscore after
-        ' the last backslash or Substring throws.
-        strFieldName = InputFile.Substring(intLastIndex + 1, InputFile.IndexOf("_") - intLastIndex - 1)
+        ' The field name is the file name up to its first underscore.
+        ' "C:\Data\North40_2003.yld" gives "North40". The file name must contain an underscore
+        ' or Substring throws.
+        strFieldName = Path.GetFileName(InputFile)
+        strFieldName = strFieldName.Substring(0, strFieldName.IndexOf("_"))
         Dim DateTimeFixRef As DateTime
         DateTimeFixRef = Convert.ToDateTime("#1/1/1970 12:00:00 AM#")
         strOut = "Lon,Lat,Alt,Speed,Heading,Dist,Swath,HDOP,DiffStatus,TimeofFix,Duration,Pass,FIeldID,LoadID,ShaftRPM,RawWeight,LBSPerSec,Dist,Swath,Tare,Yield"
@@ -559,10 +558,9 @@ Partial Public Class GKLegacyYieldReader
         Dim YLDPoint As New YLDRec
         ReDim YldLines(Delay * 2 - 1)
         Dim DateTimeFixRef As DateTime
-        Dim intLastIndex As Integer
         Dim strFieldName As String
-        intLastIndex = InputFile.LastIndexOf("\")
-        strFieldName = InputFile.Substring(intLastIndex + 1, InputFile.IndexOf("_") - intLastIndex - 1)
+        strFieldName = Path.GetFileName(InputFile)
+        strFieldName = strFieldName.Substring(0, strFieldName.IndexOf("_"))
 
 
         DateTimeFixRef = Convert.ToDateTime("#1/1/1970 12:00:00 AM#")
