@@ -531,9 +531,12 @@ Public Class ReaderJobsTests
         Assert.Equal(Enumerable.Repeat("-97.5,35.2,12.5,1700000000,1,70,360,15.5,33,3,20030000,""F1:north"",""L1:L7"",""Sugarbeets"",7,0,300", 2), File.ReadAllLines(TxtFile))
     End Sub
 
-    <Fact>
-    Public Sub LegacyYieldFileIsExportedAsAgLeaderAdvancedText()
-        ' Four records, each with its position, time and flow; the export pairs a position with the next record's flow.
+    <Theory>
+    <InlineData(1)>
+    <InlineData(2)>
+    Public Sub LegacyYieldFileIsExportedAsAgLeaderAdvancedText(ByVal Delay As Integer)
+        ' Four records, each with its position, time and flow 10 + I; the export pairs a position with the flow Delay
+        ' records on, up to the last record, and names the field from the file name before its "_".
         Directory.CreateDirectory(TempFile("my_fields"))
         Dim YldFile As String = TempFile("my_fields/north20_2024.YLD")
         Using BW As New BinaryWriter(File.Create(YldFile))
@@ -542,14 +545,20 @@ Public Class ReaderJobsTests
                 BW.Write(500.0F) : BW.Write(1200) : BW.Write(1) : BW.Write("L1") : BW.Write(150.0F) : BW.Write(CSng(10 + I)) : BW.Write(70.0F) : BW.Write(CShort(360)) : BW.Write(0.0F)
             Next
         End Using
-        Dim Reader As New LorleVelObjects.GKLegacyYieldReader With {.LorleVelFileName = YldFile, .OutputFileName = TempFile("north.txt"), .StartOfPassDelay = 1}
+        Dim Reader As New LorleVelObjects.GKLegacyYieldReader With {.LorleVelFileName = YldFile, .OutputFileName = TempFile("north.txt"), .StartOfPassDelay = Delay}
 
         Reader.ExportGKTYLDFIletoALAdvancedTxt()
 
         Dim Lines As String() = File.ReadAllLines(TempFile("north.txt"))
-        Assert.Equal(2, Lines.Length)
-        Assert.Equal({"-97.5", "35.2", "11", "1700000000"}, Lines(0).Split(","c).Take(4))
+        Assert.Equal(Enumerable.Range(10 + Delay, 4 - Delay).Select(Function(F) CStr(F)), Lines.Select(Function(L) L.Split(","c)(2)))
+        Assert.Equal({"-97.5", "35.2", CStr(10 + Delay), "1700000000"}, Lines(0).Split(","c).Take(4))
         Assert.All(Lines, Sub(L) Assert.Equal("""F1:north20""", L.Split(","c)(11)))
+        ' The plain text export (a header, then a line a pair) and the point layer pair the same records.
+        Call (New LorleVelObjects.GKLegacyYieldReader With {.LorleVelFileName = YldFile, .OutputFileName = TempFile("plain.txt"), .StartOfPassDelay = Delay}).ExportGKTYLDFIletoTxt()
+        Dim Plain As String() = File.ReadAllLines(TempFile("plain.txt"))
+        Assert.Equal(5 - Delay, Plain.Length)
+        Assert.Equal("""north20""", Plain(1).Split(","c)(12))
+        Assert.Equal(4 - Delay, (New LorleVelObjects.GKLegacyYieldReader With {.StartOfPassDelay = Delay}).GetPointLayer(YldFile).Count)
     End Sub
 
 End Class

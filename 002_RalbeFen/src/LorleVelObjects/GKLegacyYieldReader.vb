@@ -124,8 +124,8 @@ Partial Public Class GKLegacyYieldReader
 
 
         CurrentPass = 0
-        ' Reading stops when 16 bytes or fewer remain, or when ReadRecord sets EndOfFile.
-        While PointStreeam.Position < PointStreeam.Length - 16
+        ' Reading stops when ReadRecord sets EndOfFile, after the last full window is written.
+        While EndOfFile = False
             ' Record i supplies GPS fields and record i + Delay supplies sensor fields. For
             ' example, the row for slot 0 pairs its position with the yield of slot 3 when Delay =
             ' 3.
@@ -496,7 +496,7 @@ Partial Public Class GKLegacyYieldReader
         strOut = "Lon,Lat,Alt,Speed,Heading,Dist,Swath,HDOP,DiffStatus,TimeofFix,Duration,Pass,FIeldID,LoadID,ShaftRPM,RawWeight,LBSPerSec,Dist,Swath,Tare,Yield"
         swOUT.WriteLine(strOut)
         InitArray(brIn)
-        While fsIn.Position < fsIn.Length - 16
+        While EndOfFile = False
             For i = 0 To Delay - 1
 
                 YLDPoint.GPSLat = YldLines(i).GPSLat
@@ -565,7 +565,7 @@ Partial Public Class GKLegacyYieldReader
 
         DateTimeFixRef = Convert.ToDateTime("#1/1/1970 12:00:00 AM#")
         InitArray(brIn)
-        While fsIn.Position <> fsIn.Length
+        While EndOfFile = False
             For i = 0 To Delay - 1
 
                 YLDPoint.GPSLat = YldLines(i).GPSLat
