@@ -124,8 +124,8 @@ Partial Public Class GKLegacyYieldReader
 
 
         CurrentPass = 0
-        ' Reading stops when 16 bytes or fewer remain, or when ReadRecord sets EndOfFile.
-        While PointStreeam.Position < PointStreeam.Length - 16
+        ' Reading stops when ReadRecord sets EndOfFile, after the last full window is written.
+        While EndOfFile = False
             ' Record i supplies GPS fields and record i + Delay supplies sensor fields. For
             ' example, the row for slot 0 pairs its position with the yield of slot 3 when Delay =
             ' 3.
@@ -485,19 +485,18 @@ Partial Public Class GKLegacyYieldReader
 
         ReDim YldLines(Delay * 2 - 1)
 
-        Dim intLastIndex As Integer
         Dim strFieldName As String
-        intLastIndex = InputFile.LastIndexOf("\")
-        ' The field name is the text between the last backslash and the first underscore.
-        ' "C:\Data\North40_2003.yld" gives "North40". The name must contain an underscore after
-        ' the last backslash or Substring throws.
-        strFieldName = InputFile.Substring(intLastIndex + 1, InputFile.IndexOf("_") - intLastIndex - 1)
+        ' The field name is the file name up to its first underscore.
+        ' "C:\Data\North40_2003.yld" gives "North40". The file name must contain an underscore
+        ' or Substring throws.
+        strFieldName = Path.GetFileName(InputFile)
+        strFieldName = strFieldName.Substring(0, strFieldName.IndexOf("_"))
         Dim DateTimeFixRef As DateTime
         DateTimeFixRef = Convert.ToDateTime("#1/1/1970 12:00:00 AM#")
         strOut = "Lon,Lat,Alt,Speed,Heading,Dist,Swath,HDOP,DiffStatus,TimeofFix,Duration,Pass,FIeldID,LoadID,ShaftRPM,RawWeight,LBSPerSec,Dist,Swath,Tare,Yield"
         swOUT.WriteLine(strOut)
         InitArray(brIn)
-        While fsIn.Position < fsIn.Length - 16
+        While EndOfFile = False
             For i = 0 To Delay - 1
 
                 YLDPoint.GPSLat = YldLines(i).GPSLat
@@ -559,15 +558,14 @@ Partial Public Class GKLegacyYieldReader
         Dim YLDPoint As New YLDRec
         ReDim YldLines(Delay * 2 - 1)
         Dim DateTimeFixRef As DateTime
-        Dim intLastIndex As Integer
         Dim strFieldName As String
-        intLastIndex = InputFile.LastIndexOf("\")
-        strFieldName = InputFile.Substring(intLastIndex + 1, InputFile.IndexOf("_") - intLastIndex - 1)
+        strFieldName = Path.GetFileName(InputFile)
+        strFieldName = strFieldName.Substring(0, strFieldName.IndexOf("_"))
 
 
         DateTimeFixRef = Convert.ToDateTime("#1/1/1970 12:00:00 AM#")
         InitArray(brIn)
-        While fsIn.Position <> fsIn.Length
+        While EndOfFile = False
             For i = 0 To Delay - 1
 
                 YLDPoint.GPSLat = YldLines(i).GPSLat
