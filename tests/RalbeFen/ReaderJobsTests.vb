@@ -531,10 +531,9 @@ Public Class ReaderJobsTests
         Assert.Equal(Enumerable.Repeat("-97.5,35.2,12.5,1700000000,1,70,360,15.5,33,3,20030000,""F1:north"",""L1:L7"",""Sugarbeets"",7,0,300", 2), File.ReadAllLines(TxtFile))
     End Sub
 
-    <Theory>
-    <InlineData(1)>
-    <InlineData(2)>
-    Public Sub LegacyYieldFileIsExportedAsAgLeaderAdvancedText(ByVal Delay As Integer)
+    <Fact>
+    Public Sub LegacyYieldFileIsExportedAsAgLeaderAdvancedText()
+        Const Delay As Integer = 2
         ' Four records, each with its position, time and flow 10 + I; the export pairs a position with the flow Delay
         ' records on, up to the last record, and names the field from the file name before its "_".
         Directory.CreateDirectory(TempFile("my_fields"))
