@@ -26,10 +26,14 @@ Public Class MapHostForm
 
         ' Settings\ (map units, quick math scripts) lives under the user's application data; the
         ' palettes ship in "Color Tables" beside RalbeFen.dll. Lat/lon data is converted to this
-        ' UTM zone.
+        ' UTM zone. The data folder is the base folder the layer names are read below and the field
+        ' folder the toolbar's grids go to; images are extracted to grids of 3 m cells.
         MapDisplayControl1.SettingsFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "MapHost")
         MapDisplayControl1.PalettePath = Path.Combine(AppFolder, "Color Tables")
         MapDisplayControl1.UTMZone = Zone
+        MapDisplayControl1.BaseFolder = DataFolder
+        MapDisplayControl1.FieldFolder = DataFolder
+        MapDisplayControl1.ImageExtractionResolution = 3
 
         ucDataTree1.DestMapControl = MapDisplayControl1
         ucLayerToolBar1.DestMapControl = MapDisplayControl1

@@ -128,6 +128,32 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheExampleHostNamesTheActiveLayerAndMakesARedNdviGridOfTheSelectedField()
+        ' A three-band image of the grid: near infrared, red at half of it and green, named in its world file.
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -scale_2 0 254 0 127 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "photo.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        Using Example As New MapHost.MapHostForm(DataFolder, 14)
+            Example.Show()
+            Dim ExampleMap As MapDisplayControl = Part(Of MapDisplayControl)(Example, "MapDisplayControl1")
+            For Each N As TreeNode In Part(Of TreeView)(Example, "TreeView1").Nodes
+                N.Checked = True
+            Next
+
+            ExampleMap.ActiveLayer = ShpFile
+            Assert.Equal("Field:   Layer: fields.shp", Part(Of StatusStrip)(Example, "StatusStripCurrLayer").Items("tsActiveLayerLabel").Text)
+
+            ' The north field selected, the image made active, Red NDVI from the toolbar.
+            ExampleMap.UpdateSelectedObjects(ShpFile, 0, 0)
+            ExampleMap.ActiveLayer = DataFolder & "\photo.tif"
+            CType(Part(Of ToolStrip)(Example, "tsRGBImage").Items("tbbExtractRedNDVI"), ToolStripDropDownButton).DropDownItems("RedNDVIToolStripMenuItem").PerformClick()
+            Dim Ndvi As GK_RasterLayer = ExampleMap.GetAccessToRaster(ExampleMap.ActiveLayer)
+            Assert.Equal(3.0, Ndvi.XResolution, 6)
+            ' A grid of 3 m cells, in hundredths of the NDVI: (2r - r) / (2r + r) = 1/3.
+            Assert.Equal(100 / 3, Ndvi.RasterVals(Ndvi.RasterWidth \ 2, Ndvi.RasterHeight \ 2), 0)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheMapLoadsAShapefileAndAGeoTiffWithTheirExtents()
         Map.LoadSHP(ShpFile)
         Map.LoadGeoTIFWithGDAL(TifFile)
