@@ -48,7 +48,7 @@ Partial Class ucStatusBar
         Me.ToolStripStatusLabel1.AutoSize = False
         Me.ToolStripStatusLabel1.BorderStyle = System.Windows.Forms.Border3DStyle.SunkenInner
         Me.ToolStripStatusLabel1.Name = "ToolStripStatusLabel1"
-        Me.ToolStripStatusLabel1.Size = New System.Drawing.Size(100, 17)
+        Me.ToolStripStatusLabel1.Size = New System.Drawing.Size(140, 17)
         Me.ToolStripStatusLabel1.Text = "Lat:"
         Me.ToolStripStatusLabel1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
@@ -57,7 +57,7 @@ Partial Class ucStatusBar
         Me.ToolStripStatusLabel2.AutoSize = False
         Me.ToolStripStatusLabel2.BorderStyle = System.Windows.Forms.Border3DStyle.SunkenInner
         Me.ToolStripStatusLabel2.Name = "ToolStripStatusLabel2"
-        Me.ToolStripStatusLabel2.Size = New System.Drawing.Size(100, 17)
+        Me.ToolStripStatusLabel2.Size = New System.Drawing.Size(140, 17)
         Me.ToolStripStatusLabel2.Text = "Lon:"
         Me.ToolStripStatusLabel2.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '

@@ -372,6 +372,10 @@ Public Class HostTests
 
         Assert.Equal("N: " & Format(Northing, "#,###,###.00"), StatusText("ToolStripStatusLabel1"))
         Assert.Equal("E: " & Format(Easting, "#,###,###.00"), StatusText("ToolStripStatusLabel2"))
+        ' Each figure fits on its label's one line.
+        For Each Label As ToolStripItem In {"ToolStripStatusLabel1", "ToolStripStatusLabel2"}.Select(Function(N) Part(Of StatusStrip)(StatusBar, "StatusStrip1").Items(N))
+            Assert.InRange(TextRenderer.MeasureText(Label.Text, Label.Font).Width, 0, Label.Width)
+        Next
 
         ' The circle tool of the layer toolbar (shown for the polygon layer): press at the centre,
         ' move 60 pixels right.
