@@ -772,7 +772,7 @@ Partial Public Class MapDisplayControl
 
             DrawThreadBusy = True
 
-            Dim BackBrush As Brush = New SolidBrush(mDefBackColor)
+            Dim BackBrush As Brush = New SolidBrush(MapBackColor)
 
             DrawParam.DestGraphics.FillRectangle(BackBrush, 0, 0, GraphicsWidth, GraphicsHeight)
 

@@ -173,6 +173,7 @@ Public Class HostTests
 
     <Fact>
     Public Sub TheDataTreeListsTheFolderAndLoadsAFileWhenItIsTicked()
+        CommonFunctions.mDefBackColor = Color.Empty ' No background colour set, as in MapHost.
         Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
         Assert.Equal({"elevation.tif", "fields.shp"}, View.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text).ToArray)
 
@@ -182,6 +183,10 @@ Public Class HostTests
         Assert.Equal(ShpFile, Map.ActiveLayer)
         Assert.True(Map.IsMapScaled)
         Assert.Empty(Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+        ' Unticked, the fields' west edge is drawn over with the map's background (white).
+        View.Nodes(1).Checked = False
+        Dim Edge As Point = CommonFunctions.ConvertToScreenCoord(500050, 4000150, Map.DrawParam)
+        Assert.Equal(Color.White.ToArgb, CType(Map.MapImage, Bitmap).GetPixel(Edge.X, Edge.Y).ToArgb)
     End Sub
 
     <Fact>
