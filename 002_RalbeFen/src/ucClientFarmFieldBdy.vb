@@ -524,7 +524,7 @@ Public Class ucClientFarmFieldBdy
 
 
             If fi.Exists Then
-                _FieldInfoDoc.ReadFromFile(fi.FullName)
+                _FieldInfoDoc = _FieldInfoDoc.ReadFromFile(fi.FullName)
             Else
 
                 With _FieldInfoDoc

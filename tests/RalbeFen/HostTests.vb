@@ -306,6 +306,24 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheBoundaryChooserReadsTheFieldInfoOfTheChosenField()
+        Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
+        Directory.CreateDirectory(FieldFolder)
+        Map.LoadSHP(ShpFile)
+        Dim Written As New RalbeFen.FieldInfo With {.FieldName = "Field1", .FieldGUID = Guid.NewGuid, .BoundaryPolygons = Map.GetAccessToDrawing(ShpFile).Cast(Of GK_Polygon).ToList}
+        Written.SaveToFile(Path.Combine(FieldFolder, "FieldInfo.xml"))
+        Dim Chooser As New ucClientFarmFieldBdy With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\"}
+        Host.Controls.Add(Chooser)
+
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+
+        Assert.Equal("Field1", Chooser.FieldInfoDoc.FieldName)
+        Assert.Equal(Written.FieldGUID, Chooser.FieldInfoDoc.FieldGUID)
+        Assert.Equal(2, Chooser.FieldInfoDoc.BoundaryPolygons.Count)
+    End Sub
+
+    <Fact>
     Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnImageAndSavesItsZoneGrid()
         ' A three-band image of the grid.
         RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
