@@ -128,6 +128,32 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheExampleHostNamesTheActiveLayerAndMakesARedNdviGridOfTheSelectedField()
+        ' A three-band image of the grid: near infrared, red at half of it and green, named in its world file.
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -scale_2 0 254 0 127 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "photo.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        Using Example As New MapHost.MapHostForm(DataFolder, 14)
+            Example.Show()
+            Dim ExampleMap As MapDisplayControl = Part(Of MapDisplayControl)(Example, "MapDisplayControl1")
+            For Each N As TreeNode In Part(Of TreeView)(Example, "TreeView1").Nodes
+                N.Checked = True
+            Next
+
+            ExampleMap.ActiveLayer = ShpFile
+            Assert.Equal("Field:   Layer: fields.shp", Part(Of StatusStrip)(Example, "StatusStripCurrLayer").Items("tsActiveLayerLabel").Text)
+
+            ' The north field selected, the image made active, Red NDVI from the toolbar.
+            ExampleMap.UpdateSelectedObjects(ShpFile, 0, 0)
+            ExampleMap.ActiveLayer = DataFolder & "\photo.tif"
+            CType(Part(Of ToolStrip)(Example, "tsRGBImage").Items("tbbExtractRedNDVI"), ToolStripDropDownButton).DropDownItems("RedNDVIToolStripMenuItem").PerformClick()
+            Dim Ndvi As GK_RasterLayer = ExampleMap.GetAccessToRaster(ExampleMap.ActiveLayer)
+            Assert.Equal(3.0, Ndvi.XResolution, 6)
+            ' A grid of 3 m cells, in hundredths of the NDVI: (2r - r) / (2r + r) = 1/3.
+            Assert.Equal(100 / 3, Ndvi.RasterVals(Ndvi.RasterWidth \ 2, Ndvi.RasterHeight \ 2), 0)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheMapLoadsAShapefileAndAGeoTiffWithTheirExtents()
         Map.LoadSHP(ShpFile)
         Map.LoadGeoTIFWithGDAL(TifFile)
@@ -147,6 +173,7 @@ Public Class HostTests
 
     <Fact>
     Public Sub TheDataTreeListsTheFolderAndLoadsAFileWhenItIsTicked()
+        CommonFunctions.mDefBackColor = Color.Empty ' No background colour set, as in MapHost.
         Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
         Assert.Equal({"elevation.tif", "fields.shp"}, View.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text).ToArray)
 
@@ -156,6 +183,10 @@ Public Class HostTests
         Assert.Equal(ShpFile, Map.ActiveLayer)
         Assert.True(Map.IsMapScaled)
         Assert.Empty(Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+        ' Unticked, the fields' west edge is drawn over with the map's background (white).
+        View.Nodes(1).Checked = False
+        Dim Edge As Point = CommonFunctions.ConvertToScreenCoord(500050, 4000150, Map.DrawParam)
+        Assert.Equal(Color.White.ToArgb, CType(Map.MapImage, Bitmap).GetPixel(Edge.X, Edge.Y).ToArgb)
     End Sub
 
     <Fact>
@@ -275,6 +306,24 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheBoundaryChooserReadsTheFieldInfoOfTheChosenField()
+        Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
+        Directory.CreateDirectory(FieldFolder)
+        Map.LoadSHP(ShpFile)
+        Dim Written As New RalbeFen.FieldInfo With {.FieldName = "Field1", .FieldGUID = Guid.NewGuid, .BoundaryPolygons = Map.GetAccessToDrawing(ShpFile).Cast(Of GK_Polygon).ToList}
+        Written.SaveToFile(Path.Combine(FieldFolder, "FieldInfo.xml"))
+        Dim Chooser As New ucClientFarmFieldBdy With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\"}
+        Host.Controls.Add(Chooser)
+
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+
+        Assert.Equal("Field1", Chooser.FieldInfoDoc.FieldName)
+        Assert.Equal(Written.FieldGUID, Chooser.FieldInfoDoc.FieldGUID)
+        Assert.Equal(2, Chooser.FieldInfoDoc.BoundaryPolygons.Count)
+    End Sub
+
+    <Fact>
     Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnImageAndSavesItsZoneGrid()
         ' A three-band image of the grid.
         RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
@@ -346,6 +395,10 @@ Public Class HostTests
 
         Assert.Equal("N: " & Format(Northing, "#,###,###.00"), StatusText("ToolStripStatusLabel1"))
         Assert.Equal("E: " & Format(Easting, "#,###,###.00"), StatusText("ToolStripStatusLabel2"))
+        ' Each figure fits on its label's one line.
+        For Each Label As ToolStripItem In {"ToolStripStatusLabel1", "ToolStripStatusLabel2"}.Select(Function(N) Part(Of StatusStrip)(StatusBar, "StatusStrip1").Items(N))
+            Assert.InRange(TextRenderer.MeasureText(Label.Text, Label.Font).Width, 0, Label.Width)
+        Next
 
         ' The circle tool of the layer toolbar (shown for the polygon layer): press at the centre,
         ' move 60 pixels right.
