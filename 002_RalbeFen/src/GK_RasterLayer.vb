@@ -1175,7 +1175,7 @@ Partial Public Class GK_RasterLayer
 
         ' JPEG 2000 and SID bitmaps hold only a decoded view. They are decoded again only when
         ' there is no bitmap yet or the map scale has changed; otherwise the existing bitmap is
-        ' reused.
+        ' reused, drawn over the whole view as when it was decoded.
         If mRasterSource = Structures.LayerSource.JPEG2000 Then
             If mBitmap Is Nothing Then
                 mBitmap = DrawJP2Bitmap(DrawParam, destRect, SubDestRect)
@@ -1185,6 +1185,8 @@ Partial Public Class GK_RasterLayer
                     mBitmap = Nothing
                 End If
                 mBitmap = DrawJP2Bitmap(DrawParam, destRect, SubDestRect)
+            Else
+                destRect = New Rectangle(0, 0, DrawParam.DestGraphicsWidth, DrawParam.DestGraphicsHeight)
             End If
             If mBitmap Is Nothing = False Then
                 mRasterHeightExtracted = mBitmap.Height
@@ -1227,6 +1229,8 @@ Partial Public Class GK_RasterLayer
                     mBitmap = Nothing
                 End If
                 mBitmap = DrawSIDBitmap(DrawParam, destRect, SubDestRect)
+            Else
+                destRect = New Rectangle(0, 0, DrawParam.DestGraphicsWidth, DrawParam.DestGraphicsHeight)
             End If
             If Not mBitmap Is Nothing Then
                 mRasterHeightExtracted = mBitmap.Height
@@ -3051,7 +3055,7 @@ Partial Public Class GK_RasterLayer
             End If
             Ext.DisplayType = _SIDJP2Display
             Dim Mag As Double = DrawParam.DestGraphicsWidth * Math.Abs(Ext.XRes) / DrawParam.grScaleWidth
-            Mag = Math.Max(Ext.MinMagnification, Math.Min(Ext.MaxMagnification, Mag))
+            Mag = Math.Max(Ext.MinMagnification, Mag)
             Ext.Extract(DrawParam.grScaleLeft, DrawParam.grScaleTop, DrawParam.grScaleRight, DrawParam.grScaleBottom, Mag)
             Dim ViewBitmap As Bitmap = Ext.Bitmap
             destRect = New Rectangle(0, 0, DrawParam.DestGraphicsWidth, DrawParam.DestGraphicsHeight)

@@ -31,8 +31,6 @@ Public Class ExtractorTests
 
     ' Writes the bands as raw bytes with an ESRI .hdr and has gdal_translate make a lossless JPEG 2000 of them.
     Private Function MakeJP2(ByVal BandCount As Integer) As String
-        Dim RawFile As String = Path.Combine(TempFolder, "img" & BandCount & ".bsq")
-        Dim JP2File As String = Path.ChangeExtension(RawFile, ".jp2")
         Dim Data As New List(Of Byte)
         For Band As Integer = 0 To BandCount - 1
             For Row As Integer = 0 To 15
@@ -41,9 +39,16 @@ Public Class ExtractorTests
                 Next
             Next
         Next
-        File.WriteAllBytes(RawFile, Data.ToArray())
-        File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "NROWS 16" & vbLf & "NCOLS 16" & vbLf & "NBANDS " & BandCount & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
-        Dim Info As New ProcessStartInfo("gdal_translate", "-q -of JP2OpenJPEG -co REVERSIBLE=YES -co QUALITY=100 -a_ullr 1000 2000 1032 1968 """ & RawFile & """ """ & JP2File & """")
+        Return MakeJP2("img" & BandCount, Data.ToArray(), 16, 16, "1000 2000 1032 1968")
+    End Function
+
+    ' The same for Cols x Rows pixels of Bytes (band after band) over the corners Ullr.
+    Private Function MakeJP2(ByVal Name As String, ByVal Bytes As Byte(), ByVal Cols As Integer, ByVal Rows As Integer, ByVal Ullr As String) As String
+        Dim RawFile As String = Path.Combine(TempFolder, Name & ".bsq")
+        Dim JP2File As String = Path.ChangeExtension(RawFile, ".jp2")
+        File.WriteAllBytes(RawFile, Bytes)
+        File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "NROWS " & Rows & vbLf & "NCOLS " & Cols & vbLf & "NBANDS " & Bytes.Length \ (Cols * Rows) & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
+        Dim Info As New ProcessStartInfo("gdal_translate", "-q -of JP2OpenJPEG -co REVERSIBLE=YES -co QUALITY=100 -a_ullr " & Ullr & " """ & RawFile & """ """ & JP2File & """")
         Info.UseShellExecute = False
         Using P As Process = Process.Start(Info)
             P.WaitForExit()
@@ -86,6 +91,10 @@ Public Class ExtractorTests
                 Assert.Equal(New Size(Size \ 2, Size \ 2), Ext.Bitmap.Size)
                 AssertPixel(QuarterColor(3, 1, 2, 3), Ext.Bitmap, Size \ 4, Size \ 4)
             Next
+            ' Past full resolution, from half a pixel before the quarters meet: pixel 7 fills 2 columns and lines, 8 the next 4.
+            Ext.Extract(1015, 1985, 1032, 1968, 4)
+            AssertPixel(QuarterColor(0, 1, 2, 3), Ext.Bitmap, 1, 1)
+            AssertPixel(QuarterColor(3, 1, 2, 3), Ext.Bitmap, 2, 2)
             Ext.Close()
         End Using
     End Sub
@@ -187,6 +196,33 @@ Public Class ExtractorTests
 
             Dim Layer As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDisplayRasterList().Single())
             Assert.Equal({1000.0, 2000.0, 1032.0, 1968.0}, {Layer.UpperLeftX, Layer.UpperLeftY, Layer.LowerRightX, Layer.LowerRightY})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AJP2OnTheMap_DrawsEachCellAtItsPlace_OnFirstDrawRedrawAndBesideAnotherLayer()
+        ' 8 x 4 cells of 10 m from (500000, 4000040); cell (C, R) holds 30 C + 10, 60 R + 10, 128.
+        Dim Bytes As Byte() = Enumerable.Range(0, 96).Select(Function(I) CByte(If(I < 32, 30 * (I Mod 8) + 10, If(I < 64, 60 * ((I Mod 32) \ 8) + 10, 128)))).ToArray()
+        Dim JP2 As String = MakeJP2("cells", Bytes, 8, 4, "500000 4000040 500080 4000000")
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As MapDisplayControl = HostedMap(Host)
+            Map.LoadJP2File(JP2)
+            ' Loading draws the map; then a redraw at the same scale, and a draw beside a point 300 m off.
+            For Stage As Integer = 0 To 2
+                If Stage = 1 Then Map.DrawMap()
+                If Stage = 2 Then
+                    Map.AddDrawingLayer("far")
+                    Map.AddPoint("far", 500300, 4000300, Color.Black, Color.Black, 3)
+                    Map.ScaleToExtents()
+                    Map.DrawMap()
+                End If
+                For C As Integer = 0 To 7
+                    For R As Integer = 0 To 3
+                        Dim P As Point = CommonFunctions.ConvertToScreenCoord(500005.0 + 10 * C, 4000035.0 - 10 * R, Map.DrawParam)
+                        Assert.Equal(Color.FromArgb(30 * C + 10, 60 * R + 10, 128).ToArgb(), CType(Map.MapImage, Bitmap).GetPixel(P.X, P.Y).ToArgb())
+                    Next
+                Next
+            Next
         End Using
     End Sub
 End Class

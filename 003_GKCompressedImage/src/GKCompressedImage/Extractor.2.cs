@@ -72,10 +72,12 @@ namespace GKCompressedImage
 			int srcBottom = Math.Min((int)this._Height, (int)Math.Ceiling(y1));
 			int dstLeft = (int)Math.Round((srcLeft - x0) * magnification);
 			int dstTop = (int)Math.Round((srcTop - y0) * magnification);
-			int dstWidth = Math.Min(bitmapWidth, (int)Math.Round((srcRight - x0) * magnification)) - dstLeft;
-			int dstHeight = Math.Min(bitmapHeight, (int)Math.Round((srcBottom - y0) * magnification)) - dstTop;
+			int dstWidth = (int)Math.Round((srcRight - x0) * magnification) - dstLeft;
+			int dstHeight = (int)Math.Round((srcBottom - y0) * magnification) - dstTop;
+			//whole pixels reach past an area that starts or ends inside one: only what falls in the bitmap is kept
+			Rectangle kept = Rectangle.Intersect(new Rectangle(dstLeft, dstTop, dstWidth, dstHeight), new Rectangle(0, 0, bitmapWidth, bitmapHeight));
 
-			if (srcRight > srcLeft && srcBottom > srcTop && dstWidth > 0 && dstHeight > 0)
+			if (srcRight > srcLeft && srcBottom > srcTop && kept.Width > 0 && kept.Height > 0)
 			{
 				int bandSize = dstWidth * dstHeight;
 				if ((uint)(bandSize * 3) > this._BufferSize)
@@ -100,16 +102,16 @@ namespace GKCompressedImage
 					}
 				}
 
-				BitmapData data = bitmap.LockBits(new Rectangle(dstLeft, dstTop, dstWidth, dstHeight), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb);
+				BitmapData data = bitmap.LockBits(kept, ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb);
 				byte* red = (byte*)this._Buffer;
 				byte* green = red + bandSize;
 				byte* blue = green + bandSize;
-				for (int row = 0; row < dstHeight; row++)
+				for (int row = 0; row < kept.Height; row++)
 				{
 					byte* pixel = (byte*)data.Scan0 + row * data.Stride;
-					for (int col = 0; col < dstWidth; col++)
+					for (int col = 0; col < kept.Width; col++)
 					{
-						int k = row * dstWidth + col;
+						int k = (row + kept.Top - dstTop) * dstWidth + col + kept.Left - dstLeft;
 						pixel[0] = blue[k];
 						pixel[1] = green[k];
 						pixel[2] = red[k];
