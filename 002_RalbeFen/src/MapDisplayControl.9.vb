@@ -124,17 +124,6 @@ Partial Public Class MapDisplayControl
                 Dim ArraySizeX As Integer
                 Dim ArraySizeY As Integer
 
-                Dim MDVal As Double
-
-                ' Array.IndexOf returns -1 when the value is not found. The clamp keeps
-                ' Convert.ToByte from throwing OverflowException on -1.
-                MDVal = Array.IndexOf(TmpRaster.ImageValues, ValueToSetAsNull)
-                If MDVal < 0 Then MDVal = 0
-
-                Dim MDByteIndex As Byte
-                MDByteIndex = Convert.ToByte(MDVal)
-
-
                 Dim BytesToWrite As Integer
                 Dim Pixels() As Byte
 
@@ -168,13 +157,11 @@ Partial Public Class MapDisplayControl
                         'so lets mark the pixel if its value is the one to be set as null
 
                         Try
-                            If Pixels(Index) = MDByteIndex Then
+                            ' RasterVals is indexed column first, then row.
+                            If TmpRaster.RasterVals(TmpColumn, TmpIndex) = ValueToSetAsNull Then
                                 ' Null cells are marked with palette index 255. The scan assumes
                                 ' one byte per pixel, as Format8bppIndexed gives.
                                 Pixels(Index) = 255
-                                ' RasterVals is indexed column first, then row. Pixels(Index) is
-                                ' changed before this write, so if this line throws, the bitmap
-                                ' cell is already marked and the exception is swallowed.
                                 TmpRaster.RasterVals(TmpColumn, TmpIndex) = 1.70141E+38F 'set the value in the source array to the null value
                             End If
                         Catch ex As Exception

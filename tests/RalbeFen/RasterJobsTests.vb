@@ -147,6 +147,13 @@ Public Class RasterJobsTests
         End Using
     End Sub
 
+    ' A Surfer 6 grid of 10 m cells from (500000, 4000000), its rows (top first) made by gdal_translate.
+    Private Function SurferGrid(ByVal Name As String, ByVal Rows As String()) As String
+        File.WriteAllText(TempFile(Name & ".asc"), "ncols " & Rows(0).Split(" "c).Length & vbLf & "nrows " & Rows.Length & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & String.Join(vbLf, Rows) & vbLf)
+        RunGdal("gdal_translate", "-q -of GSBG """ & TempFile(Name & ".asc") & """ """ & TempFile(Name) & """")
+        Return TempFile(Name)
+    End Function
+
     ' Runs Action, closing the windows it shows from a timer on the same thread.
     Private Shared Sub ClosingShownWindows(ByVal Action As Action)
         Dim T As New Timer With {.Interval = 300}
@@ -593,6 +600,26 @@ Public Class RasterJobsTests
                 Assert.Equal(Color.FromArgb(21, 31, 41).ToArgb, Cut.emBitmap.GetPixel(0, 0).ToArgb)
                 Assert.Equal(Color.FromArgb(87, 97, 107).ToArgb, Cut.emBitmap.GetPixel(6, 6).ToArgb)
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingTheNullValueByClickingACell_NullsTheCellsOfItsValue()
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As New MapDisplayControl With {.Dock = DockStyle.Fill}
+            Host.Controls.Add(Map)
+            Host.Show()
+            ' Loaded as the tree's tick loads it; then the tree's Set Null Value and a click on cell (2, 2).
+            Dim Grd As String = SurferGrid("nulls.grd", {"1 2 3 4", "0.75 2 3 4", "1 2 3.5 3.5"})
+            Map.LoadSurfurGrid(Grd)
+            Map.DrawMap()
+            Map.TargetImage = Grd
+            Map.LookForNewNullVal = True
+            Dim P As Point = CommonFunctions.ConvertToScreenCoord(500025.0, 4000005.0, Map.DrawParam)
+            Invoke(Map, "MapPicture_MouseDown", Member(Map, "MapPicture"), New MouseEventArgs(MouseButtons.Left, 1, P.X, P.Y, 0))
+
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(Grd)
+            Assert.Equal({NullCell, NullCell, 0.75F}, {Ras.RasterVals(2, 2), Ras.RasterVals(3, 2), Ras.RasterVals(0, 1)})
         End Using
     End Sub
 End Class
