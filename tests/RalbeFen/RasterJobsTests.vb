@@ -520,6 +520,11 @@ Public Class RasterJobsTests
 
             Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
             Assert.Equal(5.0F, CellAt(Map.GetAccessToRaster(Ras.LayerName), 500155, 4000145))
+            ' The grid's header moved with it: loaded again, it lies at the same place.
+            Map.RemoveLayer(Ras.LayerName)
+            Map.LoadSurfurGrid(Ras.LayerName)
+            Dim Again As GK_RasterLayer = Map.GetAccessToRaster(Ras.LayerName)
+            Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Again.UpperLeftX, Again.UpperLeftY, Again.LowerRightX, Again.LowerRightY})
         End Using
     End Sub
 

@@ -191,17 +191,19 @@ Namespace SurferOperations
             SW = New BinaryWriter(FS)
 
             SW.BaseStream.Seek(0, SeekOrigin.Begin)
-            Dim FileID As String = SR.ReadChars(4).ToString
+            Dim FileID As String = New String(SR.ReadChars(4))
             Select Case FileID
                 Case "DSRB"
                 Case "DSBB"
-                    SW.Write(FileID)
+                    ' After the ID: the first and last nodes (cell centres), half a cell in from the corners
+                    Dim HalfX As Double = (LowerRightX - UpperLeftX) / RasterWidth / 2
+                    Dim HalfY As Double = (UpperLeftY - LowerRightY) / RasterHeight / 2
                     SW.Write(Convert.ToInt16(RasterWidth))
                     SW.Write(Convert.ToInt16(RasterHeight))
-                    SW.Write(UpperLeftX)
-                    SW.Write(LowerRightX)
-                    SW.Write(LowerRightY)
-                    SW.Write(UpperLeftY)
+                    SW.Write(UpperLeftX + HalfX)
+                    SW.Write(LowerRightX - HalfX)
+                    SW.Write(LowerRightY + HalfY)
+                    SW.Write(UpperLeftY - HalfY)
 
             End Select
             SR.Close()
