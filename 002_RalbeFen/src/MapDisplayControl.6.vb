@@ -683,9 +683,9 @@ Partial Public Class MapDisplayControl
         ProgForm.TopMost = True
         Application.DoEvents()
         For Y = 0 To Lines
-            YPos = UpperLeftY - (Y * YRes) + YRes
+            YPos = UpperLeftY - (Y * YRes)
             For X = 0 To Columns
-                XPos = UpperLeftX + (X * XRes) - YRes
+                XPos = UpperLeftX + (X * XRes)
                 For bandnum = 0 To bandCount
                     Dim value1 As Single = MapLyrs(bandnum).GetRasterValue(XPos + DistIn_X, YPos - DistInY, PixelSrc, PixelVal, bmPix, GridVals)
                     Dim minVal1 As Single = value1

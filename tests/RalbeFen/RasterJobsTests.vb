@@ -505,6 +505,21 @@ Public Class RasterJobsTests
     End Sub
 
     <Fact>
+    Public Sub SavingRastersToFODDPolygons_GivesEachCellOnePolygonWithItsValue()
+        Using Map As New MapDisplayControl
+            Dim Grd As String = SurferGrid("rx.grd", {"1 2 3 4", "11 12 13 14", "21 22 23 24"})
+            Map.LoadSurfurGrid(Grd)
+            Dim Products As List(Of String) = Nothing, Polys As List(Of String) = Nothing, Rates As List(Of List(Of Single)) = Nothing
+
+            Map.SaveRastersToFODDRxWKTPolys({Grd}, {"rx"}, 10, 10, MapDisplayControl.CellMergeMethod.Minimum, Products, Polys, Rates)
+
+            ' With Minimum, each cell takes its own value (its corners reach the cells east and south); none lies outside.
+            Assert.Equal(New Single() {1, 2, 3, 4, 11, 12, 13, 14, 21, 22, 23, 24}, Rates(0).ToArray())
+            Assert.Equal(12, Polys.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RasterAttributesApply_MovesTheLayerToTheTypedCorner()
         Using Map As New MapDisplayControl
             Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
