@@ -398,6 +398,8 @@ Public Class GDALRasterDataSet
         RasterBand1.ComputeStatistics(False, Min, Max, Mean, StdDev, Nothing, Nothing)
 
         RasterBand1.GetNoDataValue(NoDataValue, HasNoData)
+        ' A file without a no-data value of its own keeps Single.MinValue as its only marker.
+        If HasNoData = 0 Then NoDataValue = Single.MinValue
         Dim NoDataFloat As Single = CSng(NoDataValue)
         Dim i As Integer
         Dim NumsCoInt As Integer = Raster.GetUpperBound(0)

@@ -190,7 +190,7 @@ Public Class ReadersTests
     <Fact>
     Public Sub GeoTiffsLoadedThroughGdalWithoutWorldFileReadBackTheirCells()
         Dim ByteTif As String = GdalGrid("byte.tif", {"23 100 200", "0 7 254"}, "-ot Byte -a_nodata none -a_srs EPSG:32614")
-        Dim UIntTif As String = GdalGrid("uint.tif", {"2500 1000 3540", "1500 2000 3000"}, "-ot UInt16 -a_nodata none -a_srs EPSG:32614")
+        Dim UIntTif As String = GdalGrid("uint.tif", {"2500 1000 2540", "1500 0 2000"}, "-ot UInt16 -a_nodata none -a_srs EPSG:32614")
         Dim FloatTif As String = GdalGrid("float.tif", {"3.5 1 3.54", "1.5 2.5 -9999"}, "-ot Float32 -a_srs EPSG:32614")
         OSGeo.GDAL.Gdal.AllRegister()
         Using Map As New MapDisplayControl
@@ -202,6 +202,8 @@ Public Class ReadersTests
             Assert.Equal(254.0F, ValueAt(Map, ByteTif, 500025, 4000005))
             ' 16-bit and float cells read back to one of 254 steps of their range.
             Assert.Equal(2500.0F, ValueAt(Map, UIntTif, 500005, 4000015), 1)
+            ' Without a no-data value, a 0 cell is a value.
+            Assert.Equal(0.0F, ValueAt(Map, UIntTif, 500015, 4000005), 1)
             Assert.Equal(3.5F, ValueAt(Map, FloatTif, 500005, 4000015), 3)
             Assert.Equal(1.0F, ValueAt(Map, FloatTif, 500015, 4000015), 3)
             Assert.Equal(NullCell, ValueAt(Map, FloatTif, 500025, 4000005))
