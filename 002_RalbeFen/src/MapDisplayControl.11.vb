@@ -23,16 +23,17 @@ Partial Public Class MapDisplayControl
         Dim LowerRightPixX As Integer = SourceGridObject.XPixLocFromWorldCoord(LowerRightX)
         Dim LowerRightPixY As Integer = SourceGridObject.YPixLocFromWorldCoord(LowerRightY)
 
-        ' Every index is clamped into the source grid, so an area hanging over an edge is cut back
-        ' to the grid. An area lying wholly outside collapses to one edge index.
+        ' Every index is clamped to the source grid, from 0 to its width or height (the lower right
+        ' pixel is the first one past the area), so an area hanging over an edge is cut back to the
+        ' grid. An area lying wholly outside collapses to one edge index.
         If UpperLeftPixX < 0 Then UpperLeftPixX = 0
-        If UpperLeftPixX >= SourceGridObject.RasterVals.GetUpperBound(0) Then UpperLeftPixX = SourceGridObject.RasterVals.GetUpperBound(0)
+        If UpperLeftPixX >= SourceGridObject.RasterVals.GetLength(0) Then UpperLeftPixX = SourceGridObject.RasterVals.GetLength(0)
         If UpperLeftPixY < 0 Then UpperLeftPixY = 0
-        If UpperLeftPixY >= SourceGridObject.RasterVals.GetUpperBound(1) Then UpperLeftPixY = SourceGridObject.RasterVals.GetUpperBound(1)
+        If UpperLeftPixY >= SourceGridObject.RasterVals.GetLength(1) Then UpperLeftPixY = SourceGridObject.RasterVals.GetLength(1)
         If LowerRightPixX < 0 Then LowerRightPixX = 0
-        If LowerRightPixX >= SourceGridObject.RasterVals.GetUpperBound(0) Then LowerRightPixX = SourceGridObject.RasterVals.GetUpperBound(0)
+        If LowerRightPixX >= SourceGridObject.RasterVals.GetLength(0) Then LowerRightPixX = SourceGridObject.RasterVals.GetLength(0)
         If LowerRightPixY < 0 Then LowerRightPixY = 0
-        If LowerRightPixY >= SourceGridObject.RasterVals.GetUpperBound(1) Then LowerRightPixY = SourceGridObject.RasterVals.GetUpperBound(1)
+        If LowerRightPixY >= SourceGridObject.RasterVals.GetLength(1) Then LowerRightPixY = SourceGridObject.RasterVals.GetLength(1)
 
         Dim ValArrayMinVal As Single, ValArrayMaxVal As Single 'values used to create boost the  darkness level of the grid image
 
@@ -43,18 +44,18 @@ Partial Public Class MapDisplayControl
         ' returns Nothing.
         If TmpRasterWidth * TmpRasterHeight > 0 Then
 
-            ' VB array bounds are inclusive, so NewArray holds TmpRasterWidth + 1 by
-            ' TmpRasterHeight + 1 cells. Example: pixel columns 10 to 20 give a width of 10 and 11
-            ' copied columns.
-            Dim NewArray(TmpRasterWidth, TmpRasterHeight) As Single
+            ' VB array bounds are inclusive, so NewArray holds TmpRasterWidth by TmpRasterHeight
+            ' cells. Example: lower right pixel column 20 from column 10 gives a width of 10 and
+            ' copied columns 10 to 19.
+            Dim NewArray(TmpRasterWidth - 1, TmpRasterHeight - 1) As Single
 
             Dim tmpVal As Single
             For Each NewVal As Single In NewArray
                 NewVal = 0
             Next
             Dim x As Integer, y As Integer
-            For y = UpperLeftPixY To LowerRightPixY
-                For x = UpperLeftPixX To LowerRightPixX
+            For y = UpperLeftPixY To LowerRightPixY - 1
+                For x = UpperLeftPixX To LowerRightPixX - 1
                     tmpVal = SourceGridObject.RasterVals(x, y)
                     NewArray(x - UpperLeftPixX, y - UpperLeftPixY) = tmpVal
                 Next

@@ -642,4 +642,26 @@ Public Class RasterJobsTests
             Assert.Equal({NullCell, NullCell, 0.75F}, {Ras.RasterVals(2, 2), Ras.RasterVals(3, 2), Ras.RasterVals(0, 1)})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ExtractFromGrid_CutsTheCellsOfTheAreaAndNoMore()
+        ' 12 x 10 cells holding column + 10 x row.
+        Dim Vals(11, 9) As Single
+        For C As Integer = 0 To 11
+            For R As Integer = 0 To 9
+                Vals(C, R) = C + 10 * R
+            Next
+        Next
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
+            Map.AddRasterLayer(Ras)
+
+            Dim Cut As GK_RasterLayer = Map.ExtractFromGrid(Ras.LayerName, "ext", 500020, 4000080, 500070, 4000030)
+            Dim All As GK_RasterLayer = Map.ExtractFromGrid(Ras.LayerName, "all", 500000, 4000100, 500120, 4000000)
+
+            ' Columns and rows 2 to 6, in the values and the bitmap; the whole grid keeps its last column and row.
+            Assert.Equal(New Single() {5, 5, 5, 5, 5, 22, 66}, New Single() {Cut.RasterWidth, Cut.RasterHeight, Cut.RasterVals.GetLength(0), Cut.RasterVals.GetLength(1), Cut.emBitmap.Width, Cut.RasterVals(0, 0), Cut.RasterVals(4, 4)})
+            Assert.Equal(New Integer() {12, 10, 12, 10}, New Integer() {All.RasterWidth, All.RasterHeight, All.RasterVals.GetLength(0), All.RasterVals.GetLength(1)})
+        End Using
+    End Sub
 End Class
