@@ -147,6 +147,13 @@ Public Class RasterJobsTests
         End Using
     End Sub
 
+    ' A Surfer 6 grid of 10 m cells from (500000, 4000000), its rows (top first) made by gdal_translate.
+    Private Function SurferGrid(ByVal Name As String, ByVal Rows As String()) As String
+        File.WriteAllText(TempFile(Name & ".asc"), "ncols " & Rows(0).Split(" "c).Length & vbLf & "nrows " & Rows.Length & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & String.Join(vbLf, Rows) & vbLf)
+        RunGdal("gdal_translate", "-q -of GSBG """ & TempFile(Name & ".asc") & """ """ & TempFile(Name) & """")
+        Return TempFile(Name)
+    End Function
+
     ' Runs Action, closing the windows it shows from a timer on the same thread.
     Private Shared Sub ClosingShownWindows(ByVal Action As Action)
         Dim T As New Timer With {.Interval = 300}
@@ -498,6 +505,21 @@ Public Class RasterJobsTests
     End Sub
 
     <Fact>
+    Public Sub SavingRastersToFODDPolygons_GivesEachCellOnePolygonWithItsValue()
+        Using Map As New MapDisplayControl
+            Dim Grd As String = SurferGrid("rx.grd", {"1 2 3 4", "11 12 13 14", "21 22 23 24"})
+            Map.LoadSurfurGrid(Grd)
+            Dim Products As List(Of String) = Nothing, Polys As List(Of String) = Nothing, Rates As List(Of List(Of Single)) = Nothing
+
+            Map.SaveRastersToFODDRxWKTPolys({Grd}, {"rx"}, 10, 10, MapDisplayControl.CellMergeMethod.Minimum, Products, Polys, Rates)
+
+            ' With Minimum, each cell takes its own value (its corners reach the cells east and south); none lies outside.
+            Assert.Equal(New Single() {1, 2, 3, 4, 11, 12, 13, 14, 21, 22, 23, 24}, Rates(0).ToArray())
+            Assert.Equal(12, Polys.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RasterAttributesApply_MovesTheLayerToTheTypedCorner()
         Using Map As New MapDisplayControl
             Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
@@ -513,6 +535,11 @@ Public Class RasterJobsTests
 
             Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
             Assert.Equal(5.0F, CellAt(Map.GetAccessToRaster(Ras.LayerName), 500155, 4000145))
+            ' The grid's header moved with it: loaded again, it lies at the same place.
+            Map.RemoveLayer(Ras.LayerName)
+            Map.LoadSurfurGrid(Ras.LayerName)
+            Dim Again As GK_RasterLayer = Map.GetAccessToRaster(Ras.LayerName)
+            Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Again.UpperLeftX, Again.UpperLeftY, Again.LowerRightX, Again.LowerRightY})
         End Using
     End Sub
 
@@ -593,6 +620,48 @@ Public Class RasterJobsTests
                 Assert.Equal(Color.FromArgb(21, 31, 41).ToArgb, Cut.emBitmap.GetPixel(0, 0).ToArgb)
                 Assert.Equal(Color.FromArgb(87, 97, 107).ToArgb, Cut.emBitmap.GetPixel(6, 6).ToArgb)
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingTheNullValueByClickingACell_NullsTheCellsOfItsValue()
+        Using Host As New Form With {.ClientSize = New Size(400, 300), .ShowInTaskbar = False}
+            Dim Map As New MapDisplayControl With {.Dock = DockStyle.Fill}
+            Host.Controls.Add(Map)
+            Host.Show()
+            ' Loaded as the tree's tick loads it; then the tree's Set Null Value and a click on cell (2, 2).
+            Dim Grd As String = SurferGrid("nulls.grd", {"1 2 3 4", "0.75 2 3 4", "1 2 3.5 3.5"})
+            Map.LoadSurfurGrid(Grd)
+            Map.DrawMap()
+            Map.TargetImage = Grd
+            Map.LookForNewNullVal = True
+            Dim P As Point = CommonFunctions.ConvertToScreenCoord(500025.0, 4000005.0, Map.DrawParam)
+            Invoke(Map, "MapPicture_MouseDown", Member(Map, "MapPicture"), New MouseEventArgs(MouseButtons.Left, 1, P.X, P.Y, 0))
+
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(Grd)
+            Assert.Equal({NullCell, NullCell, 0.75F}, {Ras.RasterVals(2, 2), Ras.RasterVals(3, 2), Ras.RasterVals(0, 1)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExtractFromGrid_CutsTheCellsOfTheAreaAndNoMore()
+        ' 12 x 10 cells holding column + 10 x row.
+        Dim Vals(11, 9) As Single
+        For C As Integer = 0 To 11
+            For R As Integer = 0 To 9
+                Vals(C, R) = C + 10 * R
+            Next
+        Next
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
+            Map.AddRasterLayer(Ras)
+
+            Dim Cut As GK_RasterLayer = Map.ExtractFromGrid(Ras.LayerName, "ext", 500020, 4000080, 500070, 4000030)
+            Dim All As GK_RasterLayer = Map.ExtractFromGrid(Ras.LayerName, "all", 500000, 4000100, 500120, 4000000)
+
+            ' Columns and rows 2 to 6, in the values and the bitmap; the whole grid keeps its last column and row.
+            Assert.Equal(New Single() {5, 5, 5, 5, 5, 22, 66}, New Single() {Cut.RasterWidth, Cut.RasterHeight, Cut.RasterVals.GetLength(0), Cut.RasterVals.GetLength(1), Cut.emBitmap.Width, Cut.RasterVals(0, 0), Cut.RasterVals(4, 4)})
+            Assert.Equal(New Integer() {12, 10, 12, 10}, New Integer() {All.RasterWidth, All.RasterHeight, All.RasterVals.GetLength(0), All.RasterVals.GetLength(1)})
         End Using
     End Sub
 End Class
