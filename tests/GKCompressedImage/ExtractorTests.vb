@@ -48,12 +48,7 @@ Public Class ExtractorTests
         Dim JP2File As String = Path.ChangeExtension(RawFile, ".jp2")
         File.WriteAllBytes(RawFile, Bytes)
         File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "NROWS " & Rows & vbLf & "NCOLS " & Cols & vbLf & "NBANDS " & Bytes.Length \ (Cols * Rows) & vbLf & "NBITS 8" & vbLf & "LAYOUT BSQ" & vbLf)
-        Dim Info As New ProcessStartInfo("gdal_translate", "-q -of JP2OpenJPEG -co REVERSIBLE=YES -co QUALITY=100 -a_ullr " & Ullr & " """ & RawFile & """ """ & JP2File & """")
-        Info.UseShellExecute = False
-        Using P As Process = Process.Start(Info)
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
+        RunGdal("gdal_translate", "-q -of JP2OpenJPEG -co REVERSIBLE=YES -co QUALITY=100 -a_ullr " & Ullr & " """ & RawFile & """ """ & JP2File & """")
         Return JP2File
     End Function
 

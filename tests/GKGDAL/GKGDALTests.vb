@@ -55,22 +55,6 @@ Public Class GKGDALTests
         Return GT
     End Function
 
-    ' Runs Action, closing the message boxes it shows (ShpToKml ends with one) from a timer on the same thread.
-    Private Shared Sub ClosingMessageBoxes(ByVal Action As Action)
-        Dim T As New Timer With {.Interval = 300}
-        AddHandler T.Tick, Sub()
-                               For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                   F.Close()
-                               Next
-                           End Sub
-        T.Start()
-        Try
-            Action()
-        Finally
-            T.Dispose()
-        End Try
-    End Sub
-
     <Fact>
     Public Sub WriteRasterFromArray_WritesValuesProjectionAndTransform()
         Dim Values(2, 3) As Single
@@ -136,7 +120,7 @@ Public Class GKGDALTests
         Dim Grid As String = MakeRaster("zones.tif", New Single(,) {{1, 2}}, 4326, -97.5, 36, 0.01)
         Assert.Equal(0, New GDAL_Functions().PolygonizeRaster(Grid, Shp, "ZONE", -1, 1))
 
-        ClosingMessageBoxes(Sub() Assert.True(GdalVector.ShpToKml(Shp)))
+        ClosingShownWindows(Sub() Assert.True(GdalVector.ShpToKml(Shp)))
 
         Dim Kml As String = File.ReadAllText(Path.ChangeExtension(Shp, ".kml"))
         Assert.Equal(2, Kml.Split(New String() {"<Placemark>"}, StringSplitOptions.None).Length - 1)

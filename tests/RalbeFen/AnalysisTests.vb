@@ -167,25 +167,6 @@ Public Class AnalysisTests
         File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
     End Sub
 
-    ' A control of a form (most are Friend), as its buttons and editor are reached from inside the library.
-    Private Shared Function Member(ByVal Frm As Object, ByVal Name As String) As Object
-        Return Frm.GetType().GetProperty(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Frm)
-    End Function
-
-    ' A raster of 10 m cells from (500000, 4000000) holding Vals(column, row), gridded from one sample per cell centre.
-    Private Shared Function GridOf(ByVal Name As String, ByVal Vals As Single(,)) As GK_RasterLayer
-        Dim W As Integer = Vals.GetLength(0), H As Integer = Vals.GetLength(1)
-        Dim X(W * H - 1) As Double, Y(W * H - 1) As Double, Z(W * H - 1) As Double
-        For C As Integer = 0 To W - 1
-            For R As Integer = 0 To H - 1
-                X(C * H + R) = 500005 + C * 10
-                Y(C * H + R) = 4000000 + H * 10 - 5 - R * 10
-                Z(C * H + R) = Vals(C, R)
-            Next
-        Next
-        Return New GKSurfacing.InverseDistance().GridDataInverseDistance(Name, 500000, 4000000 + H * 10, 500000 + W * 10, 4000000, 10, X, Y, Z, 2, Name, "", 2)
-    End Function
-
     ' A raster whose value rises Sign per 10 m cell to the east.
     Private Shared Function EastRamp(ByVal Name As String, ByVal Sign As Single) As GK_RasterLayer
         Dim Vals(5, 5) As Single
@@ -303,12 +284,7 @@ Public Class AnalysisTests
     <Fact>
     Public Sub TrimAt3SDClampsTheOutlierToTheMeanPlusThreeDeviations()
         ' 12 x 10 cells holding column + 10 x row, with 5000 in the first.
-        Dim Vals(11, 9) As Single
-        For C As Integer = 0 To 11
-            For R As Integer = 0 To 9
-                Vals(C, R) = C + 10 * R
-            Next
-        Next
+        Dim Vals As Single(,) = Ramp(12, 10)
         Vals(0, 0) = 5000
         GreyPalette()
         Using Map As New MapDisplayControl

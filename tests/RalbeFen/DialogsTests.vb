@@ -16,7 +16,6 @@ Public Class DialogsTests
 
     Private Const NullCell As Single = 1.70141E+38F
     Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid().ToString("N"))
-    Private IdleHandler As EventHandler
 
     Public Sub New()
         Directory.CreateDirectory(TempFolder)
@@ -34,26 +33,6 @@ Public Class DialogsTests
 
     Private Function TempFile(ByVal Name As String) As String
         Return Path.Combine(TempFolder, Name)
-    End Function
-
-    ' Runs Answer on the first shown form of type T, once, from the message loop of its ShowDialog.
-    Private Sub WhenShown(Of T As Form)(ByVal Answer As Action(Of T))
-        IdleHandler = Sub(s, e)
-                          For Each f As Form In Application.OpenForms
-                              Dim d As T = TryCast(f, T)
-                              If d IsNot Nothing AndAlso d.Visible Then
-                                  RemoveHandler Application.Idle, IdleHandler
-                                  IdleHandler = Nothing
-                                  Answer(d)
-                                  Exit For
-                              End If
-                          Next
-                      End Sub
-        AddHandler Application.Idle, IdleHandler
-    End Sub
-
-    Private Shared Function Find(Of T As Control)(ByVal Owner As Control, ByVal Name As String) As T
-        Return DirectCast(Owner.Controls.Find(Name, True)(0), T)
     End Function
 
     ' A data surface of Values (column, line) with its upper left corner at (500000, 4000040) and 10 m cells, read as

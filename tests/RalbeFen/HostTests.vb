@@ -79,14 +79,6 @@ Public Class HostTests
         End Try
     End Sub
 
-    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
-        Dim Info As New ProcessStartInfo(Tool, Args) With {.UseShellExecute = False}
-        Using P As Process = Process.Start(Info)
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
-    End Sub
-
     ' The controls' parts are Friend to RalbeFen: reach them by name, as the form holds them.
     Private Shared Function Part(Of T As Control)(ByVal Owner As Control, ByVal Name As String) As T
         Return CType(Owner.Controls.Find(Name, True).Single, T)

@@ -19,7 +19,6 @@ Public Class MapObjectJobsTests
     Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "MapObjectJobsTests_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Host As Form
     Private ReadOnly Map As MapDisplayControl
-    Private IdleHandler As EventHandler
 
     Public Sub New()
         Directory.CreateDirectory(TempFolder)
@@ -46,34 +45,6 @@ Public Class MapObjectJobsTests
     Private Function TempFile(ByVal Name As String) As String
         Return Path.Combine(TempFolder, Name)
     End Function
-
-    ' Runs Answer on the first shown form of type T, once, from the message loop of its ShowDialog.
-    Private Sub WhenShown(Of T As Form)(ByVal Answer As Action(Of T))
-        IdleHandler = Sub(s, e)
-                          For Each f As Form In Application.OpenForms
-                              Dim d As T = TryCast(f, T)
-                              If d IsNot Nothing AndAlso d.Visible Then
-                                  RemoveHandler Application.Idle, IdleHandler
-                                  IdleHandler = Nothing
-                                  Answer(d)
-                                  Exit For
-                              End If
-                          Next
-                      End Sub
-        AddHandler Application.Idle, IdleHandler
-    End Sub
-
-    Private Shared Function Find(Of T As Control)(ByVal Owner As Control, ByVal Name As String) As T
-        Return DirectCast(Owner.Controls.Find(Name, True)(0), T)
-    End Function
-
-    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
-        Dim Info As New ProcessStartInfo(Tool, Args) With {.UseShellExecute = False}
-        Using P As Process = Process.Start(Info)
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
-    End Sub
 
     ' A mouse event on the map's picture, as the user's button gives it.
     Private Sub Mouse(ByVal Handler As String, ByVal Button As MouseButtons, ByVal X As Integer, ByVal Y As Integer)

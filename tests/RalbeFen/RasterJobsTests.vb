@@ -16,7 +16,6 @@ Public Class RasterJobsTests
 
     Private Const NullCell As Single = 1.70141E+38F
     Private ReadOnly TempFolder As String = Path.Combine(Path.GetTempPath(), "RasterJobsTests_" & Guid.NewGuid().ToString("N"))
-    Private IdleHandler As EventHandler
 
     Public Sub New()
         Directory.CreateDirectory(TempFolder)
@@ -53,47 +52,9 @@ Public Class RasterJobsTests
         File.WriteAllBytes(TempFile(Name), Pal.ToArray())
     End Sub
 
-    ' Runs Answer on the first shown form of type T, once, from the message loop of its ShowDialog.
-    Private Sub WhenShown(Of T As Form)(ByVal Answer As Action(Of T))
-        IdleHandler = Sub(s, e)
-                          For Each f As Form In Application.OpenForms
-                              Dim d As T = TryCast(f, T)
-                              If d IsNot Nothing AndAlso d.Visible Then
-                                  RemoveHandler Application.Idle, IdleHandler
-                                  IdleHandler = Nothing
-                                  Answer(d)
-                                  Exit For
-                              End If
-                          Next
-                      End Sub
-        AddHandler Application.Idle, IdleHandler
-    End Sub
-
-    ' A member of a form or control (most are Friend or Private), as its own buttons reach it.
-    Private Shared Function Member(ByVal Owner As Object, ByVal Name As String) As Object
-        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
-        Dim Prop As Reflection.PropertyInfo = Owner.GetType().GetProperty(Name, Flags)
-        If Prop IsNot Nothing Then Return Prop.GetValue(Owner)
-        Return Owner.GetType().GetField(Name, Flags).GetValue(Owner)
-    End Function
-
     Private Shared Sub Invoke(ByVal Owner As Object, ByVal Name As String, ParamArray Args() As Object)
         Owner.GetType().GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Owner, Args)
     End Sub
-
-    ' A raster of 10 m cells from (500000, 4000000) holding Vals(column, row), gridded from one sample per cell centre.
-    Private Shared Function GridOf(ByVal Name As String, ByVal Vals As Single(,)) As GK_RasterLayer
-        Dim W As Integer = Vals.GetLength(0), H As Integer = Vals.GetLength(1)
-        Dim X(W * H - 1) As Double, Y(W * H - 1) As Double, Z(W * H - 1) As Double
-        For C As Integer = 0 To W - 1
-            For R As Integer = 0 To H - 1
-                X(C * H + R) = 500005 + C * 10
-                Y(C * H + R) = 4000000 + H * 10 - 5 - R * 10
-                Z(C * H + R) = Vals(C, R)
-            Next
-        Next
-        Return New GKSurfacing.InverseDistance().GridDataInverseDistance(Name, 500000, 4000000 + H * 10, 500000 + W * 10, 4000000, 10, X, Y, Z, 2, Name, "", 2)
-    End Function
 
     ' A Size x Size raster whose value is Offset + the column.
     Private Function EastRamp(ByVal Name As String, Optional ByVal Size As Integer = 6, Optional ByVal Offset As Single = 0) As GK_RasterLayer
@@ -138,37 +99,12 @@ Public Class RasterJobsTests
         Return Ras.RasterVals(CInt(Math.Floor((E - Ras.UpperLeftX) / Ras.XResolution)), CInt(Math.Floor((Ras.UpperLeftY - N) / Ras.YResolution)))
     End Function
 
-    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
-        Dim Info As New ProcessStartInfo(Tool, Args)
-        Info.UseShellExecute = False
-        Using P As Process = Process.Start(Info)
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
-    End Sub
-
     ' A Surfer 6 grid of 10 m cells from (500000, 4000000), its rows (top first) made by gdal_translate.
     Private Function SurferGrid(ByVal Name As String, ByVal Rows As String()) As String
         File.WriteAllText(TempFile(Name & ".asc"), "ncols " & Rows(0).Split(" "c).Length & vbLf & "nrows " & Rows.Length & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & String.Join(vbLf, Rows) & vbLf)
         RunGdal("gdal_translate", "-q -of GSBG """ & TempFile(Name & ".asc") & """ """ & TempFile(Name) & """")
         Return TempFile(Name)
     End Function
-
-    ' Runs Action, closing the windows it shows from a timer on the same thread.
-    Private Shared Sub ClosingShownWindows(ByVal Action As Action)
-        Dim T As New Timer With {.Interval = 300}
-        AddHandler T.Tick, Sub()
-                               For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                   F.Close()
-                               Next
-                           End Sub
-        T.Start()
-        Try
-            Action()
-        Finally
-            T.Dispose()
-        End Try
-    End Sub
 
     <Fact>
     Public Sub RasterisingADrawing_FillsEachPolygonWithItsRate()
@@ -288,13 +224,7 @@ Public Class RasterJobsTests
     <Fact>
     Public Sub QueryMask_MarksTheCellsThatPass_AndSavesThemAsAMaskGrid()
         Using Map As New MapDisplayControl
-            ' 12 x 10 cells holding column + 10 x row.
-            Dim Vals(11, 9) As Single
-            For C As Integer = 0 To 11
-                For R As Integer = 0 To 9
-                    Vals(C, R) = C + 10 * R
-                Next
-            Next
+            Dim Vals As Single(,) = Ramp(12, 10)
             Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
             Map.AddRasterLayer(Ras)
 
@@ -482,12 +412,7 @@ Public Class RasterJobsTests
 
     <Fact>
     Public Sub SavingAsBIPFloatGrid_WritesEachCellAtTheOriginOfItsInfoFile()
-        Dim Vals(5, 5) As Single
-        For C As Integer = 0 To 5
-            For R As Integer = 0 To 5
-                Vals(C, R) = C + 10 * R
-            Next
-        Next
+        Dim Vals As Single(,) = Ramp(6, 6)
         Using Map As New MapDisplayControl
             Dim Ras As GK_RasterLayer = GridOf(TempFile("grid.grd"), Vals)
             Map.AddRasterLayer(Ras)
@@ -645,13 +570,7 @@ Public Class RasterJobsTests
 
     <Fact>
     Public Sub ExtractFromGrid_CutsTheCellsOfTheAreaAndNoMore()
-        ' 12 x 10 cells holding column + 10 x row.
-        Dim Vals(11, 9) As Single
-        For C As Integer = 0 To 11
-            For R As Integer = 0 To 9
-                Vals(C, R) = C + 10 * R
-            Next
-        Next
+        Dim Vals As Single(,) = Ramp(12, 10)
         Using Map As New MapDisplayControl
             Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
             Map.AddRasterLayer(Ras)

@@ -63,14 +63,6 @@ Public Class ReaderJobsTests
         Return Path.Combine(TempFolder, Name)
     End Function
 
-    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
-        Dim Info As New ProcessStartInfo(Tool, Args) With {.UseShellExecute = False}
-        Using P As Process = Process.Start(Info)
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
-    End Sub
-
     Private Shared Function Utm(ByVal Lon As Double, ByVal Lat As Double) As Double()
         CommonFunctions.ConvertGeotoUTM(Lon, Lat, 14)
         Return {Lon, Lat}

@@ -32,15 +32,6 @@ Public Class ReadersTests
         Return Path.Combine(TempFolder, Name)
     End Function
 
-    Private Shared Sub RunGdal(ByVal Tool As String, ByVal Args As String)
-        Dim Info As New ProcessStartInfo(Tool, Args)
-        Info.UseShellExecute = False
-        Using P As Process = Process.Start(Info)
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
-    End Sub
-
     ' Raw bytes with an ESRI .hdr, turned into a GeoTIFF in EPSG:32614 whose upper left corner is (500000, 4000020)
     ' and whose cells are 10 m.
     Private Function MakeGeoTiff(ByVal Name As String, ByVal Width As Integer, ByVal Height As Integer, ByVal Bands As Byte()()) As String
