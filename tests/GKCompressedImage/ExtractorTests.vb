@@ -99,6 +99,7 @@ Public Class ExtractorTests
         Using Ext As New Extractor
             Ext.OpenJP2(MakeJP2(4))
             Ext.DisplayType = DisplayTypeEnum.NIRRed
+            Assert.Equal(DisplayTypeEnum.NIRRed, Ext.DisplayType)
             Ext.Extract(1000, 2000, 1032, 1968, 1)
             AssertPixel(QuarterColor(0, 4, 2, 3), Ext.Bitmap, 4, 4)
             AssertPixel(QuarterColor(2, 4, 2, 3), Ext.Bitmap, 4, 12)

@@ -82,7 +82,7 @@ namespace GKCompressedImage
 
 		public int BandsCount { get { return this._BandsCount; } }
 
-		public DisplayTypeEnum DisplayType { get { return this._DisplayType; } set { this.UpdateDisplayType(value);} }
+		public DisplayTypeEnum DisplayType { get { return this._DisplayType; } set { this.UpdateDisplayType(value); this._DisplayType = value; } }
 
 		private void UpdateDisplayType(DisplayTypeEnum displayType)
 		{
