@@ -1,7 +1,7 @@
 Namespace LorleVelObjects
 
 ''' <summary>
-''' Shared by the LorleVel yield readers: the map's ReSyncWithFile (MapDisplayControl.18) for
+''' Shared by the LorleVel yield readers: the map's ReSyncWithFile (MapDisplayControl.ShapefileIO) for
 ''' readers that hold no previous position.
 ''' </summary>
 Friend Module YieldFileSync

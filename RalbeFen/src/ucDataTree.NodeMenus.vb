@@ -3,7 +3,7 @@ Imports RalbeFen.Structures
 Partial Public Module Structures
 
     ''' <summary>
-    ''' Node kinds that the click handler of the data tree (ucDataTree.7) tests the node's Tag
+    ''' Node kinds that the click handler of the data tree (ucDataTree.NodeClick) tests the node's Tag
     ''' against. The tree loader tags each node with its LayerSource, so a kind that the tree
     ''' holds takes the LayerSource value of its file type; kinds this tree never tags get values
     ''' above the LayerSource range and so match no node. WMTS is one of those, so that WMS nodes

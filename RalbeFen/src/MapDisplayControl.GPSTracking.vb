@@ -583,7 +583,7 @@ Partial Public Class MapDisplayControl
 #End Region
 
     Private _HelperLine As String = ""
-    ' HelperLine is declared twice; the copy in MapDisplayControl.22.vb is the one built.
+    ' HelperLine is declared twice; the copy in MapDisplayControl.ControlProperties.vb is the one built.
 #If False Then
     Public Property HelperLine() As String
         Get
