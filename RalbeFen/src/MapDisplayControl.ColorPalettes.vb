@@ -44,14 +44,14 @@ Partial Public Class MapDisplayControl
         ''' </history>
         ''' ********************************************************************************
 
-        Dim m_SurfurLib As New Global.RalbeFen.SurferOperations.SurfurLib
+        Dim m_SurferLib As New Global.RalbeFen.SurferOperations.SurferLib
         Dim m_WorldFileSub As New WorldFileSubs
 
         Dim RasLayer As GK_RasterLayer = Me._MaskRaster
 
         If RasLayer IsNot Nothing Then
 
-            Call m_SurfurLib.SaveSurfur6Grid(RasLayer, RasterVals, OutFileName)
+            Call m_SurferLib.SaveSurfer6Grid(RasLayer, RasterVals, OutFileName)
             Call m_WorldFileSub.CreateWorldFile(Path.ChangeExtension(OutFileName, ".gdw"), RasLayer.UpperLeftY, RasLayer.UpperLeftX, RasLayer.XResolution, RasLayer.YResolution, RasLayer.MinValue, RasLayer.MaxValue, RasLayer.Units, RasLayer.DecimalPrecision)
             Call SaveColorPalette(Path.ChangeExtension(OutFileName, ".COL_TAB"), OutFileName)
             RasLayer.IsDirty = False
@@ -77,7 +77,7 @@ Partial Public Class MapDisplayControl
         ''' </history>
         ''' ********************************************************************************
 
-        Dim m_SurfurLib As New Global.RalbeFen.SurferOperations.SurfurLib
+        Dim m_SurferLib As New Global.RalbeFen.SurferOperations.SurferLib
         Dim m_WorldFileSub As New WorldFileSubs
 
         Dim RasLayer As GK_RasterLayer
@@ -112,7 +112,7 @@ Partial Public Class MapDisplayControl
                     Me.RasterCollection.Rename(LayerName, FileName)
                     CommonFunctions.mActiveLayer = FileName
 
-                    Call m_SurfurLib.SaveSurfur6Grid(RasLayer, RasterVals, FileName)
+                    Call m_SurferLib.SaveSurfer6Grid(RasLayer, RasterVals, FileName)
                     Call m_WorldFileSub.CreateWorldFile(Path.ChangeExtension(FileName, ".gdw"), RasLayer.UpperLeftY, RasLayer.UpperLeftX, RasLayer.XResolution, RasLayer.YResolution, RasLayer.MinValue, RasLayer.MaxValue, RasLayer.Units, RasLayer.DecimalPrecision)
                     Call SaveColorPalette(Path.ChangeExtension(FileName, ".COL_TAB"), FileName)
                     RasLayer.IsDirty = False
@@ -130,7 +130,7 @@ Partial Public Class MapDisplayControl
                 RasLayer.LayerName = FileName
                 CommonFunctions.mActiveLayer = FileName
                 RaiseEvent ActiveLayerChanged(FileName)
-                Call m_SurfurLib.SaveSurfur6Grid(RasLayer, RasterVals, FileName)
+                Call m_SurferLib.SaveSurfer6Grid(RasLayer, RasterVals, FileName)
                 Call m_WorldFileSub.CreateWorldFile(Path.ChangeExtension(FileName, ".gdw"), RasLayer.UpperLeftY, RasLayer.UpperLeftX, RasLayer.XResolution, RasLayer.YResolution, RasLayer.MinValue, RasLayer.MaxValue, RasLayer.Units, RasLayer.DecimalPrecision)
                 Call SaveColorPalette(Path.ChangeExtension(FileName, ".COL_TAB"), FileName)
                 RasLayer.IsDirty = False

@@ -28,7 +28,7 @@ Partial Public Class MapDisplayControl
         Dim PointCount As Integer
         Dim iDrawingObject As GK_DrawingObject
         Dim CurrPoint(0) As Structures.PointZ
-        Dim SrfLib As New SurferOperations.SurfurLib
+        Dim SrfLib As New SurferOperations.SurferLib
         Dim targetLayer As GK_DrawingLayer
         ' The point file has a fixed name in the user's application data folder, so every gridding
         ' run reuses and overwrites the same file.
@@ -45,7 +45,7 @@ Partial Public Class MapDisplayControl
 
         Dim TempFileStream As New System.IO.FileStream(TempDBFDirectory, IO.FileMode.CreateNew)
         Dim TempStreamWriter As New System.IO.StreamWriter(TempFileStream)
-        Dim TmpLib As New SurferOperations.SurfurLib
+        Dim TmpLib As New SurferOperations.SurferLib
         Dim targetextents As Extents
 
         Dim NumPtsX, NumPtsY As Integer
@@ -157,14 +157,14 @@ Partial Public Class MapDisplayControl
 
                 ' The grid is loaded under its own path, and that path is the key used on the next
                 ' line to fetch the raster layer.
-                LoadSurfurGrid(DestFileName)
+                LoadSurferGrid(DestFileName)
                 Dim rasterLayer As GK_RasterLayer = RasterCollection.Item(DestFileName)
                 rasterLayer.Units = Units
                 rasterLayer.InterpolationMode = InterpolationMode.NearestNeighbor
 
                 rasterLayer.DecimalPrecision = DecimalPrecision
                 ' The world file is built from the loaded layer's extents, resolution and value
-                ' range, so it has to follow LoadSurfurGrid. Y comes before X in the argument
+                ' range, so it has to follow LoadSurferGrid. Y comes before X in the argument
                 ' order.
                 SWF.CreateWorldFile(WorldFileName, rasterLayer.UpperLeftY, rasterLayer.UpperLeftX,
                                     rasterLayer.XResolution, rasterLayer.YResolution, rasterLayer.MinValue,
@@ -205,7 +205,7 @@ Partial Public Class MapDisplayControl
         Dim PointCount As Integer
         Dim iDrawingObject As GK_DrawingObject
         Dim CurrPoint(0) As Structures.PointZ
-        Dim SrfLib As New SurferOperations.SurfurLib
+        Dim SrfLib As New SurferOperations.SurferLib
         Dim targetLayer As GK_DrawingLayer
         Dim TempDBFDirectory As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
         Dim TempDBFInfo As New IO.FileInfo(TempDBFDirectory)
@@ -218,7 +218,7 @@ Partial Public Class MapDisplayControl
 
         Dim TempFileStream As New System.IO.FileStream(TempDBFDirectory, IO.FileMode.CreateNew)
         Dim TempStreamWriter As New System.IO.StreamWriter(TempFileStream)
-        Dim TmpLib As New SurferOperations.SurfurLib
+        Dim TmpLib As New SurferOperations.SurferLib
         Dim targetextents As Extents
 
         Dim NumPtsX, NumPtsY As Integer
@@ -306,7 +306,7 @@ Partial Public Class MapDisplayControl
 
                 Dim WorldFileName As String = SWF.GetWorldFileName(DestFileName)
 
-                LoadSurfurGrid(DestFileName)
+                LoadSurferGrid(DestFileName)
                 Dim rasterLayer As GK_RasterLayer = RasterCollection.Item(DestFileName)
                 rasterLayer.Units = Units
                 rasterLayer.InterpolationMode = InterpolationMode.NearestNeighbor

@@ -502,7 +502,7 @@ Partial Public Class MapDisplayControl
                     If System.IO.File.Exists(item) Then
                         Select Case System.IO.Path.GetExtension(item).ToUpper
                             Case ".GRD"
-                                DestMap.LoadSurfurGrid(item)
+                                DestMap.LoadSurferGrid(item)
                             Case ".TIF"
                                 DestMap.LoadGeoTIF(item)
                             Case ".BMP"

@@ -42,7 +42,7 @@ Partial Public Class MapDisplayControl
             ' The in-memory layer is removed before the grid is loaded, so the reloaded grid does
             ' not sit beside a second layer with the same name.
             RemoveLayer(outLasRaster.LayerName)
-            LoadSurfurGrid(outLasRaster.LayerName)
+            LoadSurferGrid(outLasRaster.LayerName)
             ' Lets queued window messages, such as repaints from the reload, run before the active
             ' layer is set and listeners are told.
             Application.DoEvents()

@@ -241,7 +241,7 @@ Partial Public Class MapDisplayControl
 
         '3/13/2012 Prevent GeoTiff From being save if its a Float Surface
         If LyrClone.RasterSource = LayerSource.TIFFloatSurface Then
-            MessageBox.Show("This Type of TIFF can not be Saved as a TIF at this Time" & vbCrLf & "Save as a Surfur Grid Instead")
+            MessageBox.Show("This Type of TIFF can not be Saved as a TIF at this Time" & vbCrLf & "Save as a Surfer Grid Instead")
             Exit Sub
         End If
 
@@ -850,7 +850,7 @@ Partial Public Class MapDisplayControl
     End Sub
 
     ''' <summary>
-    ''' Save8Bit Layer name as a grd surfur grid type layer
+    ''' Save8Bit Layer name as a grd surfer grid type layer
     ''' </summary>
     ''' <param name="LayerName"></param>
     ''' <remarks></remarks>
@@ -888,7 +888,7 @@ Partial Public Class MapDisplayControl
         Dim OutFile As String
         Dim lyr As New GK_RasterLayer
         Dim Result As DialogResult
-        Dim GridFileMaker As New SurferOperations.SurfurLib
+        Dim GridFileMaker As New SurferOperations.SurferLib
         Dim WorldFileMaker As New WorldFileSubs
 
         If OutFileName = "NotSet" Then
@@ -910,7 +910,7 @@ Partial Public Class MapDisplayControl
                     ' The layer's LayerName is changed to the output path before the grid is
                     ' written.
                     lyr.LayerName = OutFile
-                    GridFileMaker.SaveSurfur6Grid(lyr, OutFile)
+                    GridFileMaker.SaveSurfer6Grid(lyr, OutFile)
                     ' The .gdw world file and .COL_TAB palette share the grid's base name.
                     WorldFileMaker.CreateWorldFile(Path.ChangeExtension(OutFile, ".gdw"), lyr.UpperLeftY, lyr.UpperLeftX, _
                                    lyr.XResolution, lyr.YResolution, lyr(0), lyr(254), lyr.Units, lyr.DecimalPrecision)
@@ -923,7 +923,7 @@ Partial Public Class MapDisplayControl
             lyr = RasterCollection.Item(LayerName)
             If lyr Is Nothing = False Then
                 lyr.LayerName = OutFile
-                GridFileMaker.SaveSurfur6Grid(lyr, OutFile)
+                GridFileMaker.SaveSurfer6Grid(lyr, OutFile)
                 WorldFileMaker.CreateWorldFile(Path.ChangeExtension(OutFile, ".gdw"), lyr.UpperLeftY, lyr.UpperLeftX, _
                                lyr.XResolution, lyr.YResolution, lyr(0), lyr(254), lyr.Units, lyr.DecimalPrecision)
                 SaveColorPalette(Path.ChangeExtension(OutFile, ".COL_TAB"), (LayerName))

@@ -866,10 +866,10 @@ Partial Public Class MapDisplayControl
 
 #Region "Surfer Functions"
 
-    Public Function LoadSurfurGrid(ByVal GridFileName As String) As Boolean
-        Dim SurfLib As New SurfurLib
+    Public Function LoadSurferGrid(ByVal GridFileName As String) As Boolean
+        Dim SurfLib As New SurferLib
         Dim Rast As GK_RasterLayer
-        Rast = SurfLib.LoadSurfurGrid(GridFileName)
+        Rast = SurfLib.LoadSurferGrid(GridFileName)
 
         If Rast Is Nothing Then
             Return False

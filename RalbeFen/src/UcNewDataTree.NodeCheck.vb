@@ -529,9 +529,9 @@ Partial Public Class UcNewDataTree
                         End If
                     Case ".GRD"
                         If _DestMapControl.GetLayerInfo(FileName, LayInfo, LayerSource) = -1 Then
-                            Dim returnTemp As Boolean = _DestMapControl.LoadSurfurGrid(FileName)
+                            Dim returnTemp As Boolean = _DestMapControl.LoadSurferGrid(FileName)
                             If _SecondaryMap IsNot Nothing Then
-                                _SecondaryMap.LoadSurfurGrid(FileName)
+                                _SecondaryMap.LoadSurferGrid(FileName)
                             End If
                             ' Only the main map's result decides whether to redraw; the secondary
                             ' map's result is not checked. If the load fails, nothing is drawn,

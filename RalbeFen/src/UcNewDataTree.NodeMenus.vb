@@ -53,8 +53,8 @@ Partial Public Class UcNewDataTree
         SaveDLG.InitialDirectory = Path.GetDirectoryName(mActiveLayer)
         SaveDLG.FileName = Path.GetFileNameWithoutExtension(mActiveLayer) & "_S7"
         If SaveDLG.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim GridFileMaker As New SurferOperations.SurfurLib
-            GridFileMaker.SaveSurfur7Grid(lyr, lyr.RasterVals, SaveDLG.FileName)
+            Dim GridFileMaker As New SurferOperations.SurferLib
+            GridFileMaker.SaveSurfer7Grid(lyr, lyr.RasterVals, SaveDLG.FileName)
         End If
     End Sub
 

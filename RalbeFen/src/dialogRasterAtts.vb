@@ -189,7 +189,7 @@ Public Class DialogRasterAtts
 
                 Call WriteWorld()
 
-                Dim SurferLib As New SurferOperations.SurfurLib
+                Dim SurferLib As New SurferOperations.SurferLib
 
                 ' update the surfer file with it's new world file
                 SurferLib.UpdateGeoReference(RasterFile, Convert.ToInt16(SELSAVIO.RasterWidth), Convert.ToInt16(SELSAVIO.RasterHeight), SELSAVIO.UpperLeftX, SELSAVIO.UpperLeftY, SELSAVIO.LowerRightX, SELSAVIO.LowerRightY)

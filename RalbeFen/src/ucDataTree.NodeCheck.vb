@@ -705,9 +705,9 @@ Partial Public Class ucDataTree
                     e.Node.Checked Then
                         'load grid
 
-                        Dim resp As Boolean = _DestMapControl.LoadSurfurGrid(strFullFilePath)
+                        Dim resp As Boolean = _DestMapControl.LoadSurferGrid(strFullFilePath)
                         If _SecondaryMap IsNot Nothing Then
-                            _SecondaryMap.LoadSurfurGrid(strFullFilePath)
+                            _SecondaryMap.LoadSurferGrid(strFullFilePath)
                         End If
 
                         ' Only the main map's result decides whether to draw; the secondary map's

@@ -108,7 +108,7 @@ Partial Public Class ucDataTree
         _DestMapControl.DrawMap()
     End Sub
     ''' <summary>
-    ''' Saves the selected surface as a Surfer 7 grid (SurfurLib.SaveSurfur7Grid) under a name the
+    ''' Saves the selected surface as a Surfer 7 grid (SurferLib.SaveSurfer7Grid) under a name the
     ''' user picks, beside the layer by default.
     ''' </summary>
     Private Sub Surfer7GridToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Surfer7GridToolStripMenuItem.Click
@@ -121,8 +121,8 @@ Partial Public Class ucDataTree
         SaveDLG.InitialDirectory = System.IO.Path.GetDirectoryName(mActiveLayer)
         SaveDLG.FileName = System.IO.Path.GetFileNameWithoutExtension(mActiveLayer) & "_S7"
         If SaveDLG.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim GridFileMaker As New SurferOperations.SurfurLib
-            GridFileMaker.SaveSurfur7Grid(lyr, lyr.RasterVals, SaveDLG.FileName)
+            Dim GridFileMaker As New SurferOperations.SurferLib
+            GridFileMaker.SaveSurfer7Grid(lyr, lyr.RasterVals, SaveDLG.FileName)
         End If
     End Sub
 #End Region

@@ -1,6 +1,6 @@
-// Stand-in for Golden Software Surfer's automation server (Surfer.Application), which SurfurLib drives
+// Stand-in for Golden Software Surfer's automation server (Surfer.Application), which SurferLib drives
 // to grid a point file. It is no host program: GridData itself grids the x, y, z columns of the data
-// file by inverse distance squared and writes a Surfer 6 binary grid ("DSBB"), which SurfurLib reads.
+// file by inverse distance squared and writes a Surfer 6 binary grid ("DSBB"), which SurferLib reads.
 using System;
 using System.Collections.Generic;
 using System.Globalization;

@@ -236,7 +236,7 @@ Public Class RasterJobsTests
             Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 30.5, ">", 59.5, "<"))
             Assert.Equal({12, 10}, {Map.MaskRaster.RasterVals.GetLength(0), Map.MaskRaster.RasterVals.GetLength(1)})
             Map.SaveMaskRaster(1, TempFile("mask.grd"), False)
-            Dim Saved As GK_RasterLayer = (New SurferOperations.SurfurLib).LoadSurfurGrid(TempFile("mask.grd"))
+            Dim Saved As GK_RasterLayer = (New SurferOperations.SurferLib).LoadSurferGrid(TempFile("mask.grd"))
             For C As Integer = 0 To 11
                 For R As Integer = 0 To 9
                     Assert.Equal(If(Vals(C, R) > 30.5 AndAlso Vals(C, R) < 59.5, 1.0F, NullCell), Saved.RasterVals(C, R))
@@ -433,7 +433,7 @@ Public Class RasterJobsTests
     Public Sub SavingRastersToFODDPolygons_GivesEachCellOnePolygonWithItsValue()
         Using Map As New MapDisplayControl
             Dim Grd As String = SurferGrid("rx.grd", {"1 2 3 4", "11 12 13 14", "21 22 23 24"})
-            Map.LoadSurfurGrid(Grd)
+            Map.LoadSurferGrid(Grd)
             Dim Products As List(Of String) = Nothing, Polys As List(Of String) = Nothing, Rates As List(Of List(Of Single)) = Nothing
 
             Map.SaveRastersToFODDRxWKTPolys({Grd}, {"rx"}, 10, 10, MapDisplayControl.CellMergeMethod.Minimum, Products, Polys, Rates)
@@ -462,7 +462,7 @@ Public Class RasterJobsTests
             Assert.Equal(5.0F, CellAt(Map.GetAccessToRaster(Ras.LayerName), 500155, 4000145))
             ' The grid's header moved with it: loaded again, it lies at the same place.
             Map.RemoveLayer(Ras.LayerName)
-            Map.LoadSurfurGrid(Ras.LayerName)
+            Map.LoadSurferGrid(Ras.LayerName)
             Dim Again As GK_RasterLayer = Map.GetAccessToRaster(Ras.LayerName)
             Assert.Equal(New Double() {500100, 4000200, 500160, 4000140}, New Double() {Again.UpperLeftX, Again.UpperLeftY, Again.LowerRightX, Again.LowerRightY})
         End Using
@@ -556,7 +556,7 @@ Public Class RasterJobsTests
             Host.Show()
             ' Loaded as the tree's tick loads it; then the tree's Set Null Value and a click on cell (2, 2).
             Dim Grd As String = SurferGrid("nulls.grd", {"1 2 3 4", "0.75 2 3 4", "1 2 3.5 3.5"})
-            Map.LoadSurfurGrid(Grd)
+            Map.LoadSurferGrid(Grd)
             Map.DrawMap()
             Map.TargetImage = Grd
             Map.LookForNewNullVal = True

@@ -405,7 +405,7 @@ Public Class ReaderJobsTests
 
         Assert.True(File.Exists(Path.ChangeExtension(GrdFile, ".gdw")))
         Dim Back As New MapDisplayControl
-        Assert.True(Back.LoadSurfurGrid(GrdFile))
+        Assert.True(Back.LoadSurferGrid(GrdFile))
         Dim Ras As GK_RasterLayer = Back.GetAccessToRaster(GrdFile)
         Assert.Equal(3, Ras.RasterWidth)
         Assert.Equal(500000.0, Ras.UpperLeftX, 6)

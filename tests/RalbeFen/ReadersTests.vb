@@ -267,9 +267,9 @@ Public Class ReadersTests
         Using Map As New MapDisplayControl
             Map.PalettePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Color Tables")
             Map.DefaultColorTable = "Rainbow.COL_TAB"
-            Assert.True(Map.LoadSurfurGrid(Grids(0)))
+            Assert.True(Map.LoadSurferGrid(Grids(0)))
             Assert.True(Map.IsMapScaled)
-            Assert.True(Map.LoadSurfurGrid(Grids(1)))
+            Assert.True(Map.LoadSurferGrid(Grids(1)))
             ' The files hold the first and last cell centres.
             For Each GrdFile In Grids
                 Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(GrdFile)

@@ -520,7 +520,7 @@ Namespace GeoStatisticalTool
                     exist = map.GetLayerInfo(newGrid.LayerName, tocStr, lyrSource)
                     If exist = -1 Then
                         Cursor.Current = Cursors.WaitCursor
-                        map.LoadSurfurGrid(newGrid.LayerName)
+                        map.LoadSurferGrid(newGrid.LayerName)
                         ' A map that is already scaled keeps its view. Otherwise it is zoomed to
                         ' extents before drawing.
                         If map.IsMapScaled = True Then

@@ -4,9 +4,9 @@ Imports System.Runtime.InteropServices
 Imports System.IO
 
 Namespace SurferOperations
-    Public Class SurfurLib
+    Public Class SurferLib
 
-#Region "Surfur 7 Specific Tag Definations"
+#Region "Surfer 7 Specific Tag Definations"
         ' ** Tag Header Definitions
 
         ' "GrdS" grid section
@@ -77,7 +77,7 @@ Namespace SurferOperations
 
         End Class
 
-#Region "Surfur 7 Tags"
+#Region "Surfer 7 Tags"
         Private Const S7HeaderTag As Integer = &H42525344 '   "DSRB" - Tag ID
         Private Const S7GridTag As Integer = &H44495247 ' "GRID" - Tag ID
         Private Const S7DataTag As Integer = &H41544144 'Data Tag - PInot Defined 
@@ -94,8 +94,8 @@ Namespace SurferOperations
         Dim prgFrm As frmProgress
 #Region "Load Grid"
 
-        ' Loads A Grid Based On Surfur Format Conventions
-        Public Function LoadSurfurGrid(ByVal Filename As String) As GK_RasterLayer
+        ' Loads A Grid Based On Surfer Format Conventions
+        Public Function LoadSurferGrid(ByVal Filename As String) As GK_RasterLayer
             Dim tFI As System.IO.FileInfo = New System.IO.FileInfo(Filename)
             If tFI.Exists = False Then Return Nothing
 
@@ -122,11 +122,11 @@ Namespace SurferOperations
 
             Select Case FileType
                 Case "DSRB"
-                    Return LoadSurfur7Grid(Filename)
+                    Return LoadSurfer7Grid(Filename)
                 Case "DSBB"
-                    Return LoadSurfur6Grid(Filename)
+                    Return LoadSurfer6Grid(Filename)
                 Case Else
-                    MessageBox.Show("Unknown Surfur GRD format")
+                    MessageBox.Show("Unknown Surfer GRD format")
                     Return Nothing
             End Select
 
@@ -211,9 +211,9 @@ Namespace SurferOperations
 
         End Sub
 
-#Region "Surfur6 Load and Save"
-        ' Loads The Classic Surfur grid
-        Public Function LoadSurfur6Grid(ByVal FileName As String) As GK_RasterLayer
+#Region "Surfer6 Load and Save"
+        ' Loads The Classic Surfer grid
+        Public Function LoadSurfer6Grid(ByVal FileName As String) As GK_RasterLayer
             Dim ColuVals(255) As Double
             Dim tFS As New FileStream(FileName, FileMode.Open)
             SR = New BinaryReader(tFS)
@@ -402,9 +402,9 @@ Namespace SurferOperations
         End Function
 #End Region
 
-#Region "Surfur 7 Load and Save"
+#Region "Surfer 7 Load and Save"
 
-        Public Function LoadSurfur7Grid(ByVal FileName As String) As GK_RasterLayer
+        Public Function LoadSurfer7Grid(ByVal FileName As String) As GK_RasterLayer
 
             Dim tFI As New System.IO.FileInfo(System.IO.Path.ChangeExtension(FileName, ".COL_TAB"))
             Dim ColuVals(255) As Double
@@ -584,7 +584,7 @@ Namespace SurferOperations
 
 #End Region
 
-        Public Function SaveSurfur6Grid(ByVal SrcRaster As GK_RasterLayer, ByVal OutputGridName As String) As Boolean
+        Public Function SaveSurfer6Grid(ByVal SrcRaster As GK_RasterLayer, ByVal OutputGridName As String) As Boolean
 
             Dim FillValue As Single = 1.701410009187828E+38
 
@@ -655,7 +655,7 @@ Namespace SurferOperations
             Return True
         End Function
 
-        Public Function SaveSurfur6Grid(ByVal SrcRaster As GK_RasterLayer, ByVal SingleArray(,) As Single, ByVal OutputGridName As String) As Boolean
+        Public Function SaveSurfer6Grid(ByVal SrcRaster As GK_RasterLayer, ByVal SingleArray(,) As Single, ByVal OutputGridName As String) As Boolean
 
             Dim FillValue As Single = 1.701410009187828E+38
 
@@ -728,7 +728,7 @@ Namespace SurferOperations
             Return True
         End Function
 
-        Public Function SaveSurfur7Grid(ByVal SrcRaster As GK_RasterLayer, ByVal SingleArray(,) As Single, ByVal OutputGridName As String) As Boolean
+        Public Function SaveSurfer7Grid(ByVal SrcRaster As GK_RasterLayer, ByVal SingleArray(,) As Single, ByVal OutputGridName As String) As Boolean
 
             Dim tFI As New System.IO.FileInfo(OutputGridName)
             If tFI.Exists Then tFI.Delete()
