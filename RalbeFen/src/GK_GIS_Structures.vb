@@ -231,26 +231,6 @@ Public Module Structures
         TIFFloatSurface = 33
         PFR_LOG = 34
         WMSLayer = 35
-        WMS = WMSLayer
-        MBRasterFile = JPGFile
-        GeoTiff = BMPFile
-        GKImagePack = MB_BMPFile
-        ImageFile = Surfer6Grid
-        ExistingImage = Surfer7Grid
-        ImageChip = ESRI_ASC_GRID
-        FolderOfImagePacks = ESRIFLT
-        SqlLaquila = ARXFile
-        CompressedDBImage = ECWFile
-        AvailableMarker = JPEG2000
-        StructureMap = MAPINFOMidMif
-        GridMap = MAPINFOTab
-        UserDefinedLine = DBFFile
-        CreepingLine = CSVFile
-        YieldSites = YieldFile
-        LocalHost = TIFFile
-        ArcViewRaster = MB_TIFFile
-        IdrisiFile = SIDFile
-        Folder = Directory
     End Enum
 
     <Serializable()>

@@ -70,7 +70,7 @@ Partial Public Class ucDataTree
             ' recycle item is turned back on.
             Select Case levelNumber
 
-                Case LayerSource.WMS 'WMS
+                Case LayerSource.WMSLayer 'WMS
                     .ImageIndex = 4
                     .SelectedImageIndex = 4
                     If e.Node.Checked Then
@@ -89,7 +89,7 @@ Partial Public Class ucDataTree
                         TreeView1.ContextMenuStrip = ContextMenuStripWMS
                     End If
 
-                Case LayerSource.MBRasterFile '4 MBTiles, MBRaster
+                Case LayerSource.JPGFile '4 MBTiles, MBRaster
                     .ImageIndex = 1
                     .SelectedImageIndex = 1
                     'ContextMenu
@@ -112,7 +112,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.GeoTiff 'RASTER ' 7 .tif
+                Case LayerSource.BMPFile 'RASTER ' 7 .tif
                     .ImageIndex = 0
                     .SelectedImageIndex = 0
                     ' Set Context Menu
@@ -129,7 +129,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.GKImagePack 'RASTER ' 8 .gkg archive
+                Case LayerSource.MB_BMPFile 'RASTER ' 8 .gkg archive
                     .ImageIndex = 0
                     .SelectedImageIndex = 0
                     ' Set Context Menu
@@ -146,7 +146,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.ImageFile, LayerSource.ExistingImage 'Image
+                Case LayerSource.Surfer6Grid, LayerSource.Surfer7Grid 'Image
                     .ImageIndex = 5
                     .SelectedImageIndex = 5
                     'ContextMenu
@@ -166,7 +166,7 @@ Partial Public Class ucDataTree
 
                 ' Only SelectedImageIndex is set for these types, so the unselected icon stays the
                 ' one chosen by GetIconIndexAndTag.
-                Case Is = LayerSource.ImageChip, LayerSource.FolderOfImagePacks 'aIMage
+                Case Is = LayerSource.ESRI_ASC_GRID, LayerSource.ESRIFLT 'aIMage
                     .SelectedImageIndex = 5
                     'ContextMenu
                     If _DestMapControl.GetLayerInfo(mActiveLayer, mFileName, mLayInfo) = eResult.Failure Then
@@ -182,7 +182,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.SqlLaquila 'DB
+                Case LayerSource.ARXFile 'DB
                     .ImageIndex = 3
                     .SelectedImageIndex = 3
                     'ContextMenu
@@ -199,7 +199,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.CompressedDBImage  'ExtractFromDB
+                Case LayerSource.ECWFile  'ExtractFromDB
                     .ImageIndex = 7
                     .SelectedImageIndex = 7
                     'ContextMenu
@@ -216,7 +216,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.AvailableMarker
+                Case LayerSource.JPEG2000
                     .ImageIndex = 19
                     .SelectedImageIndex = 19
 
@@ -234,7 +234,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.StructureMap
+                Case LayerSource.MAPINFOMidMif
                     .ImageIndex = 15
                     .SelectedImageIndex = 15
                     'ContextMenu
@@ -253,7 +253,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.GridMap
+                Case LayerSource.MAPINFOTab
                     .ImageIndex = 16
                     .SelectedImageIndex = 16
                     'ContextMenu
@@ -270,7 +270,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.UserDefinedLine
+                Case LayerSource.DBFFile
                     .ImageIndex = 17
                     .SelectedImageIndex = 17
                     'ContextMenu
@@ -287,7 +287,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case Is = LayerSource.CreepingLine
+                Case Is = LayerSource.CSVFile
                     .ImageIndex = 17
                     .SelectedImageIndex = 17
                     'ContextMenu
@@ -304,7 +304,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.YieldSites
+                Case LayerSource.YieldFile
                     .ImageIndex = 14
                     .SelectedImageIndex = 14
                     'ContextMenu
@@ -379,7 +379,7 @@ Partial Public Class ucDataTree
                     End Select
 
 
-                Case LayerSource.LocalHost ' Image
+                Case LayerSource.TIFFile ' Image
                     .ImageIndex = 2
                     .SelectedImageIndex = 2
                     If _DestMapControl.GetLayerInfo(mActiveLayer, mFileName, mLayInfo) = eResult.Failure Then
@@ -395,7 +395,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.ArcViewRaster 'Image - MBRaster
+                Case LayerSource.MB_TIFFile 'Image - MBRaster
                     .ImageIndex = 2
                     .SelectedImageIndex = 2
                     'ContextMenu
@@ -412,7 +412,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.IdrisiFile 'MBRaster - IMG
+                Case LayerSource.SIDFile 'MBRaster - IMG
                     .ImageIndex = 4
                     .SelectedImageIndex = 4
                     ' Set Context Menu
@@ -429,7 +429,7 @@ Partial Public Class ucDataTree
                         Next
                     End If
 
-                Case LayerSource.Folder 'Folder
+                Case LayerSource.Directory 'Folder
                     .ImageIndex = 11
                     .SelectedImageIndex = 11
                     Dim mMapFolder As New System.IO.DirectoryInfo(_TreeStartPath & .FullPath)
@@ -455,7 +455,7 @@ Partial Public Class ucDataTree
         Dim mFolder As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(mActiveLayer)
         If mFolder.Exists Then
             ' Convert.ToInt32 turns a node with no Tag into 0 instead of throwing.
-            If Convert.ToInt32(e.Node.Tag) = Convert.ToInt32(LayerSource.Folder) Then
+            If Convert.ToInt32(e.Node.Tag) = Convert.ToInt32(LayerSource.Directory) Then
                 _SelItemPath = mActiveLayer
             Else
                 _SelItemPath = System.IO.Path.GetDirectoryName(mActiveLayer)
