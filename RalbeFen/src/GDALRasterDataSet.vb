@@ -107,9 +107,9 @@ Public Class GDALRasterDataSet
                 ' A TIFF image description starting with "AGI Analyzed:" marks an analysed
                 ' product. Such a file is split into per-index grids instead of being shown, and
                 ' True is returned without a bitmap.
-                Dim SelleToFilter As String = CurrentDataSet.GetMetadataItem("TIFFTAG_IMAGEDESCRIPTION", "")
-                If SelleToFilter IsNot Nothing Then
-                    If SelleToFilter.StartsWith("AGI Analyzed:") Then
+                Dim ImageDescription As String = CurrentDataSet.GetMetadataItem("TIFFTAG_IMAGEDESCRIPTION", "")
+                If ImageDescription IsNot Nothing Then
+                    If ImageDescription.StartsWith("AGI Analyzed:") Then
                         ' The dataset is disposed before unstacking because UnstackBands reopens
                         ' the same file and then archives and deletes it. An open handle here
                         ' would block that delete.
@@ -140,9 +140,9 @@ Public Class GDALRasterDataSet
                 Dim Datatype = RasterBand1.DataType
                 Dim ColorInterp = RasterBand1.GetRasterColorInterpretation()
                 Dim Metadata As String() = CurrentDataSet.GetMetadata("")
-                Dim SelleToFilter As String = CurrentDataSet.GetMetadataItem("TIFFTAG_IMAGEDESCRIPTION", "")
+                Dim ImageDescription As String = CurrentDataSet.GetMetadataItem("TIFFTAG_IMAGEDESCRIPTION", "")
                 RasterBand1.Dispose()
-                If SelleToFilter IsNot Nothing AndAlso SelleToFilter.StartsWith("AGI Analyzed:") Then
+                If ImageDescription IsNot Nothing AndAlso ImageDescription.StartsWith("AGI Analyzed:") Then
                     CurrentDataSet.FlushCache()
                     CurrentDataSet.Dispose()
                     UnstackSelleToMultiBand(FileName, 5)

@@ -2,17 +2,17 @@ Imports System.Drawing
 Imports System.Drawing.Drawing2D
 
 Partial Public Class GPSCursor
-    Dim GPIC As Integer
+    Dim mIconSize As Integer
     Dim DW As Single
     Dim PCol As Color
     Dim FCol As Color
 
     Public Property IconSize() As Integer
         Get
-            Return GPIC
+            Return mIconSize
         End Get
         Set(ByVal value As Integer)
-            GPIC = value
+            mIconSize = value
         End Set
     End Property
 
@@ -55,27 +55,27 @@ Partial Public Class GPSCursor
         With Me
             ' The tip uses 0.7 x IconSize at angle 0, and the two rear corners use 0.5 x
             ' IconSize at 140 and 220. Y is passed before X in each call.
-            .CalcOffsetPos(64, 64, GPIC * 0.7, 0, Rotation, _
+            .CalcOffsetPos(64, 64, mIconSize * 0.7, 0, Rotation, _
                            PPoints(0).Y, PPoints(0).X)
         End With
 
         '# Second Point
         With Me
-            .CalcOffsetPos(64, 64, GPIC * 0.5, 140, Rotation, _
+            .CalcOffsetPos(64, 64, mIconSize * 0.5, 140, Rotation, _
                            PPoints(1).Y, PPoints(1).X)
         End With
 
 
         '# Third Point
         With Me
-            .CalcOffsetPos(64, 64, GPIC * 0.5, 220, Rotation, _
+            .CalcOffsetPos(64, 64, mIconSize * 0.5, 220, Rotation, _
                            PPoints(2).Y, PPoints(2).X)
         End With
 
         '# Fourth Point
         With Me
             ' This repeats the tip, so the point list ends where it starts.
-            .CalcOffsetPos(64, 64, GPIC * 0.7, 0, Rotation, _
+            .CalcOffsetPos(64, 64, mIconSize * 0.7, 0, Rotation, _
                            PPoints(3).Y, PPoints(3).X)
         End With
 
@@ -94,14 +94,14 @@ Partial Public Class GPSCursor
         ' Cross-hair arms reach IconSize / 8 each side of the centre; a size of 40 gives a
         ' line from 59 to 69.
         G1.DrawLine(New Pen(Color.Black), _
-                    Convert.ToInt32(64 - (GPIC / 8)), 64, _
-                    Convert.ToInt32(64 + (GPIC / 8)), 64)
+                    Convert.ToInt32(64 - (mIconSize / 8)), 64, _
+                    Convert.ToInt32(64 + (mIconSize / 8)), 64)
 
         G1.DrawLine(New Pen(Color.Black), _
                     64, _
-                    Convert.ToInt32(64 + (GPIC / 8)), _
+                    Convert.ToInt32(64 + (mIconSize / 8)), _
                     64, _
-                    Convert.ToInt32(64 - (GPIC / 8)))
+                    Convert.ToInt32(64 - (mIconSize / 8)))
 
         ' The outline is drawn after the fill so it stays on top. A DrawWidth of zero or less
         ' leaves the shape unoutlined.

@@ -446,9 +446,9 @@ Partial Public Class UcNewDataTree
 					Case ".TIF" 'tiff-bild
 						' The .tif file is opened for its header before its node exists, so the
 						' band count can pick the tag.
-						Dim tfuf As New TiffReader.TiffFunctions
+						Dim TiffFuncs As New TiffReader.TiffFunctions
 
-						Dim tifInfo As TiffReader.TiffFunctions.TifInfo = tfuf.GetTifInfo(FilePath)
+						Dim tifInfo As TiffReader.TiffFunctions.TifInfo = TiffFuncs.GetTifInfo(FilePath)
 
 						With nod.Nodes.Add(Path.GetFileName(FilePath), Path.GetFileName(FilePath))
 							' A count of 1 gives TIFFile and more than 1 gives MB_TIFFile. Both

@@ -115,7 +115,7 @@ Public Class YieldEditor
         FileClose(ff)
     End Sub
 
-    Public Sub OpenYieldEditor(ByVal InputFileName As String, ByVal OutputFileName As String, ByVal InputSettingsSile As String, ByVal OutputSettingsFile As String)
+    Public Sub OpenYieldEditor(ByVal InputFileName As String, ByVal OutputFileName As String, ByVal InputSettingsFile As String, ByVal OutputSettingsFile As String)
         Dim YeDir As String = "C:\Program Files (x86)\Yield_Editor\"
         Dim dir As New System.IO.DirectoryInfo(YeDir)
         If Not dir.Exists Then
@@ -142,8 +142,8 @@ Public Class YieldEditor
             Else
                 outputFile = "/dOUT=" & Chr(34) & Chr(34)
             End If
-            If Not InputSettingsSile = "" Then
-                inputSet = " /fIN=" & Chr(34) & InputSettingsSile & Chr(34)
+            If Not InputSettingsFile = "" Then
+                inputSet = " /fIN=" & Chr(34) & InputSettingsFile & Chr(34)
             Else
                 inputSet = " /fIN=" & Chr(34) & YeDir & "\default.set" & Chr(34)
             End If

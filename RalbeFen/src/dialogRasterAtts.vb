@@ -34,20 +34,20 @@ Public Class DialogRasterAtts
 
         ' read these from the world file to the text boxes
 
-        Dim SELSAVIO As GK_RasterLayer
-        SELSAVIO = BoundMap.GetAccessToRaster(RasterFile)
+        Dim SelRaster As GK_RasterLayer
+        SelRaster = BoundMap.GetAccessToRaster(RasterFile)
         ' If the name doesn't resolve to a raster, no box is filled and WorldFile stays unset.
-        If SELSAVIO Is Nothing = False Then
+        If SelRaster Is Nothing = False Then
 
             ' For all other sources the range boxes stay disabled, but their values read from the
             ' side file are still written back on save.
-            If SELSAVIO.RasterSource = Structures.LayerSource.BMPFile Or SELSAVIO.RasterSource = Structures.LayerSource.TIFFile Then
+            If SelRaster.RasterSource = Structures.LayerSource.BMPFile Or SelRaster.RasterSource = Structures.LayerSource.TIFFile Then
                 'Then it is a grayscale and you need to set the data vals
                 txtMinDataval.Enabled = True
                 txtMaxDataVal.Enabled = True
             End If
-            lblRows.Text = "Rows:" & SELSAVIO.RasterHeight
-            lblCols.Text = "Columns:" & SELSAVIO.RasterWidth
+            lblRows.Text = "Rows:" & SelRaster.RasterHeight
+            lblCols.Text = "Columns:" & SelRaster.RasterWidth
 
             WorldFile = WFClass.GetWorldFileName(LayerName)
 
@@ -111,8 +111,8 @@ Public Class DialogRasterAtts
     ''' </summary>
     Private Sub AdjGeoRef(ByVal XAmount As Single, ByVal YAmount As Single)
 
-        Dim SELSAVIO As GK_RasterLayer
-        SELSAVIO = BoundMap.GetAccessToRaster(RasterFile)
+        Dim SelRaster As GK_RasterLayer
+        SelRaster = BoundMap.GetAccessToRaster(RasterFile)
 
         East += XAmount
         North += YAmount
@@ -127,20 +127,20 @@ Public Class DialogRasterAtts
         ' layer is moved.
         Call WriteWorld()
 
-        SELSAVIO.UpperLeftX = East
-        SELSAVIO.UpperLeftY = North
-        SELSAVIO.XResolution = xRes
-        SELSAVIO.YResolution = yRes
+        SelRaster.UpperLeftX = East
+        SelRaster.UpperLeftY = North
+        SelRaster.XResolution = xRes
+        SelRaster.YResolution = yRes
 
         ' Worked example: 100 columns at xRes 2 give a width of 200. With UpperLeftX 1000, CenterX
         ' is 1100 and LowerRightX is 1200. Y runs downward from the top edge, so 50 rows at yRes 2
         ' from UpperLeftY 5000 give CenterY 4950 and LowerRightY 4900.
-        Dim Widthinkx As Double = SELSAVIO.RasterWidth * xRes
-        Dim Heightinky As Double = SELSAVIO.RasterHeight * yRes
-        SELSAVIO.CenterX = SELSAVIO.UpperLeftX + Widthinkx * 0.5
-        SELSAVIO.CenterY = SELSAVIO.UpperLeftY - Heightinky * 0.5
-        SELSAVIO.LowerRightX = SELSAVIO.UpperLeftX + Widthinkx
-        SELSAVIO.LowerRightY = SELSAVIO.UpperLeftY - Heightinky
+        Dim Widthinkx As Double = SelRaster.RasterWidth * xRes
+        Dim Heightinky As Double = SelRaster.RasterHeight * yRes
+        SelRaster.CenterX = SelRaster.UpperLeftX + Widthinkx * 0.5
+        SelRaster.CenterY = SelRaster.UpperLeftY - Heightinky * 0.5
+        SelRaster.LowerRightX = SelRaster.UpperLeftX + Widthinkx
+        SelRaster.LowerRightY = SelRaster.UpperLeftY - Heightinky
 
         BoundMap.DrawMap()
 
@@ -151,36 +151,36 @@ Public Class DialogRasterAtts
     End Sub
 
     Private Sub SaveChanges()
-        Dim SELSAVIO As GK_RasterLayer
+        Dim SelRaster As GK_RasterLayer
         Dim Widthinkx As Double
         Dim Heightinky As Double
 
-        SELSAVIO = BoundMap.GetAccessToRaster(RasterFile)
+        SelRaster = BoundMap.GetAccessToRaster(RasterFile)
 
         ' The layer takes the position and resolution typed in the text boxes.
         North = Convert.ToDouble(txtNorthing.Text)
         East = Convert.ToDouble(txtEasting.Text)
         xRes = Convert.ToDouble(txtXRes.Text)
         yRes = Convert.ToDouble(txtYRes.Text)
-        SELSAVIO.UpperLeftX = East
-        SELSAVIO.UpperLeftY = North
-        SELSAVIO.XResolution = xRes
-        SELSAVIO.YResolution = yRes
+        SelRaster.UpperLeftX = East
+        SelRaster.UpperLeftY = North
+        SelRaster.XResolution = xRes
+        SelRaster.YResolution = yRes
 
-        Widthinkx = SELSAVIO.RasterWidth * xRes
-        Heightinky = SELSAVIO.RasterHeight * yRes
-        SELSAVIO.CenterX = SELSAVIO.UpperLeftX + Widthinkx * 0.5
-        SELSAVIO.CenterY = SELSAVIO.UpperLeftY - Heightinky * 0.5
-        SELSAVIO.LowerRightX = SELSAVIO.UpperLeftX + Widthinkx
-        SELSAVIO.LowerRightY = SELSAVIO.UpperLeftY - Heightinky
+        Widthinkx = SelRaster.RasterWidth * xRes
+        Heightinky = SelRaster.RasterHeight * yRes
+        SelRaster.CenterX = SelRaster.UpperLeftX + Widthinkx * 0.5
+        SelRaster.CenterY = SelRaster.UpperLeftY - Heightinky * 0.5
+        SelRaster.LowerRightX = SelRaster.UpperLeftX + Widthinkx
+        SelRaster.LowerRightY = SelRaster.UpperLeftY - Heightinky
 
-        SELSAVIO.DecimalPrecision = CInt(cmbDecPrec.Text)
-        SELSAVIO.Units = cmbUnits.Text
+        SelRaster.DecimalPrecision = CInt(cmbDecPrec.Text)
+        SelRaster.Units = cmbUnits.Text
 
-        SELSAVIO.MinValue = CSng(txtMinDataval.Text)
-        SELSAVIO.MaxValue = CSng(txtMaxDataVal.Text)
+        SelRaster.MinValue = CSng(txtMinDataval.Text)
+        SelRaster.MaxValue = CSng(txtMaxDataVal.Text)
 
-        Select Case SELSAVIO.RasterSource
+        Select Case SelRaster.RasterSource
             Case Structures.LayerSource.BMPFile, Structures.LayerSource.JPGFile, Structures.LayerSource.MB_BMPFile
 
                 Call WriteWorld()
@@ -192,7 +192,7 @@ Public Class DialogRasterAtts
                 Dim SurferLib As New SurferOperations.SurferLib
 
                 ' update the surfer file with it's new world file
-                SurferLib.UpdateGeoReference(RasterFile, Convert.ToInt16(SELSAVIO.RasterWidth), Convert.ToInt16(SELSAVIO.RasterHeight), SELSAVIO.UpperLeftX, SELSAVIO.UpperLeftY, SELSAVIO.LowerRightX, SELSAVIO.LowerRightY)
+                SurferLib.UpdateGeoReference(RasterFile, Convert.ToInt16(SelRaster.RasterWidth), Convert.ToInt16(SelRaster.RasterHeight), SelRaster.UpperLeftX, SelRaster.UpperLeftY, SelRaster.LowerRightX, SelRaster.LowerRightY)
 
             Case Structures.LayerSource.TIFFile, Structures.LayerSource.MB_TIFFile
                 Call WriteWorld()
@@ -201,8 +201,8 @@ Public Class DialogRasterAtts
 
         ' Only plain BMP and TIF layers rebuild their value array. These are the same sources
         ' whose data range boxes are enabled in ReadWorld.
-        If SELSAVIO.RasterSource = Structures.LayerSource.TIFFile Or SELSAVIO.RasterSource = Structures.LayerSource.BMPFile Then
-            SELSAVIO.CalcImageValueArray(SELSAVIO.MinValue, SELSAVIO.MaxValue)
+        If SelRaster.RasterSource = Structures.LayerSource.TIFFile Or SelRaster.RasterSource = Structures.LayerSource.BMPFile Then
+            SelRaster.CalcImageValueArray(SelRaster.MinValue, SelRaster.MaxValue)
         End If
 
         Me.Close()
@@ -273,9 +273,9 @@ Public Class DialogRasterAtts
 
         Call WriteWorld()
 
-        Dim SELSAVIO As GK_RasterLayer
+        Dim SelRaster As GK_RasterLayer
         Dim Widthinkx, Heightinky As Double
-        SELSAVIO = BoundMap.GetAccessToRaster(RasterFile)
+        SelRaster = BoundMap.GetAccessToRaster(RasterFile)
 
         'Now get whats on the form for the Geo-reference part
         North = Convert.ToDouble(txtNorthing.Text)
@@ -283,16 +283,16 @@ Public Class DialogRasterAtts
         xRes = Convert.ToDouble(txtXRes.Text)
         yRes = Convert.ToDouble(txtYRes.Text)
 
-        SELSAVIO.UpperLeftX = East
-        SELSAVIO.UpperLeftY = North
-        SELSAVIO.XResolution = xRes
-        SELSAVIO.YResolution = yRes
-        Widthinkx = SELSAVIO.RasterWidth * xRes
-        Heightinky = SELSAVIO.RasterHeight * yRes
-        SELSAVIO.CenterX = SELSAVIO.UpperLeftX + Widthinkx * 0.5
-        SELSAVIO.CenterY = SELSAVIO.UpperLeftY - Heightinky * 0.5
-        SELSAVIO.LowerRightX = SELSAVIO.UpperLeftX + Widthinkx
-        SELSAVIO.LowerRightY = SELSAVIO.UpperLeftY - Heightinky
+        SelRaster.UpperLeftX = East
+        SelRaster.UpperLeftY = North
+        SelRaster.XResolution = xRes
+        SelRaster.YResolution = yRes
+        Widthinkx = SelRaster.RasterWidth * xRes
+        Heightinky = SelRaster.RasterHeight * yRes
+        SelRaster.CenterX = SelRaster.UpperLeftX + Widthinkx * 0.5
+        SelRaster.CenterY = SelRaster.UpperLeftY - Heightinky * 0.5
+        SelRaster.LowerRightX = SelRaster.UpperLeftX + Widthinkx
+        SelRaster.LowerRightY = SelRaster.UpperLeftY - Heightinky
 
         BoundMap.DrawMap()
 

@@ -23,7 +23,7 @@ Partial Public Class WinMobileYieldLogReader
         Dim FlipHeading As Boolean = True
         If InLineOffset < 0 Then FlipHeading = False
         Dim aTempPoint As Structures.PointZ
-        Dim aPSYAPLayer As GK_DrawingLayer
+        Dim aPointLayer As GK_DrawingLayer
 
         ' Each record is a position block followed by a yield block (see PosRec and YLDValRec);
         ' reading stops once 72 or fewer bytes remain.
@@ -70,19 +70,19 @@ Partial Public Class WinMobileYieldLogReader
             YieldValRecs.Add(aYldValRec)
         End While
         'Now that we have all the data build the point layer
-        aPSYAPLayer = GetPointLayer(FileName, DelayTime, False)
+        aPointLayer = GetPointLayer(FileName, DelayTime, False)
 
-        If Not aPSYAPLayer Is Nothing Then
+        If Not aPointLayer Is Nothing Then
             ' Only the first shape's type is checked before every shape is moved as a point.
-            If aPSYAPLayer(0).ObjType = Structures.DrawObjectType.Point Or aPSYAPLayer(0).ObjType = Structures.DrawObjectType.PointZ Then
-                Dim LayerRecCnt As Integer = aPSYAPLayer.Count
+            If aPointLayer(0).ObjType = Structures.DrawObjectType.Point Or aPointLayer(0).ObjType = Structures.DrawObjectType.PointZ Then
+                Dim LayerRecCnt As Integer = aPointLayer.Count
 
                 CommonFunctions.ShowProgress("Adjusting Points", ProgParent)
 
-                For Each aShape As GK_DrawingObject In aPSYAPLayer
+                For Each aShape As GK_DrawingObject In aPointLayer
                     Dim aLon As Double = aShape.Vertices(0).X
                     Dim aLat As Double = aShape.Vertices(0).Y
-                    Dim aDataRow As DataRow = aPSYAPLayer.LayerDataTable.Rows(aShape.Index)
+                    Dim aDataRow As DataRow = aPointLayer.LayerDataTable.Rows(aShape.Index)
                     Dim aHeading As Double
                     'Update the line records heading to match the new offset line
                     If FlipHeading Then
@@ -111,7 +111,7 @@ Partial Public Class WinMobileYieldLogReader
                 Next
             End If
         End If
-        Return aPSYAPLayer
+        Return aPointLayer
     End Function
 
     ''' <summary>
