@@ -630,8 +630,7 @@ Partial Public Class AppLogFile
         End Property
         Public Property RecDateTime() As DateTime
             Get
-                Dim StartTime As DateTime = New DateTime(2000, 1, 1, 0, 0, 0, 0).Add(New TimeSpan(0, 0, _DateInt))
-                Return StartTime
+                Return New DateTime(2000, 1, 1, 0, 0, 0, 0).Add(New TimeSpan(0, 0, _DateInt))
             End Get
             Set(ByVal Value As DateTime)
                 'Time value in seconds since "1 / 1 / 2000 00:00:00" stored as an integer value.
@@ -1022,7 +1021,7 @@ Partial Public Class AppLogFile
         Dim TempRecLog As ALF_Weather
 
         FileHeaderRead()
-        For I = 0 To CInt(_WeatherRecordCount - 1) 'read the weather records
+        For I = 0 To _WeatherRecordCount - 1 'read the weather records
             FS.Seek(_WeatherRecordPointers(I), IO.SeekOrigin.Begin)
             BR.ReadInt16() 'skip the record type
             ' Likewise the last weather record read becomes the current one.
@@ -1040,7 +1039,7 @@ Partial Public Class AppLogFile
         Dim TempRecLog As ALF_Vehicle
 
         FileHeaderRead()
-        For I = 0 To CInt(_VehicleRecordCount - 1) 'read the vehicle records
+        For I = 0 To _VehicleRecordCount - 1 'read the vehicle records
             FS.Seek(_VehicleRecordPointers(I), IO.SeekOrigin.Begin)
             BR.ReadInt16() 'skip the record type
             ' VehicleRecordRead makes each vehicle read the current one, so after this loop the

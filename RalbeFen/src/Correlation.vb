@@ -121,8 +121,7 @@ Public Class Correlation
             Dim DenominatorPart5 = DenominatorPart1 - DenominatorPart2
             Dim DenominatorPart6 = DenominatorPart3 - DenominatorPart4
             Dim Denominator = Math.Sqrt(DenominatorPart5 * DenominatorPart6)
-            Dim result = Numerator / Denominator
-            Return result
+            Return Numerator / Denominator
         End Function
     End Class
 End Class

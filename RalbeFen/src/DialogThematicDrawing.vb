@@ -739,7 +739,7 @@ Public Class DialogThematicDrawing
       a = BinIn.ReadByte()
       ColSource(i) = System.Drawing.Color.FromArgb(CInt(r), CInt(g), CInt(b))
     Next
-    ColSource(255) = System.Drawing.Color.FromArgb(CInt(255), CInt(255), CInt(255))
+    ColSource(255) = System.Drawing.Color.FromArgb(255, 255, 255)
     BinIn.Close()
     fsin.Close()
 

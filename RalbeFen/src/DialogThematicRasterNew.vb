@@ -911,7 +911,7 @@ Public Class DialogThematicRasterNew
 
             ' Keeps at most 4000 points by taking every SampleSelect-th sorted value. For example,
             ' 10,000 values give a step of 2 and indices 0 to 7998.
-            SampleSelect = CInt(SortedDVals.Length \ MaxTotalPoints)
+            SampleSelect = SortedDVals.Length \ MaxTotalPoints
             TotalSamples = MaxTotalPoints
         Else
             SampleSelect = 1

@@ -1434,7 +1434,7 @@ Public Class GDALRasterDataSet
         ' Rounds to the nearest pixel, with ties going to even, and clamps to the range 0 to
         ' ImageWidth inclusive. For example, WorldX 500010.3 with ULX 500000 and resolution 0.5
         ' gives 21.
-        XPixLocFromWorldCoord = CInt(Convert.ToInt32((WorldX - ImageULX) / XResolution))
+        XPixLocFromWorldCoord = Convert.ToInt32((WorldX - ImageULX) / XResolution)
         If XPixLocFromWorldCoord < 0 Then XPixLocFromWorldCoord = 0
         If XPixLocFromWorldCoord > ImageWidth Then XPixLocFromWorldCoord = ImageWidth
 

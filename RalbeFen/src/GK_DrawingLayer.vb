@@ -389,7 +389,7 @@ Imports NetTopologySuite
         For Each Drawo As GK_DrawingObject In Me
             If Drawo.IsInViewPort(DrawParam) Then
                 With Drawo
-                    Select Case CType(.ObjType, Structures.DrawObjectType)
+                    Select Case .ObjType
                         Case Structures.DrawObjectType.Point
                             If Me.DrawWithWorldSize Then
                                 Dim dp = CType(Drawo, GK_Point)
@@ -680,7 +680,7 @@ Imports NetTopologySuite
             If Not Crow.RowState = DataRowState.Deleted Then
                 Try
                     Crow(orginal) = idx
-                    idx += CInt(1)
+                    idx += 1
 
                 Catch ex As Exception
                     idx += 1
@@ -693,7 +693,7 @@ Imports NetTopologySuite
         idx = 0
         For Each drawObj As GK_DrawingObject In Me
             drawObj.Index = idx
-            idx = CInt(idx + 1)
+            idx = idx + 1
         Next
     End Sub
     ''' <summary>

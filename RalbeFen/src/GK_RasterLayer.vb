@@ -2669,7 +2669,7 @@ Partial Public Class GK_RasterLayer
                     End Try
 
                     ' The index is turned into a value through mImageValues; index 255 is null.
-                    MyPosition = CType((RY * ImgData.Stride) + RX, Integer)
+                    MyPosition = (RY * ImgData.Stride) + RX
                     bVal = Runtime.InteropServices.Marshal.ReadByte(ImgData.Scan0, MyPosition)
                     mBitmap.UnlockBits(ImgData)
                     ImgType = mBitmap.PixelFormat
@@ -2685,7 +2685,7 @@ Partial Public Class GK_RasterLayer
                     ImgData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), _
                         System.Drawing.Imaging.ImageLockMode.ReadOnly, _
                         System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                    MyPosition = CType((RY * ImgData.Stride) + (RX * 3), Integer)
+                    MyPosition = (RY * ImgData.Stride) + (RX * 3)
                     ' The read is skipped for a position past the locked buffer, which leaves the
                     ' channels at 0.
                     If MyPosition < ImgData.Stride * ImgData.Height Then
@@ -2705,7 +2705,7 @@ Partial Public Class GK_RasterLayer
                     ImgData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), _
                         System.Drawing.Imaging.ImageLockMode.ReadOnly, _
                         System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-                    MyPosition = CType((RY * ImgData.Stride) + (RX * 4), Integer)
+                    MyPosition = (RY * ImgData.Stride) + (RX * 4)
                     Dim BlueVal As Byte = Runtime.InteropServices.Marshal.ReadByte(ImgData.Scan0, MyPosition)
                     Dim GreenVal As Byte = Runtime.InteropServices.Marshal.ReadByte(ImgData.Scan0, MyPosition + 1)
                     Dim RedVal As Byte = Runtime.InteropServices.Marshal.ReadByte(ImgData.Scan0, MyPosition + 2)

@@ -359,38 +359,38 @@ Partial Public Class GK_XYZLine
       ' The same outline is shifted down by MinDepth in pixels. Drawn after the yellow fill, it
       ' leaves yellow only between the surface and MinDepth. Example: MinDepth 3 at 0.1 per pixel
       ' gives a 30-pixel shift.
-      Dim TopProfilePoints(CInt(mProfilePoints.GetUpperBound(0))) As PointF
+      Dim TopProfilePoints(mProfilePoints.GetUpperBound(0)) As PointF
       Dim Yoff As Single = CSng(MinDepth / mProfileFeetPerPixelY)
       TopProfilePoints(0).X = 0
       TopProfilePoints(0).Y = ProfileHeight
 
-      For I = 1 To CInt(mProfilePoints.GetUpperBound(0)) - 2
+      For I = 1 To mProfilePoints.GetUpperBound(0) - 2
         TopProfilePoints(I).X = mProfilePoints(I).X
         TopProfilePoints(I).Y = mProfilePoints(I).Y + Yoff
       Next
-      TopProfilePoints(CInt(mProfilePoints.Length) - 2).X = ProfileWidth
-      TopProfilePoints(CInt(mProfilePoints.Length) - 2).Y = ProfileHeight
-      TopProfilePoints(CInt(mProfilePoints.Length) - 1).X = 0
-      TopProfilePoints(CInt(mProfilePoints.Length) - 1).Y = ProfileHeight
+      TopProfilePoints(mProfilePoints.Length - 2).X = ProfileWidth
+      TopProfilePoints(mProfilePoints.Length - 2).Y = ProfileHeight
+      TopProfilePoints(mProfilePoints.Length - 1).X = 0
+      TopProfilePoints(mProfilePoints.Length - 1).Y = ProfileHeight
 
       DG.FillPolygon(Brushes.YellowGreen, TopProfilePoints, FillMode.Alternate)
       DG.DrawPolygon(PW, TopProfilePoints)
 
       ' Drawn last, this covers the green band below MaxDepth. The three fills must stay in this
       ' order.
-      Dim BottomProfilePoints(CInt(mProfilePoints.GetUpperBound(0))) As PointF
+      Dim BottomProfilePoints(mProfilePoints.GetUpperBound(0)) As PointF
       Yoff = CSng(MaxDepth / mProfileFeetPerPixelY)
       BottomProfilePoints(0).X = 0
       BottomProfilePoints(0).Y = ProfileHeight
 
-      For I = 1 To CInt(mProfilePoints.GetUpperBound(0)) - 2
+      For I = 1 To mProfilePoints.GetUpperBound(0) - 2
         BottomProfilePoints(I).X = mProfilePoints(I).X
         BottomProfilePoints(I).Y = mProfilePoints(I).Y + Yoff
       Next
-      BottomProfilePoints(CInt(mProfilePoints.Length) - 2).X = ProfileWidth
-      BottomProfilePoints(CInt(mProfilePoints.Length) - 2).Y = ProfileHeight
-      BottomProfilePoints(CInt(mProfilePoints.Length) - 1).X = 0
-      BottomProfilePoints(CInt(mProfilePoints.Length) - 1).Y = ProfileHeight
+      BottomProfilePoints(mProfilePoints.Length - 2).X = ProfileWidth
+      BottomProfilePoints(mProfilePoints.Length - 2).Y = ProfileHeight
+      BottomProfilePoints(mProfilePoints.Length - 1).X = 0
+      BottomProfilePoints(mProfilePoints.Length - 1).Y = ProfileHeight
 
       DG.FillPolygon(Brushes.Orange, BottomProfilePoints, FillMode.Alternate)
       DG.DrawPolygon(PW, BottomProfilePoints)

@@ -273,7 +273,7 @@ Public Class QuickScriptClass
 
             ' This yields to the UI about every tenth of the rows: an upper bound of 350 gives a
             ' yield every 35 rows.
-            ProgressBarUpdate = CType(CInt((RasterDataVals.GetUpperBound(1) / 10)), Integer)
+            ProgressBarUpdate = CInt((RasterDataVals.GetUpperBound(1) / 10))
             If RealRow Mod ProgressBarUpdate = 0 Then Application.DoEvents()
 
         Next
@@ -693,7 +693,7 @@ Public Class QuickScriptClass
 
             ' Args must match the script method's parameter count and types; otherwise
             ' InvokeMember throws and Nothing is returned.
-            RetVal = CType(Script.InvokeMember(FunctionName, Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.InvokeMethod, Nothing, Nothing, Args), Object)
+            RetVal = Script.InvokeMember(FunctionName, Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.InvokeMethod, Nothing, Nothing, Args)
             Script = Nothing
             Return RetVal
 

@@ -165,8 +165,7 @@ End Class
         Return mWeightedAverageSum / mArea
     End Function
     Public Function StdDev() As Double
-        Dim result = Math.Sqrt((mCount * mSumX2 - mSumX * mSumX) / (mCount * (mCount - 1)))
-        Return result
+        Return Math.Sqrt((mCount * mSumX2 - mSumX * mSumX) / (mCount * (mCount - 1)))
     End Function
     Public Function Mean() As Double
         ' With no values this is 0 / 0 and returns NaN.

@@ -411,7 +411,7 @@ Partial Public Class UcNewDataTree
         End Select
 
         dFld.FieldName = FieldName
-        dFld.FieldDataType = CType(DataType, dbaseDataTypes)
+        dFld.FieldDataType = DataType
 
         ' Convert.ToInt16 throws OverflowException for widths or decimals above 32767.
         dFld.FieldWidth = Convert.ToInt16(FieldWidth)
@@ -460,7 +460,7 @@ Partial Public Class UcNewDataTree
         ' Collection enumerates in insertion order, so column order follows the template.
         For Each dBaseFld In flds
             dBaseFields(i) = dBaseFld.FieldName
-            DataTypes(i) = CType(dBaseFld.FieldDataType, dbaseDataTypes)
+            DataTypes(i) = dBaseFld.FieldDataType
             FieldWidths(i) = dBaseFld.FieldWidth
             DecimalDigits(i) = dBaseFld.DecimalDigits
             i += 1

@@ -320,8 +320,7 @@ Public Module WinAPI
     End Function
 
     Public Function RGBQuadToColor(ByVal RGBIn As Structures.RGBQuad) As Color
-        Dim resultColor As Color = Color.FromArgb(RGBIn.Red, RGBIn.Green, RGBIn.Blue)
-        Return resultColor
+        Return Color.FromArgb(RGBIn.Red, RGBIn.Green, RGBIn.Blue)
     End Function
 
     ''' <summary>

@@ -1399,8 +1399,7 @@ Public Class dBaseIV
                 RetStr = Space(Length)
                 sVal = Convert.ToString(Var)
                 sVal = Left(sVal, Length)
-                Dim NewStr As String = LSet(sVal, Len(RetStr))
-                Return NewStr
+                Return LSet(sVal, Len(RetStr))
 
             Case "N"
                 If IsNothing(Var) Then Var = "0"

@@ -946,7 +946,7 @@ Public Class dataImportText
                             ' Tab-separated lines are split on tabs. Otherwise runs of spaces
                             ' are collapsed so a single space can act as the separator.
                             If LineIn.Contains(Chr(9)) = True Then
-                                SPFileRecord = LineIn.Split(CType(Chr(9), Char))
+                                SPFileRecord = LineIn.Split(Chr(9))
                             Else
                                 SPFileRecord = RemoveMultipleSpaceDelimeters(LineIn).Split(" "c)
                             End If

@@ -197,8 +197,7 @@ Public Class frmMapMathSng
 
     Private Function AskToSaveChanges() As DialogResult
         Dim Msg As String = "Current Script has Unsaved Changes"
-        Dim RetVal As DialogResult = MessageBox.Show(Msg, "Save Now?", MessageBoxButtons.YesNo)
-        Return RetVal
+        Return MessageBox.Show(Msg, "Save Now?", MessageBoxButtons.YesNo)
     End Function
 
     Private Sub ExpandUserNodes()

@@ -29,8 +29,7 @@ Public Class imgARXLib
     ''' </summary>
     Public ReadOnly Property FileRevision As String
         Get
-            Dim Rev As String = mHeadMajNum.ToString & mHeadMajorRev.ToString & mHeadMinorRev.ToString
-            Return Rev
+            Return mHeadMajNum.ToString & mHeadMajorRev.ToString & mHeadMinorRev.ToString
         End Get
     End Property
 

@@ -273,8 +273,7 @@ Public Class imgLibTiffDotNet
     ''' Returns the 4 bytes in machine byte order, lowest byte first on little-endian hardware.
     ''' </summary>
     Private Function IntegerToRGBAVal(ByVal IntegerIn As Integer) As Byte()
-        Dim ReturnValue As Byte() = BitConverter.GetBytes(IntegerIn)
-        Return ReturnValue
+        Return BitConverter.GetBytes(IntegerIn)
     End Function
     ''' <summary>
     ''' Reduces 16-bit RGB rows to a 24bpp bitmap. Each sample is divided by 65536 and multiplied by

@@ -616,7 +616,7 @@ Partial Public Class ucLayerToolBar
                 Dim minVal As Single
                 Dim MaxVal As Single
                 Dim tolVal As Single = 0.0001
-                With CType(newImageLayer, GK_RasterLayer)
+                With newImageLayer
                     minVal = .MinValue
                     MaxVal = .MaxValue
                 End With

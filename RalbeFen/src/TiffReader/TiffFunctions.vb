@@ -893,7 +893,7 @@ NextRow:
 
                 StripsPerImage = Convert.ToInt32(Math.Floor((ImgHeight + RawRowCount - 1) / RawRowCount))
 
-                ReDim ImgBytes(CInt(ImgWidth * SamplesPerPixel))
+                ReDim ImgBytes(ImgWidth * SamplesPerPixel)
 
                 ReDim Ras.RasterVals(ImgWidth - 1, ImgHeight - 1)
 
@@ -1085,7 +1085,7 @@ NextRow:
             RowsPerStrip = Convert.ToInt32(TifTags(278).Values(0))
 
             Dim StripCount As Integer = Convert.ToInt32(Math.Floor((ImgHeight + RowsPerStrip - 1) / RowsPerStrip))
-            ReDim ImgBytes(CInt(ImgWidth * SamplesPerPixel))
+            ReDim ImgBytes(ImgWidth * SamplesPerPixel)
 
             Dim CurByteVal1, CurByteVal2, CurByteVal3 As Byte
             Dim BuffLen As Integer
@@ -1094,7 +1094,7 @@ NextRow:
                 CurBitMap = New Bitmap(ImgWidth, ImgHeight, Imaging.PixelFormat.Format24bppRgb)
                 CurBMD = CurBitMap.LockBits(New System.Drawing.Rectangle(0, 0, ImgWidth, ImgHeight), Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
                 CurBitmapAddress = CurBMD.Scan0
-                BuffLen = CInt((CurBMD.Stride * CurBMD.Height))
+                BuffLen = (CurBMD.Stride * CurBMD.Height)
                 ReDim OutputBuffer(BuffLen - 1)
                 Runtime.InteropServices.Marshal.Copy(CurBitmapAddress, OutputBuffer, 0, BuffLen)
             Catch MemEx As Exception
@@ -1113,7 +1113,7 @@ NextRow:
                 TIFR.BaseStream.Seek(Convert.ToInt64(ImgFileDirTag.Values(Strip)), IO.SeekOrigin.Begin)
 
                 For Row = 0 To RowsPerStrip - 1
-                    ImgBytes = TIFR.ReadBytes(CInt(ImgWidth * SamplesPerPixel))
+                    ImgBytes = TIFR.ReadBytes(ImgWidth * SamplesPerPixel)
 
                     For col = 0 To ImgWidth - 1
 
@@ -1144,7 +1144,7 @@ NextRow:
 
             If SamplesPerPixel = 4 Then
                 For Strip = 0 To OverageRows - 1
-                    ImgBytes = TIFR.ReadBytes(CInt(ImgWidth * SamplesPerPixel))
+                    ImgBytes = TIFR.ReadBytes(ImgWidth * SamplesPerPixel)
 
                     For col = 0 To ImgWidth - 1
 
@@ -1167,7 +1167,7 @@ NextRow:
                 Next
             Else
                 For Strip = 0 To OverageRows - 1
-                    ImgBytes = TIFR.ReadBytes(CInt(ImgWidth * SamplesPerPixel))
+                    ImgBytes = TIFR.ReadBytes(ImgWidth * SamplesPerPixel)
 
                     For col = 0 To ImgWidth - 1
 
@@ -2101,7 +2101,7 @@ NextRow:
         CurBMD = CurBitMap.LockBits(New System.Drawing.Rectangle(0, 0, ImgWidth, ImgHeight), Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
         CurBitmapAddress = CurBMD.Scan0
         Dim BuffLen As Integer
-        BuffLen = CInt((CurBMD.Stride * CurBMD.Height))
+        BuffLen = (CurBMD.Stride * CurBMD.Height)
         Dim OutBuffer(BuffLen - 1) As Byte
         Runtime.InteropServices.Marshal.Copy(CurBitmapAddress, OutBuffer, 0, BuffLen)
 
@@ -2308,7 +2308,7 @@ NextRow:
             CurBitMap = New Bitmap(ImgWidth, ImgHeight, Imaging.PixelFormat.Format24bppRgb)
             CurBMD = CurBitMap.LockBits(New System.Drawing.Rectangle(0, 0, ImgWidth, ImgHeight), Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
             CurBitmapAddress = CurBMD.Scan0
-            BuffLen = CInt((CurBMD.Stride * CurBMD.Height))
+            BuffLen = (CurBMD.Stride * CurBMD.Height)
             ReDim OutputBuffer(BuffLen - 1)
             Runtime.InteropServices.Marshal.Copy(CurBitmapAddress, OutputBuffer, 0, BuffLen)
         Catch MemEx As Exception
@@ -2372,7 +2372,7 @@ NextRow:
         Pixelcnt = Ras.XResolution * Ras.YResolution
 
         For J As Integer = 0 To RemainingRows - 1
-            ImgBytes = TIFR.ReadBytes(CInt(SrcRasterWidth * SamplesPerPixel))
+            ImgBytes = TIFR.ReadBytes(SrcRasterWidth * SamplesPerPixel)
             If RowCnt >= NWY And RowCnt < SEY Then
                 Dim TmpCol As Int32 = 0
                 For col = NWX To SEX - 1
@@ -2483,7 +2483,7 @@ NextRow:
         Dim ValCount As Integer
         'Figure the total number of ImgBytes to place into the ImgBytes Array
         'The Number of Arrays, Size of each Array
-        ValCount = CInt(StripsPerBand * SrcRasterHeight)
+        ValCount = StripsPerBand * SrcRasterHeight
 
         Dim CurBitmapAddress As IntPtr
 
@@ -2493,7 +2493,7 @@ NextRow:
         CurBMD = CurBitMap.LockBits(New System.Drawing.Rectangle(0, 0, ImgWidth, ImgHeight), Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
         CurBitmapAddress = CurBMD.Scan0
         Dim BuffLen As Integer
-        BuffLen = CInt((CurBMD.Stride * CurBMD.Height))
+        BuffLen = (CurBMD.Stride * CurBMD.Height)
         Dim OutBuffer(BuffLen - 1) As Byte
         Runtime.InteropServices.Marshal.Copy(CurBitmapAddress, OutBuffer, 0, BuffLen)
 
