@@ -602,20 +602,20 @@ Partial Public Class AppLogFile
                 ' VB's / is floating-point division, so no digits are lost: -971234567 gives
                 ' -97.1234567. The range of +/-180 degrees scales to +/-1,800,000,000, inside
                 ' Int32.
-                Return _Longitude / 10000000
+                Return _Longitude / LatLonMult
             End Get
             Set(ByVal Value As Double)
                 ' CInt rounds to the nearest 1e-7 degree and throws OverflowException beyond about
                 ' +/-214.7.
-                _Longitude = CInt(Value * 10000000)
+                _Longitude = CInt(Value * LatLonMult)
             End Set
         End Property
         Public Property Latitude() As Double
             Get
-                Return _Latitude / 10000000
+                Return _Latitude / LatLonMult
             End Get
             Set(ByVal Value As Double)
-                _Latitude = CInt(Value * 10000000)
+                _Latitude = CInt(Value * LatLonMult)
             End Set
         End Property
         Public Property Altitude() As Double

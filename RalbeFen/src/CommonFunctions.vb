@@ -1986,7 +1986,7 @@ Public Module CommonFunctions
         Dim RasStats As New Stats
         RasStats.IgnoreZeros = False
         For Each v As Single In Ras.RasterVals
-            If v <> 1.70141E+38F Then RasStats.AddValue(v, 1.0)
+            If v <> SingleNullVal Then RasStats.AddValue(v, 1.0)
         Next
         ' One value has no spread to trim by.
         If RasStats.Area < 2 Then Exit Sub

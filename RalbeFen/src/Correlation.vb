@@ -80,7 +80,7 @@ Public Class Correlation
                 Raster2Val = Raster2.GetRasterValue(GeoX, GeoY, ColZeroDescription, RowZeroDescription, PixelFormat, ColorTable)
                 ' A cell is skipped when either raster returns 1.70141E+38, so only points holding
                 ' values in both layers are counted.
-                If Not Raster1Val = 1.70141E+38F = True And Not Raster2Val = 1.70141E+38F = True Then
+                If Not Raster1Val = SingleNullVal = True And Not Raster2Val = SingleNullVal = True Then
                     MyCorrTable.AddValues(Raster1Val, Raster2Val)
                 End If
             Next

@@ -266,7 +266,7 @@ Public Class DialogSummarizeLayer
                 Dim X As Double = Ras.UpperLeftX + (Col + 0.5) * Ras.XResolution
                 For Line As Integer = FirstLine To LastLine
                     Dim Y As Double = Ras.UpperLeftY - (Line + 0.5) * Ras.YResolution
-                    If Vals(Col, Line) <> 1.70141E+38F AndAlso Poly.IsPointInPolygon(X, Y) Then
+                    If Vals(Col, Line) <> SingleNullVal AndAlso Poly.IsPointInPolygon(X, Y) Then
                         SummaryStats.AddValue(Vals(Col, Line), 1.0)
                     End If
                 Next

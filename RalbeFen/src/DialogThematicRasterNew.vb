@@ -164,7 +164,7 @@ Public Class DialogThematicRasterNew
         For J = 0 To SrcRaster.RasterVals.GetUpperBound(1) - 1
             For I = 0 To SrcRaster.RasterVals.GetUpperBound(0) - 1
                 BinVal = SrcRaster.RasterVals(I, J)
-                If BinVal <> 1.70141E+38F Then
+                If BinVal <> SingleNullVal Then
                     DVals(N) = BinVal
                     N += 1
                 End If

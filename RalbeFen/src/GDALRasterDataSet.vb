@@ -472,7 +472,7 @@ Public Class GDALRasterDataSet
         _OutRas.emBitmap.UnlockBits(bmd_Out)
         _OutRas.CanGetValue = True
         Dim RasValues(255) As Double
-        RasValues(255) = 1.70141E+38F
+        RasValues(255) = SingleNullVal
         ' RasValues(k) is the data value at palette index k. With Min 100 and Increment 1, index
         ' 127 gives 227.
         For ColorIndex = 0 To 254
@@ -583,7 +583,7 @@ Public Class GDALRasterDataSet
         _OutRas.emBitmap.UnlockBits(bmd_Out)
         _OutRas.CanGetValue = True
         Dim RasValues(255) As Double
-        RasValues(255) = 1.70141E+38F
+        RasValues(255) = SingleNullVal
         For ColorIndex = 0 To 254
             RasValues(ColorIndex) = Min + (ColorIndex * Increment)
         Next
@@ -1361,7 +1361,7 @@ Public Class GDALRasterDataSet
 
                 ' Zero pixels are rewritten to this marker before writing. It is the same literal
                 ' that the single-band loaders store at palette index 255.
-                Dim NoDataVal As Single = 1.70141E+38F
+                Dim NoDataVal As Single = SingleNullVal
                 For Idx = 0 To r.GetUpperBound(0)
                     If r(Idx) = 0 Then r(Idx) = NoDataVal
                 Next

@@ -1671,7 +1671,7 @@ Partial Public Class GK_RasterLayer
                 ' A null centre cell stays null. Null neighbours take part in the sort as very
                 ' large numbers, which moves the median toward the higher valid values in the
                 ' window.
-                If mybytes(4) <> 1.70141E+38F Then
+                If mybytes(4) <> SingleNullVal Then
                     Array.Sort(Of Single)(mybytes)
                     newVals(i, j) = mybytes(4)
                     If mybytes(4) > endval Then
@@ -1682,7 +1682,7 @@ Partial Public Class GK_RasterLayer
                     End If
                 Else
 
-                    newVals(i, j) = 1.70141E+38F
+                    newVals(i, j) = SingleNullVal
                 End If
             Next i
         Next j
@@ -1814,7 +1814,7 @@ Partial Public Class GK_RasterLayer
                 mybytes(22) = mRasterVals(I, pixS2)
                 mybytes(23) = mRasterVals(I + 1 - pixSW, pixS2)
                 mybytes(24) = mRasterVals(I + 2 - pixE, pixS2)
-                If mybytes(12) <> 1.70141E+38F Then
+                If mybytes(12) <> SingleNullVal Then
 
                     Array.Sort(Of Single)(mybytes)
                     newVals(I, J) = mybytes(12)
@@ -1828,7 +1828,7 @@ Partial Public Class GK_RasterLayer
 
                 Else
 
-                    newVals(I, J) = 1.70141E+38F
+                    newVals(I, J) = SingleNullVal
                 End If
             Next I
         Next J
@@ -1915,26 +1915,26 @@ Partial Public Class GK_RasterLayer
                 ActualCount = 0
 
                 For i = 0 To 8
-                    If mybytes(i) <> 1.70141E+38F Then
+                    If mybytes(i) <> SingleNullVal Then
                         ActualCount += 1
                         tempavg += mybytes(i)
                     End If
                 Next i
                 If FillNulls = True Then
-                    If mybytes(4) = 1.70141E+38F Then
+                    If mybytes(4) = SingleNullVal Then
                         If ActualCount > 1 Then
                             NewVals(I2, J2) = tempavg / ActualCount
                         Else
-                            NewVals(I2, J2) = 1.70141E+38F
+                            NewVals(I2, J2) = SingleNullVal
                         End If
                     Else
                         NewVals(I2, J2) = mybytes(4)
                     End If
                 Else
-                    If mybytes(4) <> 1.70141E+38F Then
+                    If mybytes(4) <> SingleNullVal Then
                         NewVals(I2, J2) = tempavg / ActualCount
                     Else
-                        NewVals(I2, J2) = 1.70141E+38F
+                        NewVals(I2, J2) = SingleNullVal
                     End If
                 End If
 
@@ -2077,26 +2077,26 @@ Partial Public Class GK_RasterLayer
                 tempavg = 0
                 ActualCount = 0
                 For k = 0 To 24
-                    If mybytes(k) <> 1.70141E+38F Then
+                    If mybytes(k) <> SingleNullVal Then
                         ActualCount += 1
                         tempavg += mybytes(k)
                     End If
                 Next k
                 If FillNulls = True Then
-                    If mybytes(12) = 1.70141E+38F Then
+                    If mybytes(12) = SingleNullVal Then
                         If ActualCount > 1 Then
                             NewVals(i, j) = tempavg / ActualCount
                         Else
-                            NewVals(i, j) = 1.70141E+38F
+                            NewVals(i, j) = SingleNullVal
                         End If
                     Else
                         NewVals(i, j) = mybytes(12)
                     End If
                 Else
-                    If mybytes(12) <> 1.70141E+38F Then
+                    If mybytes(12) <> SingleNullVal Then
                         NewVals(i, j) = tempavg / ActualCount
                     Else
-                        NewVals(i, j) = 1.70141E+38F
+                        NewVals(i, j) = SingleNullVal
                     End If
                 End If
 
@@ -2133,7 +2133,7 @@ Partial Public Class GK_RasterLayer
         Dim StartVal As Single = Single.MaxValue
         Dim mypal As ColorPalette
         If DeleteCells = True Then
-            NewVals = 1.70141E+38F
+            NewVals = SingleNullVal
         Else
             NewVals = CSng(ThresholdValue)
         End If
@@ -2146,13 +2146,13 @@ Partial Public Class GK_RasterLayer
                 For j = 0 To myRow
                     For i = 0 To mxCol
                         OldVals = mRasterVals(i, j)
-                        If OldVals <> 1.70141E+38F Then
+                        If OldVals <> SingleNullVal Then
                             If OldVals < ThresholdValue Then
                                 OldVals = NewVals
                             End If
                             ' Cells just removed are left out of the new range, so it covers only
                             ' the values that remain.
-                            If OldVals <> 1.70141E+38F Then
+                            If OldVals <> SingleNullVal Then
                                 StartVal = System.Math.Min(OldVals, StartVal)
                                 endval = System.Math.Max(OldVals, endval)
                             End If
@@ -2166,11 +2166,11 @@ Partial Public Class GK_RasterLayer
                 For j = 0 To myRow
                     For i = 0 To mxCol
                         OldVals = mRasterVals(i, j)
-                        If OldVals <> 1.70141E+38F Then
+                        If OldVals <> SingleNullVal Then
                             If OldVals > ThresholdValue Then
                                 OldVals = NewVals
                             End If
-                            If OldVals <> 1.70141E+38F Then
+                            If OldVals <> SingleNullVal Then
                                 StartVal = System.Math.Min(OldVals, StartVal)
                                 endval = System.Math.Max(OldVals, endval)
                             End If
@@ -2216,7 +2216,7 @@ Partial Public Class GK_RasterLayer
         For j As Integer = 0 To mRasterVals.GetUpperBound(1)
             For i = 0 To mxCol
                 OldVals = mRasterVals(i, j)
-                If OldVals <> 1.70141E+38F Then
+                If OldVals <> SingleNullVal Then
                     Select Case OperatorToUse
                         Case MathOperator.Add
                             OldVals = OldVals + OperatorValue
@@ -2278,7 +2278,7 @@ Partial Public Class GK_RasterLayer
         Dim AllNull As Boolean = True
         Dim ActualCount As Integer
         For Each Cell As Single In vals
-            If Cell = 1.70141E+38F Then
+            If Cell = SingleNullVal Then
                 FoundNull = True
             Else
                 ActualCount += 1
@@ -2291,11 +2291,11 @@ Partial Public Class GK_RasterLayer
         ' only some are null, each null corner is replaced by the mean of the others before
         ' weighting.
         If AllNull = True Then
-            Return 1.70141E+38F
+            Return SingleNullVal
         End If
         If FoundNull = True Then
             For I As Integer = 0 To 3
-                If vals(I) = 1.70141E+38F Then vals(I) = Avg / ActualCount
+                If vals(I) = SingleNullVal Then vals(I) = Avg / ActualCount
             Next
         End If
 
@@ -2317,7 +2317,7 @@ Partial Public Class GK_RasterLayer
             Return mRasterVals(X, Y)
 
         Else
-            Return 1.70141E+38F
+            Return SingleNullVal
         End If
 
     End Function
@@ -2473,7 +2473,7 @@ Partial Public Class GK_RasterLayer
                 If Value < 255 Then
                     SingleArray(i, j) = mImageValues(Value)
                 Else
-                    SingleArray(i, j) = 1.70141E+38F
+                    SingleArray(i, j) = SingleNullVal
                 End If
             Next
         Next
@@ -2514,7 +2514,7 @@ Partial Public Class GK_RasterLayer
             For i = 0 To Ysize
                 For j = 0 To Xsize
                     CurVal = SingleArray(j, i)
-                    If CurVal <> 1.70141E+38F Then
+                    If CurVal <> SingleNullVal Then
                         If CurVal > MaxVal Then
                             MaxVal = CurVal
                         End If
@@ -2549,7 +2549,7 @@ Partial Public Class GK_RasterLayer
         For i = 0 To Ysize 'loop through the rows 
             For j = 0 To Xsize 'through each column 
                 IndexVal = SingleArray(j, i)  'get the value at that position 
-                If IndexVal = 1.70141E+38F Then
+                If IndexVal = SingleNullVal Then
                     ImageValue = 255 'set the value to the mask value 
                     ScanPosition = i * myBits.Stride + j 'set the position to be printed based on stride and index 
                     Buffer(ScanPosition) = ImageValue  'save that pixel to my buffer 
@@ -2558,8 +2558,8 @@ Partial Public Class GK_RasterLayer
                     ' null, both in the bitmap and in SingleArray. Arrays are passed by reference,
                     ' so the caller's grid is changed too.
                     If MaxVal + MinVal + ValRange = 0 Then
-                        IndexVal = 1.70141E+38F
-                        SingleArray(j, i) = 1.70141E+38F
+                        IndexVal = SingleNullVal
+                        SingleArray(j, i) = SingleNullVal
                         ImageValue = 255     'set the value to the mask value 
                         ScanPosition = i * myBits.Stride + j      'set the position to be printed based on stride and index 
                         Buffer(ScanPosition) = ImageValue   'save that pixel to my buffer 
@@ -2567,7 +2567,7 @@ Partial Public Class GK_RasterLayer
                         ' An infinite cell is replaced by 1.70141E+38 here, but it is not tested
                         ' as null again. The clamp below pulls it to MaxVal, so it is drawn with
                         ' index 254 rather than as null.
-                        If Single.IsInfinity(IndexVal) = True Then IndexVal = 1.70141E+38F
+                        If Single.IsInfinity(IndexVal) = True Then IndexVal = SingleNullVal
                         'the value is not the mask so 
                         If IndexVal > MaxVal Then IndexVal = MaxVal
                         If IndexVal < MinVal Then IndexVal = MinVal
@@ -2639,19 +2639,19 @@ Partial Public Class GK_RasterLayer
                 ImgType = mBitmap.PixelFormat
                 Dim myWidth As Integer = emBitmap.Width
             Catch ex
-                Return 1.70141E+38F
+                Return SingleNullVal
             End Try
 
             ' The bounds test uses RasterWidth and RasterHeight, not the bitmap size.
             If RX < 0 Or RX > RasterWidth - 1 Or RY < 0 Or RY > RasterHeight - 1 Then
-                Return 1.70141E+38F
+                Return SingleNullVal
             End If
             Dim mycell As Single
             'Return the unmapped raster value from the area mapped raster value
             If mRasterVals Is Nothing = False Then
                 mycell = mRasterVals(RX, RY)
-                If mycell = 1.70141E+38F Then
-                    Return 1.70141E+38F
+                If mycell = SingleNullVal Then
+                    Return SingleNullVal
                 Else
                     Return CType(mycell, Single)
                 End If
@@ -2665,7 +2665,7 @@ Partial Public Class GK_RasterLayer
                             System.Drawing.Imaging.ImageLockMode.ReadOnly, _
                             System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
                     Catch ex
-                        Return 1.70141E+38F
+                        Return SingleNullVal
                     End Try
 
                     ' The index is turned into a value through mImageValues; index 255 is null.
@@ -2678,8 +2678,8 @@ Partial Public Class GK_RasterLayer
                         BandVals(0) = CType(mImageValues(bVal), Single)
                         Return CType(mImageValues(bVal), Single)
                     Else
-                        BandVals(0) = 1.70141E+38F
-                        Return 1.70141E+38F
+                        BandVals(0) = SingleNullVal
+                        Return SingleNullVal
                     End If
                 Case PixelFormat.Format24bppRgb
                     ImgData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), _
@@ -2700,7 +2700,7 @@ Partial Public Class GK_RasterLayer
                     BandVals(0) = RedVal24
                     BandVals(1) = GreenVal24
                     BandVals(2) = BlueVal24
-                    Return 1.70141E+38F
+                    Return SingleNullVal
                 Case PixelFormat.Format32bppArgb
                     ImgData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), _
                         System.Drawing.Imaging.ImageLockMode.ReadOnly, _
@@ -2714,7 +2714,7 @@ Partial Public Class GK_RasterLayer
                     BandVals(0) = RedVal
                     BandVals(1) = GreenVal
                     BandVals(2) = BlueVal
-                    Return 1.70141E+38F
+                    Return SingleNullVal
                 Case PixelFormat.Format48bppRgb
                     ImgData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), _
                         System.Drawing.Imaging.ImageLockMode.ReadOnly, _
@@ -2728,10 +2728,10 @@ Partial Public Class GK_RasterLayer
                     BandVals(0) = RedVal
                     BandVals(1) = GreenVal
                     BandVals(2) = BlueVal
-                    Return 1.70141E+38F
+                    Return SingleNullVal
             End Select
         End If
-        Return 1.70141E+38F
+        Return SingleNullVal
     End Function
     ''' <summary>
     ''' Samples the raster along a polyline. Each segment is stepped by MyLineDDA using the raster's
@@ -2763,14 +2763,14 @@ Partial Public Class GK_RasterLayer
                         XVal = NewPixels(J).X
                         YVal = NewPixels(J).Y
                         ZVal = Me.GetRasterValue(XVal, YVal, RasName, Units, ImgType, BandVals)
-                        If ZVal <> 1.70141E+38F Then
+                        If ZVal <> SingleNullVal Then
                             vertz.AddVertice(CurrDrawParam, XVal, YVal, ZVal)
                         End If
                     Next
                 Next
             End With
             ZVal = Me.GetRasterValue(LineIn.xVertices(LineIn.xVertices.Length - 1), LineIn.yVertices(LineIn.xVertices.Length - 1), RasName, Units, ImgType, BandVals)
-            If ZVal <> 1.70141E+38F Then
+            If ZVal <> SingleNullVal Then
                 vertz.AddVertice(CurrDrawParam, LineIn.xVertices(LineIn.xVertices.Length - 1), LineIn.yVertices(LineIn.yVertices.Length - 1), ZVal)
             End If
             Return vertz
@@ -3090,7 +3090,7 @@ Partial Public Class GK_RasterLayer
             For X As Integer = 0 To W - 1
                 Dim HasData As Boolean
                 If mRasterVals IsNot Nothing Then
-                    HasData = mRasterVals(X, Y) <> 1.70141E+38F
+                    HasData = mRasterVals(X, Y) <> SingleNullVal
                 ElseIf BytesPerPixel = 1 Then
                     HasData = SrcBytes(Y * SrcStride + X) <> 255
                 Else
@@ -3169,7 +3169,7 @@ Partial Public Class GK_RasterLayer
                 If SX >= 0 And SX < SrcW And SY >= 0 And SY < SrcH Then
                     NewVals(X, Y) = mRasterVals(SX, SY)
                 Else
-                    NewVals(X, Y) = 1.70141E+38F
+                    NewVals(X, Y) = SingleNullVal
                 End If
             Next
         Next

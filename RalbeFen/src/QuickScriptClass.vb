@@ -248,11 +248,11 @@ Public Class QuickScriptClass
                         ' CurMin/CurMax so the colour range covers real data only. An infinite
                         ' result is still stored in the cell.
                         If Not Single.IsInfinity(ThisVal) Then
-                            If CType(RetVal, Single) <> 1.70141E+38F Then
+                            If CType(RetVal, Single) <> SingleNullVal Then
                                 CurMin = Math.Min(CurMin, ThisVal)
                                 CurMax = Math.Max(CurMax, ThisVal)
                             Else
-                                ThisVal = 1.70141E+38F   '17014117831898200000000000000000000000
+                                ThisVal = SingleNullVal   '17014117831898200000000000000000000000
                             End If
                         End If
                     Catch exc As Exception
@@ -264,7 +264,7 @@ Public Class QuickScriptClass
 
                 Else
                     ''********Set a no data value here
-                    ThisVal = 1.70141E+38F   '17014117831898200000000000000000000000
+                    ThisVal = SingleNullVal   '17014117831898200000000000000000000000
                 End If
 
                 RasterDataVals(RealCol, RealRow) = ThisVal
@@ -466,11 +466,11 @@ Public Class QuickScriptClass
                             ' Per layer, infinite results and the no-data value stay out of that
                             ' layer's min and max.
                             If Not Single.IsInfinity(RasterValsList(LayerIndex)) Then
-                                If RasterValsList(LayerIndex) <> 1.70141E+38F Then
+                                If RasterValsList(LayerIndex) <> SingleNullVal Then
                                     CurrMinList(LayerIndex) = Math.Min(CurrMinList(LayerIndex), RasterValsList(LayerIndex))
                                     CurrMaxList(LayerIndex) = Math.Max(CurrMaxList(LayerIndex), RasterValsList(LayerIndex))
                                 Else
-                                    RasterValsList(LayerIndex) = 1.70141E+38F   '17014117831898200000000000000000000000
+                                    RasterValsList(LayerIndex) = SingleNullVal   '17014117831898200000000000000000000000
                                 End If
                             End If
                         Next
@@ -488,7 +488,7 @@ Public Class QuickScriptClass
                 Else       ''********Set a no data value here
 
                     For LayerIndex = 0 To OutLayerCount - 1
-                        RasDataValsList(LayerIndex)(RealCol, RealRow) = 1.70141E+38F   '17014117831898200000000000000000000000
+                        RasDataValsList(LayerIndex)(RealCol, RealRow) = SingleNullVal   '17014117831898200000000000000000000000
                     Next
 
                 End If

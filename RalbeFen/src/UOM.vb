@@ -676,11 +676,11 @@ Public Class UOM
         ' that into 0. Callers get 0 alike for overflow, for the value above, for a pair with
         ' no factor and for a true zero.
         Try
-            ' InputVal is a Double and this literal is a Single, so the test compares against
+            ' InputVal is a Double and SingleNullVal is a Single, so the test compares against
             ' the Single value widened to Double. Only a Single of exactly that value passed
             ' through unchanged matches; a Double written as 1.70141E+38 does not. A match
             ' returns Nothing, which for a Decimal result is 0.
-            If InputVal <> 1.70141E+38F Then
+            If InputVal <> SingleNullVal Then
                 Return InputVal * cf
             Else
                 Return Nothing
@@ -807,7 +807,7 @@ Public Class UOM
         ' Same rules as in ConvertArea. The value above, an overflow of the Decimal range and
         ' NaN all come back as 0.
         Try
-            If InputVal <> 1.70141E+38F Then
+            If InputVal <> SingleNullVal Then
                 Return InputVal * cf
             Else
                 Return Nothing

@@ -34,7 +34,7 @@ Partial Public Class UcNewDataTree
             RaiseEvent SelectedItemChanged(CommonFunctions.mActiveLayer, ItmIdx)
             DestMapControl.ActiveLayer = CommonFunctions.mActiveLayer
 
-            If ItmIdx = 1 Then
+            If ItmIdx = LayerSource.Directory Then
                 _SelItemPath = CommonFunctions.mActiveLayer
                 TreeView1.ContextMenuStrip = ContextMenuStripFolder
             Else
@@ -56,7 +56,7 @@ Partial Public Class UcNewDataTree
             Select Case ItmIdx
 
                     '-------------------------------------------
-                Case 4
+                Case LayerSource.JPGFile
                     tn.SelectedImageIndex = 1
 
 
@@ -77,7 +77,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 7
+                Case LayerSource.BMPFile
                     tn.SelectedImageIndex = 0
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -98,7 +98,7 @@ Partial Public Class UcNewDataTree
 
 
                     '-------------------------------------------
-                Case 8
+                Case LayerSource.MB_BMPFile
                     tn.SelectedImageIndex = 0
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -117,7 +117,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 14, 15
+                Case LayerSource.Surfer6Grid, LayerSource.Surfer7Grid
                     tn.SelectedImageIndex = 5
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -137,7 +137,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 18, 31
+                Case LayerSource.ESRIFLT, LayerSource.ESRI_ASC_GRID
                     tn.SelectedImageIndex = 5
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -157,7 +157,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 9
+                Case LayerSource.ARXFile
                     tn.SelectedImageIndex = 3
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -177,7 +177,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 16
+                Case LayerSource.ECWFile
                     tn.SelectedImageIndex = 7
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -195,7 +195,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 28
+                Case LayerSource.JPEG2000
                     tn.SelectedImageIndex = 19
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -213,7 +213,7 @@ Partial Public Class UcNewDataTree
                     End If
 
                     '-------------------------------------------
-                Case 21
+                Case LayerSource.MAPINFOMidMif
                     tn.SelectedImageIndex = 15
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -231,7 +231,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
                     '-------------------------------------------
-                Case 22
+                Case LayerSource.MAPINFOTab
                     tn.SelectedImageIndex = 16
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -255,7 +255,7 @@ Partial Public Class UcNewDataTree
 
                     '-------------------------------------------
 
-                Case 23
+                Case LayerSource.DBFFile
                     tn.SelectedImageIndex = 17
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -275,7 +275,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
 
-                Case 27
+                Case LayerSource.CSVFile
                     tn.SelectedImageIndex = 17
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -295,7 +295,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
 
-                Case 29
+                Case LayerSource.YieldFile
                     tn.SelectedImageIndex = 17
 
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
@@ -315,7 +315,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
 
-                Case 3
+                Case LayerSource.SHPFile
 
                     ' The geometry type is read from the file itself to choose the icon, since
                     ' type 3 covers every shapefile.
@@ -371,7 +371,7 @@ Partial Public Class UcNewDataTree
                     End Select
 
                     '-------------------------------------------
-                Case 5
+                Case LayerSource.TIFFile
                     tn.SelectedImageIndex = 2
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -390,7 +390,7 @@ Partial Public Class UcNewDataTree
                     End If
 
                     '-------------------------------------------
-                Case 6
+                Case LayerSource.MB_TIFFile
                     tn.SelectedImageIndex = 2
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -410,7 +410,7 @@ Partial Public Class UcNewDataTree
 
 
                     '-------------------------------------------
-                Case 10
+                Case LayerSource.SIDFile
                     tn.SelectedImageIndex = 4
                     If _DestMapControl.GetLayerInfo(CommonFunctions.mActiveLayer, ItmName, laySource) = -1 Then
 
@@ -428,7 +428,7 @@ Partial Public Class UcNewDataTree
                         Next
                     End If
 
-                Case 1
+                Case LayerSource.Directory
                     tn.SelectedImageIndex = 11
 
                     Dim di As DirectoryInfo = New DirectoryInfo(_TreeStartPath & tn.FullPath)

@@ -456,11 +456,11 @@ Public Class frmMapMathMult
                             ' Infinite values and the null value are kept out of min and max, so
                             ' the color scaling uses only real data.
                             If Not Single.IsInfinity(Results(X)) Then
-                                If Results(X) <> 1.70141E+38F Then
+                                If Results(X) <> SingleNullVal Then
                                     MinList(X) = Math.Min(MinList(X), Results(X))
                                     MaxList(X) = Math.Max(MaxList(X), Results(X))
                                 Else
-                                    Results(X) = 1.70141E+38F
+                                    Results(X) = SingleNullVal
                                 End If
                             End If
                         Next
@@ -481,7 +481,7 @@ Public Class frmMapMathMult
                     For X As Integer = 0 To CurrLayerCount - 1
                         ' Cells where no data raster can give a value skip the script entirely and
                         ' are null in every output layer.
-                        ValArray(X)(C, R) = 1.70141E+38F
+                        ValArray(X)(C, R) = SingleNullVal
                     Next
                 End If
 
@@ -698,7 +698,7 @@ Public Class frmMapMathMult
         sb.Append("" & vbCrLf)
         sb.Append("Public Shared Rasters As New RasterCollection" & vbCrLf)
         sb.Append("Public Shared Images as New ImageCollection" & vbCrLf)
-        ' NullVal must stay equal to the 1.70141E+38F literal the host writes and compares in
+        ' NullVal must stay equal to the SingleNullVal value the host writes and compares in
         ' RunMapMath; if one changes without the other, null cells are counted in min and max and
         ' InField stops matching.
         sb.Append("Public Shared NullVal As Single = 1.70141E+38" & vbCrLf)

@@ -456,11 +456,11 @@ Public Class frmMapMathSng
                         If TypeOf (ms) Is Single Then
                             tempValue = CSng(ms)
                             If Not Single.IsInfinity(tempValue) Then
-                                If CSng(ms) <> 1.70141E+38F Then
+                                If CSng(ms) <> SingleNullVal Then
                                     MinVal = Math.Min(MinVal, tempValue)
                                     MaxVal = Math.Max(MaxVal, tempValue)
                                 Else
-                                    tempValue = 1.70141E+38F
+                                    tempValue = SingleNullVal
                                 End If
                             End If
                         ElseIf TypeOf (ms) Is String Then
@@ -475,7 +475,7 @@ Public Class frmMapMathSng
                     End Try
 
                 Else
-                    tempValue = 1.70141E+38F
+                    tempValue = SingleNullVal
                 End If
                 ArrayVals(CurHigh, CurWide) = tempValue
             Next CurHigh
@@ -853,7 +853,7 @@ Public Class frmMapMathSng
         args = Nothing
         Try
             Dim result As Object = Script.InvokeMember(FunctionName, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.InvokeMethod, Nothing, Nothing, Nothing)
-            If result <> 1.70141E+38F And CustOutLayerName Is Nothing Then
+            If result <> SingleNullVal And CustOutLayerName Is Nothing Then
                 Dim outLayerName As Object = scriptType.InvokeMember("OutLayerName", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.GetProperty, Nothing, instance, args)
                 Dim outLayerUnits As Object = scriptType.InvokeMember("OutLayerUnits", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.GetProperty, Nothing, instance, args)
                 Dim outDecPrec As Object = scriptType.InvokeMember("OutDecPrec", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.GetProperty, Nothing, instance, args)

@@ -89,7 +89,7 @@ Partial Public Class imgBILSupport
                 ' NoData cells get the fixed marker and stay out of min and max. An all-NoData
                 ' grid leaves MinVal at Single.MaxValue and MaxVal at Single.MinValue.
                 If RVals(iC, iR) = NoDat Then
-                    RVals(iC, iR) = 1.70141E+38F
+                    RVals(iC, iR) = SingleNullVal
                 Else
                     MinVal = Math.Min(RVals(iC, iR), MinVal)
                     MaxVal = Math.Max(RVals(iC, iR), MaxVal)
@@ -309,14 +309,14 @@ Partial Public Class imgBILSupport
                 Select Case BitsPerPixel
                     Case 8
                         Val = PixBytes(0)
-                        If PixBytes(0) = ByteNullVal Then Val = 1.70141E+38F
+                        If PixBytes(0) = ByteNullVal Then Val = SingleNullVal
                     Case 16
                         Val = BitConverter.ToInt16(PixBytes, 0)
                     Case Else
                         Val = BitConverter.ToSingle(PixBytes, 0)
                 End Select
                 RVals(iC, iR) = Val
-                If Val <> 1.70141E+38F Then
+                If Val <> SingleNullVal Then
                     MinVal = Math.Min(Val, MinVal)
                     MaxVal = Math.Max(Val, MaxVal)
                 End If

@@ -293,7 +293,7 @@ Partial Public Class imgLASTools
         For iR = 0 To Rows - 1
             For iC = 0 To Cols - 1
                 If Counts(iC, iR) = 0 Then
-                    RVals(iC, iR) = 1.70141E+38F
+                    RVals(iC, iR) = SingleNullVal
                 Else
                     RVals(iC, iR) = CSng(Sums(iC, iR) / Counts(iC, iR))
                     MinZ = Math.Min(MinZ, RVals(iC, iR))

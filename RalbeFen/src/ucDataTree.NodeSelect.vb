@@ -52,7 +52,7 @@ Partial Public Class ucDataTree
             DestMapControl.ActiveLayer = mActiveLayer
             ' Only a value of 1 is treated as a directory. Every other type takes the folder
             ' containing the selected entry as _SelItemPath.
-            If levelNumber = 1 Then
+            If levelNumber = LayerSource.Directory Then
                 'selected item is a direcory
                 _SelItemPath = mActiveLayer
                 'Set ContextMenu

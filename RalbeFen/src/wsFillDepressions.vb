@@ -82,7 +82,7 @@ Friend Class wsFillDepressions
                     If DepressionsIn(i, j) <> 1.70141E+38 Then TopoFeats(i, j) = DepressionsIn(i, j) * -1.0
                     If HillsIn(i, j) <> 1.70141E+38 Then TopoFeats(i, j) = HillsIn(i, j)
                 Else
-                    TopoFeats(i, j) = 1.70141E+38
+                    TopoFeats(i, j) = SingleNullVal
                 End If
             Next
         Next
@@ -258,13 +258,13 @@ Label1:
         For y As Integer = 0 To ny
             For x As Integer = 0 To nx
                 If DEM(x, y) = 1.70141E+38 Then
-                    extDepressions(x, y) = 1.70141E+38
-                    extDepLessDEM(x, y) = 1.70141E+38
+                    extDepressions(x, y) = SingleNullVal
+                    extDepLessDEM(x, y) = SingleNullVal
                 Else
                     ' A zero fill depth is written as no-data in the depressions output, and as
                     ' the DEM value in the filled surface.
                     If DepLessElev(x, y) - DEM(x, y) = 0 Then
-                        extDepressions(x, y) = 1.70141E+38
+                        extDepressions(x, y) = SingleNullVal
                         extDepLessDEM(x, y) = DEM(x, y)
                     Else
                         extDepressions(x, y) = DepLessElev(x, y) - DEM(x, y)

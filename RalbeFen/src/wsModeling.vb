@@ -128,9 +128,9 @@ Partial Public Class wsModeling
             For i = 0 To upX
                 ' 1.70141E+38 marks NoData throughout this class. NoData cells carry it through to
                 ' the outputs unchanged.
-                If FilledTopoLayer(i, j) = 1.70141E+38F Then
-                    AspectLayer(i, j) = 1.70141E+38F
-                    SlopeLayer(i, j) = 1.70141E+38F
+                If FilledTopoLayer(i, j) = SingleNullVal Then
+                    AspectLayer(i, j) = SingleNullVal
+                    SlopeLayer(i, j) = SingleNullVal
                 Else
                     EMatrix = FillMatrix(i, j, upX, upY, FilledTopoLayer, MinZ)
                     CalcSlopeAndAspect(EMatrix, Xresolution, YResolution, ZMultiplier, Slope, Gradient, Direction)
@@ -180,8 +180,8 @@ Partial Public Class wsModeling
 
         For j = 0 To upY
             For i = 0 To upX
-                If FilledTopoLayer(i, j) = 1.70141E+38F Then
-                    AspectLayer(i, j) = 1.70141E+38F
+                If FilledTopoLayer(i, j) = SingleNullVal Then
+                    AspectLayer(i, j) = SingleNullVal
                 Else
                     EMatrix = FillMatrix(i, j, upX, upY, FilledTopoLayer, MinZ)
                     ' The Integer code is stored as Single, so FlowDirs holds whole numbers 0 to 8
@@ -305,7 +305,7 @@ Partial Public Class wsModeling
             For i = 0 To 2
                 ' A NoData neighbour takes the centre value, so its drop is 0. It then can never
                 ' be picked as a descent direction and it adds no gradient.
-                If SubMat(i, j) = 1.70141E+38F Then SubMat(i, j) = SubMat(1, 1)
+                If SubMat(i, j) = SingleNullVal Then SubMat(i, j) = SubMat(1, 1)
             Next
         Next
 
@@ -361,8 +361,8 @@ Partial Public Class wsModeling
                     ' A walk ends on direction 0 or NoData, or when IsInMap reports the next cell
                     ' as outside the map or NoData.
                     ChangeVal = FlowDirs(XI, YI)
-                    If ChangeVal = 1.70141E+38F Then
-                        FlowAccums(XI, YI) = 1.70141E+38F
+                    If ChangeVal = SingleNullVal Then
+                        FlowAccums(XI, YI) = SingleNullVal
                         FinishedFlag = False
                     Else
                         Select Case ChangeVal
@@ -440,7 +440,7 @@ Partial Public Class wsModeling
                     End If
                 End While
                 'Assign Watersheds here based on XI and YI
-                If TopoLayer(X, Y) <> 1.70141E+38F Then
+                If TopoLayer(X, Y) <> SingleNullVal Then
                     ' A BasinAssignments value of 0 means this terminal cell has no basin yet.
                     If BasinAssignments(XI, YI) = 0 Then
                         CurrentBasinID += 1
@@ -454,7 +454,7 @@ Partial Public Class wsModeling
                         Watersheds(X, Y) = BasinAssignments(XI, YI)
                     End If
                 Else
-                    Watersheds(X, Y) = 1.70141E+38F
+                    Watersheds(X, Y) = SingleNullVal
                 End If
                 'Begin next cell
                 FinishedFlag = True
@@ -477,11 +477,11 @@ Partial Public Class wsModeling
         'which means we can use the ScaleFac to select these larger values based on this fraction
         For Y = 0 To upY
             For X = 0 To upX
-                If FlowAccums(X, Y) < TruncVal Then FlowAccums(X, Y) = 1.70141E+38F
+                If FlowAccums(X, Y) < TruncVal Then FlowAccums(X, Y) = SingleNullVal
                 ' NoData cells hold 1.70141E+38, which is never below TruncVal, so they pass the
                 ' first test unchanged and are skipped here. AreaFactor is cells per acre, so
                 ' dividing a count by it gives acres.
-                If FlowAccums(X, Y) <> 1.70141E+38F Then FlowAccums(X, Y) = FlowAccums(X, Y) / AreaFactor  'convert to acres
+                If FlowAccums(X, Y) <> SingleNullVal Then FlowAccums(X, Y) = FlowAccums(X, Y) / AreaFactor  'convert to acres
             Next
         Next
 
@@ -535,9 +535,9 @@ Partial Public Class wsModeling
                 'Flow until done
                 While FinishedFlag = True
                     ChangeVal = Aspect(XI, YI)
-                    If ChangeVal = 1.70141E+38F Then
-                        FlowAccums(XI, YI) = 1.70141E+38F
-                        Watersheds(XI, YI) = 1.70141E+38F
+                    If ChangeVal = SingleNullVal Then
+                        FlowAccums(XI, YI) = SingleNullVal
+                        Watersheds(XI, YI) = SingleNullVal
                         FinishedFlag = False
                     Else
                         Select Case ChangeVal
@@ -598,7 +598,7 @@ Partial Public Class wsModeling
         For y = 0 To upY
             For x = 0 To upX
                 ' A cell no walk entered keeps 0 and becomes NoData here.
-                If FlowAccums(x, y) < 1 Then FlowAccums(x, y) = 1.70141E+38F
+                If FlowAccums(x, y) < 1 Then FlowAccums(x, y) = SingleNullVal
             Next
         Next
 
@@ -626,7 +626,7 @@ Partial Public Class wsModeling
                     Case Is > Height
                         Return False
                     Case Else
-                        If TopoLayer(X, Y) <> 1.70141E+38F Then
+                        If TopoLayer(X, Y) <> SingleNullVal Then
                             Return True
                         Else
                             Return False
@@ -717,7 +717,7 @@ Partial Public Class wsModeling
                     ' The bounds test comes first through AndAlso, so FlowAccums is only indexed
                     ' inside the raster.
                     If XV >= 0 And XV <= MaxX AndAlso YV >= 0 And YV <= MaxY Then  'within layer
-                        If FlowAccums(XV, YV) <> 1.70141E+38F And XV <> LastXV And YV <> LastYV Then  'not a NoData point and not just checked
+                        If FlowAccums(XV, YV) <> SingleNullVal And XV <> LastXV And YV <> LastYV Then  'not a NoData point and not just checked
                             ReDim Preserve Ptlist(Ptlist.GetUpperBound(0) + 1)
                             Ptlist(Ptlist.GetUpperBound(0)).X = XV
                             Ptlist(Ptlist.GetUpperBound(0)).Y = YV

@@ -73,7 +73,7 @@ Namespace GKSurfacing
         End Function
 
         Private Shared Function Weighted(ByVal Nearest As List(Of KeyValuePair(Of Double, Integer)), ByVal z() As Double, ByVal Power As Single) As Single
-            If Nearest.Count = 0 Then Return SurfaceGrid.NullValue
+            If Nearest.Count = 0 Then Return SingleNullVal
             Dim SumW As Double = 0, SumWZ As Double = 0
             For k As Integer = 0 To Math.Min(Neighbours, Nearest.Count) - 1
                 If Nearest(k).Key = 0 Then Return CSng(z(Nearest(k).Value))

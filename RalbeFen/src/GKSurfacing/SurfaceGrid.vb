@@ -6,8 +6,6 @@ Namespace GKSurfacing
     ''' </summary>
     Friend Class SurfaceGrid
 
-        Friend Const NullValue As Single = 1.70141E+38F
-
         Friend Shared Function BuildRasterLayer(ByVal LayerName As String, ByVal ULX As Double, ByVal ULY As Double, ByVal CellSizeX As Double, ByVal CellSizeY As Double, _
                                                 ByVal Vals(,) As Single, ByVal Units As String, ByVal DecimalPrecision As Integer) As GK_RasterLayer
             Dim Ras As New GK_RasterLayer

@@ -160,7 +160,7 @@ Namespace GKSurfacing
             Dim Vals(Cols - 1, Rows - 1) As Single
             For c As Integer = 0 To Cols - 1
                 For r As Integer = 0 To Rows - 1
-                    Vals(c, r) = SurfaceGrid.NullValue
+                    Vals(c, r) = SingleNullVal
                 Next
             Next
             Dim Count As Integer = 0

@@ -359,7 +359,7 @@ Namespace SurferOperations
                     ImageVal = SR.ReadSingle
 
                     ImgVals(cellcol, cellrow) = ImageVal
-                    If ImageVal = 1.70141E+38F Then
+                    If ImageVal = SingleNullVal Then
                         FillValue = 255
                         Dim ct1dex As Integer = cellrow * tBMData.Stride + cellcol
                         tCellVals(ct1dex) = FillValue
@@ -586,7 +586,7 @@ Namespace SurferOperations
 
         Public Function SaveSurfer6Grid(ByVal SrcRaster As GK_RasterLayer, ByVal OutputGridName As String) As Boolean
 
-            Dim FillValue As Single = 1.701410009187828E+38
+            Dim FillValue As Single = SingleNullVal
 
             Dim tVal As Double = 0
             Dim dlgtitle As String = ""
@@ -636,7 +636,7 @@ Namespace SurferOperations
                         tVal = SrcRaster.GetRasterValue(tX, tY, LayerName, dlgtitle, Nothing, tValArray)
                         Dim tSinVal As Single
 
-                        If tVal = 1.701410009187828E+38 Then
+                        If tVal = SingleNullVal Then
                             tSinVal = FillValue
                         Else
                             tSinVal = tVal
@@ -657,7 +657,7 @@ Namespace SurferOperations
 
         Public Function SaveSurfer6Grid(ByVal SrcRaster As GK_RasterLayer, ByVal SingleArray(,) As Single, ByVal OutputGridName As String) As Boolean
 
-            Dim FillValue As Single = 1.701410009187828E+38
+            Dim FillValue As Single = SingleNullVal
 
             Dim tFI As New System.IO.FileInfo(OutputGridName)
             If tFI.Exists Then tFI.Delete()

@@ -911,7 +911,7 @@ NextRow:
                         For ColCnt = 0 To ImgWidth - 1
                             FltVal = BitConverter.ToSingle(ByteVals, CInt((ColCnt * (BitsPerSample / 8))))
                             If FltVal = 0 Then
-                                Ras.RasterVals(ColCnt, RowCnt) = 1.70141E+38
+                                Ras.RasterVals(ColCnt, RowCnt) = SingleNullVal
                                 GoTo ZEROVAL1
                             Else
                                 MinVal = System.Math.Min(MinVal, FltVal)
@@ -940,7 +940,7 @@ ZEROVAL1:
                     For ColCnt = 0 To ImgWidth - 1
                         FltVal = BitConverter.ToSingle(ByteVals, CInt((ColCnt * (BitsPerSample / 8))))
                         If FltVal = 0 Or FltVal = Single.MinValue Then
-                            Ras.RasterVals(ColCnt, RowCnt) = 1.70141E+38
+                            Ras.RasterVals(ColCnt, RowCnt) = SingleNullVal
                             GoTo ZEROVAL2
                         Else
                             MinVal = System.Math.Min(MinVal, FltVal)
@@ -1005,7 +1005,7 @@ ZEROVAL2:
                                 CurByteVal = BitConverter.ToSingle(TileBuffer, TileBufferPos)
 
                                 If CurByteVal = Single.MinValue Then
-                                    Ras.RasterVals(LocalColCnt, LocalRowCnt) = 1.70141E+38
+                                    Ras.RasterVals(LocalColCnt, LocalRowCnt) = SingleNullVal
                                 Else 'There is a valid Elevation
                                     MinVal = System.Math.Min(MinVal, CurByteVal)
                                     MaxVal = System.Math.Max(MaxVal, CurByteVal)
