@@ -84,7 +84,7 @@ namespace GKCompressedImage
 				{
 					if (this._Buffer != null)
 					{
-						Module1.DeleteArray(this._Buffer);
+						NativeSupport.DeleteArray(this._Buffer);
 					}
 					this._Buffer = Marshal.AllocHGlobal(bandSize * 3).ToPointer();
 					this._BufferSize = (uint)(bandSize * 3);
@@ -134,7 +134,7 @@ namespace GKCompressedImage
 			}
 			if (this._Buffer != null)
 			{
-				Module1.DeleteArray(this._Buffer);
+				NativeSupport.DeleteArray(this._Buffer);
 				this._Buffer = null;
 				this._BufferSize = 0;
 			}

@@ -56,7 +56,7 @@ namespace GKCompressedImage
 			_Bitmap = new Bitmap(1, 1, PixelFormat.Format24bppRgb);
 			_Bands = new BandsMap();
 			_DisplayType = DisplayTypeEnum.TrueColor;
-			Module1.initializeStatusStrings();
+			NativeSupport.initializeStatusStrings();
 		}
 		
 		~Extractor()
@@ -115,7 +115,7 @@ namespace GKCompressedImage
 		private void Cleanup()
 		{
 			this.Close();
-			Module1.terminateStatusStrings();
+			NativeSupport.terminateStatusStrings();
 		}
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)

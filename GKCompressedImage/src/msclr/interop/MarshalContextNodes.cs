@@ -21,7 +21,7 @@ namespace msclr.interop
 		{
 			if (this._ptr != null)
 			{
-				Module1.DeleteArray((void*)this._ptr);
+				NativeSupport.DeleteArray((void*)this._ptr);
 			}
 		}
 

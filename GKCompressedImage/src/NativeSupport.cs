@@ -2,7 +2,7 @@ using System;
 using System.Runtime.InteropServices;
 
 // The module's own functions, shared by the Extractor and the msclr.interop marshalling nodes.
-internal static class Module1
+internal static class NativeSupport
 {
 	// Readies the decoder and its status (error) messages; the Extractor calls it on creation.
 	internal static void initializeStatusStrings()
