@@ -47,7 +47,7 @@ Public Class GPSReader
         End Set
     End Property
 
-    Public ReadOnly Property BadGPSCritera() As String
+    Public ReadOnly Property BadGPSCriteria() As String
         Get
             Return m_BadGPSCriteria
         End Get
@@ -364,7 +364,7 @@ Public Class GPSReader
         Dim NewFilter As New PositionFilterCriteria
         NewFilter.FilterType = PositionFilterCriteria.PosFilterEnum.GPSQuality
         ' Only the GPS quality filter is installed, with criteria 1.
-        NewFilter.FilterCritera = 1
+        NewFilter.FilterCriteria = 1
         _ActivePositionFilter.Add(NewFilter)
 
 
@@ -485,16 +485,15 @@ Public Class GPSReader
     Private Sub CalcPositionOut()
 
         Dim SpeedToUseInMotionCalc As Single
-        Dim CurrentLat As Double
-        Dim CurrentLon As Double
+        Dim CurrentX As Double
+        Dim CurrentY As Double
         Dim OffsetDistance As Single
         Dim OffsetBearing As Single
 
-        ' Pos.GPSLon holds longitude and Pos.GPSLat holds latitude, so CurrentLat receives the
-        ' longitude here. Easting and northing are read back from these two variables after the
-        ' conversion.
-        CurrentLat = Pos.GPSLon
-        CurrentLon = Pos.GPSLat
+        ' CurrentX takes the longitude and CurrentY the latitude. ConvertGeotoUTM turns them in
+        ' place into easting and northing.
+        CurrentX = Pos.GPSLon
+        CurrentY = Pos.GPSLat
 
         'Offset 
         Select Case m_OffsetPosSel
@@ -509,12 +508,12 @@ Public Class GPSReader
                 OffsetBearing = m_OffsetPosSel * 90
         End Select
 
-        ConvertGeotoUTM(CurrentLat, CurrentLon, m_Zone)
+        ConvertGeotoUTM(CurrentX, CurrentY, m_Zone)
 
-        Pos.GPSEasting = CurrentLat
-        Pos.GPSNorthing = CurrentLon
-        CurrentLon = 0
-        CurrentLat = 0
+        Pos.GPSEasting = CurrentX
+        Pos.GPSNorthing = CurrentY
+        CurrentY = 0
+        CurrentX = 0
 
         'Do the motion offset calcs
         If Pos.Speed > 1 Then
@@ -667,16 +666,16 @@ Public Class GPSReader
 
 
     Private Sub ParseSwitchBox1(ByVal SwitchString As String)
-        Dim SwithBufOut() As String
+        Dim SwitchBufOut() As String
 
 
         Try
 
             Dim SwitchValue As Byte
-            SwithBufOut = SwitchString.Split(Convert.ToChar(","))
+            SwitchBufOut = SwitchString.Split(Convert.ToChar(","))
             ' Field 1 must be 0 to 255. Anything else throws and is swallowed, and the previous
             ' switch status is kept.
-            SwitchValue = Convert.ToByte(SwithBufOut(1))
+            SwitchValue = Convert.ToByte(SwitchBufOut(1))
             DecodeGK_SB1V20(SwitchValue)
 
         Catch ex As Exception
@@ -858,22 +857,22 @@ Public Class GPSReader
 
             'Set Longitude,
 
-            DDLatOut = DMStoDD(CDbl(GgaBufOutString(4)))
-            ' GGA field 2 is latitude and field 4 is longitude. DDLatOut carries the longitude,
-            ' signed by field 5 (E/W), and DDLonOut carries the latitude, signed by field 3 (N/S).
-            DDLonOut = DMStoDD(CDbl(GgaBufOutString(2)))
+            DDLonOut = DMStoDD(CDbl(GgaBufOutString(4)))
+            ' GGA field 2 is latitude and field 4 is longitude. DDLonOut carries the longitude,
+            ' signed by field 5 (E/W), and DDLatOut carries the latitude, signed by field 3 (N/S).
+            DDLatOut = DMStoDD(CDbl(GgaBufOutString(2)))
 
             'Set Longitude, LongHSFT, Lathemi
-            If Trim(GgaBufOutString(5)) = "W" Then DDLatOut = -DDLatOut
-            If Trim(GgaBufOutString(5)) = "E" Then DDLatOut = +DDLatOut
+            If Trim(GgaBufOutString(5)) = "W" Then DDLonOut = -DDLonOut
+            If Trim(GgaBufOutString(5)) = "E" Then DDLonOut = +DDLonOut
 
-            If Trim(GgaBufOutString(3)) = "S" Then DDLonOut = -DDLonOut
+            If Trim(GgaBufOutString(3)) = "S" Then DDLatOut = -DDLatOut
 
-            If Trim(GgaBufOutString(3)) = "N" Then DDLonOut = +DDLonOut
+            If Trim(GgaBufOutString(3)) = "N" Then DDLatOut = +DDLatOut
 
-            Pos.GPSLat = System.Math.Round(DDLonOut, 8)
+            Pos.GPSLat = System.Math.Round(DDLatOut, 8)
 
-            Pos.GPSLon = System.Math.Round(DDLatOut, 8)
+            Pos.GPSLon = System.Math.Round(DDLonOut, 8)
 
 
             ' NewGGA is set before the differential age is read. A failure in field 13 still
@@ -924,7 +923,7 @@ Public Class GPSReader
         '
         'There is a field in the RMC sentence which indicates the number of satellites in view.
         '
-        Dim MaxSateliteNum As Integer
+        Dim SatPRN As Integer
         Dim SignalQuality As Integer            'Satellites used
         Dim SatAzimuth As Integer            'Satellites used
         Dim SatElevation As Integer            'SateliteMax
@@ -953,7 +952,7 @@ Public Class GPSReader
                 For i = 1 To 4
                     ' Prefixing "0" lets an empty field convert to 0 under Option Strict Off. "42"
                     ' becomes "042", which is 42.
-                    MaxSateliteNum = "0" & BufIn(0 + 4 * i)
+                    SatPRN = "0" & BufIn(0 + 4 * i)
                     SatElevation = "0" & BufIn(1 + 4 * i)
                     SatAzimuth = "0" & BufIn(2 + 4 * i)
                     SignalQuality = "0" & BufIn(3 + 4 * i)
@@ -967,7 +966,7 @@ Public Class GPSReader
                     ' The arrays hold 13 slots (0 to 12). The slot is (i-1)+4*(MessageNum-1), so
                     ' message 2, satellite 3 goes to slot 6. A fourth message fills only slot 12,
                     ' and its other satellites throw and are dropped.
-                    Me.Pos.SatsInUse(IDX) = MaxSateliteNum
+                    Me.Pos.SatsInUse(IDX) = SatPRN
                     Me.Pos.SatElevation(IDX) = SatElevation
                     Me.Pos.SatAzimuth(IDX) = SatAzimuth
                     Me.Pos.SatSigStrength(IDX) = SignalQuality
@@ -1054,14 +1053,14 @@ Public Class GPSReader
     End Sub
 
 
-    Private Sub ParseGST(ByRef invtg As String)
+    Private Sub ParseGST(ByRef ingst As String)
         'GPGST 
         'Coordinated Universal Time of the position fix associated with this data.
 
         Dim BufIn() As String
 
         Try
-            BufIn = invtg.Split(Convert.ToChar(","))
+            BufIn = ingst.Split(Convert.ToChar(","))
             'GNSS Receiver Error Estimate
             Pos.PosErrorEst = BufIn(2)
             ' GST fields 6 and 7 are the latitude and longitude standard deviations. Their mean is
@@ -1158,14 +1157,14 @@ Public Class GPSReader
     End Sub
 
 
-    Private Sub ParseGNGST(ByRef invtg As String)
+    Private Sub ParseGNGST(ByRef ingngst As String)
         'GNGST 
         'Coordinated Universal Time of the position fix associated with this data.
 
         Dim BufIn() As String
 
         Try
-            BufIn = invtg.Split(Convert.ToChar(","))
+            BufIn = ingngst.Split(Convert.ToChar(","))
             'GNSS Receiver Error Estimate
             Pos.PosErrorEst = BufIn(2)
             Pos.HorizErrorEst = (CSng(BufIn(6)) + CSng(BufIn(7))) / 2
@@ -1183,7 +1182,7 @@ Public Class GPSReader
 
     End Sub
 
-    Private Sub ParseGarminRME(ByRef invtg As String)
+    Private Sub ParseGarminRME(ByRef inrme As String)
         ' Place for Garmin Errors
         '$PGRME,15.0,M,45.0,M,25.0,M*22
         'where:
@@ -1206,7 +1205,7 @@ Public Class GPSReader
         Dim OverAll As Single
         Dim UOM As String
         Try
-            BufIn = invtg.Split(Convert.ToChar(","))
+            BufIn = inrme.Split(Convert.ToChar(","))
             'Estimated position error
             If BufIn(1) = "" Then HPE = 0 Else HPE = Convert.ToSingle(BufIn(1))
             UOM = BufIn(2)
@@ -1284,7 +1283,7 @@ Public Class GPSReader
 
         Try
             Dim Speed1 As Single
-            Dim Speed2 As Single
+            Dim Course As Single
             Dim Year As Integer
             Dim Month As Integer
             Dim Day As Integer
@@ -1294,16 +1293,15 @@ Public Class GPSReader
 
             BufIn = inrmc.Split(Convert.ToChar(","))
 
-            ' RMC field 7 is speed in knots and field 8 is course, even though the variable is
-            ' named Speed2. If either is non-numeric the sub exits: RMCPresent stays unset, and
-            ' DateOfFix keeps Now.
+            ' RMC field 7 is speed in knots and field 8 is course. If either is non-numeric the
+            ' sub exits: RMCPresent stays unset, and DateOfFix keeps Now.
             If IsNumeric(BufIn(7)) Then
                 Speed1 = Convert.ToSingle(BufIn(7))
             Else
                 Exit Sub
             End If
             If IsNumeric(BufIn(8)) Then
-                Speed2 = Convert.ToSingle(BufIn(8))
+                Course = Convert.ToSingle(BufIn(8))
             Else
                 Exit Sub
 
@@ -1311,7 +1309,7 @@ Public Class GPSReader
             'Change the input speed to used for across count...this is a better condition                       
             Pos.Speed = Convert.ToSingle(Math.Round((Pos.Speed + (Speed1 * 1.151)) / 2, 1))
 
-            Pos.Heading = CSng(Math.Round(Speed2, 1))
+            Pos.Heading = CSng(Math.Round(Course, 1))
             'Convert UTC Time to Local
 
 
@@ -1490,17 +1488,17 @@ Public Class GPSReader
     End Function
 
     Private Function DMStoDD(ByVal Coord As Double) As Double
-        Dim Temp2 As Double
-        Dim Temp7 As Double
+        Dim Degrees As Double
+        Dim MinutesAsDegrees As Double
 
         'Convert DMS to DD this is an easy one.
-        Temp2 = Int(Coord / 100)
+        Degrees = Int(Coord / 100)
         ' ddmm.mmmm to decimal degrees: 4807.038 is 48 + 7.038/60 = 48.1173. A longitude in dddmm
         ' form works the same way.
-        Temp7 = (Coord - Temp2 * 100) / 60
+        MinutesAsDegrees = (Coord - Degrees * 100) / 60
 
         'Output the results.
-        Return Temp2 + Temp7
+        Return Degrees + MinutesAsDegrees
 
     End Function
 

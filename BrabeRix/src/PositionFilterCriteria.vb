@@ -18,38 +18,38 @@ Public Class PositionFilters : Inherits List(Of PositionFilterCriteria)
                 Case PositionFilterCriteria.PosFilterEnum.GPSQuality
                     ' GPS status is a minimum and fails only below it. Every other criterion is a
                     ' maximum, and reaching it fails too.
-                    If Pos.GPSStatusInt < Criterion.FilterCritera Then
+                    If Pos.GPSStatusInt < Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         ' When several criteria fail, the last one in the list sets the message.
                         Pos.BadGPSCriteria = "GPS Status Below Min Criteria"
                     End If
                 Case PositionFilterCriteria.PosFilterEnum.HDOP
-                    If Pos.HDOP >= Criterion.FilterCritera Then
+                    If Pos.HDOP >= Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         Pos.BadGPSCriteria = "Poor Satellite Geometry-HDOP"
                     End If
                 Case PositionFilterCriteria.PosFilterEnum.DifferentialAge
-                    If Pos.DiffAge >= Criterion.FilterCritera Then
+                    If Pos.DiffAge >= Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         Pos.BadGPSCriteria = "Old Correction Data"
                     End If
                 Case PositionFilterCriteria.PosFilterEnum.PDOP
-                    If Pos.PDOP >= Criterion.FilterCritera Then
+                    If Pos.PDOP >= Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         Pos.BadGPSCriteria = "Poor Satellite Geometry-PDOP"
                     End If
                 Case PositionFilterCriteria.PosFilterEnum.VDOP
-                    If Pos.VDOP >= Criterion.FilterCritera Then
+                    If Pos.VDOP >= Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         Pos.BadGPSCriteria = "Poor Satellite Geometry-VDOP"
                     End If
                 Case PositionFilterCriteria.PosFilterEnum.HorizAcc
-                    If Pos.HorizErrorEst >= Criterion.FilterCritera Then
+                    If Pos.HorizErrorEst >= Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         Pos.BadGPSCriteria = "Poor Horizontal Accuracy-" & Math.Round(Pos.HorizErrorEst, 3)
                     End If
                 Case PositionFilterCriteria.PosFilterEnum.VertAcc
-                    If Pos.VerticalErrorEst >= Criterion.FilterCritera Then
+                    If Pos.VerticalErrorEst >= Criterion.FilterCriteria Then
                         Pos.PositionMeetsQualityCriteria = False
                         Pos.BadGPSCriteria = "Poor Vertical Accuracy-" & Math.Round(Pos.VerticalErrorEst, 3)
                     End If
@@ -73,6 +73,6 @@ Public Class PositionFilterCriteria
     ''' <summary>
     ''' This is a minimum for GPSQuality and an upper limit for every other FilterType.
     ''' </summary>
-    Public FilterCritera As Single
+    Public FilterCriteria As Single
 
 End Class

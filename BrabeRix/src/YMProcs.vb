@@ -687,15 +687,15 @@ Public Class YMProcs : Implements IDisposable
             End With
         End With
         Dim sqlCmd As String = sqlstring + sqlValString
-        Dim sqladap As New OleDbCommand
+        Dim sqlCommand As New OleDbCommand
 
-        sqladap.Connection = sqlconn
-        sqladap.CommandText = sqlCmd
+        sqlCommand.Connection = sqlconn
+        sqlCommand.CommandText = sqlCmd
         ' OLE DB binds parameters by position, so this fills the single ? in the HarvesterID slot.
         ' Nothing is sent as an empty string.
-        sqladap.Parameters.AddWithValue("HarvesterID", If(m_HarvesterID, String.Empty))
+        sqlCommand.Parameters.AddWithValue("HarvesterID", If(m_HarvesterID, String.Empty))
 
-        Dim records = sqladap.ExecuteNonQuery()
+        Dim records = sqlCommand.ExecuteNonQuery()
         ' FileWrite fires only when the insert added a row.
         If records > 0 Then
             RaiseEvent FileWrite(Me, Nothing)
@@ -710,9 +710,9 @@ Public Class YMProcs : Implements IDisposable
             YieldMapIntToDraw = .FindColor(m_CurrYield)
         End With
 
-        Dim i As New List(Of Integer)
-        Dim j As New GK_PointZ
-        With j
+        Dim NewIndexes As New List(Of Integer)
+        Dim YieldPoint As New GK_PointZ
+        With YieldPoint
             ReDim .Vertices(0)
             .ObjType = Structures.DrawObjectType.PointZ
             .Vertices(0).X = PosIn.GPSEasting
@@ -725,10 +725,10 @@ Public Class YMProcs : Implements IDisposable
             .Selected = False
             .PointSize = _YieldLayer.CurrPointSize
         End With
-        _YieldLayer.Add(j)
-        i.Add(_YieldLayer.Count - 1)
+        _YieldLayer.Add(YieldPoint)
+        NewIndexes.Add(_YieldLayer.Count - 1)
         ' Only the index of the point just added is handed to the map.
-        _BoundMap.ItemsToDrawOnCursorMove(_YieldLayer.LayerName, i)
+        _BoundMap.ItemsToDrawOnCursorMove(_YieldLayer.LayerName, NewIndexes)
         _YieldLayer.IsDirty = False
 
     End Sub
@@ -841,8 +841,8 @@ Public Class YMProcs : Implements IDisposable
                 Dim tempLong As Double = row("Longitude")
                 modPublic.ConvertGeotoUTM(tempLong, tempLat, mUTMZone)
 
-                Dim i As New GK_PointZ
-                With i
+                Dim StoredPoint As New GK_PointZ
+                With StoredPoint
                     ReDim .Vertices(0)
                     .ObjType = Structures.DrawObjectType.PointZ
                     .Vertices(0).X = tempLong
@@ -855,7 +855,7 @@ Public Class YMProcs : Implements IDisposable
                     .Selected = False
                     .PointSize = _YieldLayer.CurrPointSize
                 End With
-                _YieldLayer.Add(i)
+                _YieldLayer.Add(StoredPoint)
 
             Next
         End If

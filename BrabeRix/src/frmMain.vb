@@ -23,7 +23,7 @@ Public Class frmMain
 #End Region
 
 #Region "Keypress Handling"
-    Private Sub frmMainDisp_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         ' Enter or Space marks the current truck as loaded, the same as btnNextTruck.
         If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Space Then
@@ -35,7 +35,7 @@ Public Class frmMain
 #End Region
 
 #Region "Form Loading/Closing, Settings"
-    Private Sub frmGPSDisp_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim AppData As String
         AppData = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
@@ -621,7 +621,7 @@ Public Class frmMain
                 lblLoadAvgTons.Text = Format(.LoadAvgYld, "####.0")
             End With
         End If
-        Dim bc As String = GPS1.BadGPSCritera
+        Dim bc As String = GPS1.BadGPSCriteria
 
         DelayedPos.Dispose()
         GPSObj.Dispose()
@@ -642,7 +642,7 @@ Public Class frmMain
     ''' <summary>
     ''' Covers closes that do not go through the Exit button.
     ''' </summary>
-    Private Sub frmGPSDisp_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If GPS1.IsRunning Then
             GPS1.StopGPS()
             Application.DoEvents()
@@ -718,12 +718,12 @@ Public Class frmMain
         ' Only the first matching row is used. If none matches, the previous crop values stay.
         TBL = CropTableAdapter.GetDataByCropName(CropName)
         If TBL.Rows.Count > 0 Then
-            Dim TruckRow As YieldMonDataSet.CropRow
-            TruckRow = DirectCast(TBL.Rows(0), YieldMonDataSet.CropRow)
-            YieldMon.CropID = Trim(TruckRow.CropName)
-            YieldMon.TarePercent = TruckRow.TarePercen
-            YieldMon.HarvestUnits = TruckRow.HarvUnit
-            YieldMon.HarvestUnitDivisor = TruckRow.LbsUnitDiv
+            Dim SelCrop As YieldMonDataSet.CropRow
+            SelCrop = DirectCast(TBL.Rows(0), YieldMonDataSet.CropRow)
+            YieldMon.CropID = Trim(SelCrop.CropName)
+            YieldMon.TarePercent = SelCrop.TarePercen
+            YieldMon.HarvestUnits = SelCrop.HarvUnit
+            YieldMon.HarvestUnitDivisor = SelCrop.LbsUnitDiv
         End If
     End Sub
 
@@ -768,12 +768,12 @@ Public Class frmMain
         End If
         ' A field with no FieldStats row starts from zero.
         If TBL.Rows.Count > 0 Then
-            Dim TruckRow As YieldMonDataSet.FieldStatsRow
-            TruckRow = DirectCast(TBL.Rows(0), YieldMonDataSet.FieldStatsRow)
-            YieldMon.LoadCount = TruckRow.LoadCount
-            YieldMon.FieldArea = TruckRow.TotalArea
-            YieldMon.FieldWeight = TruckRow.TotalWeight
-            YieldMon.Pass = TruckRow.PassCount
+            Dim StatsRow As YieldMonDataSet.FieldStatsRow
+            StatsRow = DirectCast(TBL.Rows(0), YieldMonDataSet.FieldStatsRow)
+            YieldMon.LoadCount = StatsRow.LoadCount
+            YieldMon.FieldArea = StatsRow.TotalArea
+            YieldMon.FieldWeight = StatsRow.TotalWeight
+            YieldMon.Pass = StatsRow.PassCount
         Else
             YieldMon.LoadCount = 0
             YieldMon.FieldArea = 0
@@ -793,7 +793,7 @@ Public Class frmMain
 
     Private Sub lstTrucks_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstTrucks.KeyDown
         ' Forwards the key so it works while the list has focus.
-        frmMainDisp_KeyDown(sender, e)
+        frmMain_KeyDown(sender, e)
     End Sub
 
     Private Sub lstTrucks_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstTrucks.SelectedIndexChanged

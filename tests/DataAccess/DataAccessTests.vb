@@ -116,11 +116,11 @@ Public Class DataAccessTests
         ' As YMProcs.WriteDBRecWithSQL builds it: times and dates as #…# literals, the harvester as the one ? parameter.
         Dim sqlconn As New OleDbConnection(CNString)
         sqlconn.Open()
-        Dim sqladap As New OleDbCommand
-        sqladap.Connection = sqlconn
-        sqladap.CommandText = "INSERT INTO `F1_Beets_H1_TCYM` (`Latitude`, `Longitude`, `Yield`, `HarvTime`, `HarvDate`, `HarvesterID`, `Pass`) VALUES (45.5,-98.25,12.5,#14:5#,#2025-06-03#,?,2)"
-        sqladap.Parameters.AddWithValue("HarvesterID", "H1")
-        Assert.Equal(1, sqladap.ExecuteNonQuery())
+        Dim sqlCommand As New OleDbCommand
+        sqlCommand.Connection = sqlconn
+        sqlCommand.CommandText = "INSERT INTO `F1_Beets_H1_TCYM` (`Latitude`, `Longitude`, `Yield`, `HarvTime`, `HarvDate`, `HarvesterID`, `Pass`) VALUES (45.5,-98.25,12.5,#14:5#,#2025-06-03#,?,2)"
+        sqlCommand.Parameters.AddWithValue("HarvesterID", "H1")
+        Assert.Equal(1, sqlCommand.ExecuteNonQuery())
         sqlconn.Close()
 
         Dim Row As DataRow = FillTable("F1_Beets_H1_TCYM").Rows(0)
