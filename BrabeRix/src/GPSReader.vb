@@ -615,7 +615,7 @@ Public Class GPSReader
                     ' The tags are matched anywhere in the line, so a sentence with stray leading
                     ' characters is still dispatched. ZDA alone must start the line.
                     If Field.IndexOf("$GPGGA") >= 0 Then ParseGGA(ReplaceChecksum)
-                    'GSV Statellite Infomation GPS Only no Gloncass
+                    'GSV Statellite Infomation GPS Only no GLONASS
 
 
                     If Field.IndexOf("$GPGSV") >= 0 Then ParseGSV(ReplaceChecksum)
