@@ -460,7 +460,6 @@ Public Class GPSReader
     Private Sub GPSTimer_Tick(sender As System.Object, e As System.EventArgs) Handles GPSTimer.Tick
 
         If m_CanRead Then
-            Dim strInputBuf As String
             ' Mono's ReadExisting waits ReadTimeout and throws when nothing is buffered (the framework returns ""),
             ' so the port is read only when bytes are waiting.
             If Com.BytesToRead > 0 Then RawGPS &= Com.ReadExisting
@@ -469,8 +468,7 @@ Public Class GPSReader
                 ' Text is moved to the parse buffer only once a CRLF has arrived. Partial data
                 ' stays in RawGPS until then.
                 If RawGPS.IndexOf(vbCrLf) > -1 Then
-                    strInputBuf = m_strUnparsed & RawGPS
-                    m_strUnparsed = strInputBuf
+                    m_strUnparsed = m_strUnparsed & RawGPS
                     RawGPS = ""
                 End If
             End If
@@ -543,9 +541,7 @@ Public Class GPSReader
         ' disposes p1, and DelayedPosition becomes p2. The delay is counted in GGA fixes, not
         ' seconds, and DelayedPosition stays unset until the list first overflows.
         If m_DelayTime > 0 Then
-            Dim PosClone As PositionObject
-            PosClone = Pos.Clone
-            DelayedPos.Add(PosClone)
+            DelayedPos.Add(Pos.Clone)
             If DelayedPos.Count > m_DelayTime Then
                 Dim PosRemove As PositionObject
                 PosRemove = DelayedPos.Item(0)
@@ -565,7 +561,6 @@ Public Class GPSReader
 
     Private Sub ParseInput()
 
-        Dim Lines As String
         Dim Fields() As String
         Dim Location As Integer
         Dim InputBuf As String
@@ -607,10 +602,9 @@ Public Class GPSReader
                 Fields = InputBuf.Split(vbCrLf.ToCharArray)
                 For Each Field In Fields
                     'GGA Fix information
-                    Lines = Field
                     ' Turning the asterisk into a comma makes the checksum a separate field, so it
                     ' never sticks to the last data field and breaks its number conversion.
-                    Dim ReplaceChecksum As String = Lines.Replace("*", ",")
+                    Dim ReplaceChecksum As String = Field.Replace("*", ",")
 
                     ' The tags are matched anywhere in the line, so a sentence with stray leading
                     ' characters is still dispatched. ZDA alone must start the line.
@@ -841,10 +835,7 @@ Public Class GPSReader
                     Exit Sub
             End Select
 
-            Dim TempDateLocal As DateTime
-            TempDateLocal = Convert.ToDateTime(StrToTime(GgaBufOutString(1)) & " GMT")
-
-            Pos.TimeOfFix = TempDateLocal.ToLocalTime
+            Pos.TimeOfFix = Convert.ToDateTime(StrToTime(GgaBufOutString(1)) & " GMT").ToLocalTime
 
 
             'Check Int Conversions
@@ -1043,8 +1034,7 @@ Public Class GPSReader
             Pos.VDOP = Convert.ToSingle(BufIn(17)) 'VDOP
 
         Catch ex As Exception
-            Dim ExMess As String = ex.Message
-            Debug.Print(ExMess)
+            Debug.Print(ex.Message)
         Finally
             _GPSTextInfo.GSAPresent = (True)
 
@@ -1147,8 +1137,7 @@ Public Class GPSReader
 
 
         Catch ex As Exception
-            Dim ExMess As String = ex.Message
-            Debug.Print(ExMess)
+            Debug.Print(ex.Message)
         Finally
             _GPSTextInfo.GSAPresent = (True)
 

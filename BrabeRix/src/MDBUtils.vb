@@ -14,10 +14,8 @@ Public Class MDBUtils
         ' tables and views are left out.
         dt = cnn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
         Dim i As Integer
-        Dim strTable As String
         For i = 0 To dt.Rows.Count - 1
-            strTable = dt.Rows(i)("TABLE_NAME").ToString
-            GetTableListFromAccess.Add(strTable)
+            GetTableListFromAccess.Add(dt.Rows(i)("TABLE_NAME").ToString)
         Next
         cnn.Close()
     End Function
@@ -29,19 +27,13 @@ Public Class MDBUtils
         Dim dt As DataTable
         dt = cnn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
         Dim i As Integer
-        Dim strTable As String
         For i = 0 To dt.Rows.Count - 1
-            strTable = dt.Rows(i)("TABLE_NAME").ToString
-            TableList.Add(strTable)
+            TableList.Add(dt.Rows(i)("TABLE_NAME").ToString)
         Next
         cnn.Close()
         ' The ArrayList match is exact and case-sensitive, so "Yield" does not find a table named
         ' "yield".
-        If TableList.Contains(TableName) = True Then
-            Return True
-        Else
-            Return False
-        End If
+        Return TableList.Contains(TableName)
     End Function
     Public Sub RenameTable(ByVal DataBaseName As String, ByVal CurrentName As String, ByVal NewName As String)
         Dim cnn As New OleDbConnection

@@ -433,12 +433,9 @@ Public Class YMProcs : Implements IDisposable
     End Property
 
     Private Function FormatOneDecPoint(ByVal InNumber As Double) As Double
-        Dim tempsingle As Double
-
-        tempsingle = Convert.ToDouble(InNumber)
         ' Rounds through a string, using the current culture both ways. Example: 12.34 becomes
         ' 12.3.
-        Return Convert.ToDouble(Format(tempsingle, "##0.0"))
+        Return Convert.ToDouble(Format(InNumber, "##0.0"))
     End Function
 
 #End Region
@@ -523,7 +520,7 @@ Public Class YMProcs : Implements IDisposable
         Else
             For i = 0 To m_FilterPeriod - 1
                 LbsTot += YMReads(i).LbsPerSec
-                ShaftRPMTot = CSng(YMReads(i).ShaftRPM + ShaftRPMTot)
+                ShaftRPMTot = YMReads(i).ShaftRPM + ShaftRPMTot
             Next
         End If
         Dim AvgLbsPerSec As Single

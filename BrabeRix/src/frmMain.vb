@@ -421,8 +421,7 @@ Public Class frmMain
         Dim ctl As MDBUtils = New MDBUtils
         ' An empty variety is stored as ID 0.
         If ComboBoxVariety.Text <> "" Then
-            Dim ID As Integer = VarietiesTableAdapter.GetIDFromVarietyID(ComboBoxVariety.Text).Value
-            YieldMon.VarietyID = ID
+            YieldMon.VarietyID = VarietiesTableAdapter.GetIDFromVarietyID(ComboBoxVariety.Text).Value
         Else
             YieldMon.VarietyID = 0
         End If
@@ -469,7 +468,7 @@ Public Class frmMain
                 ' Swath is in feet: row count times row width in inches, divided by 12. For
                 ' example, 6 rows of 22 inches = 132 inches = 11 feet. SwathWidthInches below
                 ' keeps the same product in inches.
-                .Swath = Convert.ToSingle(YMSet.RowCount * YMSet.RowWidth / 12)
+                .Swath = YMSet.RowCount * YMSet.RowWidth / 12
                 .StartGPS()
             End With
         Else
@@ -702,8 +701,7 @@ Public Class frmMain
     Private Sub ComboBoxVariety_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBoxVariety.SelectedIndexChanged
 
         If ComboBoxVariety.Text <> "" Then
-            Dim ID As Integer = VarietiesTableAdapter.GetIDFromVarietyID(ComboBoxVariety.Text).Value
-            YieldMon.VarietyID = ID
+            YieldMon.VarietyID = VarietiesTableAdapter.GetIDFromVarietyID(ComboBoxVariety.Text).Value
         Else
             YieldMon.VarietyID = 0
         End If
@@ -801,7 +799,7 @@ Public Class frmMain
         Dim TruckID As String = lstTrucks.Text
         If Not lstTrucks.SelectedItem Is Nothing Then
             ' If no row matches, the previous target weight and truck ID stay.
-            TBL = DirectCast(TrucksTableAdapter.GetDataByTruckID(TruckID), YieldMonDataSet.TrucksDataTable)
+            TBL = TrucksTableAdapter.GetDataByTruckID(TruckID)
             If TBL.Rows.Count > 0 Then
                 Dim TruckRow As YieldMonDataSet.TrucksRow
                 TruckRow = DirectCast(TBL.Rows(0), YieldMonDataSet.TrucksRow)
@@ -922,7 +920,6 @@ Public Class frmMain
         Dim SampleList As New List(Of Integer)
         While True
             If YMCommPort.IsOpen Then
-                Dim rawdat As String
                 ' This local shadows the class-level LastReadTime. A VB local declared inside a
                 ' loop without an initializer keeps its value between passes, so it is seeded from
                 ' TickCount only on the first pass.
@@ -931,8 +928,7 @@ Public Class frmMain
                     LastReadTime = Environment.TickCount
                 End If
                 ' Read only when bytes are waiting: Mono's ReadExisting throws after ReadTimeout on an empty buffer.
-                rawdat = If(YMCommPort.BytesToRead > 0, YMCommPort.ReadExisting, "")
-                Reading = Reading & rawdat
+                Reading = Reading & If(YMCommPort.BytesToRead > 0, YMCommPort.ReadExisting, "")
                 ' Frames are delimited by STX. rs(0), the text before the first STX, is taken as a
                 ' finished frame, and rs(1) is kept as the start of the next one. Any further STX
                 ' parts in the same buffer are dropped.

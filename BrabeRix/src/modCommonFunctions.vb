@@ -36,17 +36,12 @@ Module modCommonFunctions
     End Function
 
     Public Function ParsePathNametoDirArray(ByVal PathName As String) As String()
-        Dim DirArray() As String
-
         ' One trailing backslash is dropped so Split leaves no empty last entry. For example,
         ' "C:\Data\Farm\" gives {"C:", "Data", "Farm"}.
         If PathName.EndsWith("\") Then
-            Dim lastslashpos As Integer = PathName.LastIndexOf("\")
-            PathName = PathName.Remove(lastslashpos, 1)
+            PathName = PathName.Remove(PathName.LastIndexOf("\"), 1)
         End If
-        DirArray = PathName.Split(System.Convert.ToChar("\"))
-
-        Return DirArray
+        Return PathName.Split(System.Convert.ToChar("\"))
     End Function
 
     Public Sub NumbersOnlyInTextBoxFocusToNextControl(ByVal txtBoxCtrl As TextBox, ByVal e As KeyPressEventArgs, ByVal NextCtrl As Control)
@@ -148,8 +143,7 @@ Module modCommonFunctions
                     If NumChars < DecPoints Then
                         ' For example, 2.5 with DecPoints 3 becomes "2.5" plus "00", giving
                         ' "2.500".
-                        Dim PadStr As New String(System.Convert.ToChar("0"), (DecPoints - NumChars))
-                        pstring = pstring & PadStr
+                        pstring = pstring & New String(System.Convert.ToChar("0"), (DecPoints - NumChars))
                     End If
 
                 Else

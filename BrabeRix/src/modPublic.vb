@@ -183,8 +183,7 @@ Module modPublic
             Dim TempString As String = ".000000000"
             ' DecimalPoints must be 0 to 9, or Substring throws. With 2, the mask becomes
             ' "##,###,##0.00" and 1234.5 with "$" and "ac" gives "$1,234.50 ac".
-            Dim TempDecPointString As String = TempString.Substring(0, DecimalPoints + 1)
-            MaskString += TempDecPointString
+            MaskString += TempString.Substring(0, DecimalPoints + 1)
         End If
         ' The space before Suffix is always added, even when Suffix is empty.
         FormatNumberCommasAndDecimals = Prefix & Format(Value, MaskString) & " " & Suffix

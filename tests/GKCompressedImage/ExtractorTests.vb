@@ -215,7 +215,7 @@ Public Class ExtractorTests
                 For C As Integer = 0 To 7
                     For R As Integer = 0 To 3
                         Dim P As Point = CommonFunctions.ConvertToScreenCoord(500005.0 + 10 * C, 4000035.0 - 10 * R, Map.DrawParam)
-                        Assert.Equal(Color.FromArgb(30 * C + 10, 60 * R + 10, 128).ToArgb(), CType(Map.MapImage, Bitmap).GetPixel(P.X, P.Y).ToArgb())
+                        Assert.Equal(Color.FromArgb(30 * C + 10, 60 * R + 10, 128).ToArgb(), Map.MapImage.GetPixel(P.X, P.Y).ToArgb())
                     Next
                 Next
             Next

@@ -178,7 +178,7 @@ Public Class HostTests
         ' Unticked, the fields' west edge is drawn over with the map's background (white).
         View.Nodes(1).Checked = False
         Dim Edge As Point = CommonFunctions.ConvertToScreenCoord(500050, 4000150, Map.DrawParam)
-        Assert.Equal(Color.White.ToArgb, CType(Map.MapImage, Bitmap).GetPixel(Edge.X, Edge.Y).ToArgb)
+        Assert.Equal(Color.White.ToArgb, Map.MapImage.GetPixel(Edge.X, Edge.Y).ToArgb)
     End Sub
 
     <Fact>

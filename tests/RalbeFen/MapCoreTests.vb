@@ -49,7 +49,7 @@ Public Class MapCoreTests
 
     Private Function PixelAt(ByVal Easting As Double, ByVal Northing As Double) As Color
         Dim P As Point = CommonFunctions.ConvertToScreenCoord(Easting, Northing, Map.DrawParam)
-        Return CType(Map.MapImage, Bitmap).GetPixel(P.X, P.Y)
+        Return Map.MapImage.GetPixel(P.X, P.Y)
     End Function
 
     <Fact>
@@ -205,7 +205,7 @@ Public Class MapCoreTests
         Assert.True(Map.DrawParam.grScaleRight > 501000 And Map.DrawParam.grScaleTop > 4000800)
         ' The cursor icon is filled LimeGreen a few pixels ahead (north) of the fix.
         Dim P As Point = CommonFunctions.ConvertToScreenCoord(501000.0, 4000800.0, Map.DrawParam)
-        Assert.Equal(Color.LimeGreen.ToArgb, CType(Map.MapImage, Bitmap).GetPixel(P.X, P.Y - 4).ToArgb)
+        Assert.Equal(Color.LimeGreen.ToArgb, Map.MapImage.GetPixel(P.X, P.Y - 4).ToArgb)
     End Sub
 
     <Fact>

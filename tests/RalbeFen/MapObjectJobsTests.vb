@@ -58,7 +58,7 @@ Public Class MapObjectJobsTests
 
     Private Function PixelAt(ByVal Easting As Double, ByVal Northing As Double) As Color
         Dim P As Point = ScreenPt(Easting, Northing)
-        Return CType(Map.MapImage, Bitmap).GetPixel(P.X, P.Y)
+        Return Map.MapImage.GetPixel(P.X, P.Y)
     End Function
 
     Private Shared Function Square(ByVal Left As Double, ByVal Bottom As Double, ByVal Side As Double) As Structures.PointZ()

@@ -141,7 +141,7 @@ Public Class WebMapTests
 
     Private Function PixelAt(ByVal Easting As Double, ByVal Northing As Double) As Color
         Dim P As Point = CommonFunctions.ConvertToScreenCoord(Easting, Northing, Map.DrawParam)
-        Return CType(Map.MapImage, Bitmap).GetPixel(P.X, P.Y)
+        Return Map.MapImage.GetPixel(P.X, P.Y)
     End Function
 
     Private Shared Sub AssertColour(ByVal Expected As Color, ByVal Actual As Color)

@@ -76,7 +76,7 @@ namespace GKCompressedImage
 		public double MaxMagnification { get { return this._MaxMagnification; } }
 
 
-		unsafe public bool IsEmpty { get { return this._Reader == null ? true : false; } }
+		unsafe public bool IsEmpty { get { return this._Reader == null; } }
 
 		public BandsMap Bands { get { return this._Bands; } }
 

@@ -50,8 +50,7 @@ namespace msclr.interop
 
 		unsafe public NativeUnicodeString(char** target, string source)
 		{
-			IntPtr ip = Marshal.StringToHGlobalUni(source);
-			this._ip = ip;
+			this._ip = Marshal.StringToHGlobalUni(source);
 			*target = (char*)this._ip.ToPointer();
 		}
 
