@@ -49,14 +49,14 @@ Module modCommonFunctions
         'numbers only in textbox; negatives, decimal point and backspace functions allowed
         Dim ValidText As String
         ' This only filters single keys, so text such as "1-.2." can still be typed.
-        ValidText = "-.1234567890" & Chr(13) & Chr(8)
+        ValidText = "-.1234567890" & ControlChars.Cr & Chr(8)
         If InStr(ValidText, e.KeyChar) = 0 Then
             e.Handled = True
         End If
 
-        ' Enter passes the first test because Chr(13) is in ValidText. It is swallowed here after
-        ' focus moves on.
-        If e.KeyChar = Chr(13) Then
+        ' Enter passes the first test because ControlChars.Cr is in ValidText. It is swallowed
+        ' here after focus moves on.
+        If e.KeyChar = ControlChars.Cr Then
             NextCtrl.Focus()
             e.Handled = True
         End If

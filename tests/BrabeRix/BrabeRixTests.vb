@@ -292,7 +292,7 @@ Public Class BrabeRixTests
                                      Dim n As Integer = 0
                                      While running
                                          If n Mod 2 = 0 Then Feed(gps(1), NMEA(n \ 2))
-                                         Feed(scale(1), "0060,0050,1" & vbCrLf & ChrW(2))
+                                         Feed(scale(1), "0060,0050,1" & vbCrLf & BrabeRix.ControlChars.Stx)
                                          n += 1
                                          Thread.Sleep(100)
                                      End While
@@ -334,7 +334,7 @@ Public Class BrabeRixTests
         ' A frame that doesn't parse counts as 0/0.
         running = False
         feeder.Join()
-        Feed(scale(1), "12x4,1000,1" & vbCrLf & ChrW(2))
+        Feed(scale(1), "12x4,1000,1" & vbCrLf & BrabeRix.ControlChars.Stx)
         Pump(300)
         Assert.Equal("0", frm.lblRawVal.Text)
         Assert.Equal("0", frm.lblCalVal.Text)

@@ -179,7 +179,7 @@ Public Class GKGDALTests
         ' become .grd grids, zero cells holding the no-data sentinel.
         Dim Out As String = Path.Combine(TempFolder, "out")
         Assert.Equal(New Single() {0.5, 1.5, 2.5, 3.5}, ReadBand(Path.Combine(Out, "fieldB.tif"), 1))
-        Assert.Equal(New Single() {1.70141E+38F, 11, 21, 31}, ReadBand(Path.Combine(Out, "fieldRE.grd"), 1))
+        Assert.Equal(New Single() {RalbeFen.CommonFunctions.SingleNullVal, 11, 21, 31}, ReadBand(Path.Combine(Out, "fieldRE.grd"), 1))
         Assert.True(File.Exists(Path.Combine(Out, "fieldNDVI.grd")))
         Dim XSize, YSize, EPSG As Integer
         Assert.Equal(New Double() {500000, 1, 0, 4000000, 0, -1}, Describe(Path.Combine(Out, "fieldNIR.grd"), XSize, YSize, EPSG))
@@ -224,13 +224,13 @@ Public Class GKGDALTests
         Assert.Equal({12, 11}, {XSize, YSize})
         Dim Cropped As Single() = ReadBand(Grid, 1)
         Assert.Equal(1112.0F, Cropped(7 * 12 + 8))
-        Assert.Equal(20, Cropped.Count(Function(V) V <> 1.70141E+38F))
+        Assert.Equal(20, Cropped.Count(Function(V) V <> RalbeFen.CommonFunctions.SingleNullVal))
         Dim DS As Dataset = Gdal.Open(Grid, Access.GA_ReadOnly)
         Dim NoData As Double, HasNoData As Integer
         DS.GetRasterBand(1).GetNoDataValue(NoData, HasNoData)
         DS.Dispose()
         Assert.Equal(1, HasNoData)
-        Assert.Equal(1.70141E+38F, CSng(NoData))
+        Assert.Equal(RalbeFen.CommonFunctions.SingleNullVal, CSng(NoData))
     End Sub
 
     <Fact>
