@@ -142,7 +142,7 @@ Public Class BrabeRixTests
     End Function
 
     ''' <summary>
-    ''' Issue 13: the first start seeds TCYMConfig.xml from My.Settings (with the notice about the new settings
+    ''' The first start seeds TCYMConfig.xml from My.Settings (with the notice about the new settings
     ''' file), makes LorleVel.mdb in the map folder with its tables and three crops; a second start reads both back,
     ''' fills the field, crop, variety and truck lists from the tables and maps the chosen field's stored yield.
     ''' </summary>
@@ -177,7 +177,7 @@ Public Class BrabeRixTests
         Assert.Equal("Beets", Trim(frm.ComboBoxCrops.Text))
         Assert.Equal("Var1", Trim(frm.ComboBoxVariety.Text))
         Assert.Equal(1, frm.lstTrucks.Items.Count)
-        ' J5: the stored points are on the map, in UTM zone 14 metres.
+        ' The stored points are on the map, in UTM zone 14 metres.
         Dim layer As RalbeFen.GK_DrawingLayer = frm.MDC1.GetAccessToDrawing("North_Beets_A_TCYM")
         Assert.Equal(2, layer.Count)
         Assert.InRange(layer(0).Vertices(0).X, 539406.0, 539409.0)
@@ -185,7 +185,7 @@ Public Class BrabeRixTests
     End Sub
 
     ''' <summary>
-    ''' J15: the setup form adds a field, a truck and a variety to the database and saves a changed setting to the
+    ''' The setup form adds a field, a truck and a variety to the database and saves a changed setting to the
     ''' settings file; the main window's lists have them after it closes.
     ''' </summary>
     <Fact>
@@ -216,7 +216,7 @@ Public Class BrabeRixTests
     End Sub
 
     ''' <summary>
-    ''' J14: frmLoads shows the chosen field's loads, works out a missing gross weight and average yield as it opens,
+    ''' frmLoads shows the chosen field's loads, works out a missing gross weight and average yield as it opens,
     ''' and saves an edited sugar percentage.
     ''' </summary>
     <Fact>
@@ -267,7 +267,7 @@ Public Class BrabeRixTests
     End Sub
 
     ''' <summary>
-    ''' Issue 14, end to end: with field, crop and truck chosen, Start opens the GPS and scale ports (socat
+    ''' End to end: with field, crop and truck chosen, Start opens the GPS and scale ports (socat
     ''' pseudo-terminals named by their /dev/pts paths in the settings). GGA/RMC fixes at 5 Hz and STX-separated
     ''' "Raw,Cal,Header" frames every 200 ms fill the readouts, add the calibrated weight to the truck, log a row per
     ''' fix into the field's TCYM table and plot it on the map; Truck Loaded writes the load and the field
@@ -319,7 +319,7 @@ Public Class BrabeRixTests
         ' A new field: the first fix scaled the empty map around the position, so the cursor and points draw.
         Assert.True(frm.MDC1.IsMapScaled)
 
-        ' J11: the load and the field statistics.
+        ' The load and the field statistics.
         frm.btnNextTruck.PerformClick()
         Dim load As DataTable = Query("SELECT * FROM Loads")
         Assert.Equal(1, load.Rows.Count)
@@ -347,11 +347,11 @@ Public Class BrabeRixTests
         Assert.Equal(Color.Red, frm.LabelGPSInd.BackColor)
         Assert.Equal("GPS Status Below Min Criteria", frm.lblBadGPS.Text)
 
-        ' J13: Stop closes the ports and saves the partial load as load 2.
+        ' Stop closes the ports and saves the partial load as load 2.
         frm.btnStopGPS.PerformClick()
         Assert.True(frm.btnStartGPS.Enabled)
         Assert.Equal({1, 2}, Query("SELECT LoadID FROM Loads ORDER BY ID").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))).ToArray())
-        ' J17: Exit saves the last choices.
+        ' Exit saves the last choices.
         frm.ToolStripButtonExit.PerformClick()
         Assert.Contains("<LastVarietyUsed>Var1</LastVarietyUsed>", File.ReadAllText(XMLPath))
     End Sub
