@@ -28,11 +28,11 @@ Partial Public Class MapDisplayControl
 
         Dim clrDraw As Color
         Dim clrPal As Drawing.Imaging.ColorPalette
-        Dim v5Val As String = ""
+        Dim vMinVal As String = ""
         Dim v25Val As String = ""
         Dim vMidVal As String = ""
         Dim v75val As String = ""
-        Dim v95Val As String = ""
+        Dim vMaxVal As String = ""
         Dim vUnits As String = ""
 
         Dim mCol As New SolidBrush(Color.Black)
@@ -77,17 +77,17 @@ Partial Public Class MapDisplayControl
             If rl.CanGetValue Then
                 'set the values for the scale bar
                 If Path.GetExtension(rl.LayerName).ToUpper = ".ARX" Then
-                    v5Val = rl.MinValue.ToString
+                    vMinVal = rl.MinValue.ToString
                     vMidVal = rl.MeanValue.ToString
-                    v95Val = rl.MaxValue.ToString
+                    vMaxVal = rl.MaxValue.ToString
                 Else
                     ' Indexes 0, 64, 127, 191 and 254 fall at 0, 1/4, 1/2, 3/4 and the full width
                     ' of the bar, matching where each tick is drawn.
-                    v5Val = Math.Round(rl.ImageValue(0), rl.DecimalPrecision).ToString
+                    vMinVal = Math.Round(rl.ImageValue(0), rl.DecimalPrecision).ToString
                     v25Val = Math.Round(rl.ImageValue(64), rl.DecimalPrecision).ToString
                     vMidVal = Math.Round(rl.ImageValue(127), rl.DecimalPrecision).ToString
                     v75val = Math.Round(rl.ImageValue(191), rl.DecimalPrecision).ToString
-                    v95Val = Math.Round(rl.ImageValue(254), rl.DecimalPrecision).ToString
+                    vMaxVal = Math.Round(rl.ImageValue(254), rl.DecimalPrecision).ToString
                 End If
 
                 vUnits = rl.Units
@@ -151,7 +151,7 @@ Partial Public Class MapDisplayControl
                     lY2 = drwRect.Y + drwRect.Height + CInt(drht / 6)
 
                     rg.DrawLine(tPen, lX1, lY1, lX1, lY2)
-                    rg.DrawString(v5Val, rFont, mCol, CSng(lX1), CSng(lY2 + 2), sf)
+                    rg.DrawString(vMinVal, rFont, mCol, CSng(lX1), CSng(lY2 + 2), sf)
 
                     If Show5Ticks Then
                         lX1 = drwRect.X + drwRect.Width \ 4
@@ -185,7 +185,7 @@ Partial Public Class MapDisplayControl
                     lY2 = drwRect.Y + drwRect.Height + CInt(drht / 6)
 
                     rg.DrawLine(tPen, lX1, lY1, lX1, lY2)
-                    rg.DrawString(v95Val, rFont, mCol, CSng(lX1), CSng(lY2 + 2), sf)
+                    rg.DrawString(vMaxVal, rFont, mCol, CSng(lX1), CSng(lY2 + 2), sf)
 
                     Dim vDisp As String
                     If rl.MapType IsNot Nothing Then
@@ -221,11 +221,11 @@ Partial Public Class MapDisplayControl
 
         Dim clrDraw As Color
         Dim clrPal As Drawing.Imaging.ColorPalette
-        Dim v5Val As String = ""
+        Dim vMinVal As String = ""
         Dim v25Val As String = ""
         Dim vMidVal As String = ""
         Dim v75val As String = ""
-        Dim v95Val As String = ""
+        Dim vMaxVal As String = ""
         Dim vUnits As String = ""
 
         Dim mCol As New SolidBrush(Color.Black)
@@ -243,7 +243,7 @@ Partial Public Class MapDisplayControl
 
         If rl IsNot Nothing Then
             Dim rCol As Integer
-            Dim lX1 As Integer, lY1 As Integer, lX2 As Integer, lY2 As Integer
+            Dim lY1 As Integer, lX1 As Integer, lY2 As Integer, lX2 As Integer
 
             Dim sf As New System.Drawing.StringFormat
 
@@ -262,15 +262,15 @@ Partial Public Class MapDisplayControl
             If rl.CanGetValue Then
                 'set the values for the scale bar
                 If Path.GetExtension(rl.LayerName).ToUpper = ".ARX" Then
-                    v5Val = rl.MinValue.ToString
+                    vMinVal = rl.MinValue.ToString
                     vMidVal = rl.MeanValue.ToString
-                    v95Val = rl.MaxValue.ToString
+                    vMaxVal = rl.MaxValue.ToString
                 Else
-                    v5Val = Math.Round(rl.ImageValue(0), rl.DecimalPrecision).ToString
+                    vMinVal = Math.Round(rl.ImageValue(0), rl.DecimalPrecision).ToString
                     v25Val = Math.Round(rl.ImageValue(64), rl.DecimalPrecision).ToString
                     vMidVal = Math.Round(rl.ImageValue(127), rl.DecimalPrecision).ToString
                     v75val = Math.Round(rl.ImageValue(191), rl.DecimalPrecision).ToString
-                    v95Val = Math.Round(rl.ImageValue(254), rl.DecimalPrecision).ToString
+                    vMaxVal = Math.Round(rl.ImageValue(254), rl.DecimalPrecision).ToString
                 End If
 
                 vUnits = rl.Units
@@ -303,54 +303,52 @@ Partial Public Class MapDisplayControl
 
                 szMax = rFont.GetHeight(rg)
 
-                ' Here lX1 holds a y coordinate and lY1/lY2 hold the x start and end of the tick,
-                ' as the DrawLine calls show. lX2 lifts the label half a line so it is centred on
-                ' the tick.
-                lX1 = drwRect.Y
-                lY1 = drwRect.X + drwRect.Width
-                lY2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
-                lX2 = CInt(lX1 - szMax / 2)
+                ' lY2 lifts the label half a line so it is centred on the tick.
+                lY1 = drwRect.Y
+                lX1 = drwRect.X + drwRect.Width
+                lX2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
+                lY2 = CInt(lY1 - szMax / 2)
 
-                rg.DrawLine(tPen, lY1, lX1, lY2, lX1)
+                rg.DrawLine(tPen, lX1, lY1, lX2, lY1)
                 ' The first label is pushed down one line height, and the last one drawn at the
                 ' bar height minus one line, so both stay inside the image.
-                rg.DrawString(v5Val, rFont, mCol, CSng(lY2 + 2), drwRect.Y + szMax)
+                rg.DrawString(vMinVal, rFont, mCol, CSng(lX2 + 2), drwRect.Y + szMax)
 
                 If Show5Ticks Then
-                    lX1 = drwRect.Y + drwRect.Height \ 4
-                    lY1 = drwRect.X + drwRect.Width
-                    lY2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
-                    lX2 = CInt(lX1 - szMax / 2)
+                    lY1 = drwRect.Y + drwRect.Height \ 4
+                    lX1 = drwRect.X + drwRect.Width
+                    lX2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
+                    lY2 = CInt(lY1 - szMax / 2)
 
-                    rg.DrawLine(tPen, lY1, lX1, lY2, lX1)
-                    rg.DrawString(v25Val, rFont, mCol, CSng(lY2 + 2), CSng(lX2))
+                    rg.DrawLine(tPen, lX1, lY1, lX2, lY1)
+                    rg.DrawString(v25Val, rFont, mCol, CSng(lX2 + 2), CSng(lY2))
                 End If
 
-                lX1 = drwRect.Y + drwRect.Height \ 2
-                lY1 = drwRect.X + drwRect.Width
-                lY2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
-                lX2 = CInt(lX1 - szMax / 2)
+                lY1 = drwRect.Y + drwRect.Height \ 2
+                lX1 = drwRect.X + drwRect.Width
+                lX2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
+                lY2 = CInt(lY1 - szMax / 2)
 
-                rg.DrawLine(tPen, lY1, lX1, lY2, lX1)
-                rg.DrawString(vMidVal, rFont, mCol, CSng(lY2 + 2), CSng(lX2))
+                rg.DrawLine(tPen, lX1, lY1, lX2, lY1)
+                rg.DrawString(vMidVal, rFont, mCol, CSng(lX2 + 2), CSng(lY2))
 
                 If Show5Ticks Then
-                    lX1 = drwRect.Y + drwRect.Height - (drwRect.Height \ 4)
-                    lY1 = drwRect.X + drwRect.Width
-                    lY2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
-                    lX2 = CInt(lX1 - szMax / 2)
+                    lY1 = drwRect.Y + drwRect.Height - (drwRect.Height \ 4)
+                    lX1 = drwRect.X + drwRect.Width
+                    lX2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
+                    lY2 = CInt(lY1 - szMax / 2)
 
-                    rg.DrawLine(tPen, lY1, lX1, lY2, lX1)
-                    rg.DrawString(v75val, rFont, mCol, CSng(lY2 + 2), CSng(lX2))
+                    rg.DrawLine(tPen, lX1, lY1, lX2, lY1)
+                    rg.DrawString(v75val, rFont, mCol, CSng(lX2 + 2), CSng(lY2))
                 End If
 
-                lX1 = drwRect.Y + drwRect.Height
-                lY1 = drwRect.X + drwRect.Width
-                lY2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
-                lX2 = CInt(lX1 - szMax / 2)
+                lY1 = drwRect.Y + drwRect.Height
+                lX1 = drwRect.X + drwRect.Width
+                lX2 = drwRect.X + drwRect.Width + CInt(drwRect.Width / 4)
+                lY2 = CInt(lY1 - szMax / 2)
 
-                rg.DrawLine(tPen, lY1, lX1, lY2, lX1)
-                rg.DrawString(v95Val, rFont, mCol, CSng(lY2 + 2), drwRect.Height - szMax)
+                rg.DrawLine(tPen, lX1, lY1, lX2, lY1)
+                rg.DrawString(vMaxVal, rFont, mCol, CSng(lX2 + 2), drwRect.Height - szMax)
 
                 Dim vDisp As String
                 If rl.MapType IsNot Nothing Then
@@ -395,7 +393,7 @@ Partial Public Class MapDisplayControl
         Dim txthight As Single = rFont.GetHeight(rg)
         ' Rows per column equal Height divided by 1.5 line heights. For example, Height 300 with a
         ' 20 px line gives 10 rows.
-        Dim numACross As Integer = CInt(Height / (txthight * 1.5))
+        Dim RowsPerColumn As Integer = CInt(Height / (txthight * 1.5))
 
         ' Each symbol box is five pixels taller than a line of text and square.
         Dim imgWid As Single = (txthight + 10) - 5
@@ -418,19 +416,19 @@ Partial Public Class MapDisplayControl
                     Dim FillBrush As Brush = New SolidBrush(dObject.FillColor)
 
                     ' The legend has three columns, at x = 10, Width/3 and 2*Width/3, with
-                    ' numACross rows each. With numACross = 10, items 0-9 go in column one, 10-19
-                    ' in column two, and 20 and up in column three. Items past 29 keep stepping
-                    ' down and fall below the image.
+                    ' RowsPerColumn rows each. With RowsPerColumn = 10, items 0-9 go in column
+                    ' one, 10-19 in column two, and 20 and up in column three. Items past 29 keep
+                    ' stepping down and fall below the image.
                     Select Case iCount
-                        Case 0 To numACross - 1
+                        Case 0 To RowsPerColumn - 1
                             imgcntrX = 10
-                            imgcntrY = CSng((Height / numACross) * iCount)
-                        Case numACross To (numACross * 2) - 1
+                            imgcntrY = CSng((Height / RowsPerColumn) * iCount)
+                        Case RowsPerColumn To (RowsPerColumn * 2) - 1
                             imgcntrX = CSng(Width / 3)
-                            imgcntrY = CSng((Height / numACross) * (iCount - numACross))
+                            imgcntrY = CSng((Height / RowsPerColumn) * (iCount - RowsPerColumn))
                         Case Else
                             imgcntrX = CSng(2 * Width / 3)
-                            imgcntrY = CSng((Height / numACross) * (iCount - (numACross * 2)))
+                            imgcntrY = CSng((Height / RowsPerColumn) * (iCount - (RowsPerColumn * 2)))
                     End Select
 
 
@@ -676,7 +674,7 @@ Partial Public Class MapDisplayControl
         'returning a new value for the average of each color in Thematic Ranges.  Each cell value that
         'is in a certain color is given a new value that is based on the average or min or max of that
         'color from the definition of the Thematic Ranges.  The new grid is added to the map.
-        Dim indxList As New List(Of Single)
+        Dim ClassValues As New List(Of Single)
         Dim clrList As New List(Of Integer)
 
 
@@ -687,11 +685,11 @@ Partial Public Class MapDisplayControl
         For Each tr As ThemeRange In ri.Ranges
             Select Case MinMeanMax
                 'use minimum
-                Case 0 : indxList.Add(CSng(tr.RangeStats.MinimumValue))
+                Case 0 : ClassValues.Add(CSng(tr.RangeStats.MinimumValue))
                     'use mean
-                Case 1 : indxList.Add(CSng(tr.RangeStats.Mean))
+                Case 1 : ClassValues.Add(CSng(tr.RangeStats.Mean))
                     'use max
-                Case 2 : indxList.Add(CSng(tr.RangeStats.MaximumValue))
+                Case 2 : ClassValues.Add(CSng(tr.RangeStats.MaximumValue))
             End Select
             i += 1
             clrList.Add(tr.ThemeColor)
@@ -739,7 +737,7 @@ Partial Public Class MapDisplayControl
                         ' Each matched cell gets its range's minimum, mean or maximum, as chosen
                         ' by MinMeanMax. A cell whose pixel colour matches no range colour keeps
                         ' the default 0.
-                        RastNew(lCol, lRow) = indxList(im)
+                        RastNew(lCol, lRow) = ClassValues(im)
                     End If
                 Else
                     RastNew(lCol, lRow) = 1.70141E+38F

@@ -189,7 +189,7 @@ Partial Public Class MapDisplayControl
         Dim DPoly As GK_Polygon
         Dim DPPoly As GK_PolyPolygon
         Dim cnt As Integer
-        Dim FieldExists As Boolean
+        Dim ColumnsAdded As Boolean
         ' A layer made by AddDrawingLayer starts without the index and measure columns a loaded
         ' shapefile has; they are added as its shape type needs them.
         If DT.Columns("GKT_IDX") Is Nothing Then DT.Columns.Add("GKT_IDX", GetType(Integer))
@@ -198,38 +198,38 @@ Partial Public Class MapDisplayControl
         ' Point layers get their GPS attribute columns on demand. Other shape types use the table
         ' as it stands.
         If DObj.ObjType = DrawObjectType.Point Or DObj.ObjType = DrawObjectType.PointZ Then
-            FieldExists = False
+            ColumnsAdded = False
             If DT.Columns("Latitude") Is Nothing Then
                 DT.Columns.Add("Latitude", GetType(Double), "")
-                FieldExists = True
+                ColumnsAdded = True
             End If
             If DT.Columns("Longitude") Is Nothing Then
                 DT.Columns.Add("Longitude", GetType(Double), "")
-                FieldExists = True
+                ColumnsAdded = True
             End If
             If DT.Columns("Elevation") Is Nothing Then
                 DT.Columns.Add("Elevation", GetType(Double), "")
-                FieldExists = True
+                ColumnsAdded = True
             End If
 
             If DT.Columns("GPS_Status") Is Nothing Then
                 DT.Columns.Add("GPS_Status", GetType(Integer), "")
-                FieldExists = True
+                ColumnsAdded = True
             End If
 
             If DT.Columns("HDOP") Is Nothing Then
                 DT.Columns.Add("HDOP", GetType(Single), "")
-                FieldExists = True
+                ColumnsAdded = True
             End If
 
             If DT.Columns("VDOP") Is Nothing Then
                 DT.Columns.Add("VDOP", GetType(Single), "")
-                FieldExists = True
+                ColumnsAdded = True
             End If
-            ' FieldExists is True when at least one GPS column was just added. The widened table
+            ' ColumnsAdded is True when at least one GPS column was just added. The widened table
             ' is then written to the .dbf beside the layer before the new row is added, so the
             ' file's schema matches the table.
-            If FieldExists = True Then
+            If ColumnsAdded = True Then
                 Dim SHP As SHPFileOps = New SHPFileOps
                 SHP.OpenSHPFile(SLyr.LayerName, CommonFunctions.mUTMZone, True)
                 SHP.DBF.SaveDataTableToDBaseIV(Path.ChangeExtension(SLyr.LayerName, ".dbf"), DT, True)
@@ -267,14 +267,13 @@ Partial Public Class MapDisplayControl
         DR("GKT_IDX") = DT.Rows.Count + 1
         Select Case DObj.ObjType
             Case DrawObjectType.Point, DrawObjectType.PointZ
-                ' The first vertex goes in as X then Y. After the conversion, the Latitude column
-                ' is filled from the second variable and Longitude from the first, so these lines
-                ' must change together.
-                Dim lat As Double = DObj.Vertices(0).X
-                Dim lon As Double = DObj.Vertices(0).Y
-                CommonFunctions.ConvertUTMtoGEO(lat, lon, CommonFunctions.mUTMZone)
-                DR("Latitude") = lon
-                DR("Longitude") = lat
+                ' The first vertex's easting and northing are converted in place to longitude and
+                ' latitude.
+                Dim lon As Double = DObj.Vertices(0).X
+                Dim lat As Double = DObj.Vertices(0).Y
+                CommonFunctions.ConvertUTMtoGEO(lon, lat, CommonFunctions.mUTMZone)
+                DR("Latitude") = lat
+                DR("Longitude") = lon
                 DR("Elevation") = Math.Round(Elevation, 3)
                 DR("GPS_Status") = GPSQual
                 DR("HDOP") = Math.Round(HDOP, 2)

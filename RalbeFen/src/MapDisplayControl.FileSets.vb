@@ -34,29 +34,29 @@ Partial Public Class MapDisplayControl
         Dim PRJFullName As String = IO.Path.ChangeExtension(FileName, ".prj")
         Dim TXTFullName As String = IO.Path.ChangeExtension(FileName, ".txt")
 
-        Dim NewExist As Boolean
+        Dim NameIsFree As Boolean
 
         If New FileInfo(SHPFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(SHXFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(DBFFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(VAFFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(SBXFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(SBNFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(PRJFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         ElseIf New FileInfo(TXTFullName).Exists Then
-            NewExist = False
+            NameIsFree = False
         Else
-            NewExist = True
+            NameIsFree = True
         End If
 
-        Return NewExist
+        Return NameIsFree
 
 
     End Function

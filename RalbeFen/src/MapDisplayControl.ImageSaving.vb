@@ -233,14 +233,14 @@ Partial Public Class MapDisplayControl
         ' Each GetTempFileName call returns a new unique name, so the three temporary paths never
         ' collide.
         Dim TempGeoTif As String = Path.ChangeExtension(Path.GetTempFileName, ".tif")
-        Dim TempGeoTifMerc As String = Path.ChangeExtension(Path.GetTempFileName, ".tif")
+        Dim TempGeoTifWgs84 As String = Path.ChangeExtension(Path.GetTempFileName, ".tif")
 
-        Dim LyrClone As New GK_RasterLayer
+        Dim Lyr As New GK_RasterLayer
         '8/18/2011 - The layer is used directly from RasterCollection instead of a clone
-        LyrClone = RasterCollection.Item(LayerName)
+        Lyr = RasterCollection.Item(LayerName)
 
         '3/13/2012 Prevent GeoTiff From being save if its a Float Surface
-        If LyrClone.RasterSource = LayerSource.TIFFloatSurface Then
+        If Lyr.RasterSource = LayerSource.TIFFloatSurface Then
             MessageBox.Show("This Type of TIFF can not be Saved as a TIF at this Time" & vbCrLf & "Save as a Surfer Grid Instead")
             Exit Sub
         End If
@@ -284,29 +284,29 @@ Partial Public Class MapDisplayControl
         ' A 32-bit save goes through an ARGB copy whose top-left colour is keyed transparent. The
         ' copy is disposed after saving and the layer's own bitmap is left unchanged.
         If BitDepth = 32 Then
-            Dim Lyr8Bit As Bitmap = CopyBitmapWithTranparency(LyrClone.emBitmap)
-            Lyr8Bit.Save(TempTif, EncoderInfo, Params)
-            Lyr8Bit.Dispose()
+            Dim ArgbCopy As Bitmap = CopyBitmapWithTranparency(Lyr.emBitmap)
+            ArgbCopy.Save(TempTif, EncoderInfo, Params)
+            ArgbCopy.Dispose()
         Else
             ' libgdiplus writes no 8-bit TIFF: the 8-bit bitmap goes to GDAL as a BMP, which it reads by its content.
-            LyrClone.emBitmap.Save(TempTif, System.Drawing.Imaging.ImageFormat.Bmp)
+            Lyr.emBitmap.Save(TempTif, System.Drawing.Imaging.ImageFormat.Bmp)
         End If
 
         ' Only the UTM branch below raises LayerAdded. This branch never does.
         If OutputEPSG = 4326 Then 'They want Geotiff of the raster in WGS84 meters lat on long
             Dim GDAL_Tool As New GK_GDAL.GDAL_Functions
-            Dim FirstTransLayer As Integer =
+            Dim FirstResult As Integer =
                 GDAL_Tool.ConvertTiffToGeoTiffGDAL(TempTif, TempGeoTif, 32600 + mUTMZone,
-                                                   LyrClone.UpperLeftX, LyrClone.UpperLeftY, LyrClone.XResolution,
-                                                   LyrClone.YResolution)
+                                                   Lyr.UpperLeftX, Lyr.UpperLeftY, Lyr.XResolution,
+                                                   Lyr.YResolution)
             Dim delUnused As New IO.FileInfo(TempTif)
             If delUnused.Exists Then
                 delUnused.Delete()
             End If
             ' If the first conversion fails, nothing more happens: there is no message and
             ' LayerAdded is not raised.
-            If FirstTransLayer = 0 Then
-                Dim secondTrans As Integer = GDAL_Tool.ConvertTiffUTMNorthToWgs84(TempGeoTif, TempGeoTifMerc, mUTMZone)
+            If FirstResult = 0 Then
+                Dim secondTrans As Integer = GDAL_Tool.ConvertTiffUTMNorthToWgs84(TempGeoTif, TempGeoTifWgs84, mUTMZone)
                 If secondTrans = 0 Then
                     ' FileInfo.MoveTo throws when the target exists, so any existing output is
                     ' deleted before the reprojected file is moved into place.
@@ -314,22 +314,22 @@ Partial Public Class MapDisplayControl
                     If FinishLyr.Exists Then
                         FinishLyr.Delete()
                     End If
-                    Dim delUnused2 As New IO.FileInfo(TempGeoTif)
-                    Dim delUnused22 As New IO.FileInfo(TempGeoTifMerc)
-                    If delUnused22.Exists Then
-                        delUnused22.MoveTo(OutFile)
+                    Dim GeoTifFile As New IO.FileInfo(TempGeoTif)
+                    Dim GeoTifWgs84File As New IO.FileInfo(TempGeoTifWgs84)
+                    If GeoTifWgs84File.Exists Then
+                        GeoTifWgs84File.MoveTo(OutFile)
                     End If
-                    If delUnused2.Exists Then
-                        delUnused2.Delete()
+                    If GeoTifFile.Exists Then
+                        GeoTifFile.Delete()
                     End If
                 Else
-                    Dim delUnused23 As New IO.FileInfo(TempGeoTif)
-                    Dim delUnused2 As New IO.FileInfo(TempGeoTifMerc)
-                    If delUnused2.Exists Then
-                        delUnused2.Delete()
+                    Dim GeoTifFile As New IO.FileInfo(TempGeoTif)
+                    Dim GeoTifWgs84File As New IO.FileInfo(TempGeoTifWgs84)
+                    If GeoTifWgs84File.Exists Then
+                        GeoTifWgs84File.Delete()
                     End If
-                    If delUnused23.Exists Then
-                        delUnused23.Delete()
+                    If GeoTifFile.Exists Then
+                        GeoTifFile.Delete()
                     End If
                 End If
             End If
@@ -339,15 +339,15 @@ Partial Public Class MapDisplayControl
             ' so it can be written before the GeoTIFF exists.
             If BitDepth = 8 Then
                 Dim WorldFileMaker As New WorldFileSubs
-                WorldFileMaker.CreateWorldFile(Path.ChangeExtension(OutFile, ".tfw"), LyrClone.UpperLeftY, _
-                                               LyrClone.UpperLeftX,
-                                               LyrClone.XResolution, LyrClone.YResolution, LyrClone(0), LyrClone(254),
-                                               LyrClone.Units, LyrClone.DecimalPrecision)
+                WorldFileMaker.CreateWorldFile(Path.ChangeExtension(OutFile, ".tfw"), Lyr.UpperLeftY, _
+                                               Lyr.UpperLeftX,
+                                               Lyr.XResolution, Lyr.YResolution, Lyr(0), Lyr(254),
+                                               Lyr.Units, Lyr.DecimalPrecision)
             End If
 
             Dim GDAL_Tool As New GK_GDAL.GDAL_Functions
             Dim GoodTranslation As Integer = GDAL_Tool.ConvertTiffToGeoTiffGDAL(TempTif, TempGeoTif, 32600 + mUTMZone, _
-                             LyrClone.UpperLeftX, LyrClone.UpperLeftY, LyrClone.YResolution, LyrClone.XResolution)
+                             Lyr.UpperLeftX, Lyr.UpperLeftY, Lyr.YResolution, Lyr.XResolution)
 
             Dim delUnused As New IO.FileInfo(TempTif)
             If delUnused.Exists Then
@@ -361,14 +361,14 @@ Partial Public Class MapDisplayControl
                 If FinishLyr.Exists Then
                     FinishLyr.Delete()
                 End If
-                Dim delUnused2 As New IO.FileInfo(TempGeoTif)
-                If delUnused2.Exists Then
-                    delUnused2.MoveTo(OutFile)
+                Dim GeoTifFile As New IO.FileInfo(TempGeoTif)
+                If GeoTifFile.Exists Then
+                    GeoTifFile.MoveTo(OutFile)
                 End If
             Else
-                Dim delUnused2 As New IO.FileInfo(TempGeoTif)
-                If delUnused2.Exists Then
-                    delUnused2.Delete()
+                Dim GeoTifFile As New IO.FileInfo(TempGeoTif)
+                If GeoTifFile.Exists Then
+                    GeoTifFile.Delete()
                 End If
 
             End If
@@ -476,7 +476,7 @@ Partial Public Class MapDisplayControl
         Dim NFOWriter As New StreamWriter(Temp_BIP_NFO)
         Dim GridVals(0) As Single
         Dim ValsFound As Integer
-        Dim SurfFutureVal As Single
+        Dim SampleSum As Single
         Dim bandnum As Integer
         Dim bandCount As Integer
         ' FileMode.CreateNew throws if BIPFileName already exists, so the caller must remove an
@@ -544,7 +544,7 @@ Partial Public Class MapDisplayControl
                     imageVals(0) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -552,7 +552,7 @@ Partial Public Class MapDisplayControl
                     imageVals(1) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -560,7 +560,7 @@ Partial Public Class MapDisplayControl
                     imageVals(2) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -568,7 +568,7 @@ Partial Public Class MapDisplayControl
                     imageVals(3) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -576,7 +576,7 @@ Partial Public Class MapDisplayControl
                     imageVals(4) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -587,7 +587,7 @@ Partial Public Class MapDisplayControl
                     If ValsFound Then
                         Select Case CellMergeMode
                             Case CellMergeMethod.Average
-                                CurCellVal(bandnum) = SurfFutureVal / ValsFound
+                                CurCellVal(bandnum) = SampleSum / ValsFound
                             Case CellMergeMethod.Minimum
                                 CurCellVal(bandnum) = minVal1
                             Case CellMergeMethod.Maximum
@@ -599,7 +599,7 @@ Partial Public Class MapDisplayControl
                     ' The counters are reset after each band so no band's sum leaks into the next
                     ' one.
                     ValsFound = 0
-                    SurfFutureVal = 0.0F
+                    SampleSum = 0.0F
                     value1 = 1.70141E+38F
                 Next
                 ' Cells are written band-interleaved by pixel as 4-byte little-endian Singles: all
@@ -647,7 +647,7 @@ Partial Public Class MapDisplayControl
         Dim DistIn_X, DistInY As Double
 
         Dim ValsFound As Integer
-        Dim SurfFutureVal As Single
+        Dim SampleSum As Single
         Dim bandnum As Integer
         Dim bandCount As Integer
         Dim bmPix As PixelFormat
@@ -693,7 +693,7 @@ Partial Public Class MapDisplayControl
                     ImageVals(0) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -701,7 +701,7 @@ Partial Public Class MapDisplayControl
                     ImageVals(1) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -709,7 +709,7 @@ Partial Public Class MapDisplayControl
                     ImageVals(2) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -717,7 +717,7 @@ Partial Public Class MapDisplayControl
                     ImageVals(3) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -725,7 +725,7 @@ Partial Public Class MapDisplayControl
                     ImageVals(4) = value1
                     If value1 <> 1.70141E+38F Then
                         ValsFound += 1
-                        SurfFutureVal += value1
+                        SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
                         maxval1 = Math.Max(value1, maxval1)
                     End If
@@ -733,7 +733,7 @@ Partial Public Class MapDisplayControl
                     If ValsFound Then
                         Select Case CellMergeMode
                             Case CellMergeMethod.Average
-                                CurCellVal(bandnum) = SurfFutureVal / ValsFound
+                                CurCellVal(bandnum) = SampleSum / ValsFound
                             Case CellMergeMethod.Minimum
                                 CurCellVal(bandnum) = minVal1
                             Case CellMergeMethod.Maximum
@@ -743,7 +743,7 @@ Partial Public Class MapDisplayControl
                         CurCellVal(bandnum) = 1.70141E+38F
                     End If
                     ValsFound = 0
-                    SurfFutureVal = 0.0F
+                    SampleSum = 0.0F
                     value1 = 1.70141E+38F
                 Next
                 'Skip to the next loop here if the first Rx value is no Data

@@ -120,8 +120,8 @@ Partial Public Class MapDisplayControl
                     Dim TempLong As Double
                     Dim TempLat As Double
                     Dim TempAlt As Double
-                    Dim InitLong As Double = Double.MaxValue
-                    Dim InitLat As Double = Double.MaxValue
+                    Dim PrevEasting As Double = Double.MaxValue
+                    Dim PrevNorthing As Double = Double.MaxValue
                     Dim InitAlt As Double = Double.MaxValue
                     Dim TempTime As Integer
                     Dim _drawingObjs As New GK_DrawingLayer
@@ -167,20 +167,19 @@ Partial Public Class MapDisplayControl
                         TempHDOP = CType(tsArray(5), Single)
                         TempPDOP = CType(tsArray(6), Single)
                         TempVDOP = CType(tsArray(7), Single)
-                        ' Y is loaded with the longitude and X with the latitude. After
-                        ' ConvertGeotoUTM, ReProjectY is written to vertex X and ReProjectX to
-                        ' vertex Y, so keep that pairing when changing either side.
-                        Dim ReProjectY As Double = TempLong
-                        Dim ReProjectX As Double = TempLat
-                        CommonFunctions.ConvertGeotoUTM(ReProjectY, ReProjectX, CommonFunctions.mUTMZone)
-                        ' Double.MaxValue in InitLong and InitLat means there is no previous fix
-                        ' yet. The first fix only seeds the start point and gets neither a row nor
-                        ' a segment.
-                        If (InitLong <> Double.MaxValue And InitLat <> Double.MaxValue) Then
+                        ' ReProjectX is loaded with the longitude and ReProjectY with the latitude;
+                        ' ConvertGeotoUTM turns them into easting and northing.
+                        Dim ReProjectX As Double = TempLong
+                        Dim ReProjectY As Double = TempLat
+                        CommonFunctions.ConvertGeotoUTM(ReProjectX, ReProjectY, CommonFunctions.mUTMZone)
+                        ' Double.MaxValue in PrevEasting and PrevNorthing means there is no
+                        ' previous fix yet. The first fix only seeds the start point and gets
+                        ' neither a row nor a segment.
+                        If (PrevEasting <> Double.MaxValue And PrevNorthing <> Double.MaxValue) Then
                             ' A jump of 200 or more projected units breaks the track. For example,
                             ' fixes 150 apart are joined and fixes 250 apart are not; the far fix
                             ' gets no row but becomes the start of the next segment.
-                            If CommonFunctions.DistancePythag(ReProjectY, ReProjectX, InitLong, InitLat) < 200 Then
+                            If CommonFunctions.DistancePythag(ReProjectX, ReProjectY, PrevEasting, PrevNorthing) < 200 Then
                                 Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
                                 _Row("Longitude") = TempLong
                                 _Row("Latitude") = TempLat
@@ -209,11 +208,11 @@ Partial Public Class MapDisplayControl
                                 ' Two vertices: the previous fix and this one, both in projected
                                 ' coordinates.
                                 _poly.Vertices = New Structures.PointZ(1) {}
-                                _poly.Vertices(0).X = InitLong
-                                _poly.Vertices(0).Y = InitLat
+                                _poly.Vertices(0).X = PrevEasting
+                                _poly.Vertices(0).Y = PrevNorthing
                                 _poly.Vertices(0).Z = InitAlt
-                                _poly.Vertices(1).X = ReProjectY
-                                _poly.Vertices(1).Y = ReProjectX
+                                _poly.Vertices(1).X = ReProjectX
+                                _poly.Vertices(1).Y = ReProjectY
                                 _poly.Vertices(1).Z = TempAlt
 
                                 ' Extents are computed from the vertices, so this call has to come
@@ -228,8 +227,8 @@ Partial Public Class MapDisplayControl
                         End If
                         ' Updated for every fix, joined or not, so after a gap the track continues
                         ' from the far fix.
-                        InitLong = ReProjectY
-                        InitLat = ReProjectX
+                        PrevEasting = ReProjectX
+                        PrevNorthing = ReProjectY
                         InitAlt = TempAlt
                     End While
                     CommonFunctions.CloseProgress()
@@ -270,10 +269,10 @@ Partial Public Class MapDisplayControl
                     _drawingObjs.LayerDataTable.Columns.Add(New DataColumn("GKT_IDX", GetType(System.Int32)))
                     Dim TempLong As Double
                     Dim TempLat As Double
-                    Dim ReProjectX As Double
                     Dim ReProjectY As Double
-                    Dim InitLong As Double = Double.MaxValue
-                    Dim InitLat As Double = Double.MaxValue
+                    Dim ReProjectX As Double
+                    Dim PrevEasting As Double = Double.MaxValue
+                    Dim PrevNorthing As Double = Double.MaxValue
                     Dim InitAlt As Double = Double.MaxValue
                     Dim TempAlt As Double
                     Dim TempSpeed As Single
@@ -298,8 +297,8 @@ Partial Public Class MapDisplayControl
                         CommonFunctions.prgFrm.ProgressBar1.Value = Convert.ToInt32(BR.BaseStream.Position / BR.BaseStream.Length * 100)
                         TempLong = BR.ReadDouble
                         TempLat = BR.ReadDouble
-                        ReProjectY = TempLong
-                        ReProjectX = TempLat
+                        ReProjectX = TempLong
+                        ReProjectY = TempLat
                         TempAlt = BR.ReadDouble
                         TempSpeed = BR.ReadSingle
                         TempHeading = BR.ReadSingle
@@ -317,11 +316,11 @@ Partial Public Class MapDisplayControl
                         ' This trailing string is stored in the UserID column.
                         TempWP = BR.ReadString()
 
-                        CommonFunctions.ConvertGeotoUTM(ReProjectY, ReProjectX, CommonFunctions.mUTMZone)
+                        CommonFunctions.ConvertGeotoUTM(ReProjectX, ReProjectY, CommonFunctions.mUTMZone)
                         ' Only line mode applies the distance filter.
                         If LoadAsPoints = False Then
-                            If (InitLong <> Double.MaxValue And InitLat <> Double.MaxValue) Then
-                                If CommonFunctions.DistancePythag(ReProjectY, ReProjectX, InitLong, InitLat) < 200 Then
+                            If (PrevEasting <> Double.MaxValue And PrevNorthing <> Double.MaxValue) Then
+                                If CommonFunctions.DistancePythag(ReProjectX, ReProjectY, PrevEasting, PrevNorthing) < 200 Then
                                     Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
                                     _Row("Longitude") = TempLong
                                     _Row("Latitude") = TempLat
@@ -344,11 +343,11 @@ Partial Public Class MapDisplayControl
                                     RPC(0) = 0
                                     _poly.LoadNumPointsPerPoly = RPC
                                     _poly.Vertices = New Structures.PointZ(1) {}
-                                    _poly.Vertices(0).X = InitLong
-                                    _poly.Vertices(0).Y = InitLat
+                                    _poly.Vertices(0).X = PrevEasting
+                                    _poly.Vertices(0).Y = PrevNorthing
                                     _poly.Vertices(0).Z = InitAlt
-                                    _poly.Vertices(1).X = ReProjectY
-                                    _poly.Vertices(1).Y = ReProjectX
+                                    _poly.Vertices(1).X = ReProjectX
+                                    _poly.Vertices(1).Y = ReProjectY
                                     _poly.Vertices(1).Z = TempAlt
                                     _poly.CalcDrawingObjectExtents()
                                     _poly.PenWidth = 1.0F
@@ -358,12 +357,12 @@ Partial Public Class MapDisplayControl
                                     _drawingObjs.Add(_poly)
                                 End If
                             End If
-                            InitLong = ReProjectY
-                            InitLat = ReProjectX
+                            PrevEasting = ReProjectX
+                            PrevNorthing = ReProjectY
                             InitAlt = TempAlt
                         Else
                             ' Point mode gives every fix a row and a point, with no distance check
-                            ' and no change to InitLong or InitLat.
+                            ' and no change to PrevEasting or PrevNorthing.
                             Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
                             _Row("Longitude") = TempLong
                             _Row("Latitude") = TempLat
@@ -383,8 +382,8 @@ Partial Public Class MapDisplayControl
                             Dim _point As New GK_PointZ
                             _point.ObjType = Structures.DrawObjectType.PointZ
                             _point.Vertices = New Structures.PointZ(0) {}
-                            _point.Vertices(0).X = ReProjectY
-                            _point.Vertices(0).Y = ReProjectX
+                            _point.Vertices(0).X = ReProjectX
+                            _point.Vertices(0).Y = ReProjectY
                             _point.Vertices(0).Z = TempAlt
                             _point.CalcDrawingObjectExtents()
                             _point.PenWidth = 1.0F
@@ -434,10 +433,10 @@ Partial Public Class MapDisplayControl
                     _drawingObjs.LayerDataTable.Columns.Add(New DataColumn("GKT_IDX", GetType(System.Int32)))
                     Dim TempLong As Double
                     Dim TempLat As Double
-                    Dim ReProjectX As Double
                     Dim ReProjectY As Double
-                    Dim InitLong As Double = Double.MaxValue
-                    Dim InitLat As Double = Double.MaxValue
+                    Dim ReProjectX As Double
+                    Dim PrevEasting As Double = Double.MaxValue
+                    Dim PrevNorthing As Double = Double.MaxValue
                     Dim InitAlt As Double = Double.MaxValue
                     Dim TempAlt As Double
                     Dim TempSpeed As Single
@@ -461,8 +460,8 @@ Partial Public Class MapDisplayControl
                         CommonFunctions.prgFrm.ProgressBar1.Value = Convert.ToInt32(BR.BaseStream.Position / BR.BaseStream.Length * 100)
                         TempLong = BR.ReadDouble
                         TempLat = BR.ReadDouble
-                        ReProjectY = TempLong
-                        ReProjectX = TempLat
+                        ReProjectX = TempLong
+                        ReProjectY = TempLat
                         TempAlt = BR.ReadDouble
                         TempSpeed = BR.ReadSingle
                         TempHeading = BR.ReadSingle
@@ -504,16 +503,16 @@ Partial Public Class MapDisplayControl
                             ReSyncWithFile(TempLat, TempLong, BR)
                             SanityCheck = True
                         End Try
-                        CommonFunctions.ConvertGeotoUTM(ReProjectY, ReProjectX, CommonFunctions.mUTMZone)
-                        ' Fixes failing IsLatLon get no row or object and leave InitLong and
-                        ' InitLat untouched, so the next valid fix is measured from the last valid
-                        ' one.
+                        CommonFunctions.ConvertGeotoUTM(ReProjectX, ReProjectY, CommonFunctions.mUTMZone)
+                        ' Fixes failing IsLatLon get no row or object and leave PrevEasting and
+                        ' PrevNorthing untouched, so the next valid fix is measured from the last
+                        ' valid one.
                         If CommonFunctions.IsLatLon(TempLat, TempLong) = True Then
                             If LoadAsPoints = False Then
-                                If (InitLong <> Double.MaxValue And InitLat <> Double.MaxValue) Then
+                                If (PrevEasting <> Double.MaxValue And PrevNorthing <> Double.MaxValue) Then
                                     ' Version1.1 and later join fixes only when they are under 100
                                     ' units apart, half the limit used by the older formats.
-                                    If CommonFunctions.DistancePythag(ReProjectY, ReProjectX, InitLong, InitLat) < 100 Then
+                                    If CommonFunctions.DistancePythag(ReProjectX, ReProjectY, PrevEasting, PrevNorthing) < 100 Then
                                         Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
                                         _Row("Longitude") = TempLong
                                         _Row("Latitude") = TempLat
@@ -542,11 +541,11 @@ Partial Public Class MapDisplayControl
                                         RPC(0) = 0
                                         _poly.LoadNumPointsPerPoly = RPC
                                         _poly.Vertices = New Structures.PointZ(1) {}
-                                        _poly.Vertices(0).X = InitLong
-                                        _poly.Vertices(0).Y = InitLat
+                                        _poly.Vertices(0).X = PrevEasting
+                                        _poly.Vertices(0).Y = PrevNorthing
                                         _poly.Vertices(0).Z = InitAlt
-                                        _poly.Vertices(1).X = ReProjectY
-                                        _poly.Vertices(1).Y = ReProjectX
+                                        _poly.Vertices(1).X = ReProjectX
+                                        _poly.Vertices(1).Y = ReProjectY
                                         _poly.Vertices(1).Z = TempAlt
                                         _poly.CalcDrawingObjectExtents()
                                         _poly.PenWidth = 1.0F
@@ -557,8 +556,8 @@ Partial Public Class MapDisplayControl
                                         _drawingObjs.PointFixedSize = 2
                                     End If
                                 End If
-                                InitLong = ReProjectY
-                                InitLat = ReProjectX
+                                PrevEasting = ReProjectX
+                                PrevNorthing = ReProjectY
                                 InitAlt = TempAlt
                             Else
                                 Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
@@ -584,8 +583,8 @@ Partial Public Class MapDisplayControl
                                 Dim _point As New GK_PointZ
                                 _point.ObjType = Structures.DrawObjectType.PointZ
                                 _point.Vertices = New Structures.PointZ(0) {}
-                                _point.Vertices(0).X = ReProjectY
-                                _point.Vertices(0).Y = ReProjectX
+                                _point.Vertices(0).X = ReProjectX
+                                _point.Vertices(0).Y = ReProjectY
                                 _point.Vertices(0).Z = TempAlt
                                 _point.CalcDrawingObjectExtents()
                                 _point.PenWidth = 1.0F
@@ -636,10 +635,10 @@ Partial Public Class MapDisplayControl
                     _drawingObjs.LayerDataTable.Columns.Add(New DataColumn("GKT_IDX", GetType(System.Int32)))
                     Dim TempLong As Double
                     Dim TempLat As Double
-                    Dim ReProjectX As Double
                     Dim ReProjectY As Double
-                    Dim InitLong As Double = Double.MaxValue
-                    Dim InitLat As Double = Double.MaxValue
+                    Dim ReProjectX As Double
+                    Dim PrevEasting As Double = Double.MaxValue
+                    Dim PrevNorthing As Double = Double.MaxValue
                     Dim InitAlt As Double = Double.MaxValue
                     Dim TempAlt As Double
                     Dim TempSpeed As Single
@@ -669,8 +668,8 @@ Partial Public Class MapDisplayControl
                         ' only those 16 bytes are consumed, and the next pass starts reading a
                         ' record from that point.
                         If CommonFunctions.IsLatLon(TempLat, TempLong) = True Then
-                            ReProjectY = TempLong
-                            ReProjectX = TempLat
+                            ReProjectX = TempLong
+                            ReProjectY = TempLat
                             TempAlt = BR.ReadDouble
                             TempSpeed = BR.ReadSingle
                             TempHeading = BR.ReadSingle
@@ -713,11 +712,11 @@ Partial Public Class MapDisplayControl
                                 ReSyncWithFile(TempLat, TempLong, BR)
                                 SanityCheck = True
                             End Try
-                            CommonFunctions.ConvertGeotoUTM(ReProjectY, ReProjectX, CommonFunctions.mUTMZone)
+                            CommonFunctions.ConvertGeotoUTM(ReProjectX, ReProjectY, CommonFunctions.mUTMZone)
                             If CommonFunctions.IsLatLon(TempLat, TempLong) = True Then
                                 If LoadAsPoints = False Then
-                                    If (InitLong <> Double.MaxValue And InitLat <> Double.MaxValue) Then
-                                        If CommonFunctions.DistancePythag(ReProjectY, ReProjectX, InitLong, InitLat) < 100 Then
+                                    If (PrevEasting <> Double.MaxValue And PrevNorthing <> Double.MaxValue) Then
+                                        If CommonFunctions.DistancePythag(ReProjectX, ReProjectY, PrevEasting, PrevNorthing) < 100 Then
                                             Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
                                             _Row("Longitude") = TempLong
                                             _Row("Latitude") = TempLat
@@ -744,11 +743,11 @@ Partial Public Class MapDisplayControl
                                             RPC(0) = 0
                                             _poly.LoadNumPointsPerPoly = RPC
                                             _poly.Vertices = New Structures.PointZ(1) {}
-                                            _poly.Vertices(0).X = InitLong
-                                            _poly.Vertices(0).Y = InitLat
+                                            _poly.Vertices(0).X = PrevEasting
+                                            _poly.Vertices(0).Y = PrevNorthing
                                             _poly.Vertices(0).Z = InitAlt
-                                            _poly.Vertices(1).X = ReProjectY
-                                            _poly.Vertices(1).Y = ReProjectX
+                                            _poly.Vertices(1).X = ReProjectX
+                                            _poly.Vertices(1).Y = ReProjectY
                                             _poly.Vertices(1).Z = TempAlt
                                             _poly.CalcDrawingObjectExtents()
                                             _poly.PenWidth = 1.0F
@@ -759,8 +758,8 @@ Partial Public Class MapDisplayControl
                                             _drawingObjs.PointFixedSize = 2
                                         End If
                                     End If
-                                    InitLong = ReProjectY
-                                    InitLat = ReProjectX
+                                    PrevEasting = ReProjectX
+                                    PrevNorthing = ReProjectY
                                     InitAlt = TempAlt
                                 Else
                                     Dim _Row As DataRow = _drawingObjs.LayerDataTable.NewRow
@@ -788,8 +787,8 @@ Partial Public Class MapDisplayControl
                                     Dim _point As New GK_PointZ
                                     _point.ObjType = Structures.DrawObjectType.PointZ
                                     _point.Vertices = New Structures.PointZ(0) {}
-                                    _point.Vertices(0).X = ReProjectY
-                                    _point.Vertices(0).Y = ReProjectX
+                                    _point.Vertices(0).X = ReProjectX
+                                    _point.Vertices(0).Y = ReProjectY
                                     _point.Vertices(0).Z = TempAlt
                                     _point.CalcDrawingObjectExtents()
                                     _point.PenWidth = 1.0F

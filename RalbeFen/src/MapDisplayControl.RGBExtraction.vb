@@ -51,7 +51,7 @@ Partial Public Class MapDisplayControl
 
         Dim NewTempImage As Bitmap
         Dim TempImgGraphics As Graphics
-        Dim VIImages As Bitmap
+        Dim MaskImage As Bitmap
         Dim RedIndex As Integer, GreenIndex As Integer, BlueIndex As Integer
         Dim NewWidth As Integer, NewHeight As Integer
         Dim NewUpperLeftX As Double, NewLowerRightX As Double, NewUpperLeftY As Double, NewLowerRightY As Double
@@ -75,8 +75,8 @@ Partial Public Class MapDisplayControl
         Dim PenWidth As Single
         Dim PLColor As Color
         Dim TmpFloatArr(,) As Single
-        Dim DrawingVisible As Boolean
-        Dim CurrentDrawingVisibility As Boolean
+        Dim LabelWasVisible As Boolean
+        Dim WasSelected As Boolean
         Dim LocalDrawParams As drawParameters = New drawParameters
         Dim lowValue As Single, highValue As Single
 
@@ -171,8 +171,8 @@ Partial Public Class MapDisplayControl
                 ' and a temporary image to me used to mask / extract a region from it
                 NewTempImage = New Bitmap(NewWidth, NewHeight, ThisSrcRaster.emBitmap.PixelFormat)
 
-                VIImages = New Bitmap(NewWidth, NewHeight, PixelFormat.Format24bppRgb)
-                TempImgGraphics = Graphics.FromImage(VIImages)
+                MaskImage = New Bitmap(NewWidth, NewHeight, PixelFormat.Format24bppRgb)
+                TempImgGraphics = Graphics.FromImage(MaskImage)
 
                 'convert, zoom in or out needs to be done for all channels
                 Dim NewImgGraphics As Graphics = Graphics.FromImage(NewTempImage)
@@ -224,7 +224,7 @@ Partial Public Class MapDisplayControl
                 'temporarily set all of the polygons to be filled with white
                 For Each DrawingObj In TempDrawingLayer
                     'Save the old settings
-                    CurrentDrawingVisibility = DrawingObj.Selected
+                    WasSelected = DrawingObj.Selected
                     FillPolys = DrawingObj.FillPolys
                     FillColor = DrawingObj.FillColor
                     PenWidth = DrawingObj.PenWidth
@@ -243,19 +243,19 @@ Partial Public Class MapDisplayControl
                         .FillColor = Color.White
                         .PenWidth = 1
                         .LineColor = Color.White
-                        DrawingVisible = .Label.Visible
+                        LabelWasVisible = .Label.Visible
                         ' The label is hidden and the selection cleared so that only the white
                         ' filled shape is drawn into the mask.
                         .Label.Visible = False
                         .Selected = False
                         .Draw(TempImgDrawParam)
-                        .Label.Visible = DrawingVisible
-                        .Selected = CurrentDrawingVisibility
+                        .Label.Visible = LabelWasVisible
+                        .Selected = WasSelected
                         .FillPolys = FillPolys
                         .FillColor = FillColor
                         .PenWidth = PenWidth
                         .LineColor = PLColor
-                        If DrawingVisible Then
+                        If LabelWasVisible Then
                             .Label.Visible = True
                         End If
                         If .ObjType = DrawObjectType.PolyPolygon Then
@@ -293,10 +293,10 @@ Partial Public Class MapDisplayControl
 
                         NewRaster.Units = "Red-NDVI"
                         NewRaster.CanGetValue = True 'can get original pixel value
-                        ' VIImages holds the white-on-black mask and goes to the conversion call
+                        ' MaskImage holds the white-on-black mask and goes to the conversion call
                         ' with NewTempImage. lowValue and highValue are then handed to
                         ' CalcImageValueArray.
-                        NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, VIImages)
+                        NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, MaskImage)
                         NewRaster.RasterVals = TmpFloatArr  'populate single band image values
 
                         NewRaster.RasterHeight = NewRaster.emBitmap.Height
@@ -347,7 +347,7 @@ Partial Public Class MapDisplayControl
                         'set the flag to complete the NDVI transform
                         NewRaster.Units = "Green NDVI"
                         NewRaster.CanGetValue = True 'can get original pixel value
-                        NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, VIImages)
+                        NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, MaskImage)
                         NewRaster.RasterVals = TmpFloatArr  'populate single band image values
                         NewRaster.RasterSource = LayerSource.Surfer6Grid
                         NewRaster.RasterHeight = NewRaster.emBitmap.Height
@@ -383,7 +383,7 @@ Partial Public Class MapDisplayControl
 
                         NewRaster.Units = "vi unit"
                         NewRaster.CanGetValue = True 'can get original pixel value
-                        NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, VIImages)
+                        NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, MaskImage)
                         NewRaster.RasterVals = TmpFloatArr  'populate single band image values
 
                         NewRaster.RasterHeight = NewRaster.emBitmap.Height
@@ -440,7 +440,7 @@ Partial Public Class MapDisplayControl
 
 
                         NewRaster.CanGetValue = True 'can get original pixel value
-                        NewRaster.emBitmap = SingleBandCreate(NewTempImage, lowValue, highValue, ExtractBandIndex, TmpFloatArr, VIImages)
+                        NewRaster.emBitmap = SingleBandCreate(NewTempImage, lowValue, highValue, ExtractBandIndex, TmpFloatArr, MaskImage)
                         NewRaster.RasterVals = TmpFloatArr  'populate single band image values
 
                         NewRaster.RasterHeight = NewRaster.emBitmap.Height
@@ -516,7 +516,7 @@ Partial Public Class MapDisplayControl
 
                         NewRaster.Units = "Visible_VI"
                         NewRaster.CanGetValue = True 'can get original pixel value
-                        NewRaster.emBitmap = VVICreate(NewTempImage, lowValue, highValue, RedIndex, GreenIndex, BlueIndex, TmpFloatArr, VIImages)
+                        NewRaster.emBitmap = VVICreate(NewTempImage, lowValue, highValue, RedIndex, GreenIndex, BlueIndex, TmpFloatArr, MaskImage)
                         NewRaster.RasterVals = TmpFloatArr  'populate single band image value
                         NewRaster.RasterSource = LayerSource.Surfer6Grid
                         NewRaster.RasterHeight = NewRaster.emBitmap.Height
@@ -570,8 +570,8 @@ Partial Public Class MapDisplayControl
 
         Dim NewTempImage As Bitmap
         Dim TempImgGraphics As Graphics
-        Dim VIImages As Bitmap
-        Dim RedIndex As Integer, GreenIndex As Integer
+        Dim MaskImage As Bitmap
+        Dim VisIndex As Integer, NirIndex As Integer
         Dim NewWidth As Integer, NewHeight As Integer
         Dim NewUpperLeftX As Double, NewLowerRightX As Double, NewUpperLeftY As Double, NewLowerRightY As Double
         Dim WindowRect As Rectangle = New Rectangle()
@@ -589,8 +589,8 @@ Partial Public Class MapDisplayControl
         Dim PenWidth As Single
         Dim PLColor As Color
         Dim TmpFloatArr(,) As Single
-        Dim DrawingVisible As Boolean
-        Dim CurrentDrawingVisibility As Boolean
+        Dim LabelWasVisible As Boolean
+        Dim WasSelected As Boolean
         Dim LocalDrawParams As drawParameters = New drawParameters
         Dim lowValue As Single, highValue As Single
 
@@ -651,10 +651,10 @@ Partial Public Class MapDisplayControl
             'create the new image and fill it with the content of the original source image
             NewTempImage = New Bitmap(NewWidth, NewHeight, ThisSrcRaster.emBitmap.PixelFormat)
 
-            VIImages = New Bitmap(NewWidth, NewHeight, PixelFormat.Format24bppRgb)
+            MaskImage = New Bitmap(NewWidth, NewHeight, PixelFormat.Format24bppRgb)
             Dim gp As Graphics = Graphics.FromImage(NewTempImage)
             gp.InterpolationMode = InterpolationMode.Bicubic
-            TempImgGraphics = Graphics.FromImage(VIImages)
+            TempImgGraphics = Graphics.FromImage(MaskImage)
 
             'convert into pixels in the source image
             SrcImgStartX = ThisSrcRaster.XPixLocFromWorldCoord(NewUpperLeftX)
@@ -697,7 +697,7 @@ Partial Public Class MapDisplayControl
             'temporarily set all of the polygons to be filled with white
             For Each DrawingObj In TempDrawingLayer
                 'Save the old settings
-                CurrentDrawingVisibility = DrawingObj.Selected
+                WasSelected = DrawingObj.Selected
                 FillPolys = DrawingObj.FillPolys
                 FillColor = DrawingObj.FillColor
                 PenWidth = DrawingObj.PenWidth
@@ -715,17 +715,17 @@ Partial Public Class MapDisplayControl
                     .FillColor = Color.White
                     .PenWidth = 1
                     .LineColor = Color.White
-                    DrawingVisible = .Label.Visible
+                    LabelWasVisible = .Label.Visible
                     .Label.Visible = False
                     .Selected = False
                     .Draw(TempImgDrawParam)
-                    .Label.Visible = DrawingVisible
-                    .Selected = CurrentDrawingVisibility
+                    .Label.Visible = LabelWasVisible
+                    .Selected = WasSelected
                     .FillPolys = FillPolys
                     .FillColor = FillColor
                     .PenWidth = PenWidth
                     .LineColor = PLColor
-                    If DrawingVisible Then
+                    If LabelWasVisible Then
                         .Label.Visible = True
                     End If
                     If DrawingObj.ObjType = DrawObjectType.PolyPolygon Then
@@ -744,16 +744,16 @@ Partial Public Class MapDisplayControl
             Select Case _ImageExtractionType
                 Case ImageExtractionType.NDVIR
                     'convert the extracted image 
-                    GreenIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "NIR")
-                    RedIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "RED")
+                    NirIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "NIR")
+                    VisIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "RED")
 
-                    If GreenIndex = -1 Or RedIndex = -1 Or GreenIndex > 2 Or RedIndex > 2 Then
+                    If NirIndex = -1 Or VisIndex = -1 Or NirIndex > 2 Or VisIndex > 2 Then
                         Return "Extract Failed Improper Channel Selection For NDVI RED"
                     End If
 
                     NewRaster.Units = "Red-NDVI"
                     NewRaster.CanGetValue = True 'can get original pixel value
-                    NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, VIImages)
+                    NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, NirIndex, VisIndex, TmpFloatArr, MaskImage)
                     NewRaster.RasterVals = TmpFloatArr  'populate single band image values
 
                     NewRaster.RasterHeight = NewRaster.emBitmap.Height
@@ -789,17 +789,17 @@ Partial Public Class MapDisplayControl
                 Case ImageExtractionType.NDVIG
                     'convert the extracted image 
                     'determine the index of the band that is to be transformed
-                    GreenIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "NIR")
-                    RedIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "GREEN")
+                    NirIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "NIR")
+                    VisIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "GREEN")
 
-                    If GreenIndex = -1 Or RedIndex = -1 Or GreenIndex > 2 Or RedIndex > 2 Then
+                    If NirIndex = -1 Or VisIndex = -1 Or NirIndex > 2 Or VisIndex > 2 Then
                         Return "Extract Failed Improper Channel Selection For NDVI RED"
                     End If
 
                     'set the flag to complete the NDVI transform
                     NewRaster.Units = "Green NDVI"
                     NewRaster.CanGetValue = True 'can get original pixel value
-                    NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, GreenIndex, RedIndex, TmpFloatArr, VIImages)
+                    NewRaster.emBitmap = NDVICreate(NewTempImage, lowValue, highValue, NirIndex, VisIndex, TmpFloatArr, MaskImage)
                     NewRaster.RasterVals = TmpFloatArr  'populate single band image values
                     NewRaster.RasterSource = LayerSource.Surfer6Grid
                     NewRaster.RasterHeight = NewRaster.emBitmap.Height

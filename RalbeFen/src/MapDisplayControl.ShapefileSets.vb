@@ -18,7 +18,7 @@ Partial Public Class MapDisplayControl
     Dim MyData As Double
     Dim NorthStr As String = ""
     Dim EastStr As String = ""
-    Dim tmpLat As Double, tmpLon As Double
+    Dim tmpLon As Double, tmpLat As Double
     Dim DMS() As Double
     Dim PixFormat As PixelFormat
     Dim FoundMSG As Boolean
@@ -26,37 +26,36 @@ Partial Public Class MapDisplayControl
     Dim Vals(0) As Single
     Select Case mCursorCoord
       Case CursorCoordType.LLDDDdddddddd
-        ' tmpLat starts as the easting and tmpLon as the northing. After ConvertUTMtoGEO, the Lat
-        ' label is built from tmpLon and the Lon label from tmpLat. Keep that pairing if the
-        ' argument order changes.
-        tmpLat = East
-        tmpLon = North
-        Call ConvertUTMtoGEO(tmpLat, tmpLon, mUTMZone)
+        ' tmpLon and tmpLat start as the easting and northing and ConvertUTMtoGEO turns them into
+        ' longitude and latitude.
+        tmpLon = East
+        tmpLat = North
+        Call ConvertUTMtoGEO(tmpLon, tmpLat, mUTMZone)
         ' With "###.00000000", 45.5 becomes "45.50000000" and -0.25 becomes "-.25000000", because
         ' "#" drops the leading zero. Chr(176) is the degree sign.
-        NorthStr = "Lat: " + Format(tmpLon, "###.00000000") + Chr(176)
-        EastStr = "Lon: " + Format(tmpLat, "###.00000000") + Chr(176)
+        NorthStr = "Lat: " + Format(tmpLat, "###.00000000") + Chr(176)
+        EastStr = "Lon: " + Format(tmpLon, "###.00000000") + Chr(176)
       Case CursorCoordType.LLDDDMMmmmmmm
-        tmpLat = East
-        tmpLon = North
-        ConvertUTMtoGEO(tmpLat, tmpLon, mUTMZone)
-        DMS = degtodegmin(tmpLon)
+        tmpLon = East
+        tmpLat = North
+        ConvertUTMtoGEO(tmpLon, tmpLat, mUTMZone)
+        DMS = degtodegmin(tmpLat)
         ' The minutes are rounded to 4 places, while the degree part is printed as CStr gives it.
         NorthStr = "Lat: " + CStr(DMS(0)) + Chr(176) + " " + CStr(Math.Round(DMS(1), 4)) + "'"
-        DMS = degtodegmin(tmpLat)
+        DMS = degtodegmin(tmpLon)
         EastStr = "Lon: " + CStr(DMS(0)) + Chr(176) + " " + CStr(Math.Round(DMS(1), 4)) + "'"
       Case CursorCoordType.LLDDDMMSSssss
-        tmpLat = East
-        tmpLon = North
-        Call ConvertUTMtoGEO(tmpLat, tmpLon, mUTMZone)
-        DMS = degtodegminsec(tmpLon)
+        tmpLon = East
+        tmpLat = North
+        Call ConvertUTMtoGEO(tmpLon, tmpLat, mUTMZone)
+        DMS = degtodegminsec(tmpLat)
         ' Only the seconds format checks for Nothing. If degtodegminsec returns Nothing, that
         ' label stays empty rather than failing.
         If Not DMS Is Nothing Then
           ' Seconds are rounded to 2 places and followed by Chr(34), a double quote.
           NorthStr = "Lat: " + CStr(DMS(0)) + Chr(176) + " " + CStr(DMS(1)) + "' " + CStr(Math.Round(DMS(2), 2)) + Chr(34)
         End If
-        DMS = degtodegminsec(tmpLat)
+        DMS = degtodegminsec(tmpLon)
         If Not DMS Is Nothing Then
           EastStr = "Lon: " + CStr(DMS(0)) + Chr(176) + " " + CStr(DMS(1)) + "' " + CStr(Math.Round(DMS(2), 2)) + Chr(34)
         End If
