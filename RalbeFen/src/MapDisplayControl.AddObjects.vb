@@ -235,13 +235,13 @@ Partial Public Class MapDisplayControl
     Public Function AddPoint(ByVal DrawingName As String, ByVal Point As PointZ) As Integer
         Dim TempPoint As GK_Point
         Dim TempLayer As GK_DrawingLayer
-        Dim DBEditMode As Boolean
+        Dim WasDrawThreadBusy As Boolean
 
         'Create a new GK_Point object
         TempPoint = New GK_Point
 
         'Turn on the flag that stops drawing operations on a new thread
-        DBEditMode = DrawThreadBusy
+        WasDrawThreadBusy = DrawThreadBusy
         DrawThreadBusy = True
 
         'Get the layer by passing the drawing name as the key
@@ -260,10 +260,10 @@ Partial Public Class MapDisplayControl
             'Add the point to the layer
             TempLayer.Add(TempPoint)
             TempLayer.IsDirty = True
-            DrawThreadBusy = DBEditMode
+            DrawThreadBusy = WasDrawThreadBusy
             Return TempPoint.Index
         Else
-            DrawThreadBusy = DBEditMode
+            DrawThreadBusy = WasDrawThreadBusy
             Return -1
         End If
     End Function
@@ -271,13 +271,13 @@ Partial Public Class MapDisplayControl
     Public Function AddPoint(ByVal DrawingName As String, ByVal X As Double, ByVal Y As Double, ByVal LineColor As Color, ByVal FillColor As Color, ByVal PenWidth As Single) As Integer
         Dim TempPoint As GK_Point
         Dim TempLayer As GK_DrawingLayer
-        Dim DBEditMode As Boolean
+        Dim WasDrawThreadBusy As Boolean
 
         'Create a new GK_Point object
         TempPoint = New GK_Point
 
         'Turn on the flag that stops drawing operations on a new thread
-        DBEditMode = DrawThreadBusy
+        WasDrawThreadBusy = DrawThreadBusy
         DrawThreadBusy = True
 
         'Get the layer by passing the drawing name as the key
@@ -305,10 +305,10 @@ Partial Public Class MapDisplayControl
             TempLayer.Add(TempPoint)
             TempLayer.IsDirty = True
 
-            DrawThreadBusy = DBEditMode
+            DrawThreadBusy = WasDrawThreadBusy
             Return TempPoint.Index
         Else
-            DrawThreadBusy = DBEditMode
+            DrawThreadBusy = WasDrawThreadBusy
             Return -1
         End If
     End Function
@@ -316,14 +316,14 @@ Partial Public Class MapDisplayControl
     Public Function AddPointZ(ByVal DrawingName As String, ByVal Point As PointZ, ByVal LineColor As Color, ByVal FillColor As Color, ByVal PenWidth As Single) As Integer
         Dim TempPoint As GK_PointZ
         Dim TempLayer As GK_DrawingLayer
-        Dim DBEditMode As Boolean
+        Dim WasDrawThreadBusy As Boolean
 
 
         'Create a new GK_Point object
         TempPoint = New GK_PointZ
 
         'Turn on the flag that stops drawing operations on a new thread
-        DBEditMode = DrawThreadBusy
+        WasDrawThreadBusy = DrawThreadBusy
         DrawThreadBusy = True
 
         'Get the layer by passing the drawing name as the key
@@ -347,10 +347,10 @@ Partial Public Class MapDisplayControl
             'Add the point to the layer
             TempLayer.Add(TempPoint)
             TempLayer.IsDirty = True
-            DrawThreadBusy = DBEditMode
+            DrawThreadBusy = WasDrawThreadBusy
             Return TempPoint.Index
         Else
-            DrawThreadBusy = DBEditMode
+            DrawThreadBusy = WasDrawThreadBusy
             Return -1
         End If
     End Function

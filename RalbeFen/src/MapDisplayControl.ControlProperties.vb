@@ -32,8 +32,8 @@ Partial Public Class MapDisplayControl
         Dim targetLayer As GK_DrawingLayer
         ' The point file has a fixed name in the user's application data folder, so every gridding
         ' run reuses and overwrites the same file.
-        Dim TempDBFDirectory As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
-        Dim TempDBFInfo As New IO.FileInfo(TempDBFDirectory)
+        Dim TempPointFile As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
+        Dim TempDBFInfo As New IO.FileInfo(TempPointFile)
         Dim drawatts As New DrawingAttributes
 
 
@@ -43,7 +43,7 @@ Partial Public Class MapDisplayControl
             TempDBFInfo.Delete()
         End If
 
-        Dim TempFileStream As New System.IO.FileStream(TempDBFDirectory, IO.FileMode.CreateNew)
+        Dim TempFileStream As New System.IO.FileStream(TempPointFile, IO.FileMode.CreateNew)
         Dim TempStreamWriter As New System.IO.StreamWriter(TempFileStream)
         Dim TmpLib As New SurferOperations.SurferLib
         Dim targetextents As Extents
@@ -150,7 +150,7 @@ Partial Public Class MapDisplayControl
 
             ' The origin handed to Surfer is the top-left corner of the buffered extent: left edge
             ' minus the buffer, top edge plus the buffer.
-            If TmpLib.CreateGridFromSurfer(TempDBFDirectory, DestFileName,
+            If TmpLib.CreateGridFromSurfer(TempPointFile, DestFileName,
                                            targetextents.UpperLeftX - BuffDist, targetextents.UpperLeftY + BuffDist, NumPtsX, NumPtsY, GridStepX, GridStepY, Algorithm) = True Then
 
                 Dim WorldFileName As String = SWF.GetWorldFileName(DestFileName)
@@ -207,8 +207,8 @@ Partial Public Class MapDisplayControl
         Dim CurrPoint(0) As Structures.PointZ
         Dim SrfLib As New SurferOperations.SurferLib
         Dim targetLayer As GK_DrawingLayer
-        Dim TempDBFDirectory As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
-        Dim TempDBFInfo As New IO.FileInfo(TempDBFDirectory)
+        Dim TempPointFile As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
+        Dim TempDBFInfo As New IO.FileInfo(TempPointFile)
         Dim drawatts As New DrawingAttributes
 
 
@@ -216,7 +216,7 @@ Partial Public Class MapDisplayControl
             TempDBFInfo.Delete()
         End If
 
-        Dim TempFileStream As New System.IO.FileStream(TempDBFDirectory, IO.FileMode.CreateNew)
+        Dim TempFileStream As New System.IO.FileStream(TempPointFile, IO.FileMode.CreateNew)
         Dim TempStreamWriter As New System.IO.StreamWriter(TempFileStream)
         Dim TmpLib As New SurferOperations.SurferLib
         Dim targetextents As Extents
@@ -300,7 +300,7 @@ Partial Public Class MapDisplayControl
             CommonFunctions.prgFrm.Label1.Text = "Surfacing Please Wait"
             Application.DoEvents()
 
-            If TmpLib.CreateGridFromSurfer(TempDBFDirectory, DestFileName,
+            If TmpLib.CreateGridFromSurfer(TempPointFile, DestFileName,
                                            targetextents.UpperLeftX - Buff, targetextents.UpperLeftY + Buff, NumPtsX, NumPtsY, GridStepX, GridStepY, Algorithm) = True Then
 
 

@@ -466,10 +466,10 @@ Partial Public Class MapDisplayControl
 
                 End If
                 Dim Fl As String = CommonFunctions.mSettingsFolder + "Settings\MapUnitLabels.xml"
-                Dim SerialNumberList As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
-                Dim SerialNumberStream As FileStream = New FileStream(Fl, FileMode.Open)
-                CommonFunctions.MapUnitList = SerialNumberList.Deserialize(SerialNumberStream)
-                SerialNumberStream.Close()
+                Dim UnitListSerializer As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
+                Dim UnitListStream As FileStream = New FileStream(Fl, FileMode.Open)
+                CommonFunctions.MapUnitList = UnitListSerializer.Deserialize(UnitListStream)
+                UnitListStream.Close()
             End If
 
         End Set
@@ -481,10 +481,10 @@ Partial Public Class MapDisplayControl
             ' already be set, with its trailing backslash, or the path is wrong.
             If CommonFunctions.MapUnitList Is Nothing Then
                 Dim Fl As String = CommonFunctions.mSettingsFolder + "Settings\MapUnitLabels.xml"
-                Dim SerialNumberList As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
-                Dim SerialNumberStream As FileStream = New FileStream(Fl, FileMode.Open)
-                CommonFunctions.MapUnitList = SerialNumberList.Deserialize(SerialNumberStream)
-                SerialNumberStream.Close()
+                Dim UnitListSerializer As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
+                Dim UnitListStream As FileStream = New FileStream(Fl, FileMode.Open)
+                CommonFunctions.MapUnitList = UnitListSerializer.Deserialize(UnitListStream)
+                UnitListStream.Close()
             End If
             Return CommonFunctions.MapUnitList
         End Get

@@ -347,23 +347,23 @@ Partial Public Class MapDisplayControl
         Dim N_JPGFullName As String = NewFileName
         Dim N_JPGWFullName As String = IO.Path.ChangeExtension(NewFileName, ".jgw")
 
-        Dim N_SID As New FileInfo(N_JPGFullName)
-        Dim N_SDW As New FileInfo(N_JPGWFullName)
-        If Not N_SID.Exists And Not N_SDW.Exists Then
+        Dim N_JPG As New FileInfo(N_JPGFullName)
+        Dim N_JPGW As New FileInfo(N_JPGWFullName)
+        If Not N_JPG.Exists And Not N_JPGW.Exists Then
         Else
             Dim msg = MessageBox.Show("One Or More of the Files in this JPG File Set Already Exists")
             Return False
         End If
 
-        Dim S_SID2 As New FileInfo(S_JPGFullName)
-        Dim N_SID2 As New FileInfo(N_JPGFullName)
-        If S_SID2.Exists And Not N_SID2.Exists Then
-            S_SID2.CopyTo(N_JPGFullName)
+        Dim S_JPG2 As New FileInfo(S_JPGFullName)
+        Dim N_JPG2 As New FileInfo(N_JPGFullName)
+        If S_JPG2.Exists And Not N_JPG2.Exists Then
+            S_JPG2.CopyTo(N_JPGFullName)
         End If
-        Dim S_SDW2 As New FileInfo(S_JPGWFullName)
-        Dim N_SDW2 As New FileInfo(N_JPGWFullName)
-        If S_SDW2.Exists And Not N_SDW2.Exists Then
-            S_SDW2.CopyTo(N_JPGWFullName)
+        Dim S_JPGW2 As New FileInfo(S_JPGWFullName)
+        Dim N_JPGW2 As New FileInfo(N_JPGWFullName)
+        If S_JPGW2.Exists And Not N_JPGW2.Exists Then
+            S_JPGW2.CopyTo(N_JPGWFullName)
             ' Events fire only when the world file was copied. The source name is reported as
             ' removed even though the source files stay on disk.
             RaiseEvent LayerRemoved(S_JPGFullName)
@@ -616,8 +616,7 @@ Partial Public Class MapDisplayControl
     End Function
 
     ''' <summary>
-    ''' Renames a BMP and its .bpw world file. F_SID and F_SDW hold the BMP and BPW here despite
-    ''' their names.
+    ''' Renames a BMP and its .bpw world file.
     ''' </summary>
     Public Function RenameBMPFileSet(ByVal OldFileName As String, ByVal NewFileName As String) As Boolean
 
@@ -637,21 +636,21 @@ Partial Public Class MapDisplayControl
             Return False
         End If
 
-        Dim F_SID As New FileInfo(O_BMPFullName)
-        Dim F_SDW As New FileInfo(O_BPWFullName)
-        If F_SID.Exists And Not N_BMP.Exists Then
+        Dim F_BMP As New FileInfo(O_BMPFullName)
+        Dim F_BPW As New FileInfo(O_BPWFullName)
+        If F_BMP.Exists And Not N_BMP.Exists Then
             Try
-                F_SID.MoveTo(N_BMPFullName)
+                F_BMP.MoveTo(N_BMPFullName)
             Catch ex As Exception
                 Dim dlg2 = MessageBox.Show("File Currently In Use Cannot Rename")
                 Return False
             End Try
 
         End If
-        If F_SDW.Exists And Not N_BPW.Exists Then
+        If F_BPW.Exists And Not N_BPW.Exists Then
             ' This move is outside the Try, so its exception reaches the caller after the BMP has
             ' been renamed.
-            F_SDW.MoveTo(N_BPWFullName)
+            F_BPW.MoveTo(N_BPWFullName)
         End If
 
         Dim layer1 As GK_RasterLayer = RasterCollection(OldFileName)
@@ -677,11 +676,10 @@ Partial Public Class MapDisplayControl
         Dim O_VAFFullName As String = IO.Path.ChangeExtension(OldFileName, ".GKT_VAF")
 
         Dim N_FilePath As String = IO.Path.GetDirectoryName(NewFileName)
-        ' N_CSVFullName holds the new DBF name here.
-        Dim N_CSVFullName As String = NewFileName
+        Dim N_DBFFullName As String = NewFileName
         Dim N_VAFFullName As String = IO.Path.ChangeExtension(NewFileName, ".GKT_VAF")
 
-        Dim N_File As New FileInfo(N_CSVFullName)
+        Dim N_File As New FileInfo(N_DBFFullName)
         Dim N_VAF As New FileInfo(N_VAFFullName)
         If Not N_File.Exists And Not N_VAF.Exists Then
         Else
@@ -693,7 +691,7 @@ Partial Public Class MapDisplayControl
         Dim F_VAF As New FileInfo(O_VAFFullName)
         If F_File.Exists And Not N_File.Exists Then
             Try
-                F_File.MoveTo(N_CSVFullName)
+                F_File.MoveTo(N_DBFFullName)
             Catch ex As Exception
                 Dim dlg2 = MessageBox.Show("File Currently In Use Cannot Rename")
                 Return False
@@ -733,16 +731,15 @@ Partial Public Class MapDisplayControl
         Dim N_COLTABFullName As String = IO.Path.ChangeExtension(NewFileName, ".COL_TAB")
 
         Dim N_File As New FileInfo(N_ASCFullName)
-        ' N_VAF holds the .COL_TAB target here.
-        Dim N_VAF As New FileInfo(N_COLTABFullName)
-        If Not N_File.Exists And Not N_VAF.Exists Then
+        Dim N_COLTAB As New FileInfo(N_COLTABFullName)
+        If Not N_File.Exists And Not N_COLTAB.Exists Then
         Else
             Dim msg = MessageBox.Show("One Or More of the Files in this ASC File Set Already Exists")
             Return False
         End If
 
         Dim F_File As New FileInfo(O_ASCFullName)
-        Dim F_VAF As New FileInfo(O_COLTABFullName)
+        Dim F_COLTAB As New FileInfo(O_COLTABFullName)
         If F_File.Exists And Not N_File.Exists Then
             Try
                 F_File.MoveTo(N_ASCFullName)
@@ -752,10 +749,10 @@ Partial Public Class MapDisplayControl
             End Try
 
         End If
-        If F_VAF.Exists And Not N_VAF.Exists Then
+        If F_COLTAB.Exists And Not N_COLTAB.Exists Then
             ' This move is outside the Try, so its exception reaches the caller after the grid has
             ' been renamed.
-            F_VAF.MoveTo(N_COLTABFullName)
+            F_COLTAB.MoveTo(N_COLTABFullName)
         End If
 
         ' ASCII grids are looked up as raster layers under their full file name.
@@ -834,23 +831,23 @@ Partial Public Class MapDisplayControl
         Dim N_BMPFullName As String = NewFileName
         Dim N_BPWFullName As String = IO.Path.ChangeExtension(NewFileName, ".bpw")
 
-        Dim N_SID As New FileInfo(N_BMPFullName)
-        Dim N_SDW As New FileInfo(N_BPWFullName)
-        If Not N_SID.Exists And Not N_SDW.Exists Then
+        Dim N_BMP As New FileInfo(N_BMPFullName)
+        Dim N_BPW As New FileInfo(N_BPWFullName)
+        If Not N_BMP.Exists And Not N_BPW.Exists Then
         Else
             Dim msg = MessageBox.Show("One Or More of the Files in this BMP File Set Already Exists")
             Return False
         End If
 
-        Dim S_SID2 As New FileInfo(S_BMPFullName)
-        Dim N_SID2 As New FileInfo(N_BMPFullName)
-        If S_SID2.Exists And Not N_SID2.Exists Then
-            S_SID2.CopyTo(N_BMPFullName)
+        Dim S_BMP2 As New FileInfo(S_BMPFullName)
+        Dim N_BMP2 As New FileInfo(N_BMPFullName)
+        If S_BMP2.Exists And Not N_BMP2.Exists Then
+            S_BMP2.CopyTo(N_BMPFullName)
         End If
-        Dim S_SDW2 As New FileInfo(S_BPWFullName)
-        Dim N_SDW2 As New FileInfo(N_BPWFullName)
-        If S_SDW2.Exists And Not N_SDW2.Exists Then
-            S_SDW2.CopyTo(N_BPWFullName)
+        Dim S_BPW2 As New FileInfo(S_BPWFullName)
+        Dim N_BPW2 As New FileInfo(N_BPWFullName)
+        If S_BPW2.Exists And Not N_BPW2.Exists Then
+            S_BPW2.CopyTo(N_BPWFullName)
         End If
 
         ' These events fire whether or not either file was copied.

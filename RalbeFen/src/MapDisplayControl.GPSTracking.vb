@@ -680,7 +680,7 @@ Partial Public Class MapDisplayControl
 
 #Region "Marking Code Region"
     Public Sub StopMark()
-        Dim LayerLegendName As String = ""
+        Dim LayerType As String = ""
         Dim FeatureNum As Integer
         Dim DrawLayer As GK_DrawingLayer
         Dim LayerInfo As Structures.LayerSource
@@ -689,10 +689,10 @@ Partial Public Class MapDisplayControl
             Dim DBasePath As String
             Dim TempLayerStatus As Boolean
             Dim SHPFile As New SHPFileOps
-            If GetLayerInfo(mMarkDestLayer, LayerLegendName, LayerInfo) = -1 Then
+            If GetLayerInfo(mMarkDestLayer, LayerType, LayerInfo) = -1 Then
                 'Layer doesn't exist so create it
                 LoadSHP(mMarkDestLayer)
-                GetLayerInfo(mMarkDestLayer, LayerLegendName, LayerInfo)
+                GetLayerInfo(mMarkDestLayer, LayerType, LayerInfo)
                 DrawLayer = DrawingCollection.Item(mMarkDestLayer)
             Else
                 DrawLayer = DrawingCollection.Item(mMarkDestLayer)
@@ -944,7 +944,7 @@ Partial Public Class MapDisplayControl
         RaiseEvent Progress(ProcessDescription, ProcessProgress)
         Application.DoEvents()
     End Sub
-    Private Sub wsTri_Progress(ByVal Process As String, ByVal Progress As Integer) Handles srfTrianglulation.Progress
+    Private Sub wsTri_Progress(ByVal Process As String, ByVal Progress As Integer) Handles srfTriangulation.Progress
         If prgFrm Is Nothing Then
             prgFrm = New frmProgress
             prgFrm.Show()
@@ -996,16 +996,16 @@ Partial Public Class MapDisplayControl
 
 
     Private Sub frmLaySel_ItemSelected(ByVal Item As String) Handles frmLaySel.ItemSelected
-        Dim LayerLegendName As String = ""
+        Dim LayerType As String = ""
         Dim LayerInfo As Structures.LayerSource
-        GetLayerInfo(Item, LayerLegendName, LayerInfo)
+        GetLayerInfo(Item, LayerType, LayerInfo)
         SetActiveLayer(Item, LayerInfo)
         RaiseEvent ActiveLayerChanged(Item)
     End Sub
     Public Sub ItemSelected(ByVal Item As String)
-        Dim LayerLegendName As String = ""
+        Dim LayerType As String = ""
         Dim LayerInfo As Structures.LayerSource
-        GetLayerInfo(Item, LayerLegendName, LayerInfo)
+        GetLayerInfo(Item, LayerType, LayerInfo)
         SetActiveLayer(Item, LayerInfo)
         RaiseEvent ActiveLayerChanged(Item)
     End Sub

@@ -590,7 +590,7 @@ Partial Public Class MapDisplayControl
             DL.LabelColumn = DrawingAtts.LabelField
             Dim DC As DataColumn = DT.Columns.Item(DrawingAtts.LabelField)
             If Not DC Is Nothing Then
-                Dim [CInt] As Integer = DC.Ordinal
+                Dim LabelCol As Integer = DC.Ordinal
                 Dim RowInt As Integer = 0
                 Dim LC As Color = WinAPI.RGBQuadToColor(DrawingAtts.LabelColor)
                 If Not DL Is Nothing Then
@@ -607,7 +607,7 @@ Partial Public Class MapDisplayControl
                                 ' Row N of the data table labels drawing object N. Labels are
                                 ' correct only while the table row order matches the layer's
                                 ' object order.
-                                LabText = Convert.ToString(DT.Rows(RowInt).Item([CInt]))
+                                LabText = Convert.ToString(DT.Rows(RowInt).Item(LabelCol))
                                 .Label.LabelText = LabText
                                 .Label.Visible = DrawingAtts.DrawLabels
                                 .Label.Align = DrawingAtts.LabelAlignment

@@ -171,11 +171,11 @@ Partial Public Class MapDisplayControl
                             Dim TRast As GK_RasterLayer = RasterCollection(MultiPointValueSourceLayer)
                             Dim rastName As String = ""
                             Dim noDataName As String = ""
-                            Dim pPalette As System.Drawing.Imaging.PixelFormat = Nothing
+                            Dim pPixFormat As System.Drawing.Imaging.PixelFormat = Nothing
                             Dim pUserValues() As Single = Nothing
 
                             '=====Get the current raster value and apply it to the new drawing we'll be adding
-                            Dim RastVal As Single = TRast.GetRasterValue(x, y, rastName, noDataName, pPalette, pUserValues)
+                            Dim RastVal As Single = TRast.GetRasterValue(x, y, rastName, noDataName, pPixFormat, pUserValues)
 
                             ' A sample equal to this sentinel adds no point and no table row. The
                             ' layer is still re-rendered below.
@@ -293,9 +293,9 @@ Partial Public Class MapDisplayControl
                                 Dim z As Double = 0
                                 Dim rastName As String = ""
                                 Dim noDataName As String = ""
-                                Dim pPalette As System.Drawing.Imaging.PixelFormat
+                                Dim pPixFormat As System.Drawing.Imaging.PixelFormat
                                 Dim pUserValues() As Single = New Single(0) {}
-                                z = TRast.GetRasterValue(x, y, rastName, noDataName, pPalette, pUserValues)
+                                z = TRast.GetRasterValue(x, y, rastName, noDataName, pPixFormat, pUserValues)
 
                                 ProfileLine.AddVertice(DrawParam, x, y, z)
                                 ProfileFirstPoint = True
@@ -304,9 +304,9 @@ Partial Public Class MapDisplayControl
                                 Dim z As Double = 0
                                 Dim rastName As String = ""
                                 Dim noDataName As String = ""
-                                Dim pPalette As System.Drawing.Imaging.PixelFormat
+                                Dim pPixFormat As System.Drawing.Imaging.PixelFormat
                                 Dim pUserValues() As Single = New Single(0) {}
-                                z = TRast.GetRasterValue(x, y, rastName, noDataName, pPalette, pUserValues)
+                                z = TRast.GetRasterValue(x, y, rastName, noDataName, pPixFormat, pUserValues)
 
                                 ProfileLine.AddVertice(DrawParam, x, y, z)
                                 RaiseEvent ProfilePathOutPut(ProfileLine)
@@ -346,9 +346,9 @@ Partial Public Class MapDisplayControl
                     Dim tz As Double = 0
                     Dim rastName As String = ""
                     Dim noDataName As String = ""
-                    Dim pPalette As System.Drawing.Imaging.PixelFormat
+                    Dim pPixFormat As System.Drawing.Imaging.PixelFormat
                     Dim pUserValues() As Single = New Single(0) {}
-                    tz = RasterCollection(mTargetImage).GetRasterValue(x, y, rastName, noDataName, pPalette, pUserValues)
+                    tz = RasterCollection(mTargetImage).GetRasterValue(x, y, rastName, noDataName, pPixFormat, pUserValues)
 
                     ChangeNullValue(mTargetImage, tz)
                 End If
@@ -468,7 +468,7 @@ Partial Public Class MapDisplayControl
         'That fall in the given polygon.
 
         '-= Get the current active layer
-        Dim part_name As String = mActiveLayer
+        Dim PrevActiveLayer As String = mActiveLayer
 
         '-= Set the active layer as the target layer to operate on for selection
         mActiveLayer = LayerToSelectObjects
@@ -503,7 +503,7 @@ Partial Public Class MapDisplayControl
         End If
 
         '-= Reset the active layer to what it was
-        mActiveLayer = part_name
+        mActiveLayer = PrevActiveLayer
 
     End Sub
 
@@ -764,7 +764,7 @@ Partial Public Class MapDisplayControl
 
         Dim rastName As String = ""
         Dim noDataName As String = ""
-        Dim pPalette As System.Drawing.Imaging.PixelFormat
+        Dim pPixFormat As System.Drawing.Imaging.PixelFormat
         Dim pUserValues() As Single = New Single(0) {}
 
         MouseLocX = e.X
@@ -931,12 +931,12 @@ Partial Public Class MapDisplayControl
                 If TRast IsNot Nothing Then
                     If ProfileLine.PointCount > 1 Then
 
-                        Dim z As Double = TRast.GetRasterValue(Easting, Northing, rastName, noDataName, pPalette, pUserValues)
+                        Dim z As Double = TRast.GetRasterValue(Easting, Northing, rastName, noDataName, pPixFormat, pUserValues)
                         ProfileLine.ReplaceLastVertice(DrawParam, Easting, Northing, z)
                         MapPicture.Invalidate()
                         RaiseEvent ProfilePathOutPut(ProfileLine)
                     Else
-                        Dim z As Double = TRast.GetRasterValue(Easting, Northing, rastName, noDataName, pPalette, pUserValues)
+                        Dim z As Double = TRast.GetRasterValue(Easting, Northing, rastName, noDataName, pPixFormat, pUserValues)
                         ProfileLine.AddVertice(DrawParam, Easting, Northing, z)
 
                     End If

@@ -605,12 +605,12 @@ lExit:
         Dim y As Integer
         Dim valArray(,) As Single
         Dim pos As Integer
-        Dim acutalVal As Single
+        Dim actualVal As Single
         Dim MinVal As Single
         Dim MaxVal As Single
         Dim tRaster As GK_RasterLayer
         Dim ulx As Double
-        Dim urx As Double
+        Dim lrx As Double
         Dim uly As Double
         Dim lry As Double
         Dim iWidth As Integer
@@ -646,12 +646,12 @@ lExit:
             ' example, at a resolution of 5 that is 30 units each side.
             ulx = myDrawingLayer.UpperLeftX - (OutputResolution * 2) - 20
             uly = myDrawingLayer.UpperLeftY + (OutputResolution * 2) + 20
-            urx = myDrawingLayer.LowerRightX + (OutputResolution * 2) + 20
+            lrx = myDrawingLayer.LowerRightX + (OutputResolution * 2) + 20
             lry = myDrawingLayer.LowerRightY - (OutputResolution * 2) - 20
             ' Convert.ToInt32 rounds to nearest, and one more cell is added. For example, a
             ' 1000-unit layer at resolution 5 pads to 1060 units, giving 212 + 1 = 213 pixels.
-            ' dWidth is then 1065, a little wider than urx - ulx.
-            iWidth = Convert.ToInt32((urx - ulx) / OutputResolution) + 1
+            ' dWidth is then 1065, a little wider than lrx - ulx.
+            iWidth = Convert.ToInt32((lrx - ulx) / OutputResolution) + 1
             iHeight = Convert.ToInt32((uly - lry) / OutputResolution) + 1
             dWidth = (OutputResolution * iWidth)
             dHeight = (OutputResolution * iHeight)
@@ -747,10 +747,10 @@ lExit:
                         ' that is neither white nor an object colour gives a wrong row or an
                         ' out-of-range error.
                         MyRow = myTable.Rows(intNewVal - 1)
-                        acutalVal = Convert.ToSingle(MyRow.Item(ColIndex))
-                        valArray(x, y) = Convert.ToSingle(acutalVal)
-                        If acutalVal > MaxVal Then MaxVal = acutalVal
-                        If acutalVal < MinVal Then MinVal = acutalVal
+                        actualVal = Convert.ToSingle(MyRow.Item(ColIndex))
+                        valArray(x, y) = Convert.ToSingle(actualVal)
+                        If actualVal > MaxVal Then MaxVal = actualVal
+                        If actualVal < MinVal Then MinVal = actualVal
                     End If
                 Next
             Next
@@ -768,10 +768,10 @@ lExit:
             tRaster.YResolution = OutputResolution
             tRaster.UpperLeftX = ulx
             tRaster.UpperLeftY = uly
-            tRaster.LowerRightX = urx
+            tRaster.LowerRightX = lrx
             tRaster.LowerRightY = lry
             tRaster.ImgUTMZone = CommonFunctions.mUTMZone
-            tRaster.CenterX = ulx + ((urx - ulx) / 2)
+            tRaster.CenterX = ulx + ((lrx - ulx) / 2)
             tRaster.CenterY = uly - ((uly - lry) / 2)
             tRaster.TransparencyDisabled = False
             tRaster.Units = Units
@@ -823,15 +823,15 @@ lExit:
         Dim pt(0) As PointZ
         Dim OutputRaster As GK_RasterLayer
 
-        Dim atrr As New DrawingAttributes
+        Dim attr As New DrawingAttributes
 
         ClearSelectedObjects()
 
         myDrawingLayer = Me.DrawingCollection(InputDrawing)
 
         Dim PointCount As Integer
-        Dim XResolution As Integer
-        Dim yresolution As Integer
+        Dim NumCols As Integer
+        Dim NumRows As Integer
         Dim dCellSizeX As Double
         Dim dCellSizeY As Double
 
@@ -854,9 +854,9 @@ lExit:
         End If
 
         If Not myDrawingLayer Is Nothing Then
-            atrr.GetFromFile(myDrawingLayer.LayerName)
-            Dim OutPutColumn As String = atrr.ThematicColumn
-            srfTrianglulation = New GKSurfacing.Triangulation
+            attr.GetFromFile(myDrawingLayer.LayerName)
+            Dim OutPutColumn As String = attr.ThematicColumn
+            srfTriangulation = New GKSurfacing.Triangulation
             ReDim pt(myDrawingLayer.Count - 1)
             PointCount = myDrawingLayer.Count
 
@@ -891,11 +891,11 @@ lExit:
             ' The cell count is rounded first, and then the cell size is recomputed so the cells
             ' exactly span the extent padded by 50 units on each side. For example, a width of
             ' 1000 at resolution 3 pads to 1100, giving 367 cells of 2.997 units.
-            XResolution = Convert.ToInt32((((dLayerExtents.LowerRightX + (50)) - (dLayerExtents.UpperLeftX - (50))) / OutputResolution))
-            yresolution = Convert.ToInt32(((dLayerExtents.UpperLeftY + (50)) - (dLayerExtents.LowerRightY - (50))) / OutputResolution)
+            NumCols = Convert.ToInt32((((dLayerExtents.LowerRightX + (50)) - (dLayerExtents.UpperLeftX - (50))) / OutputResolution))
+            NumRows = Convert.ToInt32(((dLayerExtents.UpperLeftY + (50)) - (dLayerExtents.LowerRightY - (50))) / OutputResolution)
 
-            dCellSizeX = (((dLayerExtents.LowerRightX + (50)) - (dLayerExtents.UpperLeftX - (50))) / XResolution)
-            dCellSizeY = ((dLayerExtents.UpperLeftY + (50)) - (dLayerExtents.LowerRightY - (50))) / yresolution
+            dCellSizeX = (((dLayerExtents.LowerRightX + (50)) - (dLayerExtents.UpperLeftX - (50))) / NumCols)
+            dCellSizeY = ((dLayerExtents.UpperLeftY + (50)) - (dLayerExtents.LowerRightY - (50))) / NumRows
 
             If CommonFunctions.prgFrm IsNot Nothing Then
                 CommonFunctions.prgFrm.Show()
@@ -908,7 +908,7 @@ lExit:
             ' This lets the progress label paint before the long surfacing call blocks the UI
             ' thread.
             Application.DoEvents()
-            OutputRaster = srfTrianglulation.CreateTriangulationSurface(OutputGridPath, pt, dLayerExtents.UpperLeftX - (50), dLayerExtents.UpperLeftY + (50), _
+            OutputRaster = srfTriangulation.CreateTriangulationSurface(OutputGridPath, pt, dLayerExtents.UpperLeftX - (50), dLayerExtents.UpperLeftY + (50), _
             dLayerExtents.LowerRightX + (50), dLayerExtents.LowerRightY - (50), dCellSizeX, dCellSizeY, Units, DecimalPrecision, True)
 
             ' The suffix is added only when it is missing, so titles are accepted with or without

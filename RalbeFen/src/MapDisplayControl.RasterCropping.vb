@@ -102,14 +102,14 @@ Partial Public Class MapDisplayControl
         DestLayer.LayerSource = Structures.LayerSource.SHPFile 'sets the layer source set to Shape files so it can be saved later.
         ' PointSubSet is the loop step: a step of 3 over 10 objects takes indices 0, 3, 6 and 9.
         ' It must be at least 1, because a step of 0 never ends the loop.
-        For wer As Integer = 0 To PointLayerCnt - 1 Step PointSubSet  ' Filters thru all the objects except what you want by using a sub set equal to 1 will use all the points in the layer. 
+        For PtIdx As Integer = 0 To PointLayerCnt - 1 Step PointSubSet  ' Filters thru all the objects except what you want by using a sub set equal to 1 will use all the points in the layer. 
             ' Points and PointsZ act the 'same'.  At least in this program, functions will cause high weird toad stools if you don't remember this. :)
-            If PointLayer(wer).ObjType = Structures.DrawObjectType.Point Or (PointLayer(wer).ObjType = Structures.DrawObjectType.PointZ) Then 'Only selects in tool in points and pointsz
+            If PointLayer(PtIdx).ObjType = Structures.DrawObjectType.Point Or (PointLayer(PtIdx).ObjType = Structures.DrawObjectType.PointZ) Then 'Only selects in tool in points and pointsz
                 ' Only Vertices(0) is read, which gives one coordinate per point object.
-                Dim rt = New ConcaveHull.Vertex(PointLayer(wer).Vertices(0).X, PointLayer(wer).Vertices(0).Y) ''Vertex is stored in list read coordinate a Write to a list. takes in X/Y from the PointArray a(i) element
-                AllVertexPointsArray.Add(rt) 'Adds the vertex in the drawing layer coordinate system to the ConcaveHull list works as a double buffer.
+                Dim Vtx = New ConcaveHull.Vertex(PointLayer(PtIdx).Vertices(0).X, PointLayer(PtIdx).Vertices(0).Y) ''Vertex is stored in list read coordinate a Write to a list. takes in X/Y from the PointArray a(i) element
+                AllVertexPointsArray.Add(Vtx) 'Adds the vertex in the drawing layer coordinate system to the ConcaveHull list works as a double buffer.
             End If
-        Next wer
+        Next PtIdx
         'This is to write an 'X,Y' file to spot check against other concave hull programs.  N, E swap used for Texas style order.
         Dim ProofXYWriter As New StreamWriter("C:\GKData\TestOutPutTall.csv")
         ' The StreamWriter above overwrites a fixed path on every call and writes Y before X on
@@ -211,14 +211,14 @@ Partial Public Class MapDisplayControl
             Dim TmpImage As Bitmap = RstLayer.emBitmap
             If (SelectedDrawingObjects.Count > 0) And (RstLayer IsNot Nothing) Then
                 'Create a new image with the size of this layers bounding box and fill it with black.
-                Dim OldImage As New Bitmap(RstLayer.RasterWidth, RstLayer.RasterHeight, PixelFormat.Format24bppRgb)
-                Dim OldImageGfx As Graphics = Graphics.FromImage(OldImage)
-                OldImageGfx.FillRectangle(New SolidBrush(Color.Black), Mask)
+                Dim MaskImage As New Bitmap(RstLayer.RasterWidth, RstLayer.RasterHeight, PixelFormat.Format24bppRgb)
+                Dim MaskGfx As Graphics = Graphics.FromImage(MaskImage)
+                MaskGfx.FillRectangle(New SolidBrush(Color.Black), Mask)
                 Dim IslandColor As Color
                 Dim DoLabel As Boolean
 
                 Dim TmpDP As New drawParameters
-                TmpDP.DestGraphics = OldImageGfx
+                TmpDP.DestGraphics = MaskGfx
 
                 ' Extent in map units is resolution times pixel count. For example, 1000 columns
                 ' at 2.5 units give 2500, so polygons drawn through TmpDP land on the matching
@@ -279,7 +279,7 @@ Partial Public Class MapDisplayControl
                 Next
 
                 'Now convert the Polygon shape/holes to a grid to use as a Mask.
-                Dim BMData As System.Drawing.Imaging.BitmapData = OldImage.LockBits(New Rectangle(0, 0, OldImage.Width, OldImage.Height), ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb) ' OldImage.PixelFormat)
+                Dim BMData As System.Drawing.Imaging.BitmapData = MaskImage.LockBits(New Rectangle(0, 0, MaskImage.Width, MaskImage.Height), ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb) ' MaskImage.PixelFormat)
                 Dim BMDataScanLinePtr As IntPtr = BMData.Scan0
                 Dim BMDataArraySize As Integer = BMData.Stride * BMData.Height
                 Dim arrBMData(BMDataArraySize - 1) As Byte
@@ -334,7 +334,7 @@ Partial Public Class MapDisplayControl
                 ' arrBMGridData never reach the bitmap.
                 System.Runtime.InteropServices.Marshal.Copy(arrBMGridData, 0, BMGridDataScanLinePtr, BMGridDataArraySize)
                 TmpImage.UnlockBits(BMGridData)
-                OldImage.UnlockBits(BMData)
+                MaskImage.UnlockBits(BMData)
                 ' This runs only after the mask has been applied and both bitmaps are unlocked.
                 RstLayer.CropNullAreas()
             Else
@@ -425,14 +425,14 @@ Partial Public Class MapDisplayControl
                 Dim TmpImage As Bitmap = RstLayer.emBitmap
                 If (SelectedDrawingObjects.Count > 0) And (RstLayer IsNot Nothing) Then
                     'Create a new image with the size of this layers bounding box and fill it with black.
-                    Dim OldImage As New Bitmap(RstLayer.RasterWidth, RstLayer.RasterHeight, PixelFormat.Format24bppRgb)
-                    Dim OldImageGfx As Graphics = Graphics.FromImage(OldImage)
-                    OldImageGfx.FillRectangle(New SolidBrush(Color.Black), Mask)
+                    Dim MaskImage As New Bitmap(RstLayer.RasterWidth, RstLayer.RasterHeight, PixelFormat.Format24bppRgb)
+                    Dim MaskGfx As Graphics = Graphics.FromImage(MaskImage)
+                    MaskGfx.FillRectangle(New SolidBrush(Color.Black), Mask)
                     Dim IslandColor As Color
                     Dim DoLabel As Boolean
 
                     Dim TmpDP As New drawParameters
-                    TmpDP.DestGraphics = OldImageGfx
+                    TmpDP.DestGraphics = MaskGfx
 
                     TmpDP.CalcDrawParameters(TmpImage.Width, TmpImage.Height, RstLayer.UpperLeftX, RstLayer.UpperLeftY, RstLayer.XResolution * TmpImage.Width, RstLayer.YResolution * TmpImage.Height)
 
@@ -481,7 +481,7 @@ Partial Public Class MapDisplayControl
                     Next
 
                     'Now convert the Polygon shape/holes to a grid to use as a Mask.
-                    Dim BMData As System.Drawing.Imaging.BitmapData = OldImage.LockBits(New Rectangle(0, 0, OldImage.Width, OldImage.Height), ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb) ' OldImage.PixelFormat)
+                    Dim BMData As System.Drawing.Imaging.BitmapData = MaskImage.LockBits(New Rectangle(0, 0, MaskImage.Width, MaskImage.Height), ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb) ' MaskImage.PixelFormat)
                     Dim BMDataScanLinePtr As IntPtr = BMData.Scan0
                     Dim BMDataArraySize As Integer = BMData.Stride * BMData.Height
                     Dim arrBMData(BMDataArraySize - 1) As Byte
@@ -531,7 +531,7 @@ Partial Public Class MapDisplayControl
                         Application.DoEvents()
                     Next
                     CommonFunctions.CloseProgress()
-                    OldImage.UnlockBits(BMData)
+                    MaskImage.UnlockBits(BMData)
 
                     ' The 8-bit image and the value array are derived from RasterVals scaled
                     ' between MinValue and MaxValue. Both must be rebuilt after the cells change
@@ -749,8 +749,8 @@ Partial Public Class MapDisplayControl
             Dim DL As GK_DrawingLayer = DrawingCollection.Item(SelecetedDrawingLayer)
             Dim DObj As GK_DrawingObject
             ' Each entry is an index into DL, not into the selection collection.
-            For Each DrawEmUp As Integer In SelDrawItems
-                DObj = DL.Item(DrawEmUp)
+            For Each ObjIdx As Integer In SelDrawItems
+                DObj = DL.Item(ObjIdx)
                 Dim SelState As Boolean = DObj.Selected
                 Dim OldFillState As Boolean = DObj.FillPolys
                 Dim OldFillColor As Color = DObj.FillColor

@@ -103,12 +103,12 @@ Partial Public Class MapDisplayControl
     Public Sub ExtractFromSid(ByVal SourceFileName As String, ByVal DestFileName As String, ByVal ULX As Double, ByVal ULY As Double, ByVal LRX As Double, ByVal LRY As Double, ByVal Mag As Double)
         Dim Ext As New GKCompressedImage.Extractor
         Dim BandOrder() As Integer = {0, 1, 2}
-        Dim tmpHeight As Double
-        Dim tmpWidth As Double
+        Dim ClipULY As Double
+        Dim ClipULX As Double
         Dim LRYPoint As Double
         Dim LRXPoint As Double
-        Dim DataBounds(1) As Double
-        Dim ScreenBounds(1) As Double
+        Dim YBounds(1) As Double
+        Dim XBounds(1) As Double
         Dim DispBounds() As Point
         Dim ImageWidth As Integer
         Dim ImageHeight As Integer
@@ -136,12 +136,12 @@ Partial Public Class MapDisplayControl
             Case ".SID"
                 Ext.OpenSID(SourceFileName)
         End Select
-        Dim tmpWorldFileName As New WorldFileSubs
+        Dim WorldFiles As New WorldFileSubs
         Bands = Nothing
         NoData = Nothing
         ' Only the band list and NoData from the source world file are used. The extraction bounds
         ' come from the parameters.
-        tmpWorldFileName.ReadWorldFile24(tmpWorldFileName.GetWorldFileName(SourceFileName), UpperLeftX, UpperLeftY, LowerRightX, LowerRightY, Bands, NoData, SelectBands, ResampleMode, Angle)
+        WorldFiles.ReadWorldFile24(WorldFiles.GetWorldFileName(SourceFileName), UpperLeftX, UpperLeftY, LowerRightX, LowerRightY, Bands, NoData, SelectBands, ResampleMode, Angle)
         If Bands Is Nothing Then ReDim Bands(2)
         ' Bands is an Integer array, so comparing it to Nothing tests for 0, meaning no band was
         ' set. Band numbers are 1-based. One band is repeated into all three channels, several
@@ -162,18 +162,18 @@ Partial Public Class MapDisplayControl
         Ext.Bands.Green = Bands(1)
         Ext.Bands.Blue = Bands(2)
         'Extract the Bitmap from the Sid File
-        tmpHeight = ULY
-        tmpWidth = ULX
+        ClipULY = ULY
+        ClipULX = ULX
         LRYPoint = LRY
         LRXPoint = LRX
-        ScreenBounds(0) = tmpWidth
-        DataBounds(0) = tmpHeight
-        ScreenBounds(1) = LRXPoint
-        DataBounds(1) = LRYPoint
+        XBounds(0) = ClipULX
+        YBounds(0) = ClipULY
+        XBounds(1) = LRXPoint
+        YBounds(1) = LRYPoint
         ' The world bounds are converted to screen pixels only to check that the area has a
         ' positive size on screen. The output size itself comes from Mag. Screen Y grows downward,
         ' so ULY must lie above LRY.
-        DispBounds = ConvertToScreenCoord(ScreenBounds, DataBounds, DrawParam)
+        DispBounds = ConvertToScreenCoord(XBounds, YBounds, DrawParam)
         ImageWidth = DispBounds(1).X - DispBounds(0).X
         ImageHeight = DispBounds(1).Y - DispBounds(0).Y
 
@@ -184,15 +184,15 @@ Partial Public Class MapDisplayControl
                     ' The .bpw world file is written before extraction, using the extractor's
                     ' resolution scaled by Mag. Example: XRes 0.5 with Mag 2 gives 1 unit per
                     ' output pixel. The writer negates the Y pixel size, so it is passed positive.
-                    TmpWorldFileSubs.CreateWorldFile(System.IO.Path.ChangeExtension(DestFileName, ".bpw"), tmpHeight, tmpWidth, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), 0, 254, "", 0)
+                    TmpWorldFileSubs.CreateWorldFile(System.IO.Path.ChangeExtension(DestFileName, ".bpw"), ClipULY, ClipULX, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), 0, 254, "", 0)
                     Cursor.Current = Cursors.WaitCursor
-                    Ext.Extract(tmpWidth, tmpHeight, LRXPoint, LRYPoint, Mag)
+                    Ext.Extract(ClipULX, ClipULY, LRXPoint, LRYPoint, Mag)
                     Cursor.Current = Cursors.Default
                     Ext.Bitmap.Save(DestFileName)
 
                 ElseIf System.IO.Path.GetExtension(DestFileName).ToUpper = ".TIF" Then
                     Cursor.Current = Cursors.WaitCursor
-                    Ext.Extract(tmpWidth, tmpHeight, LRXPoint, LRYPoint, Mag)
+                    Ext.Extract(ClipULX, ClipULY, LRXPoint, LRYPoint, Mag)
                     Cursor.Current = Cursors.Default
                     Dim myImageCodecInfo As ImageCodecInfo
                     Dim myEncoder As System.Drawing.Imaging.Encoder
@@ -219,12 +219,12 @@ Partial Public Class MapDisplayControl
                     Ext.Bitmap.Dispose()
                     Cursor.Current = Cursors.Default
                     Dim TmpWorldFileSubs As New WorldFileSubs
-                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), tmpHeight, tmpWidth, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, NoData, False, 0, 1)
+                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), ClipULY, ClipULX, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, NoData, False, 0, 1)
                     If DestFileName.ToUpper.EndsWith("TIF") Then
                         ' 32600 + zone is the EPSG code for WGS 84 / UTM north in that zone, for
                         ' example zone 17 gives 32617. The Y pixel size is passed as a positive
                         ' value.
-                        ConvertTiff2GeoTiff(TmpFileName, DestFileName, tmpWidth, tmpHeight, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), 32600 + CommonFunctions.mUTMZone)
+                        ConvertTiff2GeoTiff(TmpFileName, DestFileName, ClipULX, ClipULY, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), 32600 + CommonFunctions.mUTMZone)
                         ' LayerAdded is raised only for the TIFF output.
                         RaiseEvent LayerAdded(DestFileName)
                     ElseIf DestFileName.ToUpper.EndsWith("BMP") Then
@@ -251,12 +251,12 @@ Partial Public Class MapDisplayControl
         Dim RasterOb As New GK_RasterLayer
         Dim Ext As New GKCompressedImage.Extractor
         Dim BandOrder() As Integer = {0, 1, 2}
-        Dim tmpHeight As Double
-        Dim tmpWidth As Double
+        Dim ClipULY As Double
+        Dim ClipULX As Double
         Dim LRYPoint As Double
         Dim LRXPoint As Double
-        Dim DataBounds(1) As Double
-        Dim ScreenBounds(1) As Double
+        Dim YBounds(1) As Double
+        Dim XBounds(1) As Double
         Dim DispBounds() As Point
         Dim ImageWidth As Integer
         Dim ImageHeight As Integer
@@ -277,10 +277,10 @@ Partial Public Class MapDisplayControl
             Case ".SID"
                 Ext.OpenSID(SourceFileName)
         End Select
-        Dim tmpWorldFileName As New WorldFileSubs
+        Dim WorldFiles As New WorldFileSubs
         Bands = Nothing
         NoData = Nothing
-        tmpWorldFileName.ReadWorldFile24(tmpWorldFileName.GetWorldFileName(SourceFileName), UpperLeftX, UpperLeftY, LowerRightX, LowerRightY, Bands, NoData, SelectBands, ResampleMode, Angle)
+        WorldFiles.ReadWorldFile24(WorldFiles.GetWorldFileName(SourceFileName), UpperLeftX, UpperLeftY, LowerRightX, LowerRightY, Bands, NoData, SelectBands, ResampleMode, Angle)
         If Bands Is Nothing Then ReDim Bands(2)
         If Bands(0) = Nothing Then
             'assume that is is gray scale
@@ -298,15 +298,15 @@ Partial Public Class MapDisplayControl
         Ext.Bands.Green = Bands(1)
         Ext.Bands.Blue = Bands(2)
         'Extract the Bitmap from the Sid File
-        tmpHeight = ULY
-        tmpWidth = ULX
+        ClipULY = ULY
+        ClipULX = ULX
         LRYPoint = LRY
         LRXPoint = LRX
-        ScreenBounds(0) = tmpWidth
-        DataBounds(0) = tmpHeight
-        ScreenBounds(1) = LRXPoint
-        DataBounds(1) = LRYPoint
-        DispBounds = ConvertToScreenCoord(ScreenBounds, DataBounds, DrawParam)
+        XBounds(0) = ClipULX
+        YBounds(0) = ClipULY
+        XBounds(1) = LRXPoint
+        YBounds(1) = LRYPoint
+        DispBounds = ConvertToScreenCoord(XBounds, YBounds, DrawParam)
         ImageWidth = DispBounds(1).X - DispBounds(0).X
         ImageHeight = DispBounds(1).Y - DispBounds(0).Y
 
@@ -314,7 +314,7 @@ Partial Public Class MapDisplayControl
             Try
                 tmpFileName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(SourceFileName), System.IO.Path.GetFileNameWithoutExtension(SourceFileName) & "_ext.tif")
                 Cursor.Current = Cursors.WaitCursor
-                Ext.Extract(tmpWidth, tmpHeight, LRXPoint, LRYPoint, Mag)
+                Ext.Extract(ClipULX, ClipULY, LRXPoint, LRYPoint, Mag)
                 Cursor.Current = Cursors.Default
                 With RasterOb
                     .LayerName = tmpFileName
@@ -323,8 +323,8 @@ Partial Public Class MapDisplayControl
                     .BandCount = 3
                     .BandData = NoData
                     .BandOrder = Bands
-                    .UpperLeftX = tmpWidth
-                    .UpperLeftY = tmpHeight
+                    .UpperLeftX = ClipULX
+                    .UpperLeftY = ClipULY
                     .LowerRightX = LRXPoint
                     .LowerRightY = LRYPoint
                     .XResolution = Ext.XRes * Mag
@@ -546,7 +546,7 @@ Partial Public Class MapDisplayControl
         Dim RedOut As Single, NIROut As Single
         Dim indxY As Integer, indxX As Integer
         Dim OutBMP As New Bitmap(InBMP.Width, InBMP.Height, Drawing.Imaging.PixelFormat.Format8bppIndexed)
-        Dim Offset As Integer, RedMaskOffset As Integer
+        Dim Offset As Integer, MaskGreenOffset As Integer
         Dim InData As Drawing.Imaging.BitmapData, OutData As Drawing.Imaging.BitmapData
         Dim RawBytes() As Byte, OutRawBytes() As Byte
         Dim OutByte As Byte
@@ -589,8 +589,8 @@ Partial Public Class MapDisplayControl
                             ' The mask is always read as 24bpp with 3 bytes per pixel, whatever
                             ' InBMP's format. A zero green byte marks the pixel as no-data. The
                             ' mask must be at least as large as InBMP.
-                            RedMaskOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
-                            If (MaskdValsbytes(RedMaskOffset) = 0) Then
+                            MaskGreenOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
+                            If (MaskdValsbytes(MaskGreenOffset) = 0) Then
                                 NIROut = 0
                                 RedOut = 0
                             End If
@@ -633,8 +633,8 @@ Partial Public Class MapDisplayControl
                             RedOut = RawBytes(Offset + ColorOffset) 'Red is contained in Red Band
                             NIROut = RawBytes(Offset + NIROffset) 'NIR Band
                         Else
-                            RedMaskOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
-                            If (MaskdValsbytes(RedMaskOffset) = 0) Then
+                            MaskGreenOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
+                            If (MaskdValsbytes(MaskGreenOffset) = 0) Then
                                 NIROut = 0
                                 RedOut = 0
                             End If
@@ -672,8 +672,8 @@ Partial Public Class MapDisplayControl
                             RedOut = RawWords(Offset + ColorOffset) 'Red is contained in Red Band
                             NIROut = RawWords(Offset + NIROffset) 'NIR Band 24, 16 Bit words encode each pixel
                         Else
-                            RedMaskOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
-                            If (MaskdValsbytes(RedMaskOffset) = 0) Then
+                            MaskGreenOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
+                            If (MaskdValsbytes(MaskGreenOffset) = 0) Then
                                 NIROut = 0
                                 RedOut = 0
                             End If

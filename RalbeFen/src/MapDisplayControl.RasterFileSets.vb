@@ -432,10 +432,10 @@ Partial Public Class MapDisplayControl
             Call ECWInfo.CopyTo(NewECWFile)
         End If
 
-        ECWInfo = New FileInfo(SourceEWWFile)
-        NewECWInfo = New FileInfo(NewEWWFile)
-        If ECWInfo.Exists = True And NewECWInfo.Exists = False Then
-            Call ECWInfo.CopyTo(NewEWWFile)
+        EWWInfo = New FileInfo(SourceEWWFile)
+        NewEWWInfo = New FileInfo(NewEWWFile)
+        If EWWInfo.Exists = True And NewEWWInfo.Exists = False Then
+            Call EWWInfo.CopyTo(NewEWWFile)
             ' These events are raised only when the .eww copy happens.
             RaiseEvent LayerRemoved(SourceFileName)
             RaiseEvent LayerAdded(NewFileName)
@@ -627,27 +627,27 @@ Partial Public Class MapDisplayControl
     Public Function SendJP2FileSetToRecycleBin(ByVal FileName As String) As Boolean
         Dim DirPath As String
         Dim RasterFile As String
-        Dim EWWFile As String
+        Dim J2WFile As String
         Dim RasterInfo As FileInfo
-        Dim EWWInfo As FileInfo
+        Dim J2WInfo As FileInfo
 
         DirPath = Path.GetDirectoryName(FileName)
 
         RemoveLayer(FileName)
 
         RasterFile = FileName
-        EWWFile = Path.ChangeExtension(FileName, ".j2w")
+        J2WFile = Path.ChangeExtension(FileName, ".j2w")
 
         RasterInfo = New FileInfo(RasterFile)
 
-        EWWInfo = New FileInfo(EWWFile)
+        J2WInfo = New FileInfo(J2WFile)
 
         If RasterInfo.Exists = True Then
             WinAPI.Recycle(RasterFile)
         End If
 
-        If EWWInfo.Exists = True Then
-            WinAPI.Recycle(EWWFile)
+        If J2WInfo.Exists = True Then
+            WinAPI.Recycle(J2WFile)
         End If
 
         Return True

@@ -292,7 +292,7 @@ Partial Public Class MapDisplayControl
         GetBoomLines = New List(Of Point)
 
         ' Only the first entry of BoomWidthsFeet is used; any further entries are ignored here.
-        Dim HalfWidth As Single = BoomWidthsFeet(0)
+        Dim BoomWidth As Single = BoomWidthsFeet(0)
 
         Dim GPSPoint As Structures.PointZ, BoomPoint As Structures.PointZ, BoomPointO1 As Structures.PointZ, BoomPointO2 As Structures.PointZ 'local versions of our in and out points
         GPSPoint.X = Lon : GPSPoint.Y = Lat
@@ -303,8 +303,8 @@ Partial Public Class MapDisplayControl
         Call CalcOffsetPosLatLon(Lon, Lat, BoomOffsetDistanceFeet, CurrPos.Heading + BoomOffsetHeading - 180, BoomPoint.Y, BoomPoint.X)
 
         'Then find positions 1/2 boom length from there
-        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, HalfWidth / 2, CurrPos.Heading + BoomOffsetHeading - 90, BoomPointO1.Y, BoomPointO1.X)
-        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, HalfWidth / 2, CurrPos.Heading + BoomOffsetHeading + 90, BoomPointO2.Y, BoomPointO2.X)
+        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, BoomWidth / 2, CurrPos.Heading + BoomOffsetHeading - 90, BoomPointO1.Y, BoomPointO1.X)
+        Call CalcOffsetPosLatLon(BoomPoint.X, BoomPoint.Y, BoomWidth / 2, CurrPos.Heading + BoomOffsetHeading + 90, BoomPointO2.Y, BoomPointO2.X)
 
         'convert geographic coords (lat/lon) to UTM so we can plot on the screen (screen coordinate system relates to/is same as UTM (n/e in meters)
         Call ConvertGeotoUTM(GPSPoint.X, GPSPoint.Y, mUTMZone)

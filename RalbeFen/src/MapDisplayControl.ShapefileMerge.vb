@@ -46,7 +46,7 @@ Partial Public Class MapDisplayControl
         Dim DR2 As DataRow
         Dim DR As DataRow
 
-        Dim LatLon As PointD
+        Dim MidPt As PointD
 
         Dim mX As Double
         Dim mY As Double
@@ -195,10 +195,10 @@ Partial Public Class MapDisplayControl
                     P2.X = DrawObj.Vertices(SwathPolySegmentToSplit).X
                     P2.Y = DrawObj.Vertices(SwathPolySegmentToSplit).Y
 
-                    LatLon = MidLine(P1, P2)
+                    MidPt = MidLine(P1, P2)
 
-                    PT.Vertices(0).X = LatLon.X
-                    PT.Vertices(0).Y = LatLon.Y
+                    PT.Vertices(0).X = MidPt.X
+                    PT.Vertices(0).Y = MidPt.Y
                 Else
                     PT.Vertices(0).X = DrawObj.Vertices(0).X
                     PT.Vertices(0).Y = DrawObj.Vertices(0).Y
@@ -311,10 +311,10 @@ Partial Public Class MapDisplayControl
                         P2.X = DrawObj.Vertices(2).X
                         P2.Y = DrawObj.Vertices(2).Y
 
-                        LatLon = MidLine(P1, P2)
+                        MidPt = MidLine(P1, P2)
 
-                        PT.Vertices(0).X = LatLon.X
-                        PT.Vertices(0).Y = LatLon.Y
+                        PT.Vertices(0).X = MidPt.X
+                        PT.Vertices(0).Y = MidPt.Y
                     Else
                         PT.Vertices(0).X = DrawObj.Vertices(0).X
                         PT.Vertices(0).Y = DrawObj.Vertices(0).Y

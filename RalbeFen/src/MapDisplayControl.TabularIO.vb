@@ -15,7 +15,7 @@ Partial Public Class MapDisplayControl
     ''' YCol are zero-based indexes into each split line.
     ''' </summary>
     Public Sub LoadCSVFileAsPoints(ByVal Filename As String, ByVal FieldNames() As String, ByVal FieldDataTypes() As System.Type, ByVal DecPoints() As Integer, ByVal XCol As Integer, ByVal YCol As Integer, ByVal ZCol As Integer, ByVal HasHeader As Boolean) 'First and second param must match
-        Dim TmpStrBuilder As String = Nothing
+        Dim LineText As String = Nothing
         Dim lineArr As Object()
         Dim LeInfo As New FileInfo(Filename)
         Dim i As Integer = 0
@@ -144,13 +144,13 @@ Partial Public Class MapDisplayControl
                 ' The position is taken before ReadLine. StreamReader buffers ahead, so this
                 ' position and the progress shown are only approximate.
                 CurPosition = CSStream.BaseStream.Position
-                TmpStrBuilder = Nothing
-                TmpStrBuilder = CSStream.ReadLine
+                LineText = Nothing
+                LineText = CSStream.ReadLine
                 ' Blank lines are skipped without using up a point number or an FID.
-                If TmpStrBuilder <> "" Then
+                If LineText <> "" Then
                     ' The line is split on every comma. Quotes are only stripped afterwards from
                     ' string fields, so a quoted value containing a comma shifts the later fields.
-                    lineArr = TmpStrBuilder.Split(",")
+                    lineArr = LineText.Split(",")
                     ReDim Preserve lineArr(lineArr.Length)
 
                     X = lineArr(XCol)
@@ -498,7 +498,7 @@ Partial Public Class MapDisplayControl
         LeLayer.LayerSource = Structures.LayerSource.DBFFile
         Dim LeDT As DataTable = mydb.GetDataTable(False)
         If Not LeDT Is Nothing Then
-            Dim DegreemeSite As Boolean
+            Dim CoordsInDegrees As Boolean
             ' Auto-detection runs only when all three column names are omitted. It matches column
             ' names by substring, ignoring case, and a later matching column overrides an earlier
             ' one. Whichever of LAT, LON, NORTH or EAST matched last decides whether coordinates
@@ -507,19 +507,19 @@ Partial Public Class MapDisplayControl
                 For Each LeCol As DataColumn In LeDT.Columns
                     If LeCol.ColumnName.ToUpper.Contains("LAT") Then
                         YColumn = LeCol.ColumnName
-                        DegreemeSite = True
+                        CoordsInDegrees = True
                     End If
                     If LeCol.ColumnName.ToUpper.Contains("LON") Then
                         XColumn = LeCol.ColumnName
-                        DegreemeSite = True
+                        CoordsInDegrees = True
                     End If
                     If LeCol.ColumnName.ToUpper.Contains("NORTH") Then
                         YColumn = LeCol.ColumnName
-                        DegreemeSite = False
+                        CoordsInDegrees = False
                     End If
                     If LeCol.ColumnName.ToUpper.Contains("EAST") Then
                         XColumn = LeCol.ColumnName
-                        DegreemeSite = False
+                        CoordsInDegrees = False
                     End If
                     If LeCol.ColumnName.ToUpper.Contains("ALT") Then
                         ZColumn = LeCol.ColumnName
@@ -537,7 +537,7 @@ Partial Public Class MapDisplayControl
                     NewPoint.X = Convert.ToDouble(LeRow(XColumn))
                     NewPoint.Y = Convert.ToDouble(LeRow(YColumn))
                     NewPoint.Z = 0
-                    If DegreemeSite Then
+                    If CoordsInDegrees Then
                         ConvertGeotoUTM(NewPoint, mUTMZone)
                     End If
 

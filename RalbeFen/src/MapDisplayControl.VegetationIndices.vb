@@ -26,7 +26,7 @@ Partial Public Class MapDisplayControl
         Dim NIRValue As Single
         Dim RedValue As Single
         Dim BlueValue As Single
-        Dim NDVIValue As Single
+        Dim EVIValue As Single
         Dim bmData As System.Drawing.Imaging.BitmapData
         Dim bmBits() As Byte
 
@@ -97,19 +97,19 @@ Partial Public Class MapDisplayControl
                 If NIRValue = Nothing Or RedValue = Nothing Or BlueValue = Nothing Then
                     ' This value marks no-data in OutArray. The scaling pass tests for it and
                     ' writes palette index 255.
-                    NDVIValue = 1.70141E+38F
+                    EVIValue = 1.70141E+38F
                 Else
                     ' Worked example: NIR = 200, Red = 50, Blue = 30 gives 2.5 * 150 / (1 + 200 +
                     ' 300 - 225) = 2.5 * 150 / 276, about 1.36.
-                    NDVIValue = c2 * (CSng((NIRValue - RedValue) / (v + NIRValue + Soil * RedValue - c1 * BlueValue)))
-                    If NDVIValue > MaxVal Then
-                        MaxVal = NDVIValue
+                    EVIValue = c2 * (CSng((NIRValue - RedValue) / (v + NIRValue + Soil * RedValue - c1 * BlueValue)))
+                    If EVIValue > MaxVal Then
+                        MaxVal = EVIValue
                     End If
-                    If NDVIValue < MinVal Then
-                        MinVal = NDVIValue
+                    If EVIValue < MinVal Then
+                        MinVal = EVIValue
                     End If
                 End If
-                OutArray(E, X) = NDVIValue
+                OutArray(E, X) = EVIValue
             Next E
             ' DoEvents lets the form repaint the progress bar after each row. Other queued UI
             ' events also run while the bitmaps are locked.
@@ -445,7 +445,7 @@ Partial Public Class MapDisplayControl
             Runtime.InteropServices.Marshal.Copy(scan0, SBits, 0, Bytes)
         End If
 
-        Dim ndvivalue As Single
+        Dim VVIValue As Single
         Dim E As Integer
         Dim PInd, SPInd As Integer
 
@@ -486,7 +486,7 @@ Partial Public Class MapDisplayControl
                         ' Unlike EVICreate, a pixel is no-data only when all three bands are zero.
                         ' That is also the state the mask sets.
                         If RedValue = Nothing And GreenValue = Nothing And BlueValue = Nothing Then
-                            ndvivalue = 1.70141E+38F
+                            VVIValue = 1.70141E+38F
                         Else
                             Dim rs As Single = RedValue + BFact
                             Dim gs As Single = GreenValue + BFact
@@ -504,15 +504,15 @@ Partial Public Class MapDisplayControl
 
                             ' Worked example: Red = 40, Green = 60, Blue = 0 gives (80 / 90) *
                             ' (120 / 130) * (20 / 20) * 100, about 82.
-                            ndvivalue = dr * dg * db * (1.0F / Gamma) * 100
-                            If ndvivalue > MaxVal Then
-                                MaxVal = ndvivalue
+                            VVIValue = dr * dg * db * (1.0F / Gamma) * 100
+                            If VVIValue > MaxVal Then
+                                MaxVal = VVIValue
                             End If
-                            If ndvivalue < MinVal Then
-                                MinVal = ndvivalue
+                            If VVIValue < MinVal Then
+                                MinVal = VVIValue
                             End If
                         End If
-                        OutArray(E, X) = ndvivalue
+                        OutArray(E, X) = VVIValue
                     Next E
                     prgFrm.ProgressBar1.Value = Convert.ToInt32((X / InBMP.Height) * 100)
                     Call Application.DoEvents()
@@ -551,7 +551,7 @@ Partial Public Class MapDisplayControl
 
 
                         If RedValue = Nothing And GreenValue = Nothing And BlueValue = Nothing Then
-                            ndvivalue = 1.70141E+38F
+                            VVIValue = 1.70141E+38F
                         Else
                             Dim rs As Single = RedValue + BFact
                             Dim gs As Single = GreenValue + BFact
@@ -563,15 +563,15 @@ Partial Public Class MapDisplayControl
                             Dim dg As Single = 1.0F - (gs - Lup) / (gs + Lup)
                             Dim db As Single = 1.0F - (bs - bottom) / (bs + bottom)
 
-                            ndvivalue = dr * dg * db * (1.0F / Gamma) * 100
-                            If ndvivalue > MaxVal Then
-                                MaxVal = ndvivalue
+                            VVIValue = dr * dg * db * (1.0F / Gamma) * 100
+                            If VVIValue > MaxVal Then
+                                MaxVal = VVIValue
                             End If
-                            If ndvivalue < MinVal Then
-                                MinVal = ndvivalue
+                            If VVIValue < MinVal Then
+                                MinVal = VVIValue
                             End If
                         End If
-                        OutArray(E, X) = ndvivalue
+                        OutArray(E, X) = VVIValue
                     Next E
                     prgFrm.ProgressBar1.Value = Convert.ToInt32((X / InBMP.Height) * 100)
                     Call Application.DoEvents()
@@ -606,7 +606,7 @@ Partial Public Class MapDisplayControl
                         End If
 
                         If RedValue = Nothing And GreenValue = Nothing And BlueValue = Nothing Then
-                            ndvivalue = 1.70141E+38F
+                            VVIValue = 1.70141E+38F
                         Else
                             Dim Gamma As Single = 1
                             Dim BFact As Integer = 10
@@ -622,16 +622,16 @@ Partial Public Class MapDisplayControl
                             Dim db As Single = 1.0F - (bs - bottom) / (bs + bottom)
 
                             Dim Zdata As Single = dr * dg * db * (1.0F / Gamma)
-                            ndvivalue = Zdata * 100
+                            VVIValue = Zdata * 100
 
-                            If ndvivalue > MaxVal Then
-                                MaxVal = ndvivalue
+                            If VVIValue > MaxVal Then
+                                MaxVal = VVIValue
                             End If
-                            If ndvivalue < MinVal Then
-                                MinVal = ndvivalue
+                            If VVIValue < MinVal Then
+                                MinVal = VVIValue
                             End If
                         End If
-                        OutArray(E, X) = ndvivalue
+                        OutArray(E, X) = VVIValue
                     Next E
                     prgFrm.ProgressBar1.Value = Convert.ToInt32((X / InBMP.Height) * 100)
                     Call Application.DoEvents()

@@ -80,7 +80,7 @@ Partial Public Class MapDisplayControl
     Private LastSwathPolyTick As Integer
     Private WithEvents ws As wsModeling
     Private WithEvents GKYld As RalbeFen.LorleVelObjects.GKLegacyYieldReader
-    Private WithEvents srfTrianglulation As RalbeFen.GKSurfacing.Triangulation
+    Private WithEvents srfTriangulation As RalbeFen.GKSurfacing.Triangulation
     Private WithEvents srfInverseDistance As RalbeFen.GKSurfacing.InverseDistance
     Private LPI As LayerPathInfo
 #End Region
