@@ -62,7 +62,7 @@ Partial Public Class MapDisplayControl
     ''' Loads raster file
     ''' </summary>
     ''' <param name="ImageFileName">Name of the image file to load</param>
-    ''' <param name="WorldFileName">Name of the worldfile to recover geotifferencing info from</param>
+    ''' <param name="WorldFileName">Name of the worldfile to recover georeferencing info from</param>
     ''' <param name="ULX">X coordinate of the upper left corner of the image</param>
     ''' <param name="ULY">Y coordinate of the upper left corner of the image</param>
     ''' <param name="XRes">X resolution of pixels</param>

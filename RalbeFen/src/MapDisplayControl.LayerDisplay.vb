@@ -8,7 +8,7 @@ Imports System.Text
 Imports System.Windows
 Imports RalbeFen.Structures
 Imports RalbeFen.SurferOperations
-Imports GDNBR_GDAL
+Imports GK_GDAL
 Imports ConcaveHull
 Imports GeoAPI.Geometries
 Imports NetTopologySuite.Geometries
