@@ -560,7 +560,7 @@ Partial Public Class MapDisplayControl
         If Me.SelectedDrawingObjects.Count > 0 Then
 
             For Each sdo As KeyValuePair(Of Integer, SelectedDrawingObject) In SelectedDrawingObjects
-                AdvSI = DirectCast(sdo.Value, SelectedDrawingObject)
+                AdvSI = sdo.Value
                 TempLayer = DrawingCollection.Item(AdvSI.LayerName)
                 If Not TempLayer Is Nothing Then
                     DrawObj = TempLayer.Item(AdvSI.DrawingIndex)
@@ -615,7 +615,7 @@ Partial Public Class MapDisplayControl
         If Me.SelectedDrawingObjects.Count > 0 Then
 
             For Each sdo As KeyValuePair(Of Integer, SelectedDrawingObject) In SelectedDrawingObjects
-                AdvSI = DirectCast(sdo.Value, SelectedDrawingObject)
+                AdvSI = sdo.Value
                 TempLayer = DrawingCollection.Item(AdvSI.LayerName)
                 If Not TempLayer Is Nothing Then
                     DrawObj = TempLayer.Item(AdvSI.DrawingIndex)

@@ -694,7 +694,7 @@ Partial Public Class MapDisplayControl
         If RasterMatch IsNot Nothing Then
             Dim Data As ThematicRanges = Me.GetThematicRangesFromRaster(RasterMatch)
             For Each pal As ThemeRange In Data.Ranges
-                CountVal = Convert.ToSingle(CountVal + 1)
+                CountVal = CountVal + 1
             Next
         End If
 
@@ -821,9 +821,7 @@ Partial Public Class MapDisplayControl
         memstream.Position = 0
         formatter.Serialize(memstream, TargetDrawing)
 
-        Dim Bytes() As Byte = memstream.ToArray()
-
-        ReturnedBytes = Bytes
+        ReturnedBytes = memstream.ToArray()
 
         Return 0
 
@@ -862,9 +860,7 @@ Partial Public Class MapDisplayControl
         memstream.Position = 0
         formatter.Serialize(memstream, TargetRaster)
 
-        Dim Bytes() As Byte = memstream.ToArray()
-
-        ReturnedBytes = Bytes
+        ReturnedBytes = memstream.ToArray()
 
         Return 0
     End Function
@@ -1104,7 +1100,7 @@ Partial Public Class MapDisplayControl
                     End If
                 Next
 
-                For B As Integer = 0 To CInt(DivisorUp - 1) Step DivisorDown
+                For B As Integer = 0 To DivisorUp - 1 Step DivisorDown
 
                     Dim MinVal As Single = RasterLayer.MinValue
                     Dim MaxVal As Single = RasterLayer.MaxValue

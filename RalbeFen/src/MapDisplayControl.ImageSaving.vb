@@ -827,13 +827,13 @@ Partial Public Class MapDisplayControl
                 For X = 0 To Me.MaskRaster.RasterWidth - 1
                     If OutLayer.RasterVals(X, Y) <> 1.70141E+38F Then
                         If OverwriteDestVals Then 'only overwrite color if overwrite color is set to true
-                            OutLayer.RasterVals(X, Y) = CType(DestValue, Single)
+                            OutLayer.RasterVals(X, Y) = DestValue
                         End If
 
                     Else
                         'Was not reclassed...check the mask to see if it should be
                         If _MaskRaster.RasterVals(X, Y) = 0.0F Then
-                            OutLayer.RasterVals(X, Y) = CType(DestValue, Single)
+                            OutLayer.RasterVals(X, Y) = DestValue
                         Else
                             OutLayer.RasterVals(X, Y) = 1.70141E+38F
                         End If

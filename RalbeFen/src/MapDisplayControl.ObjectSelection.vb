@@ -599,7 +599,6 @@ lExit:
         Dim TFillPolys As Boolean
         Dim tLineColor As Color
         Dim tFillColor As Color
-        Dim tTLineColor As Color
         Dim tbitdata As BitmapData
         Dim x As Integer
         Dim y As Integer
@@ -689,8 +688,7 @@ lExit:
                     aColor = IntegerToColor(myObject.Index + 1)
 
                     .LineColor = aColor
-                    tTLineColor = aColor
-                    .FillColor = tTLineColor
+                    .FillColor = aColor
                     .FillPolys = True
 
                     ' Labels are hidden so their text does not paint pixels in the object's colour
@@ -748,7 +746,7 @@ lExit:
                         ' out-of-range error.
                         MyRow = myTable.Rows(intNewVal - 1)
                         actualVal = Convert.ToSingle(MyRow.Item(ColIndex))
-                        valArray(x, y) = Convert.ToSingle(actualVal)
+                        valArray(x, y) = actualVal
                         If actualVal > MaxVal Then MaxVal = actualVal
                         If actualVal < MinVal Then MinVal = actualVal
                     End If

@@ -116,8 +116,8 @@ Partial Public Class MapDisplayControl
                 Dim NumRows As Integer
                 ' The Surfer branch uses inclusive upper bounds, so the loops below cover every
                 ' row and column.
-                NumCols = CInt(TmpRaster.RasterWidth - 1)
-                NumRows = CInt(TmpRaster.RasterHeight - 1)
+                NumCols = TmpRaster.RasterWidth - 1
+                NumRows = TmpRaster.RasterHeight - 1
 
                 Dim DestBit As System.Drawing.Imaging.BitmapData
 
@@ -152,7 +152,7 @@ Partial Public Class MapDisplayControl
                         ' bytes. For example, a 10 pixel wide 8bpp bitmap has Stride 12, so column
                         ' 3 of row 2 is byte 2*12+3 = 27. Using the width instead of Stride would
                         ' shift every row after the first.
-                        Index = Convert.ToInt32(TmpIndex * DestBit.Stride + TmpColumn)
+                        Index = TmpIndex * DestBit.Stride + TmpColumn
                         'now Index contains the index in the array that corresponds to column TmpColumn and row TmpIndex
                         'so lets mark the pixel if its value is the one to be set as null
 
@@ -184,11 +184,11 @@ Partial Public Class MapDisplayControl
 
                 Dim NumCols As Integer
                 Dim NumRows As Integer
-                NumCols = CInt(TmpRaster.RasterWidth)
+                NumCols = TmpRaster.RasterWidth
                 ' This branch uses exclusive bounds, so its loops run to NumRows-1 and NumCols-1.
                 ' RasterWidth and RasterHeight must not exceed the bitmap size, or LockBits throws
                 ' ArgumentException.
-                NumRows = CInt(TmpRaster.RasterHeight)
+                NumRows = TmpRaster.RasterHeight
 
                 Dim DestBit As System.Drawing.Imaging.BitmapData
 
@@ -228,7 +228,7 @@ Partial Public Class MapDisplayControl
                 For TmpIndex = 0 To NumRows - 1
 
                     For TmpColumn = 0 To NumCols - 1
-                        Index = Convert.ToInt32(TmpIndex * DestBit.Stride + TmpColumn)
+                        Index = TmpIndex * DestBit.Stride + TmpColumn
                         'now Index contains the index in the array that corresponds to column TmpColumn and row TmpIndex
                         'so lets mark the pixel if its value is the one to be set as null
                         If Pixels(Index) = MDByteIndex Then
@@ -510,7 +510,7 @@ Partial Public Class MapDisplayControl
                             'which needs to be based on an input value	(Fully enclosing poly is for now the exterior)
                             Dim TmpPolygonList As List(Of GK_Polygon) = CType(item, GK_PolyPolygon).GetExteriorPolysFromPolyPolygon(ThreeBandDrawParams)
                             For Each item1 In TmpPolygonList
-                                Dim ClipPolygon As GK_Polygon = CType(item1, GK_Polygon)
+                                Dim ClipPolygon As GK_Polygon = item1
                                 'Flip the polygon orientation if necessary. . . .see AreaofPolygon()
                                 If ClipPolygon.Area < 0 Then Array.Reverse(ClipPolygon.Vertices)
                                 'If set operation is negative the exclude result, otherwise the AND (I or Intersection), UNION or XOR

@@ -578,18 +578,18 @@ Partial Public Class MapDisplayControl
                     For indxX = 0 To InBMP.Width - 1
                         ' Rows are addressed by Stride, which GDI+ pads to a multiple of 4 bytes.
                         ' Example: 5 pixels at 3 bytes each use 15 bytes, but the stride is 16.
-                        Offset = Convert.ToInt32((indxY * InData.Stride) + (indxX * 3))
+                        Offset = (indxY * InData.Stride) + (indxX * 3)
                         RedOut = RawBytes(Offset + ColorOffset) 'Red is contained in Red Band
                         NIROut = RawBytes(Offset + NIROffset) 'NIR Band
                         If MaskBitmap Is Nothing Then
-                            Offset = Convert.ToInt32((indxY * InData.Stride) + (indxX * 3))
+                            Offset = (indxY * InData.Stride) + (indxX * 3)
                             RedOut = RawBytes(Offset + ColorOffset) 'Red is contained in Red Band
                             NIROut = RawBytes(Offset + NIROffset) 'NIR Band
                         Else
                             ' The mask is always read as 24bpp with 3 bytes per pixel, whatever
                             ' InBMP's format. A zero green byte marks the pixel as no-data. The
                             ' mask must be at least as large as InBMP.
-                            MaskGreenOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
+                            MaskGreenOffset = indxY * MaskBits.Stride + (indxX * 3) + 1 'plus one for green band
                             If (MaskdValsbytes(MaskGreenOffset) = 0) Then
                                 NIROut = 0
                                 RedOut = 0
@@ -625,15 +625,15 @@ Partial Public Class MapDisplayControl
                 System.Runtime.InteropServices.Marshal.Copy(Ptr, RawBytes, 0, ByteCount)
                 For indxY = 0 To InBMP.Height - 1
                     For indxX = 0 To InBMP.Width - 1
-                        Offset = Convert.ToInt32((indxY * InData.Stride) + (indxX * 4))
+                        Offset = (indxY * InData.Stride) + (indxX * 4)
                         RedOut = RawBytes(Offset + ColorOffset) 'Red is contained in Red Band
                         NIROut = RawBytes(Offset + NIROffset) 'NIR Band
                         If MaskBitmap Is Nothing Then
-                            Offset = Convert.ToInt32((indxY * InData.Stride) + (indxX * 4))
+                            Offset = (indxY * InData.Stride) + (indxX * 4)
                             RedOut = RawBytes(Offset + ColorOffset) 'Red is contained in Red Band
                             NIROut = RawBytes(Offset + NIROffset) 'NIR Band
                         Else
-                            MaskGreenOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
+                            MaskGreenOffset = indxY * MaskBits.Stride + (indxX * 3) + 1 'plus one for green band
                             If (MaskdValsbytes(MaskGreenOffset) = 0) Then
                                 NIROut = 0
                                 RedOut = 0
@@ -664,15 +664,15 @@ Partial Public Class MapDisplayControl
                 Marshal.Copy(Ptr, RawWords, 0, Words)
                 For indxY = 0 To InBMP.Height - 1
                     For indxX = 0 To InBMP.Width - 1
-                        Offset = Convert.ToInt32((indxY * (InData.Stride \ 2)) + (indxX * 3))  'bytes per pixel is 6 bytes for 16bit images
+                        Offset = (indxY * (InData.Stride \ 2)) + (indxX * 3)  'bytes per pixel is 6 bytes for 16bit images
                         RedOut = RawWords(Offset + ColorOffset) 'Red is contained in Red Band
                         NIROut = RawWords(Offset + NIROffset) 'NIR Band 24, 16 Bit words encode each pixel
                         If MaskBitmap Is Nothing Then
-                            Offset = Convert.ToInt32((indxY * (InData.Stride \ 2)) + (indxX * 3))  'bytes per pixel is 6 bytes for 16bit images
+                            Offset = (indxY * (InData.Stride \ 2)) + (indxX * 3)  'bytes per pixel is 6 bytes for 16bit images
                             RedOut = RawWords(Offset + ColorOffset) 'Red is contained in Red Band
                             NIROut = RawWords(Offset + NIROffset) 'NIR Band 24, 16 Bit words encode each pixel
                         Else
-                            MaskGreenOffset = Convert.ToInt32(indxY * MaskBits.Stride + (indxX * 3)) + 1 'plus one for green band
+                            MaskGreenOffset = indxY * MaskBits.Stride + (indxX * 3) + 1 'plus one for green band
                             If (MaskdValsbytes(MaskGreenOffset) = 0) Then
                                 NIROut = 0
                                 RedOut = 0

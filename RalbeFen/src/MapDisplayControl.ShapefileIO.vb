@@ -150,7 +150,6 @@ Partial Public Class MapDisplayControl
         Dim NewDataLayer As GK_DrawingLayer
         Dim NewDataTable As DataTable
         Dim NewTestColumn As DataColumn
-        Dim ColTypeIn As System.Type
         Dim PrimaryKeyIndexArray(0) As DataColumn
 
         ''Generate the new drawing layer
@@ -222,8 +221,7 @@ Partial Public Class MapDisplayControl
         NewTestColumn = New System.Data.DataColumn
         NewTestColumn = New System.Data.DataColumn()
         NewTestColumn.ColumnName = "GKT_IDX"
-        ColTypeIn = System.Type.GetType("System.Int32")
-        NewTestColumn.DataType = ColTypeIn
+        NewTestColumn.DataType = System.Type.GetType("System.Int32")
         NewDataLayer.LayerDataTable.Columns.Add(NewTestColumn)
         PrimaryKeyIndexArray(0) = NewTestColumn
         ' GKT_IDX is the table's primary key, so each row needs a unique value in it. A duplicate

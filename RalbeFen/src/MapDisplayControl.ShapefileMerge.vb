@@ -227,7 +227,7 @@ Partial Public Class MapDisplayControl
             If UseZFromSHP1 Then
                 ' The adjustment is added before the unit factor, so the factor also scales it. Z
                 ' 100 with adjustment 10 gives 110 * 0.328083989501312, about 36.09.
-                PT.Vertices(0).Z = CDbl(DrawObj.Vertices(0).Z) + SHP1AdjAmount
+                PT.Vertices(0).Z = DrawObj.Vertices(0).Z + SHP1AdjAmount
 
                 PT.LineColor = Color.Black
                 PT.FillColor = Color.LightYellow
@@ -339,7 +339,7 @@ Partial Public Class MapDisplayControl
                 End If
 
                 If UseZFromSHP2 Then
-                    PT.Vertices(0).Z = CDbl(DrawObj.Vertices(0).Z) + SHP2AdjAmount
+                    PT.Vertices(0).Z = DrawObj.Vertices(0).Z + SHP2AdjAmount
                     If ConvertToMeters2 Then PT.Vertices(0).Z *= 0.328083989501312
                     ' SHP2 elevations go into SHP1's Z column, so both sources share one elevation
                     ' column in the output.

@@ -117,8 +117,7 @@ Partial Public Class MapDisplayControl
         ' DataTable2CSV leaves out every column starting with "GKT_", so this key never reaches
         ' saved CSV files.
         FIDCol.ColumnName = "GKT_IDX"
-        Dim ptype As System.Type = System.Type.GetType("System.Int32")
-        FIDCol.DataType = ptype
+        FIDCol.DataType = System.Type.GetType("System.Int32")
         PointsDT.Columns.Add(FIDCol)
         'Specify the primary Key
         Keys(0) = FIDCol
@@ -715,9 +714,9 @@ Partial Public Class MapDisplayControl
                     ' Each pixel is one byte in 8bpp indexed format, so its offset is row * Stride
                     ' + column. Stride is used rather than width because each row can carry
                     ' padding bytes.
-                    MaskIndex = Convert.ToInt32((ypos * MaskBitData.Stride) + Xpos)
-                    MaskedIndex = Convert.ToInt32((ypos * MaskedBitData.Stride) + Xpos)
-                    InputIndex = Convert.ToInt32((ypos * InputBitData.Stride) + Xpos)
+                    MaskIndex = (ypos * MaskBitData.Stride) + Xpos
+                    MaskedIndex = (ypos * MaskedBitData.Stride) + Xpos
+                    InputIndex = (ypos * InputBitData.Stride) + Xpos
 
                     RasterColorIndex = InPixels(InputIndex)
 
@@ -831,9 +830,9 @@ Partial Public Class MapDisplayControl
             For ypos = 0 To MaskBitData.Height - 1 Step 1
                 'Stepping through the Pixels
                 For Xpos = 0 To MaskedBitData.Width - 1 Step 1
-                    MaskIndex = Convert.ToInt32((ypos * MaskBitData.Stride) + Xpos)
-                    MaskedIndex = Convert.ToInt32((ypos * MaskedBitData.Stride) + Xpos)
-                    InputIndex = Convert.ToInt32((ypos * InputBitData.Stride) + Xpos)
+                    MaskIndex = (ypos * MaskBitData.Stride) + Xpos
+                    MaskedIndex = (ypos * MaskedBitData.Stride) + Xpos
+                    InputIndex = (ypos * InputBitData.Stride) + Xpos
 
                     RasterColorIndex = InPixels(InputIndex)
 

@@ -71,17 +71,17 @@ Partial Public Class MapDisplayControl
             For E = 0 To InBMP.Width - 1
                 ' Rows are stepped by Stride, not Width * 3, because GDI+ pads each row to a
                 ' multiple of four bytes.
-                PInd = Convert.ToInt32(X * bmData.Stride + (E * 3))
+                PInd = X * bmData.Stride + (E * 3)
                 RedValue = bmBits(PInd + REDColorOffset)
                 NIRValue = bmBits(PInd + NIROffset)
                 BlueValue = bmBits(PInd + BLUEColorOffset)
                 If MaskBitmap Is Nothing Then
-                    PInd = Convert.ToInt32(X * bmData.Stride + (E * 3))
+                    PInd = X * bmData.Stride + (E * 3)
                     RedValue = bmBits(PInd + REDColorOffset)
                     NIRValue = bmBits(PInd + NIROffset)
                     BlueValue = bmBits(PInd + BLUEColorOffset)
                 Else
-                    SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                    SPInd = (X * MDat.Stride) + (E * 3) + 1
                     ' The mask is locked as 24bpp B, G, R, so index + 1 is its green byte, and a
                     ' zero there marks the pixel as masked. The mask must be at least as large as
                     ' InBMP, because it is indexed with InBMP's row and column.
@@ -168,11 +168,11 @@ Partial Public Class MapDisplayControl
                     Else
 
                         If ArrayValue > MaxVal Then
-                            ArrayValue = Convert.ToSingle(MaxVal)
+                            ArrayValue = MaxVal
                         End If
 
                         If ArrayValue < MinVal Then
-                            ArrayValue = Convert.ToSingle(MinVal)
+                            ArrayValue = MinVal
                         End If
 
                         ' Convert.ToByte rounds to the nearest integer, with halves going to even.
@@ -233,15 +233,15 @@ Partial Public Class MapDisplayControl
 
                 For X = 0 To InBMP.Height - 1
                     For E = 0 To InBMP.Width - 1
-                        PInd = Convert.ToInt32(X * bmData.Stride + (E * 3))
+                        PInd = X * bmData.Stride + (E * 3)
                         ChannelValue = Inbits(PInd + ChannelOffset)
                         If MaskBitmap Is Nothing Then
-                            PInd = Convert.ToInt32(X * bmData.Stride + (E * 3))
+                            PInd = X * bmData.Stride + (E * 3)
                             ChannelValue = Inbits(PInd + ChannelOffset)
                         Else
                             ' The mask is always read as 24bpp, so its pixel step stays 3 bytes
                             ' even when InBMP uses 4 bytes or 16-bit channels.
-                            SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                            SPInd = (X * MDat.Stride) + (E * 3) + 1
                             If (SBits(SPInd) = Nothing) Then
                                 ChannelValue = Nothing
                             End If
@@ -254,7 +254,7 @@ Partial Public Class MapDisplayControl
                             Continue For
                         End If
 
-                        OutArray(E, X) = Convert.ToSingle(ChannelValue)
+                        OutArray(E, X) = ChannelValue
 
                         If OutArray(E, X) > MaxVal Then
                             MaxVal = OutArray(E, X)
@@ -279,13 +279,13 @@ Partial Public Class MapDisplayControl
                     For E = 0 To InBMP.Width - 1
                         ' 32bppArgb pixels are four bytes in B, G, R, A order, so a ChannelOffset
                         ' of 3 reads alpha.
-                        PInd = Convert.ToInt32(X * bmData.Stride + (E * 4))
+                        PInd = X * bmData.Stride + (E * 4)
                         ChannelValue = btInbits(PInd + ChannelOffset)
                         If MaskBitmap Is Nothing Then
-                            PInd = Convert.ToInt32(X * bmData.Stride + (E * 4))
+                            PInd = X * bmData.Stride + (E * 4)
                             ChannelValue = btInbits(PInd + ChannelOffset)
                         Else
-                            SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                            SPInd = (X * MDat.Stride) + (E * 3) + 1
                             If (SBits(SPInd) = Nothing) Then
                                 ChannelValue = Nothing
                             End If
@@ -296,7 +296,7 @@ Partial Public Class MapDisplayControl
                             Continue For
                         End If
 
-                        OutArray(E, X) = Convert.ToSingle(ChannelValue)
+                        OutArray(E, X) = ChannelValue
 
                         If OutArray(E, X) > MaxVal Then
                             MaxVal = OutArray(E, X)
@@ -321,13 +321,13 @@ Partial Public Class MapDisplayControl
                     For E = 0 To InBMP.Width - 1
                         ' Stride \ 2 is the row length in 16-bit elements. ChannelOffset here
                         ' counts two-byte channels, not bytes.
-                        PInd = Convert.ToInt32(X * (bmData.Stride \ 2) + (E * 3))
+                        PInd = X * (bmData.Stride \ 2) + (E * 3)
                         ChannelValue = btInbits(PInd + ChannelOffset)
                         If MaskBitmap Is Nothing Then
-                            PInd = Convert.ToInt32(X * (bmData.Stride \ 2) + (E * 3))
+                            PInd = X * (bmData.Stride \ 2) + (E * 3)
                             ChannelValue = btInbits(PInd + ChannelOffset)
                         Else
-                            SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                            SPInd = (X * MDat.Stride) + (E * 3) + 1
                             If (SBits(SPInd) = Nothing) Then
                                 ChannelValue = Nothing
                             End If
@@ -338,7 +338,7 @@ Partial Public Class MapDisplayControl
                             Continue For
                         End If
 
-                        OutArray(E, X) = Convert.ToSingle(ChannelValue)
+                        OutArray(E, X) = ChannelValue
 
                         If OutArray(E, X) > MaxVal Then
                             MaxVal = OutArray(E, X)
@@ -394,11 +394,11 @@ Partial Public Class MapDisplayControl
                     Else
 
                         If ArrayValue > MaxVal Then
-                            ArrayValue = Convert.ToSingle(MaxVal)
+                            ArrayValue = MaxVal
                         End If
 
                         If ArrayValue < MinVal Then
-                            ArrayValue = Convert.ToSingle(MinVal)
+                            ArrayValue = MinVal
                         End If
 
                         ByteValue = Convert.ToByte((ArrayValue - MinVal) / Inters)
@@ -460,17 +460,17 @@ Partial Public Class MapDisplayControl
 
                 For X = 0 To InBMP.Height - 1
                     For E = 0 To InBMP.Width - 1
-                        PInd = Convert.ToInt32(X * bmData.Stride + (E * 3))
+                        PInd = X * bmData.Stride + (E * 3)
                         RedValue = bmBits(PInd + RedOffset)
                         GreenValue = bmBits(PInd + GreenOffset)
                         BlueValue = bmBits(PInd + BlueOffset)
                         If MaskBitmap Is Nothing Then
-                            PInd = Convert.ToInt32(X * bmData.Stride + (E * 3))
+                            PInd = X * bmData.Stride + (E * 3)
                             RedValue = bmBits(PInd + RedOffset)
                             GreenValue = bmBits(PInd + GreenOffset)
                             BlueValue = bmBits(PInd + BlueOffset)
                         Else
-                            SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                            SPInd = (X * MDat.Stride) + (E * 3) + 1
                             If (SBits(SPInd) = Nothing) Then
                                 RedValue = Nothing
                                 GreenValue = Nothing
@@ -528,16 +528,16 @@ Partial Public Class MapDisplayControl
 
                 For X = 0 To InBMP.Height - 1
                     For E = 0 To InBMP.Width - 1
-                        PInd = Convert.ToInt32(X * bmData.Stride + (E * 4))
+                        PInd = X * bmData.Stride + (E * 4)
                         RedValue = btBmBits(PInd + RedOffset)
                         GreenValue = btBmBits(PInd + GreenOffset)
                         BlueValue = btBmBits(PInd + BlueOffset)
                         If MaskBitmap Is Nothing Then
-                            PInd = Convert.ToInt32(X * bmData.Stride + (E * 4))
+                            PInd = X * bmData.Stride + (E * 4)
                             RedValue = btBmBits(PInd + RedOffset)
                             GreenValue = btBmBits(PInd + GreenOffset)
                         Else
-                            SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                            SPInd = (X * MDat.Stride) + (E * 3) + 1
                             If (SBits(SPInd) = Nothing) Then
                                 RedValue = Nothing
                                 GreenValue = Nothing
@@ -587,17 +587,17 @@ Partial Public Class MapDisplayControl
 
                 For X = 0 To InBMP.Height - 1
                     For E = 0 To InBMP.Width - 1
-                        PInd = Convert.ToInt32(X * (bmData.Stride \ 2) + (E * 3))
+                        PInd = X * (bmData.Stride \ 2) + (E * 3)
                         RedValue = iBmBits(PInd + RedOffset)
                         GreenValue = iBmBits(PInd + GreenOffset)
                         BlueValue = iBmBits(PInd + BlueOffset)
                         If MaskBitmap Is Nothing Then
-                            PInd = Convert.ToInt32(X * (bmData.Stride \ 2) + (E * 3))
+                            PInd = X * (bmData.Stride \ 2) + (E * 3)
                             RedValue = iBmBits(PInd + RedOffset)
                             GreenValue = iBmBits(PInd + GreenOffset)
                             BlueValue = iBmBits(PInd + BlueOffset)
                         Else
-                            SPInd = Convert.ToInt32((X * MDat.Stride) + (E * 3)) + 1
+                            SPInd = (X * MDat.Stride) + (E * 3) + 1
                             If (SBits(SPInd) = Nothing) Then
                                 RedValue = Nothing
                                 GreenValue = Nothing
@@ -621,8 +621,7 @@ Partial Public Class MapDisplayControl
                             Dim dg As Single = 1.0F - (gs - Lup) / (gs + Lup)
                             Dim db As Single = 1.0F - (bs - bottom) / (bs + bottom)
 
-                            Dim Zdata As Single = dr * dg * db * (1.0F / Gamma)
-                            VVIValue = Zdata * 100
+                            VVIValue = dr * dg * db * (1.0F / Gamma) * 100
 
                             If VVIValue > MaxVal Then
                                 MaxVal = VVIValue
@@ -678,11 +677,11 @@ Partial Public Class MapDisplayControl
                     Else
 
                         If ArrayValue > MaxVal Then
-                            ArrayValue = Convert.ToSingle(MaxVal)
+                            ArrayValue = MaxVal
                         End If
 
                         If ArrayValue < MinVal Then
-                            ArrayValue = Convert.ToSingle(MinVal)
+                            ArrayValue = MinVal
                         End If
 
                         ByteValue = Convert.ToByte((ArrayValue - MinVal) / Inters)

@@ -16,7 +16,6 @@ Partial Public Class MapDisplayControl
         ' raster, cells under black mask pixels become null, and the null border is then cropped.
         ' If SelDrawItems is Nothing, only the "No Polygons Selected" message is shown.
         Dim BndRectangle As Rectangle = New Rectangle
-        Dim n As Integer
         Dim SpecOpDrawParams As drawParameters = New drawParameters
 
         Dim sBitmap As Bitmap = InputRaster.emBitmap
@@ -40,8 +39,7 @@ Partial Public Class MapDisplayControl
             Dim bFilled As Boolean, FilledColor As Color, PenWidth As Single, ShapeColor As Color
             Dim bSelec As Boolean, bLabelVis As Boolean
             For Each i In SelDrawItems
-                n = i
-                DrawObj = DrawLayer.Item(n)
+                DrawObj = DrawLayer.Item(i)
                 bSelec = DrawObj.Selected
 
                 bFilled = DrawObj.FillPolys
@@ -117,12 +115,12 @@ Partial Public Class MapDisplayControl
                     ' The 8-bit display bitmap holds one byte per cell, so its offset is row times
                     ' stride plus x. Example: with a stride of 104, cell x=5, y=2 is byte 2*104 +
                     ' 5 = 213.
-                    rstpos = Convert.ToInt32((y * BmLockr.Stride) + x)
+                    rstpos = (y * BmLockr.Stride) + x
                     ' In the 24-bit mask each pixel takes three bytes in blue, green, red order,
                     ' so x is multiplied by 3 and pstpos + 1 is the green byte. Example: with a
                     ' stride of 304, cell x=5, y=2 starts at 2*304 + 15 = 623, and its green byte
                     ' is 624.
-                    pstpos = Convert.ToInt32(y * BmLocks.Stride + (x * 3))
+                    pstpos = y * BmLocks.Stride + (x * 3)
                     ' Polygons paint green 255, so a pixel whose green is 0 lies outside every
                     ' selected polygon or inside an island, and its cell is nulled. Any nonzero
                     ' green keeps the cell.
