@@ -727,7 +727,7 @@ Partial Public Class MapDisplayControl
                 Dim pxClr As Drawing.Color = rl.emBitmap.GetPixel(lCol, lRow)
                 ' Cells holding 1.70141E+38 are copied through unchanged and are never matched to
                 ' a range.
-                If Not flVal = 1.70141E+38F Then
+                If Not flVal = SingleNullVal Then
                     Dim rgInt As Integer = WinAPI.ColorToInteger(rl.emBitmap.GetPixel(lCol, lRow))
                     If clrList.Contains(rgInt) Then
                         ' The index into ri.Ranges lines up with clrList because both come from
@@ -740,7 +740,7 @@ Partial Public Class MapDisplayControl
                         RastNew(lCol, lRow) = ClassValues(im)
                     End If
                 Else
-                    RastNew(lCol, lRow) = 1.70141E+38F
+                    RastNew(lCol, lRow) = SingleNullVal
                 End If
             Next
         Next

@@ -333,10 +333,10 @@ Partial Public Class MapDisplayControl
                 Units = AnyRasterLayer.Units
                 Return TempVal
             Else
-                Return 1.70141E+38F ' Return Nodata value
+                Return SingleNullVal ' Return Nodata value
             End If
         Else
-            Return 1.70141E+38F ' Return Nodata value
+            Return SingleNullVal ' Return Nodata value
         End If
     End Function
 

@@ -707,7 +707,7 @@ Partial Public Class MapDisplayControl
                     If BandValue < 255 Then
                         .RasterVals(x, y) = Convert.ToSingle(.ImageValues(BandValue))
                     Else
-                        .RasterVals(x, y) = 1.70141E+38F
+                        .RasterVals(x, y) = SingleNullVal
                     End If
                 Next
             Next

@@ -80,7 +80,7 @@ Partial Public Class MapDisplayControl
                             Param = New EncoderParameter(Encoder, 32)
                     End Select
                     Encoder = System.Drawing.Imaging.Encoder.Compression
-                    Param = New EncoderParameter(Encoder, 6)
+                    Param = New EncoderParameter(Encoder, CLng(EncoderValue.CompressionNone))
                     Params.Param(0) = Param
                     lyr.emBitmap.Save(OutFile, EncoderInfo, Params)
 
@@ -131,7 +131,7 @@ Partial Public Class MapDisplayControl
                 Params.Param(0) = Param
 
                 Encoder = System.Drawing.Imaging.Encoder.Compression
-                Param = New EncoderParameter(Encoder, 6)
+                Param = New EncoderParameter(Encoder, CLng(EncoderValue.CompressionNone))
                 Params.Param(1) = Param
 
                 If lyr.BandOrder(0) + lyr.BandOrder(1) + lyr.BandOrder(2) = 0 Then
@@ -257,7 +257,7 @@ Partial Public Class MapDisplayControl
         Params.Param(0) = Param
 
         Encoder = System.Drawing.Imaging.Encoder.Compression
-        Param = New EncoderParameter(Encoder, 6)
+        Param = New EncoderParameter(Encoder, CLng(EncoderValue.CompressionNone))
         Params.Param(1) = Param
 
         Dim OutFile As String
@@ -542,7 +542,7 @@ Partial Public Class MapDisplayControl
                     Dim minVal1 As Single = value1
                     Dim maxval1 As Single = value1
                     imageVals(0) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -550,7 +550,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos, YPos, PixelSrc, PixelVal, bmPix, GridVals)
                     imageVals(1) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -558,7 +558,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos + XRes, YPos, PixelSrc, PixelVal, bmPix, GridVals)
                     imageVals(2) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -566,7 +566,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos + XRes, YPos - YRes, PixelSrc, PixelVal, bmPix, GridVals)
                     imageVals(3) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -574,7 +574,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos, YPos - YRes, PixelSrc, PixelVal, bmPix, GridVals)
                     imageVals(4) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -594,20 +594,20 @@ Partial Public Class MapDisplayControl
                                 CurCellVal(bandnum) = maxval1
                         End Select
                     Else
-                        CurCellVal(bandnum) = 1.70141E+38F
+                        CurCellVal(bandnum) = SingleNullVal
                     End If
                     ' The counters are reset after each band so no band's sum leaks into the next
                     ' one.
                     ValsFound = 0
                     SampleSum = 0.0F
-                    value1 = 1.70141E+38F
+                    value1 = SingleNullVal
                 Next
                 ' Cells are written band-interleaved by pixel as 4-byte little-endian Singles: all
                 ' bands for one cell, then the next cell, row by row from the top. No-data becomes
                 ' -9999 in the file. With 100 x 50 pixels and 3 bands the file holds 101 * 51 * 3
                 ' * 4 = 61812 bytes.
                 For bandnum = 0 To bandCount
-                    If CurCellVal(bandnum) = 1.70141E+38F Then CurCellVal(bandnum) = -9999
+                    If CurCellVal(bandnum) = SingleNullVal Then CurCellVal(bandnum) = -9999
                     BWTriple.Write(CurCellVal(bandnum))
                 Next
             Next
@@ -691,7 +691,7 @@ Partial Public Class MapDisplayControl
                     Dim minVal1 As Single = value1
                     Dim maxval1 As Single = value1
                     ImageVals(0) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -699,7 +699,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos, YPos, PixelSrc, PixelVal, bmPix, GridVals)
                     ImageVals(1) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -707,7 +707,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos + XRes, YPos, PixelSrc, PixelVal, bmPix, GridVals)
                     ImageVals(2) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -715,7 +715,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos + XRes, YPos - YRes, PixelSrc, PixelVal, bmPix, GridVals)
                     ImageVals(3) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -723,7 +723,7 @@ Partial Public Class MapDisplayControl
                     End If
                     value1 = MapLyrs(bandnum).GetRasterValue(XPos, YPos - YRes, PixelSrc, PixelVal, bmPix, GridVals)
                     ImageVals(4) = value1
-                    If value1 <> 1.70141E+38F Then
+                    If value1 <> SingleNullVal Then
                         ValsFound += 1
                         SampleSum += value1
                         minVal1 = Math.Min(value1, minVal1)
@@ -740,14 +740,14 @@ Partial Public Class MapDisplayControl
                                 CurCellVal(bandnum) = maxval1
                         End Select
                     Else
-                        CurCellVal(bandnum) = 1.70141E+38F
+                        CurCellVal(bandnum) = SingleNullVal
                     End If
                     ValsFound = 0
                     SampleSum = 0.0F
-                    value1 = 1.70141E+38F
+                    value1 = SingleNullVal
                 Next
                 'Skip to the next loop here if the first Rx value is no Data
-                If CurCellVal(0) <> 1.70141E+38F Then 'Success
+                If CurCellVal(0) <> SingleNullVal Then 'Success
 
                     'need to get WKT of polygon here
                     Dim BoxPoly As New GK_Polygon
@@ -772,7 +772,7 @@ Partial Public Class MapDisplayControl
                     ' Other bands that are no-data in a kept cell are stored as 0 rather than as
                     ' the no-data value.
                     For bandnum = 0 To bandCount
-                        If CurCellVal(bandnum) = 1.70141E+38F Then CurCellVal(bandnum) = 0
+                        If CurCellVal(bandnum) = SingleNullVal Then CurCellVal(bandnum) = 0
                         OutRxList.Item(bandnum).Add(CurCellVal(bandnum))
                     Next
                 End If
@@ -808,7 +808,7 @@ Partial Public Class MapDisplayControl
             RasterCollection.Add(OutLayer)
             ReDim OutLayer.RasterVals(OutLayer.RasterWidth - 1, OutLayer.RasterHeight - 1)
             For i As Integer = 0 To OutLayer.RasterVals.Length - 1
-                OutLayer.RasterVals(i Mod OutLayer.RasterWidth, i \ OutLayer.RasterWidth) = 1.70141E+38F
+                OutLayer.RasterVals(i Mod OutLayer.RasterWidth, i \ OutLayer.RasterWidth) = SingleNullVal
             Next
         Else
             OutLayer = refLayer
@@ -825,7 +825,7 @@ Partial Public Class MapDisplayControl
         If Me._MaskRaster IsNot Nothing Then
             For Y = 0 To Me._MaskRaster.RasterHeight - 1
                 For X = 0 To Me.MaskRaster.RasterWidth - 1
-                    If OutLayer.RasterVals(X, Y) <> 1.70141E+38F Then
+                    If OutLayer.RasterVals(X, Y) <> SingleNullVal Then
                         If OverwriteDestVals Then 'only overwrite color if overwrite color is set to true
                             OutLayer.RasterVals(X, Y) = DestValue
                         End If
@@ -835,7 +835,7 @@ Partial Public Class MapDisplayControl
                         If _MaskRaster.RasterVals(X, Y) = 0.0F Then
                             OutLayer.RasterVals(X, Y) = DestValue
                         Else
-                            OutLayer.RasterVals(X, Y) = 1.70141E+38F
+                            OutLayer.RasterVals(X, Y) = SingleNullVal
                         End If
 
                     End If

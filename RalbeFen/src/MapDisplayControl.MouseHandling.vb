@@ -179,7 +179,7 @@ Partial Public Class MapDisplayControl
 
                             ' A sample equal to this sentinel adds no point and no table row. The
                             ' layer is still re-rendered below.
-                            If RastVal <> 1.70141E+38F Then
+                            If RastVal <> SingleNullVal Then
 
                                 pt.Z = RastVal
                                 Dim ObjID As Integer = AddPoint(MultiPointDrawingDestLayer, pt)

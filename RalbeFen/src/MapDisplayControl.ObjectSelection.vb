@@ -738,7 +738,7 @@ lExit:
                     If intNewVal = RGB(255, 255, 255) Then
                         ' Cells that no object covered get this value. It is kept out of MinVal
                         ' and MaxVal.
-                        valArray(x, y) = 1.70141E+38F
+                        valArray(x, y) = SingleNullVal
                     Else
                         ' The decoded value is the object Index plus 1, so subtracting 1 gives the
                         ' table row. This assumes row order matches object Index. Any pixel colour

@@ -317,8 +317,8 @@ Partial Public Class MapDisplayControl
                             If arrBMData(LinearPosBitmap + 1) = 0 Then
                                 ' Cells outside the mask get 1.70141E+38F, the value the update
                                 ' routine skips. Their display pixel is set to palette index 255.
-                                RstLayer.RasterVals(clCtr, lnCtr) = 1.70141E+38F
-                                arrBMGridData(LinearPosImage) = Convert.ToByte(255)
+                                RstLayer.RasterVals(clCtr, lnCtr) = SingleNullVal
+                                arrBMGridData(LinearPosImage) = ByteNullVal
                             End If
                         End If
                     Next clCtr
@@ -393,8 +393,8 @@ Partial Public Class MapDisplayControl
         For Y As Integer = 0 To H - 1
             For X As Integer = 0 To W - 1
                 If MaskBytes(Y * MaskData.Stride + X * 3 + 1) = 0 Then
-                    QueryLayer.RasterVals(X, Y) = 1.70141E+38F
-                    GridBytes(Y * GridData.Stride + X) = 255
+                    QueryLayer.RasterVals(X, Y) = SingleNullVal
+                    GridBytes(Y * GridData.Stride + X) = ByteNullVal
                 End If
             Next
         Next
@@ -506,7 +506,7 @@ Partial Public Class MapDisplayControl
                                 Dim tmpVal As Single = RstLayer.RasterVals(clCtr, lnCtr)
                                 ' Cells that already hold 1.70141E+38F, such as those set by a
                                 ' crop, keep that value and take no arithmetic.
-                                If tmpVal <> 1.70141E+38F Then
+                                If tmpVal <> SingleNullVal Then
                                     Select Case CurrentMathOp
                                         Case Structures.MathOperator.Add
                                             MathOpFromForm = CSng(tmpVal + CurrentMathOpValue)
@@ -520,7 +520,7 @@ Partial Public Class MapDisplayControl
                                             MathOpFromForm = CSng(tmpVal - CurrentMathOpValue)
                                     End Select
                                 Else
-                                    MathOpFromForm = 1.70141E+38F
+                                    MathOpFromForm = SingleNullVal
                                 End If
 
                                 RstLayer.RasterVals(clCtr, lnCtr) = MathOpFromForm
@@ -700,8 +700,8 @@ Partial Public Class MapDisplayControl
                     LinearPosImage = (lnCtr * BMGridData.Stride) + clCtr
                     LinearPosBitmap = (lnCtr * BMData.Stride) + (clCtr * 3)
                     If arrBMData(LinearPosBitmap + 1) = 0 Then
-                        RstLayer.RasterVals(clCtr, lnCtr) = 1.70141E+38F
-                        arrBMGridData(LinearPosImage) = Convert.ToByte(255)
+                        RstLayer.RasterVals(clCtr, lnCtr) = SingleNullVal
+                        arrBMGridData(LinearPosImage) = ByteNullVal
                     End If
                 Next clCtr
                 prgFrm.ProgressBar1.Value = Convert.ToInt32((CDbl(lnCtr) / CDbl(TmpImage.Height)) * 100)
@@ -806,8 +806,8 @@ Partial Public Class MapDisplayControl
                     LinearPosImage = (lnCtr * BMGridData.Stride) + clCtr
                     LinearPosBitmap = (lnCtr * BMData.Stride) + (clCtr * 3)
                     If arrBMData(LinearPosBitmap + 1) = 0 Then
-                        RstLayer.RasterVals(clCtr, lnCtr) = 1.70141E+38F
-                        arrBMGridData(LinearPosImage) = Convert.ToByte(255)
+                        RstLayer.RasterVals(clCtr, lnCtr) = SingleNullVal
+                        arrBMGridData(LinearPosImage) = ByteNullVal
                     End If
                 Next clCtr
                 prgFrm.ProgressBar1.Value = Convert.ToInt32((CDbl(lnCtr) / CDbl(TmpImage.Height)) * 100)

@@ -102,7 +102,7 @@ Partial Public Class MapDisplayControl
 
         ' Asking to null the null marker itself changes nothing, so it returns before touching the
         ' bitmap.
-        If ValueToSetAsNull = 1.70141E+38F Then
+        If ValueToSetAsNull = SingleNullVal Then
             Exit Sub
         End If
 
@@ -161,8 +161,8 @@ Partial Public Class MapDisplayControl
                             If TmpRaster.RasterVals(TmpColumn, TmpIndex) = ValueToSetAsNull Then
                                 ' Null cells are marked with palette index 255. The scan assumes
                                 ' one byte per pixel, as Format8bppIndexed gives.
-                                Pixels(Index) = 255
-                                TmpRaster.RasterVals(TmpColumn, TmpIndex) = 1.70141E+38F 'set the value in the source array to the null value
+                                Pixels(Index) = ByteNullVal
+                                TmpRaster.RasterVals(TmpColumn, TmpIndex) = SingleNullVal 'set the value in the source array to the null value
                             End If
                         Catch ex As Exception
 
@@ -232,7 +232,7 @@ Partial Public Class MapDisplayControl
                         'now Index contains the index in the array that corresponds to column TmpColumn and row TmpIndex
                         'so lets mark the pixel if its value is the one to be set as null
                         If Pixels(Index) = MDByteIndex Then
-                            Pixels(Index) = 255
+                            Pixels(Index) = ByteNullVal
                         End If
                     Next TmpColumn
                 Next TmpIndex
@@ -474,9 +474,9 @@ Partial Public Class MapDisplayControl
                                     ' endpoint's. If both are null, TmpValue keeps the value from
                                     ' the previous boundary pixel, or 0 if no pixel has set it
                                     ' yet.
-                                    If TmpVal0 <> 1.70141E+38F Then
+                                    If TmpVal0 <> SingleNullVal Then
                                         TmpValue = TmpVal0
-                                    ElseIf TmpVal1 <> 1.70141E+38F Then
+                                    ElseIf TmpVal1 <> SingleNullVal Then
                                         TmpValue = TmpVal1
                                     End If
 
@@ -490,10 +490,10 @@ Partial Public Class MapDisplayControl
                                                 ' Only cells with data on the perpendicular line
                                                 ' take TmpValue, so a strip about 2*NumPix wide
                                                 ' across the boundary gets one value.
-                                                If InputRaster.RasterVals(TmpX2, TmpY2) <> 1.70141E+38F Then
+                                                If InputRaster.RasterVals(TmpX2, TmpY2) <> SingleNullVal Then
                                                     InputRaster.RasterVals(TmpX2, TmpY2) = TmpValue
                                                 Else
-                                                    InputRaster.RasterVals(TmpX2, TmpY2) = 1.70141E+38F
+                                                    InputRaster.RasterVals(TmpX2, TmpY2) = SingleNullVal
                                                 End If
                                             End If
                                         End If
@@ -581,9 +581,9 @@ Partial Public Class MapDisplayControl
 
                                         Dim TmpVal1 As Single = InputRaster.RasterVals(TmpX, TmpY)
 
-                                        If TmpVal0 <> 1.70141E+38F Then
+                                        If TmpVal0 <> SingleNullVal Then
                                             TmpValue = TmpVal0
-                                        ElseIf TmpVal1 <> 1.70141E+38F Then
+                                        ElseIf TmpVal1 <> SingleNullVal Then
                                             TmpValue = TmpVal1
                                         End If
 
@@ -593,10 +593,10 @@ Partial Public Class MapDisplayControl
                                             Dim TmpY2 As Integer = TmpPt.Y
                                             If TmpX2 > 0 And TmpX2 <= TmpMaxX Then
                                                 If TmpY2 >= 0 And TmpY2 <= TmpMaxY Then
-                                                    If InputRaster.RasterVals(TmpX2, TmpY2) <> 1.70141E+38F Then
+                                                    If InputRaster.RasterVals(TmpX2, TmpY2) <> SingleNullVal Then
                                                         InputRaster.RasterVals(TmpX2, TmpY2) = TmpValue
                                                     Else
-                                                        InputRaster.RasterVals(TmpX2, TmpY2) = 1.70141E+38F
+                                                        InputRaster.RasterVals(TmpX2, TmpY2) = SingleNullVal
                                                     End If
                                                 End If
                                             End If

@@ -205,9 +205,8 @@ Partial Public Class MapDisplayControl
                     myEncoderParameter = New EncoderParameter(myEncoder, 24L)
                     myEncoderParameters.Param(0) = myEncoderParameter
                     myEncoder = System.Drawing.Imaging.Encoder.Compression
-                    ' Value 6 is EncoderValue.CompressionNone, so the temporary TIFF is an
-                    ' uncompressed 24-bit file.
-                    myEncoderParameter = New EncoderParameter(myEncoder, 6L)
+                    ' CompressionNone makes the temporary TIFF an uncompressed 24-bit file.
+                    myEncoderParameter = New EncoderParameter(myEncoder, CLng(EncoderValue.CompressionNone))
                     myEncoderParameters.Param(1) = myEncoderParameter
 
                     ' The TIFF is first written to the temp folder under the destination file
@@ -599,7 +598,7 @@ Partial Public Class MapDisplayControl
                         ' divide by zero. It gets the no-data marker instead and is kept out of
                         ' MinVal/MaxVal.
                         If NIROut = 0 And RedOut = 0 Then
-                            tmpVal = 1.70141E+38F
+                            tmpVal = SingleNullVal
                         Else
                             tmpVal = (NIROut - RedOut) / (NIROut + RedOut)
                             tmpVal *= 100
@@ -640,7 +639,7 @@ Partial Public Class MapDisplayControl
                             End If
                         End If
                         If NIROut = 0 And RedOut = 0 Then
-                            tmpVal = 1.70141E+38F
+                            tmpVal = SingleNullVal
                         Else
                             tmpVal = (NIROut - RedOut) / (NIROut + RedOut)
                             tmpVal *= 100
@@ -679,7 +678,7 @@ Partial Public Class MapDisplayControl
                             End If
                         End If
                         If NIROut = 0 And RedOut = 0 Then
-                            tmpVal = 1.70141E+38F
+                            tmpVal = SingleNullVal
                         Else
                             tmpVal = (NIROut - RedOut) / (NIROut + RedOut)
                             tmpVal *= 100
@@ -724,8 +723,8 @@ Partial Public Class MapDisplayControl
             For indxY = 0 To InBMP.Height - 1
                 For indxX = 0 To InBMP.Width - 1
                     OutVal = OutArray(indxX, indxY)
-                    If OutVal = 1.70141E+38F Then
-                        OutByte = 255
+                    If OutVal = SingleNullVal Then
+                        OutByte = ByteNullVal
                         ' The output is 8bppIndexed with one byte per pixel, but rows still follow
                         ' the padded Stride.
                         Offset = indxY * OutData.Stride + indxX

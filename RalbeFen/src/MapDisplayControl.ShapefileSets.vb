@@ -72,7 +72,7 @@ Partial Public Class MapDisplayControl
             ' GetRasterValue returns this exact value when the layer has no usable value at the
             ' point. Nothing is reported for the layer, and MyData is reset to zero so that it
             ' cannot turn on the tooltip below.
-            If MyData = 1.701410009187828E+38 Then
+            If MyData = SingleNullVal Then
               MyData = 0
             Else
               FoundMSG = True

@@ -722,19 +722,19 @@ Partial Public Class MapDisplayControl
 
                     ' Palette index 255 is treated as nodata. Any other index is looked up in
                     ' ImageValues to get the real cell value.
-                    If RasterColorIndex = 255 Then      'in case the color is nodata
-                        CellVal = 1.701410009187828E+38           'If nodata then it's undefined
+                    If RasterColorIndex = ByteNullVal Then      'in case the color is nodata
+                        CellVal = SingleNullVal           'If nodata then it's undefined
                     Else
                         CellVal = LeVals(RasterColorIndex)
                     End If
                     ' Cells whose value equals the undefined marker come out white on both
                     ' rasters, and they get the marker in RasterVals. This happens whatever the
                     ' query says.
-                    If (CellVal = 1.701410009187828E+38) Then
+                    If (CellVal = SingleNullVal) Then
                         'It's undefined, so make it White, non-masked
                         MaskColorIndex = 255        '255 white
                         MaskedColorIndex = 255     '255 white
-                        _MaskRaster.RasterVals(Xpos, ypos) = 1.70141E+38F
+                        _MaskRaster.RasterVals(Xpos, ypos) = SingleNullVal
                     ElseIf Evaluate1PartQueryExpression(CellVal, QueryRange, QueryOperator, QueryValue) Then
                         'It Test's TRUE, so make it Black on Mask Raster
                         MaskColorIndex = 0      'Black
@@ -744,7 +744,7 @@ Partial Public Class MapDisplayControl
                         'It's FALSE, make it white
                         MaskColorIndex = 255        'White
                         MaskedColorIndex = 255     '255 white
-                        _MaskRaster.RasterVals(Xpos, ypos) = 1.70141E+38F
+                        _MaskRaster.RasterVals(Xpos, ypos) = SingleNullVal
                     End If
                     MaskPixels(MaskIndex) = MaskColorIndex
                     MaskedPixels(MaskedIndex) = MaskedColorIndex
@@ -836,16 +836,16 @@ Partial Public Class MapDisplayControl
 
                     RasterColorIndex = InPixels(InputIndex)
 
-                    If RasterColorIndex = 255 Then      'in case the color is nodata
-                        CellVal = 1.701410009187828E+38           'If nodata then it's undefined
+                    If RasterColorIndex = ByteNullVal Then      'in case the color is nodata
+                        CellVal = SingleNullVal           'If nodata then it's undefined
                     Else
                         CellVal = LeVals(RasterColorIndex)
                     End If
-                    If (CellVal = 1.701410009187828E+38) Then
+                    If (CellVal = SingleNullVal) Then
                         'It's undefined, so make it White, non-masked
                         MaskColorIndex = 255        '255 white
                         MaskedColorIndex = 255     '255 white
-                        _MaskRaster.RasterVals(Xpos, ypos) = 1.70141E+38F
+                        _MaskRaster.RasterVals(Xpos, ypos) = SingleNullVal
                     ElseIf Evaluate2PartQueryExpression(CellVal, QueryRange, QueryOperator1, QueryValue1, QueryOperator2, QueryValue2) Then
                         'It Test's TRUE, so make it Black on Mask Raster
                         MaskColorIndex = 0      'Black
@@ -855,7 +855,7 @@ Partial Public Class MapDisplayControl
                         'It's FALSE, make it white
                         MaskColorIndex = 255        'White
                         MaskedColorIndex = 255     '255 white
-                        _MaskRaster.RasterVals(Xpos, ypos) = 1.70141E+38F
+                        _MaskRaster.RasterVals(Xpos, ypos) = SingleNullVal
                     End If
                     MaskPixels(MaskIndex) = MaskColorIndex
                     MaskedPixels(MaskedIndex) = MaskedColorIndex

@@ -97,7 +97,7 @@ Partial Public Class MapDisplayControl
                 If NIRValue = Nothing Or RedValue = Nothing Or BlueValue = Nothing Then
                     ' This value marks no-data in OutArray. The scaling pass tests for it and
                     ' writes palette index 255.
-                    EVIValue = 1.70141E+38F
+                    EVIValue = SingleNullVal
                 Else
                     ' Worked example: NIR = 200, Red = 50, Blue = 30 gives 2.5 * 150 / (1 + 200 +
                     ' 300 - 225) = 2.5 * 150 / 276, about 1.36.
@@ -159,8 +159,8 @@ Partial Public Class MapDisplayControl
             For X = 0 To InBMP.Height - 1
                 For E = 0 To InBMP.Width - 1
                     ArrayValue = OutArray(E, X)
-                    If ArrayValue = 1.70141E+38F Then
-                        ByteValue = 255
+                    If ArrayValue = SingleNullVal Then
+                        ByteValue = ByteNullVal
                         ' The 8bpp output rows are padded too, so the index uses outdat.Stride
                         ' rather than Width.
                         PInd = X * outdat.Stride + E
@@ -250,7 +250,7 @@ Partial Public Class MapDisplayControl
                         ' A zero channel value cannot be told apart from a masked one, so both
                         ' become no-data.
                         If ChannelValue = Nothing Then
-                            OutArray(E, X) = 1.70141E+38F
+                            OutArray(E, X) = SingleNullVal
                             Continue For
                         End If
 
@@ -292,7 +292,7 @@ Partial Public Class MapDisplayControl
                         End If
 
                         If ChannelValue = Nothing Then
-                            OutArray(E, X) = 1.70141E+38F
+                            OutArray(E, X) = SingleNullVal
                             Continue For
                         End If
 
@@ -334,7 +334,7 @@ Partial Public Class MapDisplayControl
                         End If
 
                         If ChannelValue = Nothing Then
-                            OutArray(E, X) = 1.70141E+38F
+                            OutArray(E, X) = SingleNullVal
                             Continue For
                         End If
 
@@ -387,8 +387,8 @@ Partial Public Class MapDisplayControl
             For X = 0 To InBMP.Height - 1
                 For E = 0 To InBMP.Width - 1
                     ArrayValue = OutArray(E, X)
-                    If ArrayValue = 1.70141E+38F Then
-                        ByteValue = 255
+                    If ArrayValue = SingleNullVal Then
+                        ByteValue = ByteNullVal
                         PInd = X * OutDat.Stride + E
                         Arrayb(PInd) = ByteValue
                     Else
@@ -486,7 +486,7 @@ Partial Public Class MapDisplayControl
                         ' Unlike EVICreate, a pixel is no-data only when all three bands are zero.
                         ' That is also the state the mask sets.
                         If RedValue = Nothing And GreenValue = Nothing And BlueValue = Nothing Then
-                            VVIValue = 1.70141E+38F
+                            VVIValue = SingleNullVal
                         Else
                             Dim rs As Single = RedValue + BFact
                             Dim gs As Single = GreenValue + BFact
@@ -551,7 +551,7 @@ Partial Public Class MapDisplayControl
 
 
                         If RedValue = Nothing And GreenValue = Nothing And BlueValue = Nothing Then
-                            VVIValue = 1.70141E+38F
+                            VVIValue = SingleNullVal
                         Else
                             Dim rs As Single = RedValue + BFact
                             Dim gs As Single = GreenValue + BFact
@@ -606,7 +606,7 @@ Partial Public Class MapDisplayControl
                         End If
 
                         If RedValue = Nothing And GreenValue = Nothing And BlueValue = Nothing Then
-                            VVIValue = 1.70141E+38F
+                            VVIValue = SingleNullVal
                         Else
                             Dim Gamma As Single = 1
                             Dim BFact As Integer = 10
@@ -670,8 +670,8 @@ Partial Public Class MapDisplayControl
             For X = 0 To InBMP.Height - 1
                 For E = 0 To InBMP.Width - 1
                     ArrayValue = OutArray(E, X)
-                    If ArrayValue = 1.70141E+38F Then
-                        ByteValue = 255
+                    If ArrayValue = SingleNullVal Then
+                        ByteValue = ByteNullVal
                         PInd = X * outdat.Stride + E
                         Arrayb(PInd) = ByteValue
                     Else

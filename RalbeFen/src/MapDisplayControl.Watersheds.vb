@@ -127,8 +127,8 @@ Partial Public Class MapDisplayControl
                     If bytesp(pstpos + 1) = 0 Then  'Just checking the green color value here
                         ' The cell gets the null value in RasterVals and palette index 255 in the
                         ' display bitmap, so the data and the image stay in step.
-                        InputRaster.RasterVals(x, y) = 1.70141E+38F
-                        bytesr(rstpos) = Convert.ToByte(255)
+                        InputRaster.RasterVals(x, y) = SingleNullVal
+                        bytesr(rstpos) = ByteNullVal
                     End If
                 Next x
                 ' y / Height is floating division, so the value stays between 0 and 100. Example:
