@@ -54,7 +54,7 @@ Friend Class wsFillDepressions
         Dim SingleSCCRangeOut As Single
         For i = 0 To nx
             For j = 1 To ny
-                If Not InternalDEM(i, j) = 1.70141E+38 Then
+                If Not InternalDEM(i, j) = SingleNullVal Then
                     InternalDEM(i, j) = Convert.ToSingle(InternalDEM(i, j) * -1.0 + DEM_Max * 2.0)
                 End If
             Next
@@ -77,10 +77,10 @@ Friend Class wsFillDepressions
         ReDim TopoFeats(nx, ny)
         For j = 0 To ny
             For i = 0 To nx
-                If TopoIn(i, j) <> 1.70141E+38 Then
+                If TopoIn(i, j) <> SingleNullVal Then
                     TopoFeats(i, j) = 0.0
-                    If DepressionsIn(i, j) <> 1.70141E+38 Then TopoFeats(i, j) = DepressionsIn(i, j) * -1.0
-                    If HillsIn(i, j) <> 1.70141E+38 Then TopoFeats(i, j) = HillsIn(i, j)
+                    If DepressionsIn(i, j) <> SingleNullVal Then TopoFeats(i, j) = DepressionsIn(i, j) * -1.0
+                    If HillsIn(i, j) <> SingleNullVal Then TopoFeats(i, j) = HillsIn(i, j)
                 Else
                     TopoFeats(i, j) = SingleNullVal
                 End If
@@ -117,7 +117,7 @@ Friend Class wsFillDepressions
 
         For y As Integer = 0 To ny
             For x As Integer = 0 To nx
-                If DEM(x, y) <> 1.70141E+38 Then
+                If DEM(x, y) <> SingleNullVal Then
                     MaxElev = Math.Max(MaxElev, DEM(x, y))
                     MinElev = Math.Min(MinElev, DEM(x, y))
                 End If
@@ -136,7 +136,7 @@ Friend Class wsFillDepressions
         ' every real cell so water drains into them.
         For row = 1 To ny - 1
             For col = 1 To nx - 1
-                If InternalDEM(col, row) = 1.70141E+38 Then
+                If InternalDEM(col, row) = SingleNullVal Then
                     InternalDEM(col, row) = MinElev - 1
                 End If
                 DepLessElev(col, row) = N2
@@ -257,7 +257,7 @@ Label1:
 
         For y As Integer = 0 To ny
             For x As Integer = 0 To nx
-                If DEM(x, y) = 1.70141E+38 Then
+                If DEM(x, y) = SingleNullVal Then
                     extDepressions(x, y) = SingleNullVal
                     extDepLessDEM(x, y) = SingleNullVal
                 Else

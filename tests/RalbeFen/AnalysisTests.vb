@@ -153,6 +153,9 @@ Public Class AnalysisTests
             Assert.InRange(Map.GetAccessToRaster("dep.grd").RasterVals(3, 3), 7.0F, 7.01F)
             ' Cells outside any depression are null.
             Assert.Equal(NullCell, Map.GetAccessToRaster("dep.grd").RasterVals(1, 1))
+            ' The topographic features give the pit as a negative depth and a plain cell as 0.
+            Assert.InRange(Map.GetAccessToRaster("topo.grd").RasterVals(3, 3), -7.01F, -7.0F)
+            Assert.Equal(0.0F, Map.GetAccessToRaster("topo.grd").RasterVals(1, 1))
         End Using
     End Sub
 
