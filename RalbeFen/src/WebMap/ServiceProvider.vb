@@ -9,6 +9,8 @@ Namespace WebMap
 
         Public Configure As Func(Of Boolean)
 
+        Private Shared ReadOnly _drawLock As New Object
+
         Public Sub New(ByVal name As String)
             Me.Name = name
         End Sub
@@ -38,12 +40,15 @@ Namespace WebMap
         ''' </summary>
         Protected Shared Function ExceptionToBitmap(ByVal ex As Exception, ByVal width As Integer, ByVal height As Integer) As Drawing.Bitmap
             Dim bm As New Drawing.Bitmap(width, height)
-            Using g As Graphics = Graphics.FromImage(bm)
-                g.Clear(Color.White)
-                Using f As New Font(FontFamily.GenericSansSerif, 8)
-                    g.DrawString(ex.Message, f, Brushes.Red, New RectangleF(0, 0, width, height))
+            ' Tiles fail on parallel threads, and libgdiplus's text drawing (Pango) is not thread-safe.
+            SyncLock _drawLock
+                Using g As Graphics = Graphics.FromImage(bm)
+                    g.Clear(Color.White)
+                    Using f As New Font(FontFamily.GenericSansSerif, 8)
+                        g.DrawString(ex.Message, f, Brushes.Red, New RectangleF(0, 0, width, height))
+                    End Using
                 End Using
-            End Using
+            End SyncLock
             Return bm
         End Function
 
