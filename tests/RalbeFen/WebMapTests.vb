@@ -268,6 +268,27 @@ Public Class WebMapTests
     End Sub
 
     <Fact>
+    Public Sub TilesTheServerFailsToGiveAreDrawnAsWhiteTilesWithTheErrorInRed()
+        Server.FailMaps = True
+        AddPoints("field.shp", {{500000, 4000000}, {500400, 4000300}})
+        Map.ScaleToExtents()
+        Dim Combo As New ComboBox
+        Dim Plugin As New WebMapPlugin(Map, Combo, TempFolder)
+        Dim Provider As ServiceProvider = ServiceProviderFactory.Create("Broken tiles", Server.Url & "missing/{z}/{x}/{y}.png")
+        Combo.Items.Add(Provider)
+        Plugin.CurrentProvider = Provider
+        Plugin.ServiceSelected(Combo)
+        WaitFor(Function() Map.GetTagRasterList.Contains("BasemapLayer"))
+
+        ' The tiles, fetched in parallel and all failed, are white with the server's error written in red.
+        Assert.True(Server.RequestsOf("/missing/").Count > 1)
+        Dim Basemap As Bitmap = CType(Map.GetAccessToRasterByTag("BasemapLayer").emBitmap, Bitmap)
+        Dim Pixels = Enumerable.Range(0, Basemap.Width).SelectMany(Function(X) Enumerable.Range(0, Basemap.Height).Select(Function(Y) Basemap.GetPixel(X, Y)))
+        Assert.Contains(Pixels, Function(c) c.ToArgb() = Color.White.ToArgb())
+        Assert.Contains(Pixels, Function(c) c.R > 200 AndAlso c.G < 60 AndAlso c.B < 60)
+    End Sub
+
+    <Fact>
     Public Sub SavingTheWmsBasemapOfTheViewTwiceWritesAGeoreferencedImage()
         Dim WmsFile As String = WriteWmsFile()
         AddPoints("field.shp", {{500000, 4000000}, {500400, 4000300}})
