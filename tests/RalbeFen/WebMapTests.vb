@@ -172,17 +172,22 @@ Public Class WebMapTests
         Return New Point(CInt(Math.Floor((Lon + 180) / 360 * N)), CInt(Math.Floor((1 - Math.Log(Math.Tan(R) + 1 / Math.Cos(R)) / Math.PI) / 2 * N)))
     End Function
 
-    <Fact>
-    Public Sub PickingATileBasemapDrawsTheViewsTilesUnderTheLayersAndRefetchesWhenTheViewMoves()
+    ' Shows the two-point field.shp, picks a tile service under Path on the test server and waits for its basemap.
+    Private Sub PickTileService(ByVal Name As String, ByVal Path As String)
         AddPoints("field.shp", {{500000, 4000000}, {500400, 4000300}})
         Map.ScaleToExtents()
         Dim Combo As New ComboBox
         Dim Plugin As New WebMapPlugin(Map, Combo, TempFolder)
-        Dim Provider As ServiceProvider = ServiceProviderFactory.Create("Local tiles", Server.Url & "tiles/{z}/{x}/{y}.png")
+        Dim Provider As ServiceProvider = ServiceProviderFactory.Create(Name, Server.Url & Path & "/{z}/{x}/{y}.png")
         Combo.Items.Add(Provider)
         Plugin.CurrentProvider = Provider
         Plugin.ServiceSelected(Combo)
         WaitFor(Function() Map.GetTagRasterList.Contains("BasemapLayer"))
+    End Sub
+
+    <Fact>
+    Public Sub PickingATileBasemapDrawsTheViewsTilesUnderTheLayersAndRefetchesWhenTheViewMoves()
+        PickTileService("Local tiles", "tiles")
 
         ' Exactly the tiles over the view's corners are fetched, at the first zoom with at least a tile pixel
         ' per screen pixel.
@@ -270,15 +275,7 @@ Public Class WebMapTests
     <Fact>
     Public Sub TilesTheServerFailsToGiveAreDrawnAsWhiteTilesWithTheErrorInRed()
         Server.FailMaps = True
-        AddPoints("field.shp", {{500000, 4000000}, {500400, 4000300}})
-        Map.ScaleToExtents()
-        Dim Combo As New ComboBox
-        Dim Plugin As New WebMapPlugin(Map, Combo, TempFolder)
-        Dim Provider As ServiceProvider = ServiceProviderFactory.Create("Broken tiles", Server.Url & "missing/{z}/{x}/{y}.png")
-        Combo.Items.Add(Provider)
-        Plugin.CurrentProvider = Provider
-        Plugin.ServiceSelected(Combo)
-        WaitFor(Function() Map.GetTagRasterList.Contains("BasemapLayer"))
+        PickTileService("Broken tiles", "missing")
 
         ' The tiles, fetched in parallel and all failed, are white with the server's error written in red.
         Assert.True(Server.RequestsOf("/missing/").Count > 1)
