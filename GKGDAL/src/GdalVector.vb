@@ -28,23 +28,25 @@ Public Class GdalVector
             Console.Out.WriteLine("x:" & dst(0) & " y:" & dst(1))
             coordinateTransform.Dispose()
             destSpatialRef.Dispose()
+            sourceSpatialRef.Dispose()
         Catch e As Exception
             Console.Out.WriteLine("Error occurred: " & e.Message)
-            ' Any failure ends the whole process, so callers never receive an exception or a
-            ' result.
-            Environment.[Exit](-1)
+            ' Any failure is passed on to the caller as an exception.
+            Throw
         End Try
 
         Return dst
     End Function
 
     Public Shared Function ShpToKml(ByVal src_name As String, Optional ByVal dst_name As String = Nothing) As Boolean
+        Dim src_vec As DataSource = Nothing
+        Dim kml_ds As OSGeo.OGR.DataSource = Nothing
         Try
             Ogr.RegisterAll()
             ' in general it is not mandatory, since GDAL/OGR will register the KML driver for you
             Dim drv As Driver = Ogr.GetDriverByName("KML")
             ' Opened read-only.
-            Dim src_vec As DataSource = OSGeo.OGR.Ogr.Open(src_name, 0)
+            src_vec = OSGeo.OGR.Ogr.Open(src_name, 0)
             Dim options As String() = New String() {String.Empty}
 
             'we need to use the CopyDataSource method because
@@ -58,7 +60,7 @@ Public Class GdalVector
             If dst_name = Nothing Then
                 ' write directly to a KML file beside the source file
                 dst_name = System.IO.Path.ChangeExtension(src_name, ".kml")
-                Dim kml_ds As OSGeo.OGR.DataSource = drv.CreateDataSource(dst_name, options)
+                kml_ds = drv.CreateDataSource(dst_name, options)
                 Dim i As Integer
                 For i = 0 To src_vec.GetLayerCount() - 1
                     Dim lyr As OSGeo.OGR.Layer = src_vec.GetLayerByIndex(i)
@@ -69,16 +71,20 @@ Public Class GdalVector
                 kml_ds.Dispose()
                 MsgBox("KML file successfully saved as " + dst_name)
             Else
-                ' Fixed name, so every merge overwrites the same temporary file.
-                tmpkml = System.IO.Path.GetTempPath() & "tempkml.kml"
-                Dim kml_ds As OSGeo.OGR.DataSource = drv.CopyDataSource(src_vec, tmpkml, options)
+                ' Unique name per call, so concurrent merges do not share a temporary file.
+                tmpkml = System.IO.Path.GetTempPath() & "tempkml_" & Guid.NewGuid().ToString("N") & ".kml"
+                kml_ds = drv.CopyDataSource(src_vec, tmpkml, options)
                 src_vec.Dispose() ' close the file
                 kml_ds.Dispose() ' destroy the GDAL pointer
-                AppendKML(dst_name, tmpkml)
+                Dim merged As Boolean = AppendKML(dst_name, tmpkml)
+                System.IO.File.Delete(tmpkml)
+                If Not merged Then Throw New GdalException("Merging KML into " + dst_name + " did not complete")
                 MsgBox("KML file successfully saved as " + dst_name)
             End If
             Return True
         Catch ex As Exception
+            If kml_ds IsNot Nothing Then kml_ds.Dispose()
+            If src_vec IsNot Nothing Then src_vec.Dispose()
             ' Only the message is kept; the original exception and stack are dropped.
             Throw New GdalException(ex.Message.ToString)
         End Try
@@ -115,6 +121,7 @@ Public Class GdalVector
             Next
             xdoc2.Save(kmlFile)
             Console.WriteLine("Completed merging XML documents")
+            Return True
         Catch exp As Exception
             Console.WriteLine(exp.Message)
         End Try
