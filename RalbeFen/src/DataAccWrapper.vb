@@ -190,7 +190,7 @@ Public Class DataAccWrapper
                 DS = New DataSet
 
                 ' A given SheetName skips the dialog. It must match a name as the schema lists it,
-                ' and for Excel it must be unbracketed, since brackets are added below.
+                ' and it must be unbracketed, since brackets are added below.
                 If SheetName <> "" Then
                     TableName = SheetName
                 Else
@@ -199,15 +199,15 @@ Public Class DataAccWrapper
 
                 Select Case _ConnType
                     Case ConnStrType.Excel
-                        ' Only the Excel name is bracketed here. The Access branches use TableName
-                        ' exactly as passed or selected.
+                        ' Each name is bracketed here. TableName itself stays exactly as passed or
+                        ' selected.
                         SelString = "SELECT * FROM [" & TableName & "]"
                     Case ConnStrType.AccessStandardSecurity
-                        SelString = "SELECT * From " & TableName
+                        SelString = "SELECT * From [" & TableName & "]"
                     Case ConnStrType.AccessWorkGroup
-                        SelString = "SELECT * From " & TableName
+                        SelString = "SELECT * From [" & TableName & "]"
                     Case ConnStrType.AccessWPassword
-                        SelString = "SELECT * From " & TableName
+                        SelString = "SELECT * From [" & TableName & "]"
                 End Select
 
                 selectCMD = New OleDbCommand(SelString, myConnection)
@@ -235,6 +235,8 @@ Public Class DataAccWrapper
             End If
         Catch ex As Exception
             DT = Nothing
+        Finally
+            If myConnection IsNot Nothing Then myConnection.Close()
         End Try
 
         Return DT
@@ -267,6 +269,7 @@ Public Class DataAccWrapper
         DlgResult = dgTable.ShowDialog()
         Table_Name = ""
         If DlgResult = DialogResult.OK Then Table_Name = dgTable.TableName
+        dgTable.Dispose()
 
         Return Table_Name
     End Function
@@ -314,10 +317,10 @@ Public Class DataAccWrapper
     Public Sub Update()
         ' DA stays Nothing until OpenDatabase has created an adapter, so calling this first does
         ' nothing.
-        If Not DA Is Nothing Then
-            DT.AcceptChanges()
+        If Not DA Is Nothing AndAlso Not DT Is Nothing Then
             UpdateRows(ConnString)
             DA.Update(DS, DT.TableName)
+            DT.AcceptChanges()
             DS.AcceptChanges()
         End If
     End Sub
@@ -353,7 +356,7 @@ Public Class DataAccWrapper
             ' Create fields schema for Recordset
             For Each column As DataColumn In table.Columns
                 rsFields.Append(column.ColumnName, TranslateType(column.DataType), _
-                    column.MaxLength, column.AllowDBNull = ADODB.FieldAttributeEnum.adFldIsNullable)
+                    column.MaxLength, If(column.AllowDBNull, ADODB.FieldAttributeEnum.adFldIsNullable, ADODB.FieldAttributeEnum.adFldUnspecified))
             Next
             rs.Open(, ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorTypeEnum.adOpenStatic, 0)
             ' Copy data from DataTable to Recordset
