@@ -25,7 +25,8 @@ Public Class DialogApplyThreshold
         End If
 
 
-        Dim ThreshVal As Single = Convert.ToSingle(txtThreshVal.Text)
+        Dim ThreshVal As Single
+        If Not Single.TryParse(txtThreshVal.Text, ThreshVal) Then Exit Sub
 
 
         BoundMap.ApplyThresholdToRaster(LayName, ThreshVal, ThreshDir, CheckBox1.Checked, True)
