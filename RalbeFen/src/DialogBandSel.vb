@@ -62,12 +62,17 @@ Public Class DialogBandSel
     End Sub
 
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
+        Dim n As Integer
+        If Not (Integer.TryParse(cmbRed.Text, n) AndAlso Integer.TryParse(cmbGreen.Text, n) AndAlso Integer.TryParse(cmbBlue.Text, n)) Then
+            MessageBox.Show("Band numbers must be whole numbers")
+            Return
+        End If
         mBandData(0) = cmbRedData.Text
         mBandData(1) = cmbGreenData.Text
         mBandData(2) = cmbBlueData.Text
 
-        ' Convert.ToInt32 throws on empty or non-numeric combo text. These combos are editable, so
-        ' whatever the user typed ends up here.
+        ' These combos are editable. Empty or non-numeric text is refused above, so only whole
+        ' numbers reach Convert.ToInt32 here.
         mBandSelect(0) = Convert.ToInt32(cmbRed.Text)
         mBandSelect(1) = Convert.ToInt32(cmbGreen.Text)
         mBandSelect(2) = Convert.ToInt32(cmbBlue.Text)
@@ -173,13 +178,15 @@ Public Class DialogBandSel
                 chkEqualize.Checked = True
             Case "NotSet"
             Case Else
-                Me.cmbRed.SelectedIndex = 1
-                Me.cmbRedData.SelectedIndex = 3
-                Me.cmbGreen.SelectedIndex = 2
-                Me.cmbGreenData.SelectedIndex = 1
-                Me.cmbBlue.SelectedIndex = 3
-                Me.cmbBlueData.SelectedIndex = 0
-                chkEqualize.Checked = True
+                If Me.cmbBlue.Items.Count > 3 Then
+                    Me.cmbRed.SelectedIndex = 1
+                    Me.cmbRedData.SelectedIndex = 3
+                    Me.cmbGreen.SelectedIndex = 2
+                    Me.cmbGreenData.SelectedIndex = 1
+                    Me.cmbBlue.SelectedIndex = 3
+                    Me.cmbBlueData.SelectedIndex = 0
+                    chkEqualize.Checked = True
+                End If
         End Select
     End Sub
 
