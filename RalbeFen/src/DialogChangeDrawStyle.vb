@@ -64,7 +64,6 @@ Public Class DialogChangeDrawStyle
         'Apply the settings shown in the Drawing attribute dialog. Note that some are
         'assigned instantaneously and some on the OK click.
         If cmbFixedPointSize.Text = "" Then cmbFixedPointSize.SelectedIndex = 3
-        If cmbScaledPointSize.Text = "" Then cmbScaledPointSize.SelectedIndex = 3
         If cmbScaledPointSize.Text = "" Then cmbScaledPointSize.SelectedIndex = 10
         With Me.TempDrwAtts
             .FillPolygon = chkFillPolys.Checked
