@@ -468,7 +468,7 @@ Public Class DialogCreateNewSHP
 
     Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
 
-        If New DirectoryInfo(mFieldFolder).Exists Then
+        If mFieldFolder IsNot Nothing AndAlso New DirectoryInfo(mFieldFolder).Exists Then
             FBD1.SelectedPath = mFieldFolder
         End If
         FBD1.ShowNewFolderButton = True
