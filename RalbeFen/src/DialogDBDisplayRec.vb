@@ -84,15 +84,16 @@ Public Class DialogDBDisplayRec
         CurrentIndex = Index
         For Each DC In DT.Columns
             I = New ListViewItem(DC.ColumnName)
-            strData = DR.Item(DC.ColumnName)
+            If DR.IsNull(DC) Then strData = Nothing Else strData = DR.Item(DC.ColumnName)
             If strData Is Nothing Then
                 'set up default values for not
                 'all are null if writen correctly
                 Select Case DC.DataType.ToString
                     Case "System.String" : strData = ""
-                    Case "System.Date" : strData = "01/01/2000"
+                    Case "System.DateTime" : strData = "01/01/2000"
                     Case "System.Single", "System.Double" : strData = "0"
                     Case "System.Boolean" : strData = "False"
+                    Case Else : strData = ""
                 End Select
             End If
 
@@ -126,7 +127,7 @@ Public Class DialogDBDisplayRec
                 'all are null if writen correctly
                 Select Case DC.DataType.ToString
                     Case "System.String" : strData = ""
-                    Case "System.Date" : strData = "01/01/2000"
+                    Case "System.DateTime" : strData = "01/01/2000"
                     Case "System.Single", "System.Double" : strData = "0"
                     Case "System.Boolean" : strData = "False"
                 End Select
@@ -138,6 +139,7 @@ Public Class DialogDBDisplayRec
             ListView1.Items.Add(I)
         Next
         ListView1.Refresh()
+        If lblEditField.Text <> "" Then txtEdit.Text = ListView1.Items(focItem).SubItems(1).Text
         Loading = False
         DataChanged = False
     End Sub
@@ -186,7 +188,7 @@ Public Class DialogDBDisplayRec
             ' get no filtering.
             Select Case focDType
                 Case "System.String" : CharsInTextBoxFocusToNextControl(txtEdit, e, ListView1)
-                Case "System.Date" : DateOnlyInTextBoxFocusToNextControl(txtEdit, e, ListView1)
+                Case "System.DateTime" : DateOnlyInTextBoxFocusToNextControl(txtEdit, e, ListView1)
                 Case "System.Boolean"
                 Case "System.Single", "System.Double", "System.Int32", "System.Int16" : NumbersOnlyInTextBoxFocusToNextControl(txtEdit, e, ListView1)
             End Select
@@ -235,9 +237,14 @@ Public Class DialogDBDisplayRec
         Dim lvItem As ListViewItem
         For Each lvItem In ListView1.Items
             Dim ItmValue As String = lvItem.SubItems(1).Text
-            ' The list text is the column name, and the value is assigned as a string. A text the
-            ' column type cannot take makes the assignment throw.
-            CurrDataRow.Item(lvItem.Text) = ItmValue
+            ' The list text is the column name, and the value is assigned as a string, or as null
+            ' when empty in a non-string column. A text the column type cannot take makes the
+            ' assignment throw.
+            If ItmValue = "" AndAlso CurrDataRow.Table.Columns(lvItem.Text).DataType IsNot GetType(String) Then
+                CurrDataRow.Item(lvItem.Text) = DBNull.Value
+            Else
+                CurrDataRow.Item(lvItem.Text) = ItmValue
+            End If
         Next
         CurrDataRow.EndEdit()
         ' This commits pending changes in every row of the table and resets them to Unchanged.
