@@ -207,7 +207,7 @@ Partial Class DialogImageAttributes
         '
         'lblColumns
         '
-        Me.lblColumns.Location = New System.Drawing.Point(6, 55)
+        Me.lblColumns.Location = New System.Drawing.Point(6, 29)
         Me.lblColumns.Name = "lblColumns"
         Me.lblColumns.Size = New System.Drawing.Size(80, 18)
         Me.lblColumns.TabIndex = 42
@@ -215,7 +215,7 @@ Partial Class DialogImageAttributes
         '
         'lblRows
         '
-        Me.lblRows.Location = New System.Drawing.Point(6, 29)
+        Me.lblRows.Location = New System.Drawing.Point(6, 55)
         Me.lblRows.Name = "lblRows"
         Me.lblRows.Size = New System.Drawing.Size(80, 15)
         Me.lblRows.TabIndex = 41
