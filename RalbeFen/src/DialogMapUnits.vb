@@ -18,14 +18,14 @@ Public Class DialogMapUnits
         ' UList and nothing is written until the first save.
         If UnitFileInfo.Exists = True Then 'If a file exits load it then we will add to it
             ' To read the file, create a FileStream.
-            Dim myFileStream As FileStream = New FileStream(pName, FileMode.Open)
-            ' Call the Deserialize method and cast to the object type.
-            UList = CType(mySerializer.Deserialize(myFileStream), List(Of String))
-            Me.ListBox1.Items.Clear()
-            For Each Item In UList
-                Me.ListBox1.Items.Add(Item)
-            Next
-            myFileStream.Close()
+            Using myFileStream As FileStream = New FileStream(pName, FileMode.Open)
+                ' Call the Deserialize method and cast to the object type.
+                UList = CType(mySerializer.Deserialize(myFileStream), List(Of String))
+                Me.ListBox1.Items.Clear()
+                For Each Item In UList
+                    Me.ListBox1.Items.Add(Item)
+                Next
+            End Using
         Else 'add this to a blank list
             UList = New List(Of String)
             For Each Item In ListBox1.Items
