@@ -82,6 +82,7 @@ Public Class DialogMergeSHP
 
         Else
             Me.ChkUseZ1.Enabled = False
+            Me.ChkUseZ1.Checked = False
 
         End If
         ' SetComboFromValueLike returns -1 when no column resembles the given text.
@@ -115,6 +116,7 @@ Public Class DialogMergeSHP
 
         Else
             Me.ChkUseZ2.Enabled = False
+            Me.ChkUseZ2.Checked = False
 
         End If
 
