@@ -7,8 +7,9 @@ Public Class DialogSelColorEntry
     Private Sub lblColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblColor.Click
         With Me.ColorDialog1
             .FullOpen = True
-            .ShowDialog()
-            lblColor.BackColor = .Color
+            If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                lblColor.BackColor = .Color
+            End If
         End With
 
     End Sub
