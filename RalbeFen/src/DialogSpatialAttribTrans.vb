@@ -37,6 +37,8 @@ Public Class DialogSpatialAttribTrans
 
             If dln IsNot Nothing Then
                 DestCombo.Items.Add(Path.GetFileNameWithoutExtension(dln))
+            Else
+                DestCombo.Items.Add(String.Empty)
             End If
 
         Next
@@ -61,6 +63,9 @@ Public Class DialogSpatialAttribTrans
     End Sub
 
     Private Sub btnRun_Click(sender As Object, e As EventArgs) Handles btnRun.Click
+        If Me.cboSource.SelectedIndex < 0 OrElse Me.cboDest.SelectedIndex < 0 Then
+            Exit Sub
+        End If
         Me.SrcLayerName = Me.CurrDrawDataLayers(Me.cboSource.SelectedIndex)
         Me.DestLayerName = Me.CurrDrawDataLayers(Me.cboDest.SelectedIndex)
         Me.AttributeNames = New List(Of String)
