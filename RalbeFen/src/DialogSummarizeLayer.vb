@@ -23,6 +23,7 @@ Public Class DialogSummarizeLayer
     End Property
 
     Private _DrawingList As List(Of String)
+    Private _DrawingPath As String = ""
     Public Property DrawingList() As List(Of String)
         Get
             Return _DrawingList
@@ -134,18 +135,23 @@ Public Class DialogSummarizeLayer
     Private Sub ComboBoxDrawings_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxDrawings.SelectedIndexChanged
 
         Dim FilePathIndex, i As Integer
+        FilePathIndex = -1
         ' Combo positions can be shifted by the skipped source layer, so the path is found by
-        ' matching the file name against the end of each entry. The first matching entry wins.
-        For Each DrawingPath As String In _DrawingList
-            If DrawingPath.EndsWith(ComboBoxDrawings.Text) Then
-                FilePathIndex = i
-                Exit For
+        ' counting only the entries that were added to the combo box.
+        For j As Integer = 0 To _DrawingList.Count - 1
+            If _DrawingList(j) <> _SrcGeoLayer.LayerName Then
+                If i = ComboBoxDrawings.SelectedIndex Then
+                    FilePathIndex = j
+                    Exit For
+                End If
+                i += 1
             End If
-            i += 1
         Next
+        If FilePathIndex < 0 Then Exit Sub
+        _DrawingPath = _DrawingList.Item(FilePathIndex)
 
         'Fill in data column names 
-        Dim DrawingLayer As GK_DrawingLayer = SrcMap.GetAccessToDrawing(_DrawingList.Item(FilePathIndex))
+        Dim DrawingLayer As GK_DrawingLayer = SrcMap.GetAccessToDrawing(_DrawingPath)
 
         Dim ColumnList As New List(Of String)
 
@@ -218,13 +224,7 @@ Public Class DialogSummarizeLayer
             MessageBox.Show("Select a Layer and a Field to Summarize.")
             Exit Sub
         End If
-        Dim SourcePath As String = ""
-        For Each DrawingPath As String In _DrawingList
-            If DrawingPath.EndsWith(ComboBoxDrawings.Text) Then
-                SourcePath = DrawingPath
-                Exit For
-            End If
-        Next
+        Dim SourcePath As String = _DrawingPath
         Dim SourceLayer As GK_DrawingLayer = SrcMap.GetAccessToDrawing(SourcePath)
         If SourceLayer Is Nothing Then Exit Sub
         Dim SourceDBField As String = ComboBoxDBFields.Text
