@@ -378,6 +378,9 @@ Public Class DrawingAttributes
             _PointFixedSize = .PointFixedSize
             _XCoordField = .XCoordField
             _YCoordField = .YCoordField
+            _LabelRotation = .LabelRotation
+            _LayerContents = .LayerContents
+            _LayerUnits = .LayerUnits
             DBFieldAttributes = .DBFieldAttributes
 
         End With
@@ -405,7 +408,10 @@ Public Class DrawingAttributes
 
         Dim oXMLser As New Xml.Serialization.XmlSerializer(GetType(DrawingAttributes))
         oFileOut.Position = 0
-        oXMLser.Serialize(oFileOut, Me)
-        oFileOut.Close()
+        Try
+            oXMLser.Serialize(oFileOut, Me)
+        Finally
+            oFileOut.Close()
+        End Try
     End Sub
 End Class
