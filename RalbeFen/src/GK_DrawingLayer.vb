@@ -87,7 +87,7 @@ Imports NetTopologySuite
     End Sub
     ''' <summary>
     ''' An out-of-range index shows a message box and returns without throwing. The row at the same
-    ''' position is only marked Deleted, and ReIndex then renumbers GKT_IDX and object Index values.
+    ''' position is removed, and ReIndex then renumbers GKT_IDX and object Index values.
     ''' Layer extents are left as they are; only the delete-selected routines rebuild them.
     ''' </summary>
     Public Overloads Sub Remove(ByVal index As Integer)
@@ -98,7 +98,7 @@ Imports NetTopologySuite
 
         Dim obj As GK_DrawingObject = MyBase.Item(index)
         MyBase.Remove(obj)
-        Me._DataTab.Rows(index).Delete()
+        Me._DataTab.Rows.RemoveAt(index)
         Me.ReIndex()
     End Sub
     ''' <summary>
@@ -115,7 +115,6 @@ Imports NetTopologySuite
             If obj.ObjectName = ObjectName Then
 
                 Me.Remove(objIdx)
-                Me._DataTab.Rows(objIdx).Delete()
                 Return
             End If
             objIdx += 1
@@ -698,7 +697,7 @@ Imports NetTopologySuite
     End Sub
     ''' <summary>
     ''' Easting is passed as X and Northing as Y. Only Polygon, PolyPolygon and PolygonZ objects are
-    ''' tested, and the result of the first such object is returned. A PolygonZ has no case in
+    ''' tested, and the result of the first such object that is hit is returned. A PolygonZ has no case in
     ''' GK_DrawingObject.HitTest and yields -1. The method returns -1 when the layer holds no
     ''' polygon type.
     ''' </summary>
@@ -709,7 +708,8 @@ Imports NetTopologySuite
         For Each DrawObj As GK_DrawingObject In Me
             Select Case DrawObj.ObjType
                 Case Structures.DrawObjectType.Polygon, Structures.DrawObjectType.PolyPolygon, Structures.DrawObjectType.PolygonZ
-                    Return (DrawObj.HitTest(P.X, P.Y, DP))
+                    Dim HitIdx As Integer = DrawObj.HitTest(P.X, P.Y, DP)
+                    If HitIdx <> -1 Then Return HitIdx
                 Case Else
 
             End Select
@@ -735,7 +735,8 @@ Imports NetTopologySuite
 
             strPolys += "("
             For Each CurrVert In Verts
-                strPoly = CurrVert.X.ToString & " " & CurrVert.Y.ToString
+                If strPolys.Length > 1 Then strPolys += ", "
+                strPoly = CurrVert.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & CurrVert.Y.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 strPolys += strPoly
             Next
             strPolys += ")"
