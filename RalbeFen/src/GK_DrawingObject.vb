@@ -116,6 +116,7 @@ Imports BruTile
                     PerimGP.Widen(GPRPen)
                     ptIso = New Region(PerimGP)
                     GPRPen.Dispose()
+                    PerimGP.Dispose()
                 Else
                     With ScreenVerts(0)
                         Dim pt As New Rectangle(.X - 6, .Y - 6, 12, 12)
@@ -124,11 +125,12 @@ Imports BruTile
                 End If
 
             Case Structures.DrawObjectType.Polygon
-                Dim PolyGP As New System.Drawing.Drawing2D.GraphicsPath
+                Dim PolyGP As System.Drawing.Drawing2D.GraphicsPath
                 PolyGP = New System.Drawing.Drawing2D.GraphicsPath
                 ScreenVerts = ConvertToScreenCoord(Me.Vertices, DrawParams)
                 PolyGP.AddPolygon(ScreenVerts)
                 ptIso = New Region(PolyGP)
+                PolyGP.Dispose()
             Case Structures.DrawObjectType.PolyPolygon
                 With CType(Me, GK_PolyPolygon)
                     ptIso = .GetRegion(DrawParams)
@@ -175,6 +177,7 @@ Imports BruTile
                     PerimGP.Widen(GPRPen)
                     ptIso = New Region(PerimGP)
                     GPRPen.Dispose()
+                    PerimGP.Dispose()
                 Else
                     With ScreenVerts(0)
                         Dim pt As New Rectangle(.X - 2, .Y - 2, 4, 4)
@@ -183,11 +186,12 @@ Imports BruTile
                 End If
 
             Case Structures.DrawObjectType.Polygon
-                Dim PolyGP As New System.Drawing.Drawing2D.GraphicsPath
+                Dim PolyGP As System.Drawing.Drawing2D.GraphicsPath
                 PolyGP = New System.Drawing.Drawing2D.GraphicsPath
                 ScreenVerts = ConvertToScreenCoord(Me.Vertices, DrawParams)
                 PolyGP.AddPolygon(ScreenVerts)
                 ptIso = New Region(PolyGP)
+                PolyGP.Dispose()
 
             Case Structures.DrawObjectType.PolyPolygon
 
@@ -226,6 +230,7 @@ Imports BruTile
 
         PolyGPTest.AddPolygon(PolyPoints)
         TestRegion = New Region(PolyGPTest)
+        PolyGPTest.Dispose()
 
         Select Case Me._ObjType
             Case Structures.DrawObjectType.Point, Structures.DrawObjectType.PointZ
@@ -244,6 +249,7 @@ Imports BruTile
                     PerimGP.Widen(GPRPen)
                     ptIso = New Region(PerimGP)
                     GPRPen.Dispose()
+                    PerimGP.Dispose()
                 Else
                     With ScreenVerts(0)
                         Dim pt As New Rectangle(.X - 2, .Y - 2, 4, 4)
@@ -252,11 +258,12 @@ Imports BruTile
                 End If
 
             Case Structures.DrawObjectType.Polygon
-                Dim PolyGP As New System.Drawing.Drawing2D.GraphicsPath
+                Dim PolyGP As System.Drawing.Drawing2D.GraphicsPath
                 PolyGP = New System.Drawing.Drawing2D.GraphicsPath
                 ScreenVerts = ConvertToScreenCoord(Me.Vertices, DrawParams)
                 PolyGP.AddPolygon(ScreenVerts)
                 ptIso = New Region(PolyGP)
+                PolyGP.Dispose()
             Case Structures.DrawObjectType.PolyPolygon
                 With CType(Me, GK_PolyPolygon)
                     ptIso = .GetRegion(DrawParams)
@@ -275,6 +282,7 @@ Imports BruTile
                 RetIdx = -1
             End If
         End If
+        TestRegion.Dispose()
         Return RetIdx
     End Function
 
