@@ -90,8 +90,11 @@ Public Class GK_Label
             Catch ex As Exception
             End Try
             DrawFont.Dispose()
-            myFont.Dispose()
+            TextBrush.Dispose()
+            StrFormat.Dispose()
         End If
+        myFont.Dispose()
+        p.Dispose()
     End Sub
     Public Property FontColor() As Drawing.Color
         Get
