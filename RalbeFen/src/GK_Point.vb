@@ -160,7 +160,7 @@ Public Class GK_Point
     Public Function HitTestHandle(ByVal X As Integer, ByVal Y As Integer) As Integer
 
         Dim HandleIndex As Integer = 0
-        If _Editing <> 0 Then
+        If _Editing <> 0 AndAlso _EditHandles IsNot Nothing Then
             For Each Handle In _EditHandles
                 If _EditHandles(HandleIndex).IsVisible(New Rectangle(X - 2, Y - 2, 4, 4)) = True Then
                     _VertToEdit = HandleIndex
@@ -201,6 +201,11 @@ Public Class GK_Point
                 If _Editing <> 0 Then
                     ' Handles are rebuilt in screen coordinates on every Draw, so hit testing
                     ' always matches the last drawn view.
+                    If _EditHandles IsNot Nothing Then
+                        For Each oldReg As Region In _EditHandles
+                            oldReg.Dispose()
+                        Next
+                    End If
                     _EditHandles = New List(Of Region)()
                     For Each pt As Drawing.Point In Pts
                         Dim r As New Rectangle(pt.X - 3, pt.Y - 3, 6, 6)
