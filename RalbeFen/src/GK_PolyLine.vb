@@ -70,6 +70,9 @@ Public Class GK_PolyLine
                 End If
                 i += 1
             Next
+            For j As Int32 = 0 To mStartingVertIndexOfPoly.GetUpperBound(0)
+                If mStartingVertIndexOfPoly(j) > _VertToEdit Then mStartingVertIndexOfPoly(j) -= 1
+            Next
             Vertices = TempList.ToArray
             Draw(DP)
         End If
@@ -84,6 +87,9 @@ Public Class GK_PolyLine
             ' This duplicates the selected vertex directly after itself, so the new point
             ' starts on top of the old one until it is dragged.
             TempList.Insert(_VertToEdit + 1, TempList.Item(_VertToEdit))
+            For j As Int32 = 0 To mStartingVertIndexOfPoly.GetUpperBound(0)
+                If mStartingVertIndexOfPoly(j) > _VertToEdit Then mStartingVertIndexOfPoly(j) += 1
+            Next
             Vertices = TempList.ToArray
             Draw(DP)
         End If
@@ -208,6 +214,15 @@ Public Class GK_PolyLine
         SegmentCount = mStartingVertIndexOfPoly.GetUpperBound(0)
         VertexCount = Vertices.GetUpperBound(0)
         mLineLength = 0
+        If Editing Then
+            'reset editing handles
+            If _EditHandles IsNot Nothing Then
+                For Each oldReg In _EditHandles
+                    oldReg.Dispose()
+                Next
+            End If
+            _EditHandles = New Generic.List(Of Region)
+        End If
         For PolyLineIndex = 0 To SegmentCount
             'loop thru each segment of the multisegment line.  there's actually only
             'one iteration of this loop for "single-segment" lines
@@ -226,8 +241,6 @@ Public Class GK_PolyLine
                     CurrSegmentScrnCoord = CommonFunctions.ConvertToScreenCoord(CurrSegmentVerts, DrawParam)
                     If Editing Then
                         .DestGraphics.DrawLines(MyPen, CurrSegmentScrnCoord)
-                        'reset editing handles
-                        _EditHandles = New Generic.List(Of Region)
                         For Each pt In CurrSegmentScrnCoord
                             'draw each vertice with an editing handle
                             Dim r As New Rectangle(pt.X - 3, pt.Y - 3, 6, 6)
@@ -238,6 +251,13 @@ Public Class GK_PolyLine
                     ElseIf CurrSegmentScrnCoord IsNot Nothing Then
                         .DestGraphics.DrawLines(MyPen, CurrSegmentScrnCoord)
                     End If
+                ElseIf Editing AndAlso NumVertsInPoly = 1 Then
+                    'a part with a single vertex still gets its editing handle
+                    For Each pt In CommonFunctions.ConvertToScreenCoord(CurrSegmentVerts, DrawParam)
+                        Dim r As New Rectangle(pt.X - 3, pt.Y - 3, 6, 6)
+                        _EditHandles.Add(New Region(r))
+                        DrawParam.DestGraphics.DrawRectangle(Pens.Black, r)
+                    Next
                 End If
 
                 'This code is for drawing text along the side of a line instead of just placing a label in the center
