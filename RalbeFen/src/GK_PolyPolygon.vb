@@ -423,6 +423,11 @@ Imports OSGeo.OSR
 
             ' The handles are rebuilt on every draw while editing, one per vertex in Vertices
             ' order, so HitTestHandle indexes stay in line with Vertices.
+            If Me._EditHandles IsNot Nothing Then
+                For Each oldHandle As Region In Me._EditHandles
+                    oldHandle.Dispose()
+                Next
+            End If
             Me._EditHandles = New List(Of Region)
             For Each vertex As Point In ScrnVert
 
@@ -618,9 +623,9 @@ Imports OSGeo.OSR
     Private Function PolygonBuilder(ByVal PointArray() As Structures.PointZ) As GK_Polygon
         Dim GK_Polyg As New GK_Polygon
         Dim NumOfVertices As Integer = PointArray.GetLength(0)
-        ' The ring is closed by appending its first point. Only X is compared, so a ring whose
-        ' ends share X but differ in Y gets no closing point.
-        If (PointArray(0).X <> PointArray(NumOfVertices - 1).X) Then
+        ' The ring is closed by appending its first point when its first and last points
+        ' differ in X or Y.
+        If (PointArray(0).X <> PointArray(NumOfVertices - 1).X) OrElse (PointArray(0).Y <> PointArray(NumOfVertices - 1).Y) Then
             ReDim Preserve PointArray(NumOfVertices)
             PointArray(NumOfVertices) = PointArray(0)
 
@@ -704,6 +709,7 @@ Imports OSGeo.OSR
 
                 ScrnVert = CommonFunctions.ConvertToScreenCoord(Line, DrawParam)
                 GraphPath.AddPolygon(ScrnVert)
+                If Region IsNot Nothing Then Region.Dispose()
                 Region = New Region(GraphPath)
 
             End If
@@ -714,6 +720,7 @@ Imports OSGeo.OSR
             Dim EmptyVert(0) As Point
         Next
 
+        GraphPath.Dispose()
         Return Region
     End Function
 
@@ -795,20 +802,24 @@ Imports OSGeo.OSR
         For VertIdx As Integer = 0 To Verts.GetUpperBound(0)
             CommonFunctions.ConvertUTMtoGEO(Verts(VertIdx).X, Verts(VertIdx).Y, UTMZone)
         Next
-        CommonFunctions.ConvertUTMtoGEO(Centroid.X, Centroid.Y, UTMZone)
+        CommonFunctions.ConvertUTMtoGEO(Me._Centroid.X, Me._Centroid.Y, UTMZone)
         CommonFunctions.ConvertUTMtoGEO(LowerRightX, LowerRightY, UTMZone)
         CommonFunctions.ConvertUTMtoGEO(UpperLeftX, UpperLeftY, UTMZone)
-        CommonFunctions.ConvertUTMtoGEO(Label.LabelPoint.X, Label.LabelPoint.Y, UTMZone)
+        Dim LabelPt As Structures.PointZ = Label.LabelPoint
+        CommonFunctions.ConvertUTMtoGEO(LabelPt.X, LabelPt.Y, UTMZone)
+        Label.LabelPoint = LabelPt
     End Sub
     Public Sub ConvertToUTM(ByVal UTMZone As Int32)
         Dim Verts() As Structures.PointZ = Vertices()
         For VertIdx As Integer = 0 To Verts.GetUpperBound(0)
             CommonFunctions.ConvertGeotoUTM(Verts(VertIdx).X, Verts(VertIdx).Y, UTMZone)
         Next
-        CommonFunctions.ConvertGeotoUTM(Centroid.X, Centroid.Y, UTMZone)
+        CommonFunctions.ConvertGeotoUTM(Me._Centroid.X, Me._Centroid.Y, UTMZone)
         CommonFunctions.ConvertGeotoUTM(LowerRightX, LowerRightY, UTMZone)
         CommonFunctions.ConvertGeotoUTM(UpperLeftX, UpperLeftY, UTMZone)
-        CommonFunctions.ConvertGeotoUTM(Label.LabelPoint.X, Label.LabelPoint.Y, UTMZone)
+        Dim LabelPt As Structures.PointZ = Label.LabelPoint
+        CommonFunctions.ConvertGeotoUTM(LabelPt.X, LabelPt.Y, UTMZone)
+        Label.LabelPoint = LabelPt
     End Sub
 
 End Class
