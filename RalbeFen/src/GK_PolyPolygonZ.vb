@@ -358,6 +358,11 @@ Imports System.Math
                 DestGraphics.DrawPolyPolygon(PolyP, A, PolyPts)
             End If
             'build edit handles collection that will track the selected polygon points
+            If _EditHandles IsNot Nothing Then
+                For Each oldRg As Region In _EditHandles
+                    oldRg.Dispose()
+                Next
+            End If
             _EditHandles = New List(Of Region)
             ' Edit handles are 6x6 pixel squares centred on each screen vertex, rebuilt on every
             ' draw while editing.
@@ -538,13 +543,13 @@ Imports System.Math
 
     End Function
     ''' <summary>
-    ''' PointArray must not be empty. When the first and last X differ, the first point is appended
-    ''' to close the ring, for example 4 points become 5. Only X is compared.
+    ''' PointArray must not be empty. When the first and last points differ, the first point is appended
+    ''' to close the ring, for example 4 points become 5.
     ''' </summary>
     Private Function PolygonBuilder(ByVal PointArray() As PointZ) As GK_Polygon
         Dim Poly As New GK_Polygon
         Dim LastPoint As Integer = PointArray.GetLength(0)
-        If PointArray(0).X <> PointArray(LastPoint - 1).X Then
+        If PointArray(0).X <> PointArray(LastPoint - 1).X OrElse PointArray(0).Y <> PointArray(LastPoint - 1).Y Then
             ReDim Preserve PointArray(LastPoint)
             PointArray(LastPoint) = PointArray(0)
         End If
@@ -621,6 +626,7 @@ Imports System.Math
                 _Island(LatestPoly) = False
                 Dim RingPts() As Point = ConvertToScreenCoord(Temp, DrawParam)
                 GP.AddPolygon(RingPts)
+                If mRegion IsNot Nothing Then mRegion.Dispose()
                 mRegion = New Region(GP)
 
             End If
@@ -628,6 +634,7 @@ Imports System.Math
             Area = 0
             ReDim A(0)
         Next
+        GP.Dispose()
 
 
         Return mRegion
@@ -674,11 +681,13 @@ Imports System.Math
         Dim MaxVert As Integer = Vertices.Count - 1
         Dim Miss As Integer = 0
         For Each item As GK_Polygon In GetExteriorPolysFromPolyPolygon()
-            PtAngle = GetAngle(Vertices(MaxVert).X, Vertices(MaxVert).Y, X, Y, _
-                                Vertices(1).X, Vertices(1).Y)
+            Dim RingVerts() As PointZ = item.Vertices
+            MaxVert = RingVerts.GetUpperBound(0)
+            PtAngle = GetAngle(RingVerts(MaxVert).X, RingVerts(MaxVert).Y, X, Y, _
+                                RingVerts(1).X, RingVerts(1).Y)
             For I = 1 To MaxVert - 1
-                PtAngle += GetAngle(Vertices(I).X, Vertices(I).Y, X, Y, _
-                                        Vertices(I + 1).X, Vertices(I + 1).Y)
+                PtAngle += GetAngle(RingVerts(I).X, RingVerts(I).Y, X, Y, _
+                                        RingVerts(I + 1).X, RingVerts(I + 1).Y)
             Next
             ' The threshold π sits between an angle sum of 0 (outside) and 2π (inside). One pass
             ' over the threshold makes the result True.
@@ -703,12 +712,14 @@ Imports System.Math
             ConvertUTMtoGEO(Vertices(I).X, Vertices(I).Y, UTMZone)
         Next
         'Convert the centroid point
-        ConvertUTMtoGEO(Centroid.X, Centroid.Y, UTMZone)
+        ConvertUTMtoGEO(_Centroid.X, _Centroid.Y, UTMZone)
         'Convert the extents points
         ConvertUTMtoGEO(LowerRightX, LowerRightY, UTMZone)
         ConvertUTMtoGEO(UpperLeftX, UpperLeftY, UTMZone)
         'Convert the label point
-        ConvertUTMtoGEO(Label.LabelPoint.X, Label.LabelPoint.Y, UTMZone)
+        Dim LP As PointZ = Label.LabelPoint
+        ConvertUTMtoGEO(LP.X, LP.Y, UTMZone)
+        Label.LabelPoint = LP
     End Sub
     ''' <summary>
     ''' Reverse of ConvertToLatLon, with the same single-zone rule.
@@ -719,11 +730,13 @@ Imports System.Math
             ConvertGeotoUTM(Vertices(I).X, Vertices(I).Y, UTMZone)
         Next
         'Convert the centroid point
-        ConvertGeotoUTM(Centroid.X, Centroid.Y, UTMZone)
+        ConvertGeotoUTM(_Centroid.X, _Centroid.Y, UTMZone)
         'Convert the extents points
         ConvertGeotoUTM(LowerRightX, LowerRightY, UTMZone)
         ConvertGeotoUTM(UpperLeftX, UpperLeftY, UTMZone)
         'Convert the label point
-        ConvertGeotoUTM(Label.LabelPoint.X, Label.LabelPoint.Y, UTMZone)
+        Dim LP As PointZ = Label.LabelPoint
+        ConvertGeotoUTM(LP.X, LP.Y, UTMZone)
+        Label.LabelPoint = LP
     End Sub
 End Class
