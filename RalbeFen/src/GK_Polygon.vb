@@ -128,7 +128,7 @@
 
         If _VertToEdit <> -1 Then
             For Each v In Me.Vertices
-                If I <> _VertToEdit AndAlso Not (I = 0 Or I = Me.Vertices.Count) Then verts.Add(v)
+                If I <> _VertToEdit Then verts.Add(v)
                 I += 1
             Next
             Me.Vertices = verts.ToArray
@@ -221,7 +221,7 @@
         ' field, so this read must stay before it.
         cent = CenterPoint
 
-        If verts Is Nothing Then Exit Sub
+        If verts Is Nothing Then FillBrush.Dispose() : PolyPen.Dispose() : Exit Sub
         If Me.FillPolys Then DrawParam.DestGraphics.FillPolygon(FillBrush, verts)
 
         ' Handles are added after the outline so they draw on top of it, and only while editing.
@@ -232,6 +232,11 @@
             DrawParam.DestGraphics.DrawPolygon(PolyPen, verts)
 
             'determine the location of the hit test boxes
+            If _EditHandles IsNot Nothing Then
+                For Each oldRegion As Region In _EditHandles
+                    oldRegion.Dispose()
+                Next
+            End If
             _EditHandles = New List(Of Region)
             Dim DrawEditHandle As Rectangle
             Dim EditRegion As Region
@@ -303,7 +308,7 @@
         CommonFunctions.ConvertUTMtoGEO(Verts, CommonFunctions.mUTMZone)
 
         For Each v In Verts
-            pointstring = v.X.ToString & " " & v.Y.ToString
+            pointstring = v.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & v.Y.ToString(System.Globalization.CultureInfo.InvariantCulture)
             If ring <> "" Then ring &= ", "
             ring &= pointstring
         Next
