@@ -431,6 +431,12 @@ Partial Public Class GK_XYZLine
 
     End If
 
+    NumberFont.Dispose()
+    BackgrndBrush2.Dispose()
+    PW.Dispose()
+    SB.Dispose()
+    DG.Dispose()
+
     mProfileBitmap = ResultBitmap
     Return ResultBitmap
 
@@ -536,6 +542,7 @@ Partial Public Class GK_XYZLine
 
         mGradeLinePoints(VertCount).X = mxVertices(VertCount)
         mGradeLinePoints(VertCount).Y = myVertices(VertCount)
+        mGradeLinePoints(VertCount).Z = TopElevation
 
         ' Vertices are walked from last to first, so distance accumulates from the right-hand end.
         For I = VertCount To 1 Step -1
@@ -557,7 +564,7 @@ Partial Public Class GK_XYZLine
           End If
 
           CurrentDistance += NewLength
-          mGradeLinePoints(I).Z = TopElevation - (CurrentDistance * (_GradeLinePercent / 100))
+          mGradeLinePoints(I - 1).Z = TopElevation - (CurrentDistance * (_GradeLinePercent / 100))
 
         Next
 
@@ -705,6 +712,8 @@ Partial Public Class GK_XYZLine
 
       X += Interval
     Loop
+
+    PG.Dispose()
 
   End Sub
 
