@@ -161,7 +161,9 @@ Namespace GeoStatisticalTool
                         Dim edge As Coordinate = Me.GetXYCell(outGrid, c, r)
                         readValue(r, c) = CSng(Me.Interpolate(edge.X, edge.Y, True)(0))
                     Next c
-                    reportProgress(r)
+                    If Not reportProgress(r) Then
+                        Return Nothing
+                    End If
                 Next r
             Catch ex As Exception
                 Throw ex
@@ -171,16 +173,16 @@ Namespace GeoStatisticalTool
 
             Dim dx As Double = (newextent.LowerRightX - newextent.UpperLeftX) / ncols
             Dim dy As Double = (newextent.UpperLeftY - newextent.LowerRightY) / nrows
-            ' The projection argument is replaced. The raster is always tagged with 326 followed
-            ' by the current UTM zone, which is the EPSG pattern for WGS 84 / UTM northern zones.
-            projection = 326 & CommonFunctions.mUTMZone
+            ' The projection argument is replaced. The raster is always tagged with 32600 plus the
+            ' current UTM zone, the EPSG code of WGS 84 / UTM northern zones.
+            projection = CStr(32600 + CommonFunctions.mUTMZone)
             Dim tmpGridPath As String = System.IO.Path.GetTempPath & "temp.grd"
 
             ' The six values follow GDAL's geotransform order: origin X, pixel width, row
             ' rotation, origin Y, column rotation and pixel height. The height is negative because
             ' row 0 lies on the northern edge.
             GK_GDAL.GdalRaster.WriteRasterFromArray(tmpGridPath, 0, 0, ncols, nrows, readValue, ncols, nrows, 1, _
-                                                    {newextent.UpperLeftX - 1, cellSize, 0, newextent.UpperLeftY - 1, 0, -cellSize}, CInt(projection))
+                                                    {newextent.UpperLeftX, cellSize, 0, newextent.UpperLeftY, 0, -cellSize}, CInt(projection))
 
             ' Giving the same code as source and target asks for no change of coordinate system.
             ' resampleSize is passed on for the file written to outGridPath.
