@@ -55,7 +55,10 @@ Public Class TheoreticalModelControl
         End Get
         Set(ByVal value As IKrigingModel)
             ' When no TheoreticalModel is set, the value is dropped and the form is not refilled.
-            If Not theo Is Nothing Then theo.KrigingModel = value
+            If Not theo Is Nothing Then
+                theo.KrigingModel = value
+                FillModelForm()
+            End If
         End Set
     End Property
 
@@ -181,10 +184,10 @@ Public Class TheoreticalModelControl
         Dim i As Integer = 0
         For Each mod1 As Model In [Enum].GetValues(GetType(Model))
             If uxModels.SelectedIndex = i Then
-                ' This is a new model of the chosen type. When any box is empty it keeps the
-                ' values SelectModel gave it.
+                ' This is a new model of the chosen type. When any box does not hold a number it
+                ' keeps the values SelectModel gave it.
                 modTemp = Global.RalbeFen.GeoStatisticalTool.TheoreticalModel.SelectModel(mod1)
-                If uxRangeMajor.Text <> "" AndAlso uxPartialSill.Text <> "" AndAlso uxNugget.Text <> "" Then
+                If Validator.IsDouble(uxRangeMajor) AndAlso Validator.IsDouble(uxPartialSill) AndAlso Validator.IsDouble(uxNugget) Then
                     modTemp.Range = Convert.ToDouble(uxRangeMajor.Text)
                     modTemp.C1 = Convert.ToDouble(uxPartialSill.Text)
                     modTemp.C0 = Convert.ToDouble(uxNugget.Text)
