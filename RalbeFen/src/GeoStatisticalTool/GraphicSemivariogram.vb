@@ -192,20 +192,26 @@ Public Class GraphicSemivariogram
         x2 += XSlice
         y1 = Height - YSlice - y1
         y2 = Height - YSlice - y2
-        objGraphics.DrawLine(New Pen(New SolidBrush(Color.Black), 1), x1, y1, x2, y2)
+        Using linePen As New Pen(Color.Black, 1)
+            objGraphics.DrawLine(linePen, x1, y1, x2, y2)
+        End Using
     End Sub
     Public Sub DrawText(ByVal x1 As Single, ByVal y1 As Single, ByVal text As String, ByVal size As Integer)
 
         x1 += XSlice
         y1 = Height - YSlice - y1
-        objGraphics.DrawString(text, New Font("Verdana", size), New SolidBrush(Color.Black), x1, y1)
+        Using textFont As New Font("Verdana", size), textBrush As New SolidBrush(Color.Black)
+            objGraphics.DrawString(text, textFont, textBrush, x1, y1)
+        End Using
     End Sub
     Public Sub DrawPoint(ByVal x1 As Single, ByVal y1 As Single, ByVal size As Integer)
 
         x1 += XSlice
         y1 = Height - YSlice - y1
-        objGraphics.FillEllipse(New SolidBrush(Color.Red), x1, y1, size, size)
-        objGraphics.DrawEllipse(New Pen(New SolidBrush(Color.Red)), x1, y1, size, size)
+        Using pointBrush As New SolidBrush(Color.Red), pointPen As New Pen(Color.Red)
+            objGraphics.FillEllipse(pointBrush, x1, y1, size, size)
+            objGraphics.DrawEllipse(pointPen, x1, y1, size, size)
+        End Using
     End Sub
     ' #End Region
 
@@ -216,7 +222,9 @@ Public Class GraphicSemivariogram
         ' because objGraphics is only created here. Each call starts a new blank bitmap.
         objBitmap = New Bitmap(Width, Height)
         objGraphics = Graphics.FromImage(objBitmap)
-        objGraphics.FillRectangle(New SolidBrush(Color.White), 0, 0, Width, Height)
+        Using backBrush As New SolidBrush(Color.White)
+            objGraphics.FillRectangle(backBrush, 0, 0, Width, Height)
+        End Using
         DrawLine(0, 0, Width - (2 * XSlice), 0)
         DrawLine(0, 0, 0, Height - (2 * YSlice))
         SetAxisText(objGraphics)
@@ -347,29 +355,35 @@ Public Class GraphicSemivariogram
         If XAxis.Count() = YAxis.Count() Then
 
             For i As Integer = 0 To XAxis.Count() - 1
-                ' Each point is shifted 1.5 data units left and up before scaling, then drawn as a
+                ' Each point is shifted 1.5 px left and up after scaling, then drawn as a
                 ' 3 px dot.
-                DrawPoint((Single.Parse(XAxis(i).ToString()) - 1.5) * graphXprop, (Single.Parse(YAxis(i).ToString()) + 1.5) * graphYprop, 3)
+                DrawPoint(Single.Parse(XAxis(i).ToString()) * graphXprop - 1.5F, Single.Parse(YAxis(i).ToString()) * graphYprop + 1.5F, 3)
             Next
         End If
     End Sub
     Private Sub SetAxisText(ByRef objGraphics As Graphics)
 
         ' The y-axis caption is written one character per row, 8 px apart, so it reads vertically.
-        objGraphics.DrawString(XAxisText, New Font("Verdana", 7), New SolidBrush(Color.Black), Width \ 2 - XSlice, Height - YSlice + 20)
-        Dim x As Integer = 2
-        Dim y As Integer = CInt(Math.Truncate(Height \ 2 - YSlice))
+        Using textFont As New Font("Verdana", 7), textBrush As New SolidBrush(Color.Black)
+            objGraphics.DrawString(XAxisText, textFont, textBrush, Width \ 2 - XSlice, Height - YSlice + 20)
+            Dim x As Integer = 2
+            Dim y As Integer = CInt(Math.Truncate(Height \ 2 - YSlice))
 
-        For j As Integer = 0 To YAxisText.Length - 1
-            objGraphics.DrawString(YAxisText(j).ToString(), New Font("Verdana", 7), New SolidBrush(Color.Black), x, y)
-            y += 8
-        Next
+            For j As Integer = 0 To YAxisText.Length - 1
+                objGraphics.DrawString(YAxisText(j).ToString(), textFont, textBrush, x, y)
+                y += 8
+            Next
+        End Using
     End Sub
     Private Sub CreateTitle(ByRef objGraphics As Graphics)
 
-        objGraphics.FillRectangle(New SolidBrush(TitleBackColor), Width \ 2 - XSlice, 10, Width - (2 * XSlice), YSlice)
+        Using backBrush As New SolidBrush(TitleBackColor)
+            objGraphics.FillRectangle(backBrush, Width \ 2 - XSlice, 10, Width - (2 * XSlice), YSlice)
+        End Using
         Dim titleRect As New Rectangle(CInt(Math.Truncate(Width \ 2 - XSlice)), 10, CInt(Math.Truncate(Width - (2 * XSlice))), CInt(Math.Truncate(YSlice)))
-        objGraphics.DrawString(Title, New Font("Verdana", 8), New SolidBrush(TitleForeColor), titleRect)
+        Using titleFont As New Font("Verdana", 8), titleBrush As New SolidBrush(TitleForeColor)
+            objGraphics.DrawString(Title, titleFont, titleBrush, titleRect)
+        End Using
 
     End Sub
     '  #End Region
