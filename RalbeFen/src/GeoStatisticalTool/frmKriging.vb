@@ -148,7 +148,7 @@ Namespace GeoStatisticalTool
         End Sub
         Private Sub SelectorMethodProcedure()
 
-            If env.Field <> "" OrElse env.Field IsNot Nothing Then
+            If env.Field <> "" AndAlso env.Field IsNot Nothing Then
 
                 If env.Load() Then
 
@@ -247,6 +247,7 @@ Namespace GeoStatisticalTool
             theoretical.Spatial = spatial
 
             Dim bm As Bitmap = graphicSemivariogram.CreateGraphicPar(theoretical.GetFunctionDefault)
+            Me.pictureBox1.Image = bm
 
             TheoreticalModelControl1.TheoreticalModel = theoretical
 
@@ -509,6 +510,14 @@ Namespace GeoStatisticalTool
         Private Sub BwRunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
 
             Me.Cursor = Cursors.Default
+            If e.Error IsNot Nothing Then
+                ProgressbarEnd("The surface could not be created: " + e.Error.Message)
+                Return
+            End If
+            If e.Cancelled Then
+                ProgressbarEnd("The surface creation was cancelled.")
+                Return
+            End If
             ProgressbarEnd("The surface was created succesfully.")
             AddProgress("Adding Layer to Map")
             Dim tocStr As String
@@ -556,10 +565,11 @@ Namespace GeoStatisticalTool
         End Sub
 
         Private Sub PerformBWwork(e As DoWorkEventArgs)
-            Dim pixresG As Double = Convert.ToDouble(ComboBoxPixRes.Text)
-            Dim pixres As Double = Convert.ToDouble(TextBoxKrigingRes.Text)
+            Dim pixresG As Double = Convert.ToDouble(Me.Invoke(New Func(Of String)(Function() ComboBoxPixRes.Text)))
+            Dim pixres As Double = Convert.ToDouble(Me.Invoke(New Func(Of String)(Function() TextBoxKrigingRes.Text)))
             newGrid = dataK.Surface(ext, _
                                     pixres, pixresG, CommonFunctions.mUTMZone, -32768, IO.Path.Combine(OutPutPath, CurrLayer + ".grd"), _bw)
+            e.Cancel = _bw.CancellationPending
         End Sub
 
         Private Sub InitBW()
