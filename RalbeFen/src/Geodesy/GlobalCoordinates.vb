@@ -58,7 +58,7 @@ Partial Public Structure GlobalCoordinates
     ''' Built from the same two angles that Equals compares, so equal coordinates always hash alike.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
-        Return Longitude.GetHashCode() * (Latitude.GetHashCode() + 1021) * 1000033
+        Return CInt((CLng(Longitude.GetHashCode()) * 1000033L + CLng(Latitude.GetHashCode()) + 1021L) Mod Integer.MaxValue)
 
     End Function
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
