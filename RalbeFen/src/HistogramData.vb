@@ -137,6 +137,7 @@ Imports System.Runtime.InteropServices
 
         ' ReDim gives fresh zeroed arrays, so counts from an earlier run are not carried over.
         ReDim Classes(255)
+        LargestClassCount = 0
         ReDim ClassSumAbove(255)
         ReDim ClassSumBelow(255)
 
