@@ -56,8 +56,8 @@ Public Class LayerPathInfo
                 'Get the FieldName from the Array
                 If ArrayDataFolder.GetUpperBound(0) >= ArrayBaseFolder.Length + 2 Then
                     Field = ArrayDataFolder(ArrayBaseFolder.Length + 2)
-                    ' Built from CommonFunctions.mGrowerFolder, so that must be set beforehand.
-                    FieldFolder = CommonFunctions.mGrowerFolder & Field & "\"
+                    ' Built from the GrowerFolder found above.
+                    FieldFolder = GrowerFolder & Field & "\"
                 Else
                     Field = ""
                 End If
@@ -73,7 +73,7 @@ Public Class LayerPathInfo
         End If
     End Sub
     ''' <summary>
-    ''' Same steps and results as ParseGrowerFieldInfo.
+    ''' Same steps as ParseGrowerFieldInfo, but FieldFolder is built from CommonFunctions.mGrowerFolder.
     ''' </summary>
     Private Sub ParseGrowerFieldInfoBackwards(ByVal SelFile As String)
         Dim ArrayBaseFolder() As String
