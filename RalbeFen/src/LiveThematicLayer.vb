@@ -20,6 +20,7 @@ Public Class LiveThematicLayer
     ''' throw. Above 254 the step becomes 0 and every band gets the first palette colour.
     ''' </summary>
     Sub New(DestLayer As GK_DrawingLayer, PaletteFileName As String, ColorCount As Integer, InitialMinVal As Double, InitialMaxVal As Double)
+        _BoundLayer = DestLayer
         _PaletteFile = PaletteFileName
         _ColorCount = ColorCount
         _LayerStats = New Stats
@@ -84,8 +85,8 @@ Public Class LiveThematicLayer
     Public Sub GenerateColorByValItemsByFixedRange(ByVal MinVal As Double, ByVal MaxVal As Double)
         Dim clrs() As System.Drawing.Color = GetPaletteFromResource("Rainbow.COL_TAB")
         Dim MinOfRange As Double = MinVal
-        ' Min 0, Max 100 and 4 colours give a step of 25. The loop then sets every MinVal to
-        ' 0, MaxVal to 0, 25, 50 and 75, and palette indexes to 0, 63, 126 and 189.
+        ' Min 0, Max 100 and 4 colours give a step of 25. The loop then sets MinVal to 0, 25,
+        ' 50 and 75, MaxVal to 25, 50, 75 and 100, and palette indexes to 0, 63, 126 and 189.
         Dim IncrementSize As Double = (MaxVal - MinOfRange) / _ColorCount
         Dim val As Integer
         ReDim _ColorByValueItems(_ColorCount - 1)
@@ -94,8 +95,8 @@ Public Class LiveThematicLayer
         Dim colorPosition As Integer = 254 \ ColorCount
         For F = 0 To _ColorCount - 1
             With _ColorByValueItems(F)
-                .MinVal = MinOfRange
-                .MaxVal = MinOfRange + (IncrementSize * F)
+                .MinVal = MinOfRange + (IncrementSize * F)
+                .MaxVal = MinOfRange + (IncrementSize * (F + 1))
                 val = colorPosition * F
                 .eColor = ColorToInteger(clrs(val))
             End With
@@ -111,7 +112,7 @@ Public Class LiveThematicLayer
         Dim clrs() As System.Drawing.Color = GetPaletteFromResource("Rainbow.COL_TAB")
         ' Needs _LayerStats with Mean and StdDev filled; the parameterless constructor leaves
         ' it Nothing. Mean 50, StdDev 10, SDMult 2 and 4 colours give a start of 30 and a step
-        ' of 10, so the bands are 20-30, 30-40, 40-50 and 50-60.
+        ' of 10, so the bands are 30-40, 40-50, 50-60 and 60-70.
         Dim MinOfRange As Double = _LayerStats.Mean - (_LayerStats.StdDev * SDMult)
         Dim IncrementSize As Double = ((_LayerStats.Mean + (_LayerStats.StdDev * SDMult)) - MinOfRange) / _ColorCount
         Dim val As Integer
@@ -119,8 +120,8 @@ Public Class LiveThematicLayer
         Dim colorPosition As Integer = 254 \ ColorCount
         For F = 0 To _ColorCount - 1
             With _ColorByValueItems(F)
-                .MinVal = MinOfRange + (IncrementSize * (F - 1))
-                .MaxVal = MinOfRange + (IncrementSize * F)
+                .MinVal = MinOfRange + (IncrementSize * F)
+                .MaxVal = MinOfRange + (IncrementSize * (F + 1))
                 val = colorPosition * F
                 .eColor = ColorToInteger(clrs(val))
             End With
