@@ -44,14 +44,14 @@ Public Class Compression
     End Sub
     Public Sub DeCompressFile(ByVal FilePathIn As String, ByVal filePathOut As String)
 
-        ' This stream is the decompressed output. FileMode.Create replaces any existing file.
-        Dim Source As New FileStream(filePathOut, FileMode.Create)
-
         'instantiate a stream for the compressed source file
         Dim ExtractedFile As New FileStream(FilePathIn, FileMode.Open, FileAccess.Read)
 
         'instantiate the gzip stream
         Dim gzs As New GZipStream(ExtractedFile, CompressionMode.Decompress)
+
+        ' This stream is the decompressed output. FileMode.Create replaces any existing file.
+        Dim Source As FileStream = Nothing
 
         'create a 64k byte array as a buffer to store data that has been extracted,
         'yet not saved anywhere
@@ -62,16 +62,19 @@ Public Class Compression
 
         'declare and initialize a variable to hold the number of bytes read from the source
         Dim ByteCount As Integer = 0
-        Do
-            ByteCount = gzs.Read(Buffer, 0, BufferSize)
-            If ByteCount = 0 Then
-                Exit Do
-            End If
-            Source.Write(Buffer, 0, ByteCount)
-        Loop
-
-        gzs.Close()
-        Source.Close()
+        Try
+            Source = New FileStream(filePathOut, FileMode.Create)
+            Do
+                ByteCount = gzs.Read(Buffer, 0, BufferSize)
+                If ByteCount = 0 Then
+                    Exit Do
+                End If
+                Source.Write(Buffer, 0, ByteCount)
+            Loop
+        Finally
+            gzs.Close()
+            If Source IsNot Nothing Then Source.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -130,18 +133,20 @@ Public Class Compression
 
         'declare and initialize a variable to hold the number of bytes read from the source
         Dim ByteCount As Integer = 0
-        Do
-            ByteCount = gzs.Read(Buffer, 0, BufferSize)
-            If ByteCount = 0 Then
-                Exit Do
-            End If
-            ' The memory stream's position ends after the data, so the caller must rewind it
-            ' before reading.
-            mems.Write(Buffer, 0, ByteCount)
-        Loop
-
-        ' Closes only the compressed file. The memory stream stays open.
-        gzs.Close()
+        Try
+            Do
+                ByteCount = gzs.Read(Buffer, 0, BufferSize)
+                If ByteCount = 0 Then
+                    Exit Do
+                End If
+                ' The memory stream's position ends after the data, so the caller must rewind it
+                ' before reading.
+                mems.Write(Buffer, 0, ByteCount)
+            Loop
+        Finally
+            ' Closes only the compressed file. The memory stream stays open.
+            gzs.Close()
+        End Try
 
     End Sub
 End Class
