@@ -18,7 +18,7 @@ Public Class GKT_BinaryYieldFile
     ''' </summary>
     Public Sub WriteToFile(ByVal FileName As String)
         ' Open the file
-        Dim fs As New IO.FileStream(FileName, IO.FileMode.OpenOrCreate)
+        Dim fs As New IO.FileStream(FileName, IO.FileMode.Create)
         Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
         Dim bw As New IO.BinaryWriter(fs)
         ' The version is written raw by the BinaryWriter ahead of any serialized object, so
@@ -57,6 +57,7 @@ Public Class GKT_BinaryYieldFile
         Dim aReader As New IO.BinaryReader(fs)
         Dim aVersion As Single
 
+        Try
         aVersion = aReader.ReadSingle
         ' A file whose version is not 1 returns without error, and the current contents stay as
         ' they were.
@@ -89,7 +90,9 @@ Public Class GKT_BinaryYieldFile
             End Try
             Dim iPcnt As Single = fs.Position / fs.Length * 99
         End While
+        Finally
         fs.Close()
+        End Try
     End Sub
 
     'Only the record types of this file may be read back
@@ -174,11 +177,12 @@ Public Class GKT_BinaryYieldFile
             TempByfList.Add(aByfRec)
         Next
         Dim aWinMobileLogReader As New YieldEditor
-        Dim ByfFileName As String = My.Computer.FileSystem.GetTempFileName
+        Dim ByfFileName As String
         Dim ProjName As String = My.Computer.FileSystem.GetTempFileName
-        ' Each GetTempFileName call creates an empty .tmp file; ChangeExtension only changes the
-        ' name that is then written.
+        ' GetTempFileName creates an empty .tmp file, deleted once the name is taken; ChangeExtension
+        ' only changes the name that is then written.
         ByfFileName = IO.Path.ChangeExtension(ProjName, ".BYF")
+        IO.File.Delete(ProjName)
         ProjName = IO.Path.ChangeExtension(ProjName, ".BYF")
         aWinMobileLogReader.WriteYieldSitesYEFormat(ByfFileName, TempByfList)
         aWinMobileLogReader.OpenYieldEditor(ByfFileName, ProjName, "", "")
