@@ -18,6 +18,7 @@ Public Class MDBUtils
         If Not DBFileInfo.Exists Then
             ADOXCatalog.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPath & DBFileName & "; Jet OLEDB:Engine Type=5")  ' Jet 4
             If Not ADOXCatalog Is Nothing Then
+                If TypeOf ADOXCatalog.ActiveConnection Is ADODB.Connection Then CType(ADOXCatalog.ActiveConnection, ADODB.Connection).Close()
                 ADOXCatalog = Nothing
             End If
         End If
@@ -63,7 +64,7 @@ Public Class MDBUtils
 
         Dim objOleDBCon As New OleDbConnection
 
-        Dim SourcePart01 As String = "Provider=Microsoft.Jet.OLEDB.4.0="
+        Dim SourcePart01 As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
         Dim SourcePart02 As String = ";" & "Extended Properties=" & "Excel 12.0;"
 
         objOleDBCon.ConnectionString = SourcePart01 & XLSFullName & SourcePart02
@@ -137,10 +138,13 @@ Public Class MDBUtils
         Dim cnn As ADODB.Connection
         cnn = New ADODB.Connection
         cnn.Open("Provider=Microsoft.Jet.OLEDB.4.0;data Source=" & DataBaseName.ToString)
-        Dim cat As New ADOX.Catalog
-        cat.ActiveConnection = cnn
-        cat.Tables.Item(CurrentName).Name = NewName
-        cnn.Close()
+        Try
+            Dim cat As New ADOX.Catalog
+            cat.ActiveConnection = cnn
+            cat.Tables.Item(CurrentName).Name = NewName
+        Finally
+            cnn.Close()
+        End Try
         cnn = Nothing
     End Sub
 
@@ -150,18 +154,21 @@ Public Class MDBUtils
         cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;data Source=" & DataBaseName.ToString
         cnn.Open()
         Dim cat As New ADOX.Catalog
-        cat.ActiveConnection = cnn
+        Dim cnnAdo As New ADODB.Connection
+        cnnAdo.Open(cnn.ConnectionString)
+        cat.ActiveConnection = cnnAdo
         Dim tbl As ADOX.Table = cat.Tables.Item(TableName)
         Dim tblNew As New ADOX.Table
         tblNew.Name = "MyTable"
         For Each col As ADOX.Column In tbl.Columns
             If col.Name = FieldName Then
-                tblNew.Columns.Append(col.Name, col.Type, col.DefinedSize)
-            Else
                 tblNew.Columns.Append(col.Name, col.Type, FieldLength)
+            Else
+                tblNew.Columns.Append(col.Name, col.Type, col.DefinedSize)
             End If
         Next
         cat.Tables.Append(tblNew)
+        cnnAdo.Close()
 
         'Added to connect
         Dim cnnOleDb As New OleDbConnection
@@ -189,7 +196,11 @@ Public Class MDBUtils
         Catch ex As Exception
             cnn.Close()
             cnn = Nothing
-            DisplayOleDbErrorCollection(ex)
+            If TypeOf ex Is OleDbException Then
+                DisplayOleDbErrorCollection(DirectCast(ex, OleDbException))
+            Else
+                MessageBox.Show(ex.Message)
+            End If
             Exit Sub
         End Try
 
@@ -197,27 +208,34 @@ Public Class MDBUtils
         Dim dt As DataTable
         sql = "SELECT * From [" & "MyTable" & "]"
         Try
-            cmd = New OleDbCommand(sql, cnn)
+            cmd = New OleDbCommand(sql, cnnOleDb)
             cmd.CommandTimeout = 30
             Dim daParent As New OleDbDataAdapter
             dsMDB = New DataSet
             daParent.SelectCommand = cmd
             daParent.Fill(dsMDB, TableName)
             dt = dsMDB.Tables(TableName)
-            cnn.Close()
-            cnn = Nothing
+            cnnOleDb.Close()
         Catch ex As Exception
-            cnn.Close()
-            cnn = Nothing
-            DisplayOleDbErrorCollection(ex)
+            cnnOleDb.Close()
+            cnnOleDb = Nothing
+            If TypeOf ex Is OleDbException Then
+                DisplayOleDbErrorCollection(DirectCast(ex, OleDbException))
+            Else
+                MessageBox.Show(ex.Message)
+            End If
             Exit Sub
         End Try
 
         For Each r As DataRow In dt1.Rows
-            dt.Rows.Add(r)
+            dt.Rows.Add(r.ItemArray)
         Next
-        cnn.Close()
-        cnn = Nothing
+        Dim daNew As New OleDbDataAdapter
+        daNew.SelectCommand = New OleDbCommand(sql, cnnOleDb)
+        Dim cbNew As New OleDbCommandBuilder(daNew)
+        daNew.Update(dt)
+        cnnOleDb.Close()
+        cnnOleDb = Nothing
 
     End Sub
 
@@ -293,6 +311,8 @@ Public Class MDBUtils
             ' dr(0) is converted implicitly to Integer.
             RecordCount = dr(0)
         End While
+        dr.Close()
+        objOleDBCon.Close()
 
         Return RecordCount
 
@@ -354,6 +374,7 @@ Public Class MDBUtils
             ' same string, so the two must stay in step.
             daParent.Fill(dsMDB, TableName)
             dtResults = dsMDB.Tables(TableName)
+            cnn.Close()
         Catch ex As Exception
             ' Any failure returns Nothing instead of throwing.
             cnn.Close()
