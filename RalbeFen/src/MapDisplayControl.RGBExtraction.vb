@@ -117,6 +117,11 @@ Partial Public Class MapDisplayControl
                 End If
             Next
 
+            If TempDrawingLayer.Count = 0 Then
+                MessageBox.Show("No Polygons Selected")
+                Return "Extract Failed, No Polygons Selected"
+            End If
+
             If ThisSrcRaster IsNot Nothing Then
                 'Compute the resolution of the new source raster image
                 XResConvertFactor = ThisSrcRaster.XResolution / _ImageExtractionResolution
@@ -181,6 +186,9 @@ Partial Public Class MapDisplayControl
                 ' NewHeight. NewTempImage keeps the source pixel format, so the band layout stays
                 ' the same as the source.
                 NewImgGraphics.DrawImage(TempImage, WindowRect, 0, 0, NewImageWidth, NewImageHeight, GraphicsUnit.Pixel)
+                NewImgGraphics.Dispose()
+                gp.Dispose()
+                TempImage.Dispose()
 
                 'create a new raster layer with the same size, resolution, location, etc... as the orginal source raster        
                 NewRaster = New GK_RasterLayer
@@ -210,7 +218,7 @@ Partial Public Class MapDisplayControl
                 End With
 
                 'Fill the region with black, so it can be drawn to iteratively for multiple drawing polygons
-                TempImgGraphics.FillRectangle(New SolidBrush(Color.Black), WindowRect)
+                TempImgGraphics.FillRectangle(Brushes.Black, WindowRect)
 
                 'create a draw parameters object for the new temp image so that it can be drawn to, etc...
                 Dim TempImgDrawParam As New drawParameters
@@ -268,12 +276,14 @@ Partial Public Class MapDisplayControl
                     End With
                 Next
 
+                TempImgGraphics.Dispose()
                 ' Puts back the copy of the control's draw parameters taken at the start.
                 DrawParam = LocalDrawParams
 
                 ' Holds one Single per output pixel, indexed (x, y). The conversion call fills it
                 ' and it then becomes the layer's value array.
                 ReDim TmpFloatArr(NewWidth - 1, NewHeight - 1)
+                Try
 
                 'convert the extracted image 
                 Select Case _ImageExtractionType
@@ -286,7 +296,7 @@ Partial Public Class MapDisplayControl
                         GreenIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "NIR")
                         RedIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "RED")
 
-                        If GreenIndex > 2 Or RedIndex > 2 Then
+                        If GreenIndex = -1 Or RedIndex = -1 Or GreenIndex > 2 Or RedIndex > 2 Then
                             MessageBox.Show("Extract Failed NDVI RED Requires a RED and an NIR Channel")
                             Return "Extract Failed"
                         End If
@@ -339,7 +349,7 @@ Partial Public Class MapDisplayControl
                         ' and GreenIndex the NIR band. They are passed in the same order.
                         RedIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "GREEN")
 
-                        If GreenIndex > 2 Or RedIndex > 2 Then
+                        If GreenIndex = -1 Or RedIndex = -1 Or GreenIndex > 2 Or RedIndex > 2 Then
                             MessageBox.Show("Extract Failed NDVI Green Requires a Green and an NIR Channel")
                             Return "Extract Failed"
                         End If
@@ -376,7 +386,9 @@ Partial Public Class MapDisplayControl
 
 
                     Case ImageExtractionType.AUTOZONE
-                        If GreenIndex > 2 Or RedIndex > 2 Then
+                        GreenIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "NIR")
+                        RedIndex = 2 - System.Array.IndexOf(ThisSrcRaster.BandData, "RED")
+                        If GreenIndex = -1 Or RedIndex = -1 Or GreenIndex > 2 Or RedIndex > 2 Then
                             MessageBox.Show("Extract Failed NDVI RED Requires a RED and an NIR Channel")
                             Return "Extract Failed"
                         End If
@@ -437,6 +449,11 @@ Partial Public Class MapDisplayControl
                                 ExtractBandIndex = 2 - NewBandIndex
                                 NewRaster.Units = "MID-IR"
                         End Select
+
+                        If ExtractBandIndex = -1 Or ExtractBandIndex > 2 Then
+                            MessageBox.Show("Extract Failed Single Band Requires the Selected Channel")
+                            Return "Extract Failed"
+                        End If
 
 
                         NewRaster.CanGetValue = True 'can get original pixel value
@@ -545,6 +562,9 @@ Partial Public Class MapDisplayControl
                         RaiseEvent LayerAdded(NewRaster.LayerName)
                         Return NewRaster.LayerName
                 End Select
+                Finally
+                    If NewRaster.emBitmap IsNot MaskImage Then MaskImage.Dispose()
+                End Try
             End If
         Else
             MessageBox.Show("No Polygons Selected")
@@ -683,9 +703,10 @@ Partial Public Class MapDisplayControl
             End With
 
             gp.DrawImage(ThisSrcRaster.emBitmap, WindowRect, SrcImgStartX, SrcImgStartY, NewImageWidth, NewImageHeight, GraphicsUnit.Pixel)
+            gp.Dispose()
 
             'Fill the region with black, so it can be drawn to iteratively for multiple drawing polygons
-            TempImgGraphics.FillRectangle(New SolidBrush(Color.Black), WindowRect)
+            TempImgGraphics.FillRectangle(Brushes.Black, WindowRect)
 
             'create a draw parameters object for the new temp image so that it can be drawn to, etc...
             Dim TempImgDrawParam As New drawParameters
@@ -736,9 +757,11 @@ Partial Public Class MapDisplayControl
                 End With
             Next
 
+            TempImgGraphics.Dispose()
             DrawParam = LocalDrawParams
 
             ReDim TmpFloatArr(NewWidth - 1, NewHeight - 1)
+            Try
 
             'convert the extracted image 
             Select Case _ImageExtractionType
@@ -861,6 +884,9 @@ Partial Public Class MapDisplayControl
                     Return NewRaster.LayerName
 
             End Select
+            Finally
+                If NewRaster.emBitmap IsNot MaskImage Then MaskImage.Dispose()
+            End Try
 
         Else
             MessageBox.Show("No Polygons Selected")
