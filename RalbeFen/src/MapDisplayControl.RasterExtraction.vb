@@ -42,7 +42,7 @@ Partial Public Class MapDisplayControl
 
         ' A clamped area with zero width or height, for example one lying fully off one side,
         ' returns Nothing.
-        If TmpRasterWidth * TmpRasterHeight > 0 Then
+        If TmpRasterWidth > 0 And TmpRasterHeight > 0 Then
 
             ' VB array bounds are inclusive, so NewArray holds TmpRasterWidth by TmpRasterHeight
             ' cells. Example: lower right pixel column 20 from column 10 gives a width of 10 and
@@ -391,8 +391,9 @@ Partial Public Class MapDisplayControl
         lrpy = tmpRasterOb.YPixLocFromWorldCoord(LowerRightY)
         TmpBmp = New Bitmap(dstW, dstH, tmpRasterOb.emBitmap.PixelFormat)
         BmpGraphics = Graphics.FromImage(TmpBmp)
-        BmpGraphics.InterpolationMode = InterpolationMode.HighQualityBicubic
+        BmpGraphics.InterpolationMode = ResampleMode
         BmpGraphics.DrawImage(tmpRasterOb.emBitmap, ExtractRectangle, ulpx, ulpy, PixWidth, PixHeight, GraphicsUnit.Pixel)
+        BmpGraphics.Dispose()
         'Create a New GISLayer
         NewR = New GK_RasterLayer
         With NewR
@@ -430,10 +431,12 @@ Partial Public Class MapDisplayControl
                     ' On failure the message is returned in the same string that otherwise carries
                     ' the new layer name.
                     ExtractRasterFromRGBBitmap = "Extract Failed Improper Channel Selection For NDVI RED"
+                    TmpBmp.Dispose()
                 Else
                     NewR.Units = "NDVI-Red"
                     NewR.CanGetValue = True
                     NewR.emBitmap = NDVICreate(TmpBmp, MinVal, MaxVal, NIRIdx, ColorIdx, tmpArray)
+                    TmpBmp.Dispose()
                     NewR.RasterVals = tmpArray
                     NewR.RasterHeight = NewR.emBitmap.Height
                     NewR.RasterWidth = NewR.emBitmap.Width
@@ -462,10 +465,12 @@ Partial Public Class MapDisplayControl
                 ColorIdx = Array.IndexOf(tmpRasterOb.BandData, "GREEN")
                 If NIRIdx = -1 Or ColorIdx = -1 Then
                     ExtractRasterFromRGBBitmap = "Extract Failed Improper Channel Selection For NDVI Green"
+                    TmpBmp.Dispose()
                 Else
                     NewR.Units = "NDVI-Green"
                     NewR.CanGetValue = True
                     NewR.emBitmap = NDVICreate(TmpBmp, MinVal, MaxVal, NIRIdx, ColorIdx, tmpArray)
+                    TmpBmp.Dispose()
                     NewR.RasterVals = tmpArray
                     NewR.RasterHeight = NewR.emBitmap.Height
                     NewR.RasterWidth = NewR.emBitmap.Width
@@ -527,6 +532,7 @@ Partial Public Class MapDisplayControl
                 Return NewR.LayerName
             ' Any other extraction type only repaints the picture and returns Nothing.
             Case Else
+                TmpBmp.Dispose()
                 MapPicture.Invalidate()
                 Return Nothing
 
@@ -719,7 +725,7 @@ Partial Public Class MapDisplayControl
         scale = (MaxVal - MinVal) / 254
         ' When every valid pixel has the same value, scale is 0 and no output byte is written at
         ' all, not even the no-data ones.
-        If scale <> 0 Then
+        If scale <> 0 AndAlso Not Double.IsInfinity(scale) Then
             For indxY = 0 To InBMP.Height - 1
                 For indxX = 0 To InBMP.Width - 1
                     OutVal = OutArray(indxX, indxY)
