@@ -58,7 +58,7 @@ Partial Public Class MapDisplayControl
 
         ' LockBits converts any source format to 24bpp here. Each pixel is then three bytes in B,
         ' G, R order, and the offsets pick bytes 0 to 2 of each pixel.
-        bmData = InBMP.LockBits(New System.Drawing.Rectangle(0, 0, InBMP.Width, InBMP.Height), Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
+        bmData = InBMP.LockBits(New System.Drawing.Rectangle(0, 0, InBMP.Width, InBMP.Height), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format24bppRgb)
         Dim Scan As IntPtr = bmData.Scan0
         Dim Stri As Int32 = bmData.Stride
         Dim Byts As Int32 = Stri * bmData.Height
@@ -94,7 +94,7 @@ Partial Public Class MapDisplayControl
 
                 ' A Single compared with Nothing is compared with 0. Any band at zero therefore
                 ' makes the pixel no-data, just like a masked pixel.
-                If NIRValue = Nothing Or RedValue = Nothing Or BlueValue = Nothing Then
+                If NIRValue = Nothing Or RedValue = Nothing Or BlueValue = Nothing Or (v + NIRValue + Soil * RedValue - c1 * BlueValue) = 0 Then
                     ' This value marks no-data in OutArray. The scaling pass tests for it and
                     ' writes palette index 255.
                     EVIValue = SingleNullVal
@@ -383,7 +383,7 @@ Partial Public Class MapDisplayControl
         ' kept for no-data.
         Inters = (MaxVal - MinVal) / 254.0F
 
-        If Inters <> 0.0 Then
+        If Inters <> 0.0 AndAlso Not Double.IsInfinity(Inters) Then
             For X = 0 To InBMP.Height - 1
                 For E = 0 To InBMP.Width - 1
                     ArrayValue = OutArray(E, X)
@@ -666,7 +666,7 @@ Partial Public Class MapDisplayControl
         ' kept for no-data.
         Inters = (MaxVal - MinVal) / 254.0F
 
-        If Inters <> 0.0 Then
+        If Inters <> 0.0 AndAlso Not Double.IsInfinity(Inters) Then
             For X = 0 To InBMP.Height - 1
                 For E = 0 To InBMP.Width - 1
                     ArrayValue = OutArray(E, X)
