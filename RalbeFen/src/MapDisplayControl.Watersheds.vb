@@ -18,13 +18,16 @@ Partial Public Class MapDisplayControl
         Dim BndRectangle As Rectangle = New Rectangle
         Dim SpecOpDrawParams As drawParameters = New drawParameters
 
-        Dim sBitmap As Bitmap = InputRaster.emBitmap
-        InputRaster.IsDirty = True
+        Dim sBitmap As Bitmap = Nothing
 
         If InputRaster IsNot Nothing And SelDrawItems IsNot Nothing Then
+            sBitmap = InputRaster.emBitmap
+            InputRaster.IsDirty = True
             Dim tmpImage As Bitmap = New Bitmap(InputRaster.RasterWidth, InputRaster.RasterHeight, Imaging.PixelFormat.Format24bppRgb)
             Dim tmpGrfx As Graphics = Graphics.FromImage(tmpImage)
-            tmpGrfx.FillRectangle(New SolidBrush(Color.Black), BndRectangle)
+            Using MaskBrush As SolidBrush = New SolidBrush(Color.Black)
+                tmpGrfx.FillRectangle(MaskBrush, BndRectangle)
+            End Using
 
             Dim DrawParams As drawParameters = New drawParameters
             DrawParams.DestGraphics = tmpGrfx
@@ -144,6 +147,8 @@ Partial Public Class MapDisplayControl
             Runtime.InteropServices.Marshal.Copy(bytesr, 0, prt2, bTotal)
             sBitmap.UnlockBits(BmLockr)
             tmpImage.UnlockBits(BmLocks)
+            tmpGrfx.Dispose()
+            tmpImage.Dispose()
 
             ' Runs only after the null values are written and both bitmaps are unlocked.
             InputRaster.CropNullAreas()
@@ -396,7 +401,7 @@ Partial Public Class MapDisplayControl
             ws.RunWatershedModel(ElevRaster, InputUnits, FlowPathScaleFactor, Outpath, Depressions, Hills, TopoFeats, FlowDirs, TotFlowAccum, WaterSheds, Slope, Aspect)
             CloseProgress()
 
-            If ElevRaster IsNot Nothing Then
+            If ElevRaster.CanGetValue = True Then
                 If ElevRaster.CanGetValue = True Then
                     '-----------------------------
                     'Depressions layer
