@@ -146,18 +146,22 @@ Partial Public Class MapDisplayControl
                         ZColIdx = DBCol.Ordinal
                     Else
                         MessageBox.Show("Couldn't Find the Database Column '" & ZDBColumnName & "'")
+                        BearingsFile.Close()
                         Exit Sub
                     End If
                 End If
 
                 If ExportLANDDRAIN = False Then
-                    OutString = "Longitude ,Latitude,Elevation,Distance,Bearing,North,East,ElevDelta"
+                    OutString = "Latitude,Longitude,Elevation,Distance,Bearing,North,East,ElevDelta"
                     BearingsFile.WriteLine(OutString)
                 End If
 
                 'Get Integer ID of base point
                 Dim drawObj As GK_DrawingObject = ThisGKDrawing(SelectedDrawingObjects(0).DrawingIndex)
-                If drawObj Is Nothing Then Exit Sub
+                If drawObj Is Nothing Then
+                    BearingsFile.Close()
+                    Exit Sub
+                End If
                 BasePointID = drawObj.Index
 
                 Dim BasePointObj As GK_DrawingObject = ThisGKDrawing.Item(BasePointID) 'legacy ID dependency rewite 20060712
@@ -211,7 +215,7 @@ Partial Public Class MapDisplayControl
                             ' CSV rounding differs per column: the geographic coordinates are
                             ' unrounded, Z, distance and bearing are rounded to 3, 3 and 5
                             ' decimals, and the offsets and relative Z to 2.
-                            OutString = CStr(CurPoint.Y) & "," & CStr(CurPoint.X) & "," & CStr(Math.Round(CurPoint.Z, 3)) & "," & CStr(Math.Round(BasePtDist, 3)) & "," & CStr(Math.Round(BasePtAngle, 5)) & "," & CStr(Math.Round(OffsetPoint.Y, 2)) & "," & CStr(Math.Round(OffsetPoint.X, 2)) & "," & CStr(Math.Round(OutZ, 2))
+                            OutString = Convert.ToString(CurPoint.Y, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(CurPoint.X, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(Math.Round(CurPoint.Z, 3), System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(Math.Round(BasePtDist, 3), System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(Math.Round(BasePtAngle, 5), System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(Math.Round(OffsetPoint.Y, 2), System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(Math.Round(OffsetPoint.X, 2), System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(Math.Round(OutZ, 2), System.Globalization.CultureInfo.InvariantCulture)
                             BearingsFile.WriteLine(OutString)
                         End If
                         CurPointID += 1
@@ -367,7 +371,9 @@ Partial Public Class MapDisplayControl
         ''***Take the Screen bitmap (gif/tiff/jpeg of screen background drawn in 1 shot), and blit it onto the OSG context, this is the DOUBLE BUFFERED DRAWING guts.
         OSG.DrawImage(TempScreenBitmap, 0, 0)
         If ProfileLine IsNot Nothing Then
-            OSG.DrawLines(New Pen(Color.Black), ProfileLine.ScreenPoints)
+            Using ProfilePen As New Pen(Color.Black)
+                OSG.DrawLines(ProfilePen, ProfileLine.ScreenPoints)
+            End Using
         End If
         Me.MapPicture.Image = OSB
     End Sub
