@@ -86,6 +86,8 @@ Partial Public Class MapDisplayControl
                         SendSurferGridSetToRecycleBin(DestFileName)
 
                     Case Windows.Forms.DialogResult.No
+                        TempStreamWriter.Close()
+                        TempFileStream.Close()
                         Exit Sub
                 End Select
             End If
@@ -98,12 +100,12 @@ Partial Public Class MapDisplayControl
                 If iDrawingObject.ObjType = Structures.DrawObjectType.Point Or
                     iDrawingObject.ObjType = Structures.DrawObjectType.PointZ Then
                     PointCount += 1
-                    TempStreamWriter.WriteLine(iDrawingObject.Vertices(0).X.ToString & "," & iDrawingObject.Vertices(0).Y.ToString & "," & CStr(iDrawingObject.Vertices(0).Z))
+                    TempStreamWriter.WriteLine(Convert.ToString(iDrawingObject.Vertices(0).X, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(iDrawingObject.Vertices(0).Y, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(iDrawingObject.Vertices(0).Z, System.Globalization.CultureInfo.InvariantCulture))
                 ElseIf iDrawingObject.ObjType = Structures.DrawObjectType.Polygon Then
                     PointCount += 1
                     Polys = True
                     p = iDrawingObject
-                    TempStreamWriter.WriteLine(p.CenterPoint.X.ToString & "," & p.CenterPoint.Y.ToString & "," & iDrawingObject.Value.ToString)
+                    TempStreamWriter.WriteLine(Convert.ToString(p.CenterPoint.X, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(p.CenterPoint.Y, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(iDrawingObject.Value, System.Globalization.CultureInfo.InvariantCulture))
                 End If
 
             Next
@@ -183,6 +185,8 @@ Partial Public Class MapDisplayControl
             CommonFunctions.CloseProgress()
         Else
             Windows.Forms.MessageBox.Show("Specified Input Drawing Layer Not Found")
+            TempStreamWriter.Close()
+            TempFileStream.Close()
             CommonFunctions.CloseProgress()
         End If
 
@@ -256,6 +260,8 @@ Partial Public Class MapDisplayControl
                         SendSurferGridSetToRecycleBin(DestFileName)
 
                     Case Windows.Forms.DialogResult.No
+                        TempStreamWriter.Close()
+                        TempFileStream.Close()
                         Exit Sub
                 End Select
             End If
@@ -266,12 +272,12 @@ Partial Public Class MapDisplayControl
                 If iDrawingObject.ObjType = Structures.DrawObjectType.Point Or
                     iDrawingObject.ObjType = Structures.DrawObjectType.PointZ Then
                     PointCount += 1
-                    TempStreamWriter.WriteLine(iDrawingObject.Vertices(0).X.ToString & "," & iDrawingObject.Vertices(0).Y.ToString & "," & CStr(iDrawingObject.Vertices(0).Z))
+                    TempStreamWriter.WriteLine(Convert.ToString(iDrawingObject.Vertices(0).X, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(iDrawingObject.Vertices(0).Y, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(iDrawingObject.Vertices(0).Z, System.Globalization.CultureInfo.InvariantCulture))
                 ElseIf iDrawingObject.ObjType = Structures.DrawObjectType.Polygon Then
                     PointCount += 1
                     Polys = True
                     p = iDrawingObject
-                    TempStreamWriter.WriteLine(p.CenterPoint.X.ToString & "," & p.CenterPoint.Y.ToString & "," & iDrawingObject.Value.ToString)
+                    TempStreamWriter.WriteLine(Convert.ToString(p.CenterPoint.X, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(p.CenterPoint.Y, System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(iDrawingObject.Value, System.Globalization.CultureInfo.InvariantCulture))
                 End If
 
             Next
@@ -326,6 +332,8 @@ Partial Public Class MapDisplayControl
             CommonFunctions.CloseProgress()
         Else
             Windows.Forms.MessageBox.Show("Specified Input Drawing Layer Not Found")
+            TempStreamWriter.Close()
+            TempFileStream.Close()
             CommonFunctions.CloseProgress()
         End If
 
@@ -927,8 +935,8 @@ Partial Public Class MapDisplayControl
                 Profile = False
                 ZoomInOnClick = False
                 PanOnClick = False
-                SetFindDrawing = False
                 ZoomRectangle = False
+                SetFindDrawing = False
                 _HelperLine = "Zoom Out Set, Left Click on the the map where you want the new center"
                 RaiseEvent HelperLineChanged()
                 MapPicture.Cursor = Cursors.Cross
@@ -1041,6 +1049,7 @@ Partial Public Class MapDisplayControl
                     End If
                 Else
                     MessageBox.Show("Somehow, you chose to draw MultiPoint Points on a Layer that isn't loaded, or cannot be found , Please choose another layer.")
+                    mDrawMultiPoint = False
                     Exit Property
                 End If
 
