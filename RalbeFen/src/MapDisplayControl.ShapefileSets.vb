@@ -226,13 +226,13 @@ Partial Public Class MapDisplayControl
     Oldw = IO.Path.ChangeExtension(OldFileName, ".gdw")
     Oldc = IO.Path.ChangeExtension(OldFileName, ".COL_TAB")
     Oldx = IO.Path.ChangeExtension(OldFileName, ".xml")
-    ' Only the folder is taken from NewFileName. The moved files keep the old file name.
+    ' The moved files take both the folder and the file name from NewFileName.
     Folder = IO.Path.GetDirectoryName(NewFileName)
     ' GetDirectoryName of a root path already ends in "\". For example, "D:\x.grd" gives "D:\", so
     ' the separator is added only when missing. With OldFileName "C:\a.grd" and NewFileName
-    ' "D:\grids\b.grd", Newb is "D:\grids\a.grd".
+    ' "D:\grids\b.grd", Newb is "D:\grids\b.grd".
     If Not Folder.EndsWith("\") Then Folder += "\"
-    Newb = Folder + IO.Path.GetFileName(OldFileName)
+    Newb = Folder + IO.Path.GetFileName(NewFileName)
     Neww = IO.Path.ChangeExtension(Newb, ".gdw")
     Newc = IO.Path.ChangeExtension(Newb, ".COL_TAB")
     Newx = IO.Path.ChangeExtension(Newb, ".xml")
@@ -278,19 +278,20 @@ Partial Public Class MapDisplayControl
     ' so listeners rebuild their entry under the new name.
     aLayer = RasterCollection.Item(OldFileName)
     If Not aLayer Is Nothing Then
+      Dim bWasDirty As Boolean = aLayer.IsDirty
       aLayer.LayerName = NewFileName
       RasterCollection.Rename(OldFileName, NewFileName)
       RaiseEvent LayerRemoved(OldFileName)
       RaiseEvent LayerAdded(NewFileName)
-      ' The layer now matches the files on disk at their new path.
-      aLayer.IsDirty = False
+      ' The layer keeps the dirty state it had before the move.
+      aLayer.IsDirty = bWasDirty
     End If
     Return True
 
   End Function
 
   ''' <summary>
-  ''' This works like the move above, except the new name comes from NewFileName. The layer keeps
+  ''' This works like the move above. The layer keeps
   ''' its existing LayerName; only the collection entry is renamed.
   ''' </summary>
   Public Function RenameSurferGridFileSet(ByVal OldFileName As String, ByVal NewFileName As String) As Boolean
@@ -483,7 +484,7 @@ Partial Public Class MapDisplayControl
     OldShpj = IO.Path.ChangeExtension(OldFileName, ".jda")
 
     Folder = IO.Path.GetDirectoryName(NewFileName)
-    ' Unlike the grid move, the new name here comes from NewFileName itself.
+    ' As in the grid move, the new name here comes from NewFileName itself.
     NewShpb = NewFileName
     NewShpx = IO.Path.ChangeExtension(NewFileName, ".shx")
     NewShpd = IO.Path.ChangeExtension(NewFileName, ".dbf")
