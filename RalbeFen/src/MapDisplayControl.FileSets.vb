@@ -301,16 +301,24 @@ Partial Public Class MapDisplayControl
 
         Dim F_JPG As New FileInfo(O_JPGFullName)
         Dim F_JPGW As New FileInfo(O_JPGWFullName)
+        Dim JPGMoved As Boolean = False
         Try
             If F_JPG.Exists Then
                 F_JPG.MoveTo(N_JPGFullName)
+                JPGMoved = True
             End If
             If F_JPGW.Exists Then
-                ' This move sits inside the Try, so a failure here returns False after the image
-                ' has already been moved to the new name, and the layer below keeps its old name.
+                ' This move sits inside the Try, so a failure here moves the image back to its old
+                ' name and returns False, and the layer below keeps its old name.
                 F_JPGW.MoveTo(N_JPGWFullName)
             End If
         Catch ex As Exception
+            If JPGMoved Then
+                Try
+                    F_JPG.MoveTo(O_JPGFullName)
+                Catch ex2 As Exception
+                End Try
+            End If
             Dim dlg2 = MessageBox.Show("File Currently In Use Cannot Rename")
             Return False
         End Try
