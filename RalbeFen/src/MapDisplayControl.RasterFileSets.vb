@@ -217,7 +217,7 @@ Partial Public Class MapDisplayControl
 
         DirName = Path.GetDirectoryName(OldFileName)
         OldShapeFile = OldFileName
-        OldSHXFile = Path.ChangeExtension(OldFileName, ".dbf")
+        OldSHXFile = Path.ChangeExtension(OldFileName, ".GKT_VAF")
 
 
         DirName = Path.GetDirectoryName(NewFileName)
@@ -234,7 +234,7 @@ Partial Public Class MapDisplayControl
         End If
 
         NewShapeInfo = New FileInfo(NewShapeFile)
-        NewSHXInfo = New FileInfo(NewShapeFile)
+        NewSHXInfo = New FileInfo(NewSHXFile)
         If NewShapeInfo.Exists = False And NewSHXInfo.Exists = False Then
         Else
             MessageBox.Show("One Or More of the Files in this BMP File Set Already Exists")
@@ -436,8 +436,7 @@ Partial Public Class MapDisplayControl
         NewEWWInfo = New FileInfo(NewEWWFile)
         If EWWInfo.Exists = True And NewEWWInfo.Exists = False Then
             Call EWWInfo.CopyTo(NewEWWFile)
-            ' These events are raised only when the .eww copy happens.
-            RaiseEvent LayerRemoved(SourceFileName)
+            ' This event is raised only when the .eww copy happens.
             RaiseEvent LayerAdded(NewFileName)
 
         End If
@@ -956,13 +955,14 @@ Partial Public Class MapDisplayControl
 
         Dim LayerList As New List(Of String)
         Dim LayerList2 As New List(Of String)
+        Dim Folder As String = Path.TrimEnd("\"c, "/"c)
 
         ' Names are collected first and removed afterwards, because RemoveLayer would change the
         ' collection while it is being enumerated.
         For Each DrawLayer As GK_DrawingLayer In DrawingCollection
-            ' Plain prefix match with no separator check: D:\Data matches D:\Data\a.shp but also
+            ' Prefix match ending in a separator: D:\Data matches D:\Data\a.shp but not
             ' D:\Data2\b.shp.
-            If DrawLayer.LayerName.StartsWith(Path) Then
+            If DrawLayer.LayerName.StartsWith(Folder & "\") Or DrawLayer.LayerName.StartsWith(Folder & "/") Then
                 LayerList.Add(DrawLayer.LayerName)
             End If
         Next
@@ -971,7 +971,7 @@ Partial Public Class MapDisplayControl
         Next
 
         For Each RasterLayer As GK_RasterLayer In RasterCollection
-            If RasterLayer.LayerName.StartsWith(Path) Then
+            If RasterLayer.LayerName.StartsWith(Folder & "\") Or RasterLayer.LayerName.StartsWith(Folder & "/") Then
                 LayerList2.Add(RasterLayer.LayerName)
             End If
         Next
