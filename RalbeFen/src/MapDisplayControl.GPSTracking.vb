@@ -300,6 +300,7 @@ Partial Public Class MapDisplayControl
                 .DateOfFix = DateOfFix
                 .DiffAge = DiffAge
                 .DiffSource = DiffSource
+                .DiffStatus = DiffStatus
                 .GKSB1_V20Status = GKSB1_V20Status
                 .GoodGPS = GoodGPS
                 .GPSAltitude = GPSAltitude
@@ -529,6 +530,7 @@ Partial Public Class MapDisplayControl
 
     Public Sub LoadMapLayout(ByVal FileName As String)
         Dim formatter As New BinaryFormatter()
+        formatter.Binder = New LayoutBinder()
         FileName = Path.ChangeExtension(FileName, ".GKT_MAP")
         Dim Stream As New FileStream(FileName, FileMode.Open)
         Try
@@ -544,6 +546,17 @@ Partial Public Class MapDisplayControl
 
     End Sub
 
+
+    Private Class LayoutBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName)
+            If t IsNot Nothing AndAlso (t.Assembly Is GetType(MapLayout).Assembly OrElse t.Assembly Is GetType(Extents).Assembly OrElse t Is GetType(List(Of String)) OrElse t Is GetType(String) OrElse t Is GetType(String()) OrElse t Is GetType(Boolean())) Then
+                Return t
+            End If
+            Throw New System.Runtime.Serialization.SerializationException("Unexpected type in layout file")
+        End Function
+    End Class
 
     Private rbstartPosX As Double
     Private rbstartPosY As Double
@@ -613,7 +626,9 @@ Partial Public Class MapDisplayControl
 
 #Region "Scaling and Resize Code"
     Private Sub MapDisplayControl_Invalidated(ByVal sender As Object, ByVal e As System.Windows.Forms.InvalidateEventArgs) Handles Me.Invalidated
-        MapPicture.CreateGraphics.DrawImage(OSB, 0, 0, Me.ClientRectangle, GraphicsUnit.Pixel)
+        Using g As Graphics = MapPicture.CreateGraphics
+            g.DrawImage(OSB, 0, 0, Me.ClientRectangle, GraphicsUnit.Pixel)
+        End Using
 
         If Not _EditPoint Is Nothing Then
             _EditPoint.Draw(DrawParam)
@@ -630,7 +645,11 @@ Partial Public Class MapDisplayControl
         If Not _EditPolyPolygon Is Nothing Then
             _EditPolyPolygon.Draw(DrawParam)
         End If
-        If Not CurrTempObj Is Nothing Then CurrTempObj.Draw(MapPicture.CreateGraphics)
+        If Not CurrTempObj Is Nothing Then
+            Using g As Graphics = MapPicture.CreateGraphics
+                CurrTempObj.Draw(g)
+            End Using
+        End If
     End Sub
 
     Private Sub MapDisplayControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
