@@ -27,12 +27,15 @@ Partial Public Class MapDisplayControl
         If DispWidth > 0 And DispHeight > 0 Then
             Dim bckgBrush As Brush = New SolidBrush(CommonFunctions.mDefBackColor)
             Dim BlackPen As New Pen(CommonFunctions.mDefForeColor)
+            If Me.MDG IsNot Nothing Then Me.MDG.Dispose()
             Me.MDG = Me.MapPicture.CreateGraphics
 
+            If Me.OSG IsNot Nothing Then Me.OSG.Dispose()
             Me.OSG = Nothing
+            If Me.TempRedraw IsNot Nothing Then Me.TempRedraw.Dispose()
             Me.TempRedraw = Nothing
-            ' The old bitmaps are disposed before replacement. The graphics objects drawn on them
-            ' are only dropped.
+            ' The old bitmaps are disposed before replacement, as are the graphics objects drawn
+            ' on them.
             If Not Me.OSB Is Nothing Then Me.OSB.Dispose()
             If Me.TempScreenBitmap IsNot Nothing Then Me.TempScreenBitmap.Dispose()
             ' Passing the screen graphics gives the off-screen bitmaps the display's resolution.
@@ -49,6 +52,8 @@ Partial Public Class MapDisplayControl
             ' TempRedraw only for the length of its draw loop.
             Me.DrawParam.DestGraphics = OSG
             OSG.DrawImage(TempScreenBitmap, 0, 0)
+            bckgBrush.Dispose()
+            BlackPen.Dispose()
         End If
         MapToolTip.SetToolTip(Me, "")
     End Sub
@@ -533,11 +538,11 @@ Partial Public Class MapDisplayControl
 
         returnval = New GK_Polygon
         NumberOfVertices = PointArray.GetLength(0)
-        ' Appends a copy of the first point when the first and last X differ, so the ring closes
-        ' (4 points become 5). This check compares X only. An empty array fails at PointArray(0).
+        ' Appends a copy of the first point when the first and last points differ in X or Y, so
+        ' the ring closes (4 points become 5). An empty array fails at PointArray(0).
         ' ReDim Preserve rebinds only this ByVal parameter, so the caller's array keeps its
         ' length.
-        If Not PointArray(0).X = PointArray(NumberOfVertices - 1).X Then
+        If PointArray(0).X <> PointArray(NumberOfVertices - 1).X OrElse PointArray(0).Y <> PointArray(NumberOfVertices - 1).Y Then
             ReDim Preserve PointArray(NumberOfVertices)
             PointArray(NumberOfVertices) = PointArray(0)
         End If
