@@ -79,7 +79,7 @@ Partial Public Class MapDisplayControl
 
 
         'Load Parameters for Bitmap Backdrop to the Map
-        Dim CurrentFileStream As New FileStream(WorldFileName, FileMode.Open)
+        Using CurrentFileStream As New FileStream(WorldFileName, FileMode.Open)
         Dim CurrentStreamReader As New StreamReader(CurrentFileStream)
         XRes = Convert.ToDouble(CurrentStreamReader.ReadLine)
         ' The rotation terms are read only to advance the reader; they are not applied.
@@ -92,6 +92,7 @@ Partial Public Class MapDisplayControl
         ULY = Convert.ToDouble(CurrentStreamReader.ReadLine)
         CurrentStreamReader.Close()
         CurrentFileStream.Close()
+        End Using
 
 
         MapRaster.LayerName = ImageFileName
@@ -103,16 +104,15 @@ Partial Public Class MapDisplayControl
         MapRaster.UpperLeftX = ULX
         MapRaster.UpperLeftY = ULY
         With MapRaster
-            ' Convert.ToInt32 rounds the extent to whole map units, e.g. 333 px at 0.3 gives 99.9,
-            ' stored as 100.
-            LRx = System.Convert.ToInt32(.RasterWidth * XRes)
-            LRy = System.Convert.ToInt32(.RasterHeight * YRes)
+            ' The extent keeps its fractional map units, e.g. 333 px at 0.3 gives 99.9.
+            LRx = .RasterWidth * XRes
+            LRy = .RasterHeight * YRes
             .LowerRightX = .UpperLeftX + LRx
             .LowerRightY = .UpperLeftY - LRy
             .Units = ""
             .Visible = True
             .CenterX = .UpperLeftX + LRx * 0.5
-            .CenterY = .LowerRightY - LRy * 0.5
+            .CenterY = .UpperLeftY - LRy * 0.5
 
         End With
 
@@ -190,11 +190,13 @@ Partial Public Class MapDisplayControl
             NewRaster.ImageValues = RasterChannels(BandCtr).Values
             NewRaster.Units = RasterChannels(BandCtr).Units
             RasterCollection.Add(NewRaster)
-            ChannelName(BandCtr) = FileName
+            ChannelName(BandCtr) = NewRaster.LayerName
         Next BandCtr
 
         'Fire the layer added event to add layer to combo-boxes with raster layers
-        RaiseEvent LayerAdded(FileName)
+        For Each AddedLayerName As String In ChannelName
+            RaiseEvent LayerAdded(AddedLayerName)
+        Next
 
         ' No DrawMap here; the flag marks the scaling as changed for later drawing.
         MapScalingChanged = True
@@ -313,7 +315,7 @@ Partial Public Class MapDisplayControl
                 .LowerRightY = .UpperLeftY - YLength 'Real world location of lower right corner of geo bitmap.
 
                 .CenterX = .UpperLeftX + XLength * 0.5
-                .CenterY = .LowerRightY - YLength * 0.5
+                .CenterY = .UpperLeftY - YLength * 0.5
 
             End With
 
@@ -399,7 +401,7 @@ Partial Public Class MapDisplayControl
                 .LowerRightY = .UpperLeftY - YLength
                 .Units = ""
                 .CenterX = .UpperLeftX + XLength * 0.5
-                .CenterY = .LowerRightY - YLength * 0.5
+                .CenterY = .UpperLeftY - YLength * 0.5
             End With
             Jpegdecoder.Close()
             Jpegdecoder = Nothing
@@ -444,11 +446,12 @@ Partial Public Class MapDisplayControl
 
             JpegFile = New FileInfo(JpegLogF)
 
-            ' An open failure is ignored here, so the code below reads whatever the decoder
-            ' reports.
+            ' An open failure is reported and no layer is built.
             Try
                 Jpegdecoder.OpenSID(SIDFileName)
             Catch ex As Exception
+                MessageBox.Show(ex.Message)
+                Exit Sub
             End Try
 
             If (JpegFile.Exists) Then
@@ -513,10 +516,12 @@ Partial Public Class MapDisplayControl
                     ' 1000, 200 rows of 2 units: lower right 600, centre 800.
                     .CenterY = .UpperLeftY - YLength * 0.5
                 End With
-                Jpegdecoder.Close()
-                Jpegdecoder = Nothing
             Catch ex As GKCompressedImage.ExtractorErrorsException
                 MessageBox.Show(ex.Message)
+                Exit Sub
+            Finally
+                Jpegdecoder.Close()
+                Jpegdecoder = Nothing
             End Try
 
             RasterCollection.Add(oRaster)
@@ -648,7 +653,7 @@ Partial Public Class MapDisplayControl
 
                 .Units = ""
                 .CenterX = .UpperLeftX + LowerX * 0.5
-                .CenterY = .LowerRightY - LowerY * 0.5
+                .CenterY = .UpperLeftY - LowerY * 0.5
             End With
 
             JpegRaster.RasterSource = LayerSource.JPGFile
