@@ -47,7 +47,7 @@ Partial Public Class MapDisplayControl
         Dim m_SurferLib As New Global.RalbeFen.SurferOperations.SurferLib
         Dim m_WorldFileSub As New WorldFileSubs
 
-        Dim RasLayer As GK_RasterLayer = Me._MaskRaster
+        Dim RasLayer As GK_RasterLayer = Raster
 
         If RasLayer IsNot Nothing Then
 
@@ -434,7 +434,7 @@ Partial Public Class MapDisplayControl
                 TestFile = Nothing
 
                 ' Save the updated Color Palette
-                TestFile = New FileInfo(PaletteFile)
+                TestFile = New FileInfo(PaletteFile & ".COL_TAB")
 
                 If TestFile.Exists Then
                     TestFile.CopyTo(Path.ChangeExtension(LayerName, ".COL_TAB"))
@@ -674,8 +674,11 @@ Partial Public Class MapDisplayControl
         Dim HistData As ThematicRanges
 
         fs.Position = 0
-        HistData = DirectCast(rf.Deserialize(fs), ThematicRanges)
-        fs.Close()
+        Try
+            HistData = DirectCast(rf.Deserialize(fs), ThematicRanges)
+        Finally
+            fs.Close()
+        End Try
         Return HistData
     End Function
 
@@ -740,7 +743,7 @@ Partial Public Class MapDisplayControl
         '''' <history>Oct 1, 2009 Added basic documentation to the function.</history>
         '********************************************************************************************************************
 
-        Dim XMLDrwFile As New FileStream(FileName, FileMode.Create)
+        Dim XMLDrwFile As FileStream
         Dim memstream As New MemoryStream()
         Dim formatter As New BinaryFormatter()
         Dim TargetDrawing As GK_DrawingLayer
@@ -749,6 +752,7 @@ Partial Public Class MapDisplayControl
 
         ' Get the raw data 
         Me.GetDrawingAsByteArray(LayerName, False, ByteVals)
+        XMLDrwFile = New FileStream(FileName, FileMode.Create)
 
         ' Write the data to the output 
         XMLDrwFile.Write(ByteVals, 0, ByteVals.Length)
@@ -917,6 +921,7 @@ Partial Public Class MapDisplayControl
 
         Deformat.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full ' Issue with assembly type 
         RastLayer = DirectCast(Deformat.Deserialize(MemStr), GK_RasterLayer)
+        RastLayer.LayerName = NewLayerName
 
         RasterCollection.Add(RastLayer)
         RaiseEvent LayerAdded(RastLayer.LayerName)
@@ -995,7 +1000,7 @@ Partial Public Class MapDisplayControl
                 For Each Pallet As ThemeRange In RasterPalette.Ranges
                     Dim tempVam As Double = Math.Round(Pallet.RangeStats.WeightedAverage, RasterLayer.DecimalPrecision)
                     tempDescription = tempVam.ToString & Chr(9) & _
-                            (Math.Round(CommonFunctions.UOMConvert.ConvertArea(Pallet.RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, CommonFunctions.mAreaMeasureUnit), 1)).ToString & " Acres"
+                            (Math.Round(CommonFunctions.UOMConvert.ConvertArea(Pallet.RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, CommonFunctions.mAreaMeasureUnit), 1)).ToString & " " & CommonFunctions.mAreaMeasureUnit.ToString
 
                     ColorHolder = WinAPI.IntegerToColor(Pallet.ThemeColor)
                     PaletteThematicBrush = New SolidBrush(ColorHolder)
@@ -1008,6 +1013,7 @@ Partial Public Class MapDisplayControl
 
                     If SizingOK = False Then
                         Do Until FontSize.Height >= (RectHeight * 0.9)
+                            TypeFont.Dispose()
                             TypeFont = New Font("Arial", CSng(sizingNum), FontStyle.Regular, GraphicsUnit.Pixel)
                             FontSize = DrawRanges.MeasureString(tempDescription, TypeFont)
                             sizingNum += 1
@@ -1021,6 +1027,7 @@ Partial Public Class MapDisplayControl
                     DrawRanges.DrawString(tempDescription, TypeFont, TextPrinter, CSng(RectWidth + (RectHeight / 2) + RectHeight * 0.1), CSng(ypos))
 
                     DrawRanges.FillRectangle(PaletteThematicBrush, SubRectangle)
+                    PaletteThematicBrush.Dispose()
                     StartPosition = CInt(StartPosition + (Height / 20))
                 Next
 
@@ -1056,7 +1063,7 @@ Partial Public Class MapDisplayControl
                         AreaTotal = AreaTotal + PaletteMerge.RangeStats.Area
                         Dim tempVam As Double = Math.Round(PaletteMerge.RangeStats.WeightedAverage, RasterLayer.DecimalPrecision)
 
-                        PaletteDescription = tempVam.ToString & Chr(9) & (Math.Round(CommonFunctions.UOMConvert.ConvertArea(AreaTotal, UOM.AreaMeasureUnit.SquareMeters, CommonFunctions.mAreaMeasureUnit), 1)).ToString & " Acres"
+                        PaletteDescription = tempVam.ToString & Chr(9) & (Math.Round(CommonFunctions.UOMConvert.ConvertArea(AreaTotal, UOM.AreaMeasureUnit.SquareMeters, CommonFunctions.mAreaMeasureUnit), 1)).ToString & " " & CommonFunctions.mAreaMeasureUnit.ToString
 
 
                         ColorHolder = WinAPI.IntegerToColor(PaletteMerge.ThemeColor)
@@ -1081,6 +1088,7 @@ Partial Public Class MapDisplayControl
 
                         If SizingOK = False Then
                             Do Until FontSize.Height >= (RectHeight * 0.9)
+                                TypeFont.Dispose()
                                 TypeFont = New Font("Arial", CSng(sizingNum), FontStyle.Regular, GraphicsUnit.Pixel)
                                 FontSize = DrawRanges.MeasureString(PaletteDescription, TypeFont)
                                 sizingNum += 1
@@ -1090,6 +1098,7 @@ Partial Public Class MapDisplayControl
 
                         DrawRanges.DrawString(PaletteDescription, TypeFont, TextPrinter, TextExtent, CSng(ypos))
                         DrawRanges.FillRectangle(PaletteThematicBrush, SubRectangle)
+                        PaletteThematicBrush.Dispose()
 
                         StartPosition = CInt(StartPosition + (Height / 20))
                         RecordCount = 0
@@ -1128,6 +1137,11 @@ Partial Public Class MapDisplayControl
 
         End If
 
+        TypeFont.Dispose()
+        AreaFont.Dispose()
+        TextPrinter.Dispose()
+        PaletteFormat.Dispose()
+        DrawRanges.Dispose()
 
         Return ChipRange
 
