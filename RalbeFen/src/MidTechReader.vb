@@ -224,6 +224,7 @@ Public Class MidTechReader
         ' The loop runs on the UI thread without yielding, so the form is painted here before it
         ' starts.
         Application.DoEvents()
+        Try
 
         Dim RecordCount As Integer
         Dim tmpStations() As ControllerChannelSetup
@@ -293,12 +294,12 @@ Public Class MidTechReader
                     Dim tmpGroupNum As Integer
                     Try
                         tmp1 = CDbl(tmpFields(1))
-                        tmpLat = CDbl(tmpFields(2))
-                        tmpLon = CDbl(tmpFields(3))
-                        tmpElev = CDbl(tmpFields(4))
+                        tmpLat = CDbl(tmpFields(1))
+                        tmpLon = CDbl(tmpFields(2))
+                        tmpElev = CDbl(tmpFields(3))
                         ' Any conversion failure, or a record too short, zeroes lat and lon, so
                         ' the vertex is dropped by the test below.
-                        tmpGroupNum = CInt(tmpFields(5))
+                        tmpGroupNum = CInt(tmpFields(4))
                     Catch ex As Exception
                         tmpLat = 0
                         tmpLon = 0
@@ -416,10 +417,10 @@ Public Class MidTechReader
                     ' Parse failures in this record are not caught, unlike $PL___, and leave the
                     ' function.
                     tmp1 = CDbl(tmpFields(1))
-                    tmpLat = CDbl(tmpFields(2))
-                    tmpLon = CDbl(tmpFields(3))
-                    tmpElev = CDbl(tmpFields(4))
-                    tmpGroupNum = CInt(tmpFields(5))
+                    tmpLat = CDbl(tmpFields(1))
+                    tmpLon = CDbl(tmpFields(2))
+                    tmpElev = CDbl(tmpFields(3))
+                    tmpGroupNum = CInt(tmpFields(4))
                     UnknownString = tmpFields(6)
                     MidTechComment = tmpFields(7)
 
@@ -609,7 +610,7 @@ Public Class MidTechReader
                             Dim tmpPartZ(0) As Integer
                             tmpPartZ(0) = 0
                             .PolyLine.LoadNumPointsPerPoly = tmpPartZ
-                            .PolyLine.LineColor = Color.Red
+                            .PolyLine.LineColor = _SprayLineColor
                             .PolyLine.PenWidth = 3.0F
 
 
@@ -626,6 +627,9 @@ Public Class MidTechReader
         ThisLayer.LayerSource = Structures.LayerSource.SHPFile
         ReadingForm.Close()
         Return ThisLayer
+        Finally
+            ReadingForm.Dispose()
+        End Try
 
     End Function
 

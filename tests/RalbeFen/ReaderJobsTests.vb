@@ -249,9 +249,9 @@ Public Class ReaderJobsTests
             "$FH___,""Springhill RCD File"",",
             "$FV___,3",
             "$SPL__,1,""WATER"",""13""",
-            "$PL___,0,35.2,-97.5,0,1",
-            "$PL___,0,35.201,-97.5,0,1",
-            "$PT___,0,35.2005,-97.4995,12.5,7,x,""ROCK""") & vbCrLf)
+            "$PL___,35.2,-97.5,0,1",
+            "$PL___,35.201,-97.5,0,1",
+            "$PT___,35.2005,-97.4995,12.5,7,0.00,x,""ROCK""") & vbCrLf)
 
         Dim Added As New List(Of String)
         AddHandler Map.LayerAdded, Sub(Name) Added.Add(Name)
