@@ -294,7 +294,7 @@ Public Class NetTopologyInterface
                 ' then removed, so the array ends up with one entry per polygon.
                 NumPointsPerPolyLocal.Add(0)
                 For Each Poly As Geometry In DirectCast(BufferedMultiPoly, GeometryCollection).Geometries
-                    NumPointsPerPolyLocal.Add(Poly.Coordinates.Count)
+                    NumPointsPerPolyLocal.Add(NumPointsPerPolyLocal(NumPointsPerPolyLocal.Count - 1) + Poly.Coordinates.Count)
                 Next
                 NumIndividualPolys = NumPointsPerPolyLocal.Count - 1
                 NumPointsPerPolyLocal.RemoveAt(NumIndividualPolys)
