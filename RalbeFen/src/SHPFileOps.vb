@@ -640,6 +640,9 @@ Partial Public Class SHPFileOps
         Dim shxFileInfo As New FileInfo(mSHXFile)
         Dim dbfFileInfo As New FileInfo(mDBFFile)
 
+        If Not (shpFileInfo.Exists And shxFileInfo.Exists) Then Return -1
+        ' A missing .dbf still returns -1, but with both streams open: SaveLayerAsSHP writes
+        ' the .dbf only after this call and then writes its records.
         shpFS = New IO.FileStream(mSHPFile, IO.FileMode.Open)
         shxFS = New IO.FileStream(mSHXFile, IO.FileMode.Open)
         shpBW = New IO.BinaryWriter(shpFS)
@@ -1451,7 +1454,7 @@ Partial Public Class SHPFileOps
         ' Record numbers are 1-based and continue from the count loaded by OpenSHPFile.
         mSHPRecordCount += 1
         With SHXRecHead
-            .ContentLength = SwapInt32(14)
+            .ContentLength = SwapInt32(10)
             ' The new record starts at the current end of the .shp, given in words. After the bare
             ' header this is 100 / 2 = 50.
             .Offset = SwapInt32(ToInt32(ToInt32(shpBR.BaseStream.Length) / 2))
@@ -1508,7 +1511,7 @@ Partial Public Class SHPFileOps
         BoundFile(BoundFileExtents)
         mSHPRecordCount += 1
         With SHXRecHead
-            .ContentLength = SwapInt32(14)
+            .ContentLength = SwapInt32(18)
             .Offset = SwapInt32(ToInt32(ToInt32(shpBR.BaseStream.Length) / 2))
         End With
         With SHPRecHead
@@ -1586,7 +1589,7 @@ Partial Public Class SHPFileOps
             MsgBox("Cannot Write a Line Cannot unless SHP Type is Line.")
             Exit Sub
         End If
-        If PolyLineObject.Vertices.Length < 1 Then
+        If PolyLineObject.Vertices.Length < 2 Then
             MsgBox("Invalid Line Object, Only One Point")
             Exit Sub
         End If
@@ -1693,9 +1696,9 @@ Partial Public Class SHPFileOps
 
         Dim psnt As New Structures.PointZ
         With PolygonObject
-            ' A ring whose last X differs from the first is closed by appending a copy of the
+            ' A ring whose last vertex differs from the first is closed by appending a copy of the
             ' first vertex, so 4 vertices become 5.
-            If .Vertices(0).X <> .Vertices(VertCount - 1).X Then
+            If .Vertices(0).X <> .Vertices(VertCount - 1).X OrElse .Vertices(0).Y <> .Vertices(VertCount - 1).Y Then
                 ReDim Preserve .Vertices(VertCount)
                 VertCount = PolygonObject.Vertices.Length
                 .Vertices(VertCount - 1) = .Vertices(0)
@@ -2013,7 +2016,7 @@ Partial Public Class SHPFileOps
         BoundFile(BoundFileExtents)
         mSHPRecordCount += 1
         With SHXRecHead
-            .ContentLength = SwapInt32(14)
+            .ContentLength = SwapInt32(10)
             Dim x As Integer
             x = ToInt32(shpBR.BaseStream.Length / 2)
             .Offset = SwapInt32(x)
