@@ -7,9 +7,13 @@ Option Compare Text
     End Sub
     Public Overloads Sub Add(ByVal SelDrw As SelectedDrawingObject, ByVal LayerName As String, ByVal DObjName As String)
         Try
-            ' The key is the current Count. If that key already exists after a Remove, Add throws,
-            ' the catch swallows it, and the entry is not added.
-            SelDrw.Index = MyBase.Count
+            ' The key is the current Count, or the next free key above it if a Remove
+            ' has left that key already in use.
+            Dim NewIndex As Integer = MyBase.Count
+            While MyBase.ContainsKey(NewIndex)
+                NewIndex += 1
+            End While
+            SelDrw.Index = NewIndex
             MyBase.Add(SelDrw.Index, SelDrw)
         Catch ex As Exception
 
