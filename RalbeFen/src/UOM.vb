@@ -421,7 +421,7 @@ Public Class UOM
                     Case LinearMeasureUnit.Inch
                         cf = 63360.1267202535D
                     Case LinearMeasureUnit.US_Stat_Mile
-                        cf = 1
+                        cf = 1.000002000004D
                     Case LinearMeasureUnit.Yard
                         cf = 1760.00352000704D
                 End Select
@@ -537,6 +537,8 @@ Public Class UOM
                         cf = 107639.104167097
                     Case AreaMeasureUnit.SquareSurveyFeet
                         cf = 107638.673611111
+                    Case AreaMeasureUnit.SquareSurveyMiles
+                        cf = 0.00386100614135356
                     Case AreaMeasureUnit.SquareKilometers
                         cf = 0.01
                     Case AreaMeasureUnit.SquareMeters
@@ -576,6 +578,8 @@ Public Class UOM
                         cf = 10763910.4167097
                     Case AreaMeasureUnit.SquareSurveyFeet
                         cf = 10763867.3611111
+                    Case AreaMeasureUnit.SquareSurveyMiles
+                        cf = 0.386100614135356
                     Case AreaMeasureUnit.SquareKilometers
                         cf = 1
                     Case AreaMeasureUnit.SquareMeters
@@ -596,6 +600,8 @@ Public Class UOM
                         cf = 10.7639104167097
                     Case AreaMeasureUnit.SquareSurveyFeet
                         cf = 10.7638673611111
+                    Case AreaMeasureUnit.SquareSurveyMiles
+                        cf = 0.000000386100614135356
                     Case AreaMeasureUnit.SquareKilometers
                         cf = 0.000001
                     Case AreaMeasureUnit.SquareMeters
@@ -617,6 +623,8 @@ Public Class UOM
                         cf = 5280 ^ 2
                     Case AreaMeasureUnit.SquareSurveyFeet
                         cf = 27878288.4865115
+                    Case AreaMeasureUnit.SquareSurveyMiles
+                        cf = 0.999996000004
                     Case AreaMeasureUnit.SquareKilometers
                         ' Evaluates to 2.589988110336 square kilometres, the square of
                         ' 1.609344 km.
@@ -709,7 +717,7 @@ Public Class UOM
                     Case VelocityUnit.FeetPerSec
                         cf = 0.083333333D
                     Case VelocityUnit.KnotsPerHour
-                        cf = 0.049342105D
+                        cf = 0.049373650D
                     Case VelocityUnit.MilesPerHour
                         cf = 0.056818182D
                     Case VelocityUnit.MetersPerSec
@@ -726,7 +734,7 @@ Public Class UOM
                     Case VelocityUnit.FeetPerSec
                         cf = 1
                     Case VelocityUnit.KnotsPerHour
-                        cf = 0.592105263
+                        cf = 0.592483801
                     Case VelocityUnit.MilesPerHour
                         cf = 0.681818182
                     Case VelocityUnit.MetersPerSec
