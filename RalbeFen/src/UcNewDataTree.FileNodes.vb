@@ -280,6 +280,7 @@ Partial Public Class UcNewDataTree
 		Dim StoredLayerSource As Structures.LayerSource
 		' Loading is true while the nodes are added and their Checked state is set from the map.
 		Loading = True
+		Try
 
 		' No separator is added here. This assumes _TreeStartPath already ends in "\", which
 		' AddFolders ensures.
@@ -498,8 +499,10 @@ Partial Public Class UcNewDataTree
 						End With
 				End Select
 			Next
-			' Cleared only inside the Directory.Exists branch.
-			Loading = False
 		End If
+		Finally
+			' Cleared on every exit from this sub.
+			Loading = False
+		End Try
 	End Sub
 End Class
