@@ -83,15 +83,21 @@ Partial Public Class UcNewDataTree
                             ' Only the first line is read here, to choose between the fixed layout
                             ' and column detection. The file is opened again below.
                             Dim inFile As StreamReader = New FileInfo(FileName).OpenText()
-                            Dim firstRow As String() = inFile.ReadLine().Split(New Char() {","c})
+                            Dim firstLine As String = inFile.ReadLine()
                             inFile.Close()
+                            If firstLine Is Nothing Then
+                                TreeView1.Enabled = True
+                                Cursor.Current = Cursors.Default
+                                Exit Sub
+                            End If
+                            Dim firstRow As String() = firstLine.Split(New Char() {","c})
 
                             Dim varLat As Double
                             Dim varLon As Double
                             ' Only a file whose first two fields are numbers can use the fixed
                             ' 12-column layout. A header row gives 1000 for both values, which
                             ' lies outside ±90 latitude and ±180 longitude.
-                            If IsNumeric(firstRow(0)) And IsNumeric(firstRow(1)) Then
+                            If firstRow.Length > 1 AndAlso IsNumeric(firstRow(0)) AndAlso IsNumeric(firstRow(1)) Then
                                 varLon = CDbl(firstRow(0))
                                 varLat = CDbl(firstRow(1))
                             Else
@@ -116,17 +122,19 @@ Partial Public Class UcNewDataTree
                                     ' already data. It is True in the calls below, where the first
                                     ' line holds the column names. The value 2 selects Yield, in
                                     ' the position that colZ takes below.
-                                    _DestMapControl.LoadCSVFileAsPoints(FileName, entries, types, precisions, 1, 0, 2, False)
+                                    _DestMapControl.LoadCSVFileAsPoints(FileName, entries, types, precisions, 0, 1, 2, False)
                                 Catch excep As Exception
-                                    ' A failure on the main map is dropped without a message. The
+                                    ' A failure on the main map is reported to the user. The
                                     ' tree is re-enabled and the progress display closed before
                                     ' leaving, and no SelectedItemChanged is raised.
+                                    MessageBox.Show(excep.Message)
+                                    Cursor.Current = Cursors.Default
                                     TreeView1.Enabled = True
                                     _DestMapControl.CloseProgressCall()
                                     Exit Sub
                                 End Try
                                 If _SecondaryMap IsNot Nothing Then
-                                    _SecondaryMap.LoadCSVFileAsPoints(FileName, entries, types, precisions, 1, 0, 2, False)
+                                    _SecondaryMap.LoadCSVFileAsPoints(FileName, entries, types, precisions, 0, 1, 2, False)
                                 End If
                             Else
                                 Dim csvSetup As New DialogCSVSetup
@@ -160,16 +168,19 @@ Partial Public Class UcNewDataTree
                                     intCol = 0
                                     If columnString IsNot Nothing Then
                                         For Each columnEntry In columnString
+                                            If intCol > types.GetUpperBound(0) Then Exit For
                                             If IsNumeric(columnEntry) Then
                                                 If columnEntry.Contains(".") Then
                                                     types(intCol) = System.Type.GetType("System.Double")
 
                                                     Dim tempArray As String()
                                                     tempArray = columnEntry.Split(New Char() {"."c})
-                                                    ' Precision is the digit count after the point in
-                                                    ' this value, so "45.125" gives 3. Only a "." marks
-                                                    ' a value as Double.
-                                                    precisions(intCol) = tempArray(1).Length
+                                                    ' Precision is the largest digit count after the
+                                                    ' point in the column, so "45.125" gives 3. Only a
+                                                    ' "." marks a value as Double.
+                                                    If tempArray(1).Length > precisions(intCol) Then
+                                                        precisions(intCol) = tempArray(1).Length
+                                                    End If
                                                 Else
                                                     ' A column already typed Double stays Double when a
                                                     ' later value has no decimal point. For example
@@ -183,7 +194,7 @@ Partial Public Class UcNewDataTree
                                                                 precisions(intCol) = tempArray(1).Length
                                                             End If
                                                         End If
-                                                    Else
+                                                    ElseIf types(intCol) IsNot System.Type.GetType("System.String") Then
                                                         types(intCol) = System.Type.GetType("System.Int32")
                                                         precisions(intCol) = 0
                                                     End If
@@ -297,9 +308,12 @@ Partial Public Class UcNewDataTree
                         ' SetObjectVisible for it.
                         If _DestMapControl.GetLayerInfo(FileName, LayInfo, LayerSource) = -1 And e.Node.Checked = True Then
                             Cursor.Current = Cursors.WaitCursor
-                            ' Load_ARX is called for the main map only. The secondary map gets the
-                            ' redraw and visibility calls but no load.
+                            ' Load_ARX is called for the main map and, when present, the
+                            ' secondary map.
                             _DestMapControl.Load_ARX(FileName)
+                            If _SecondaryMap IsNot Nothing Then
+                                _SecondaryMap.Load_ARX(FileName)
+                            End If
                             If _DestMapControl.IsMapScaled = True Then
                                 _DestMapControl.DrawMap()
                                 If _SecondaryMap IsNot Nothing Then
@@ -379,7 +393,7 @@ Partial Public Class UcNewDataTree
                             Try
                                 _DestMapControl.LoadSIDFile(FileName)
                             Catch excep As Exception
-                                ' Unlike the CSV and DBF paths, a failed SID load is reported to
+                                ' Unlike the DBF path, a failed SID load is reported to
                                 ' the user.
                                 MessageBox.Show(excep.Message)
                                 TreeView1.Enabled = True
@@ -736,7 +750,7 @@ Partial Public Class UcNewDataTree
                                 If _SecondaryMap IsNot Nothing Then
                                     _SecondaryMap.DrawMap()
                                 End If
-                            ElseIf e.Node.Checked <> _DestMapControl.IsLayerSetToVisible(FileName) Then
+                            Else
                                 _DestMapControl.ScaleToExtents()
                                 _DestMapControl.DrawMap()
                                 If _SecondaryMap IsNot Nothing Then
