@@ -512,9 +512,10 @@ Partial Public Class UcNewDataTree
             If Not DestinationNode Is Nothing AndAlso Not DestinationNode.Equals(targetNode) AndAlso Not ContainsNode(DestinationNode, targetNode) Then
 
                 If e.Effect = DragDropEffects.Move Then
-                    MoveNode(DestinationNode, targetNode)
-                    DestinationNode.Remove()
-                    TreeView1.Nodes.Add(DestinationNode)
+                    If MoveNode(DestinationNode, targetNode) Then
+                        DestinationNode.Remove()
+                        TreeView1.Nodes.Add(DestinationNode)
+                    End If
 
                 ElseIf e.Effect = DragDropEffects.Copy Then
                     CopyNode(DestinationNode, targetNode)
