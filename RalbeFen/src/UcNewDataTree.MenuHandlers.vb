@@ -94,7 +94,7 @@ Partial Public Class UcNewDataTree
                                 DestFullPath = DestFullPath & "\"
                             End If
 
-                            Me.DestMapControl.RenameRasterLayer(LayName, DestFullPath & LayFileName)
+                            Me.DestMapControl.RenameDrawingLayer(LayName, DestFullPath & LayFileName)
 
                         End If
 
@@ -236,69 +236,8 @@ Partial Public Class UcNewDataTree
 
                 SourceDir = New System.IO.DirectoryInfo(SourceFullPath)
 
-                ' This method does not catch exceptions from MoveTo, so they reach the caller.
-                SourceDir.MoveTo(DestFullPath)
-
-                Dim ImageStack As Generic.List(Of String)
-
-                'Get List of Layer Names
-                ImageStack = DestMapControl.GetDrawingLayerList
-                If ImageStack Is Nothing = False Then
-                    For Each ImageName As String In ImageStack
-
-                        If System.IO.Path.GetDirectoryName(ImageName) = SourceFullPath Then
-                            Dim LayFileName As String = System.IO.Path.GetFileName(ImageName)
-
-                            If DestFullPath.EndsWith("\") = False Then
-                                DestFullPath = DestFullPath & "\"
-                            End If
-
-                            Me.DestMapControl.RenameDrawingLayer(ImageName, DestFullPath & LayFileName)
-
-
-                        End If
-
-                    Next
-                End If
-
-                'Get List of Layer Names
-                ImageStack = DestMapControl.GetDisplayRasterList
-                If ImageStack Is Nothing = False Then
-                    For Each ImageName As String In ImageStack
-
-                        If System.IO.Path.GetDirectoryName(ImageName) = SourceFullPath Then
-                            Dim LayFileName As String = System.IO.Path.GetFileName(ImageName)
-
-                            If DestFullPath.EndsWith("\") = False Then
-                                DestFullPath = DestFullPath & "\"
-                            End If
-
-                            Me.DestMapControl.RenameRasterLayer(ImageName, DestFullPath & LayFileName)
-
-
-                        End If
-
-                    Next
-                End If
-
-                ImageStack = DestMapControl.GetDataRasterList
-                If ImageStack Is Nothing = False Then
-                    For Each ImageName As String In ImageStack
-
-                        If System.IO.Path.GetDirectoryName(ImageName) = SourceFullPath Then
-                            Dim LayFileName As String = System.IO.Path.GetFileName(ImageName)
-
-                            If DestFullPath.EndsWith("\") = False Then
-                                DestFullPath = DestFullPath & "\"
-                            End If
-
-                            Me.DestMapControl.RenameRasterLayer(ImageName, DestFullPath & LayFileName)
-
-
-                        End If
-
-                    Next
-                End If
+                ' This method does not catch exceptions from CopyDirectory, so they reach the caller.
+                Microsoft.VisualBasic.FileIO.FileSystem.CopyDirectory(SourceFullPath, DestFullPath)
 
                 mCopy = True
 
@@ -327,11 +266,11 @@ Partial Public Class UcNewDataTree
 
             Case RalbeFen.Structures.LayerSource.Surfer7Grid
 
-                mCopy = Me.DestMapControl.CopyBMPFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopySurferGridFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
 
             Case RalbeFen.Structures.LayerSource.BMPFile
 
-                mCopy = Me.DestMapControl.CopyTIFFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopyBMPFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
 
             Case RalbeFen.Structures.LayerSource.Surfer6Grid
 
@@ -923,7 +862,7 @@ Partial Public Class UcNewDataTree
             If Me._SecondaryMap Is Nothing = False Then
 
                 If Me._SecondaryMap.GetAccessToRaster(CommonFunctions.mActiveLayer) Is Nothing = False Then
-                    mRaster.LowPass3x3()
+                    Me._SecondaryMap.GetAccessToRaster(CommonFunctions.mActiveLayer).LowPass3x3()
                     Me._SecondaryMap.DrawMap()
                 End If
 
@@ -948,7 +887,7 @@ Partial Public Class UcNewDataTree
             If Me._SecondaryMap Is Nothing = False Then
 
                 If Me._SecondaryMap.GetAccessToRaster(CommonFunctions.mActiveLayer) Is Nothing = False Then
-                    mRaster.LowPass5x5()
+                    Me._SecondaryMap.GetAccessToRaster(CommonFunctions.mActiveLayer).LowPass5x5()
                     Me._SecondaryMap.DrawMap()
                 End If
 
@@ -974,7 +913,7 @@ Partial Public Class UcNewDataTree
             If Me._SecondaryMap Is Nothing = False Then
 
                 If Me._SecondaryMap.GetAccessToRaster(CommonFunctions.mActiveLayer) Is Nothing = False Then
-                    mRaster.MedianFilter5x5()
+                    Me._SecondaryMap.GetAccessToRaster(CommonFunctions.mActiveLayer).MedianFilter5x5()
                     Me._SecondaryMap.DrawMap()
                 End If
 
@@ -1000,10 +939,10 @@ Partial Public Class UcNewDataTree
 
     Private Sub InsertNullValsMenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertNullValsMenuItem7.Click
 
-        MessageBox.Show("This feature changes the Null or Transparent value in a source raster." & vbCrLf & _
+        If MessageBox.Show("This feature changes the Null or Transparent value in a source raster." & vbCrLf & _
                         "Use with care!, Left Click on the color to set to transparent." & vbCrLf & _
                         "To Make Permanent Save to a New File?",
-                        "Set Null Value", MessageBoxButtons.OKCancel)
+                        "Set Null Value", MessageBoxButtons.OKCancel) = DialogResult.Cancel Then Exit Sub
 
         ' The map control receives the target raster and a flag; the prompt above tells the user
         ' to left-click the colour to make transparent.
