@@ -328,6 +328,7 @@ Partial Public Class UcNewDataTree
         Dim di As String
         Dim ShpName As String
 
+        Directory.CreateDirectory(TemplateFolder)
         For Each di In Directory.GetFiles(TemplateFolder)
             Dim DI1 As New FileInfo(di)
 
@@ -359,6 +360,7 @@ Partial Public Class UcNewDataTree
         If DI.Exists Then
             Dim FS As New FileStream(FileName, FileMode.OpenOrCreate)
             Dim BR As New BinaryReader(FS)
+            Try
 
             SHPType = BR.ReadInt32
             FieldCount = BR.ReadInt32
@@ -375,8 +377,10 @@ Partial Public Class UcNewDataTree
 
             Next x
 
+            Finally
             BR.Close()
             FS.Close()
+            End Try
 
             BR = Nothing
             FS = Nothing
@@ -569,7 +573,7 @@ Partial Public Class UcNewDataTree
         If P1.Y + 20 > TreeView1.Height Then
             SendMessage(TreeView1.Handle, &H115, 1, 1)
 
-        ElseIf P1.Y < TreeView1.Top + 20 Then
+        ElseIf P1.Y < 20 Then
             SendMessage(TreeView1.Handle, &H115, 0, 1)
 
         End If
@@ -670,7 +674,7 @@ Partial Public Class UcNewDataTree
 
         G.InterpolationMode = Drawing2D.InterpolationMode.Bicubic
 
-        ' Any exception in this block ends the method without a message, and steps already
+        ' Any exception in this block ends the method with a message, and steps already
         ' completed stay completed.
         Try
             G.DrawImage(InpRas.emBitmap, P, SourceRect, GraphicsUnit.Pixel)
@@ -707,7 +711,10 @@ Partial Public Class UcNewDataTree
             InpRas.SaveBitmapChangesToFile(InpRas.LayerName, InpRas.RasterSource)
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "ReProject Raster")
+        Finally
+            G.Dispose()
+            If InpRas.emBitmap IsNot NewImg Then NewImg.Dispose()
         End Try
 
 
