@@ -452,7 +452,7 @@ Public Class Vectorize
                                 Y2 = CType((h(m2) * yh(m1) - h(m1) * yh(m2)) / (h(m2) - h(m1)), Single)
 
                         End Select
-                        If (case_value > 1 And case_value < 10) Then
+                        If (case_value > 0 And case_value < 10) Then
                             VecOut(X1, Y1, X2, Y2, z(k))
                         End If
                     Next
