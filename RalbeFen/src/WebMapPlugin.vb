@@ -148,6 +148,9 @@ Public Class WebMapPlugin
                 e.Cancel = True
             Else
                 UpdateStichedBasemap(e)
+                If bw.CancellationPending Then
+                    e.Cancel = True
+                End If
             End If
         End If
     End Sub
@@ -174,10 +177,13 @@ Public Class WebMapPlugin
 
     Private Sub BwRunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 
-        ' Cancelled is only True when cancellation was already pending as BwDoWork began. A
+        ' Cancelled is True when cancellation was pending as BwDoWork began or ended. A
         ' new run is then started, and it reads the current ScreenExtents.
         If e.Cancelled Then
             _bw.RunWorkerAsync()
+        ElseIf e.Error IsNot Nothing Then
+            CommonFunctions.CloseProgress()
+            MessageBox.Show(e.Error.Message)
         Else
             CommonFunctions.CloseProgress()
             ' Only a finished layer is added. It is then sent to the back so it stays the
@@ -253,9 +259,9 @@ Public Class WebMapPlugin
                     ' code, throws.
                     Dim srid As Integer = bb.CRS.Split(":")(1)
                     Dim ResultExtents As New Extents
-                    ' The zone is appended as text and converted back, e.g. zone 17 gives
+                    ' The zone is added to 26900, e.g. zone 17 gives
                     ' 26917. This is compared with the code parsed from the service CRS.
-                    Dim utmProjection As Integer = 269 & CommonFunctions.mUTMZone
+                    Dim utmProjection As Integer = 26900 + CommonFunctions.mUTMZone
 
                     If srid <> utmProjection Then
                         ' CRS:84 parses to 84. It is the WGS84 longitude/latitude system, so
@@ -312,6 +318,7 @@ Public Class WebMapPlugin
 
     Private Sub EnableBasemapLayer()
 
+        RemoveHandler Me.Map.ViewExtentsChanged, OnMapFrameExtentsChanged
         AddHandler Me.Map.ViewExtentsChanged, OnMapFrameExtentsChanged
 
     End Sub
@@ -446,7 +453,7 @@ Public Class WebMapPlugin
             End If
             System.GC.Collect(2, GCCollectionMode.Optimized)
 
-            Dim utmProjection As Integer = 269 & CommonFunctions.mUTMZone
+            Dim utmProjection As Integer = 26900 + CommonFunctions.mUTMZone
             If projectionID <> utmProjection Then
                 Dim LRProjectionID As Integer = Me.CurrentProvider.Data.CRS.Split(":")(1)
 
@@ -519,7 +526,7 @@ Public Class WebMapPlugin
 
                         Dim basemapgeoinfo(5) As Double
 
-                        If projectionID <> (269 & CommonFunctions.mUTMZone) Then
+                        If projectionID <> (26900 + CommonFunctions.mUTMZone) Then
                             Dim TempFiles As String()
                             TempFiles = SaveBasemapToTemp(stitchedBasemap)
                             ' Map units per pixel from the tile span. E.g. left 1000, right
@@ -534,9 +541,9 @@ Public Class WebMapPlugin
 
                             End If
 
-                            ' Target code for the warp, built by text concatenation the same
-                            ' way, e.g. zone 17 gives 32617.
-                            Dim imageProjectID As Integer = 326 & CommonFunctions.mUTMZone
+                            ' Target code for the warp, built by adding the zone to 32600,
+                            ' e.g. zone 17 gives 32617.
+                            Dim imageProjectID As Integer = 32600 + CommonFunctions.mUTMZone
 
                             basemapgeoinfo = ReprojectBasemap(TempFiles(0), TempFiles(1), {tiles.TopLeftTile.UpperLeftX, tiles.TopLeftTile.UpperLeftY}, projectionID, imageProjectID, ResX, ResY)
 
@@ -547,6 +554,7 @@ Public Class WebMapPlugin
                             ' Bitmap.FromFile keeps the file open until the bitmap is
                             ' disposed. Later deletes of this file in SaveBasemapToTemp can
                             ' therefore fail, and those failures are ignored there.
+                            stitchedBasemap.Dispose()
                             stitchedBasemap = Bitmap.FromFile(TempFiles(1))
 
                         Else
@@ -610,7 +618,7 @@ Public Class WebMapPlugin
 
 
         If report(25) Then
-            Dim Imageprojectid As Integer = 326 & CommonFunctions.mUTMZone
+            Dim Imageprojectid As Integer = 32600 + CommonFunctions.mUTMZone
             Dim GeoExtents As Extents = TileCalculator.ReprojectExtents(UTMExt, Imageprojectid)
             If report(40) Then
                 Dim Tiles As Tiling.Tiles = Me._tileManager.GetTiles(GeoExtents, rectangle, backgroundWorker, forcedResolution, 4326)
@@ -698,7 +706,7 @@ Public Class WebMapPlugin
 
         'clean old files
         Dim di As New DirectoryInfo(tempFolder)
-        If di.Exists Then
+        If di.Exists AndAlso tempFolder <> Path.GetTempPath Then
             ' Every file in the folder is removed on each call, including results for other
             ' maps. Files still in use stay behind without notice.
             For Each fi As FileInfo In di.GetFiles
