@@ -322,10 +322,10 @@ Public Class frmDBEditQDock
         ' afterwards.
         DataGridView1.DataSource = Nothing
         BoundMap.DeleteSelectedObjects()
-        _SelectingRowsExternally = False
 
         DataGridView1.DataSource = dt
         DataGridView1.Refresh()
+        _SelectingRowsExternally = False
 
 
     End Sub
@@ -462,7 +462,7 @@ Public Class frmDBEditQDock
 
                 For Each tRw As DataRow In dt.Rows
                     v = tRw.Item(FName)
-
+                    If IsDBNull(v) AndAlso ColType <> "System.String" Then Continue For
 
                     ' Values are converted to the column type before the distinct check and the
                     ' sort, so numbers sort by value (2 before 10) rather than as text.
@@ -663,6 +663,10 @@ Public Class frmDBEditQDock
                                         theRw.Cells(FieldName).Value = NewDate
                                     Next
                                 End If
+                                Dim tLayer As GK_DrawingLayer = _BoundMap.GetAccessToDrawing(_BoundLayer)
+                                If Not tLayer Is Nothing Then
+                                    tLayer.IsDirty = True
+                                End If
 
                             Catch ex As Exception
                                 MessageBox.Show("The text entered for the new values cannot be converted to a date.")
@@ -671,7 +675,7 @@ Public Class frmDBEditQDock
                             Try
                                 ' The same applies to numbers: a value that cannot be parsed
                                 ' changes no row.
-                                NewInt = Convert.ToSingle(Me.tsbcboValue.Text)
+                                NewInt = Convert.ToDouble(Me.tsbcboValue.Text)
                                 'update all selected rows with this new value on 
                                 'the all datagrid rows selected by the user
                                 Dim rws As DataGridViewSelectedRowCollection = Me.DataGridView1.SelectedRows
@@ -679,6 +683,10 @@ Public Class frmDBEditQDock
                                     For Each theRw As DataGridViewRow In rws
                                         theRw.Cells(FieldName).Value = NewInt
                                     Next
+                                End If
+                                Dim tLayer As GK_DrawingLayer = _BoundMap.GetAccessToDrawing(_BoundLayer)
+                                If Not tLayer Is Nothing Then
+                                    tLayer.IsDirty = True
                                 End If
 
                             Catch ex As Exception
@@ -733,6 +741,7 @@ Public Class frmDBEditQDock
                                 For Each theRw As DataGridViewRow In rws
                                     ' Each selected cell is read as Single and combined with the
                                     ' entered value, so 12.5 with * and 2 gives 25.
+                                    If IsDBNull(theRw.Cells(FieldName).Value) Then Continue For
                                     Dim ThisVal As Single = CSng(theRw.Cells(FieldName).Value)
                                     Select Case tOperator
                                         Case "+"
@@ -788,7 +797,7 @@ Public Class frmDBEditQDock
                 Dim OldName As String = dt.Columns(ClickedColNum).ColumnName
                 myDlg.SetCaptions(" Rename '" & OldName & "' to :", "Rename Column", OldName, False, False)
 
-                myDlg.ShowDialog()
+                If myDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
 
                 Dim NewField As String = myDlg.Value
                 dt.Columns(ClickedColNum).ColumnName = NewField
@@ -924,7 +933,7 @@ Public Class frmDBEditQDock
 
                 myDlg.SetCaptions("Create a Copy of '" & OldName & "' to new column named:", "Create Copy of Column", OldName & "_2", False, False)
 
-                myDlg.ShowDialog()
+                If myDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
                 Dim NewField As String = myDlg.Value
                 'Add new column to table
                 dt.Columns.Add(NewField, oldtype)
