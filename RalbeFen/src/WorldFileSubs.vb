@@ -83,14 +83,15 @@ Public Class WorldFileSubs
         Dim FileInfo = New System.IO.FileInfo(TFWFileName)
         If FileInfo.Exists Then
             Dim fs As System.IO.FileStream
-            ' This test matches only when ReadOnly is the sole attribute. Any other file is opened
+            ' This test matches whenever the ReadOnly attribute is set. Any other file is opened
             ' with FileStream's default read-write access.
-            If FileInfo.Attributes = IO.FileAttributes.ReadOnly Then
+            If (FileInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then
                 fs = New System.IO.FileStream(TFWFileName, IO.FileMode.Open, Security.AccessControl.FileSystemRights.Read, System.IO.FileShare.Read, 8, IO.FileOptions.None)
             Else
                 fs = New System.IO.FileStream(TFWFileName, System.IO.FileMode.Open)
             End If
             Dim sr As New System.IO.StreamReader(fs)
+            Try
             XResolution = Convert.ToDouble(sr.ReadLine)
             Convert.ToDouble(sr.ReadLine)  'reading in the skew values but not doing anything with them.
             Convert.ToDouble(sr.ReadLine)
@@ -128,8 +129,10 @@ Public Class WorldFileSubs
 
             End Try
 
-            sr.Close()
-            fs.Close()
+            Finally
+                sr.Close()
+                fs.Close()
+            End Try
         End If
     End Sub
     ''' <summary>
@@ -138,7 +141,7 @@ Public Class WorldFileSubs
     ''' </summary>
     Public Sub CreateWorldFile24(ByVal TFWFileName As String, ByVal Northing As Double, ByVal Easting As Double, ByVal XResolution As Double, ByVal YResolution As Double, ByVal BandSelection() As Integer, ByVal BandData() As String, Optional ByVal Equalize As Boolean = False, Optional ByVal ResampleMethod As Integer = 0, Optional ByVal BrightnessAdj As Single = 1)
         Dim FileInfo = New System.IO.FileInfo(TFWFileName)
-        If FileInfo.Attributes = IO.FileAttributes.ReadOnly Then
+        If FileInfo.Exists AndAlso (FileInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then
             Exit Sub
         End If
 
@@ -179,12 +182,13 @@ Public Class WorldFileSubs
         Dim FileInfo = New System.IO.FileInfo(WorldFileName)
         If FileInfo.Exists Then
             Dim fs As System.IO.FileStream
-            If FileInfo.Attributes = IO.FileAttributes.ReadOnly Then
+            If (FileInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then
                 fs = New System.IO.FileStream(WorldFileName, IO.FileMode.Open, Security.AccessControl.FileSystemRights.Read, System.IO.FileShare.Read, 8, IO.FileOptions.None)
             Else
                 fs = New System.IO.FileStream(WorldFileName, System.IO.FileMode.Open)
             End If
             Dim sr As New System.IO.StreamReader(fs)
+            Try
             ' Math.Abs makes the sign stored in the file irrelevant, so both 30 and -30 read as
             ' 30.
             XResolution = Math.Abs(Convert.ToDouble(sr.ReadLine))
@@ -245,10 +249,10 @@ Public Class WorldFileSubs
                     BandData(0) = "RED"
                     BandData(1) = "GREEN"
                     BandData(2) = "BLUE"
+                    Equalize = False
+                    ResampleMethod = 7
+                    BrightnessAdj = 0
                 End If
-                Equalize = False
-                ResampleMethod = 7
-                BrightnessAdj = 0
 
             Catch ex As Exception
                 ' On any parse failure, the bands are reset to 1, 2, 3. JP2 and SID files get RGB
@@ -268,14 +272,16 @@ Public Class WorldFileSubs
                     BandSelection(2) = 3
                     BandData(0) = "NIR"
                     BandData(1) = "RED"
-                    BandData(2) = "GEEEN"
+                    BandData(2) = "GREEN"
                 End If
                 Equalize = False
                 ResampleMethod = 7
                 BrightnessAdj = 0
             End Try
-            sr.Close()
-            fs.Close()
+            Finally
+                sr.Close()
+                fs.Close()
+            End Try
         End If
 
     End Sub
