@@ -71,6 +71,7 @@ Public Class YieldEditor
         j0 = 1
         ' Every record goes to the output numbered consecutively from 1. MachineID is replaced
         ' with the 1-based position of its input file in the list.
+        IO.File.Delete(OutputFile)
         FileOpen(ff, OutputFile, OpenMode.Random, OpenAccess.ReadWrite, OpenShare.Default, 119)
         For Each inFile As String In InputFiles
             Dim ff0 As Integer
@@ -100,8 +101,9 @@ Public Class YieldEditor
         Dim progSteps As Integer
         numberOfRecords = BYFIn.Count
         progSteps = CInt(numberOfRecords / 10)
-        ' Opening in Random mode does not truncate, so a longer existing file keeps its records
-        ' past the last one written. Record number -1 writes at the next position.
+        ' Opening in Random mode does not truncate, so any existing file is removed before
+        ' writing. Record number -1 writes at the next position.
+        IO.File.Delete(FileName)
         FileOpen(ff, FileName, OpenMode.Random, OpenAccess.ReadWrite, OpenShare.Default, 119)
         For Each Bin As BinaryYieldSite In BYFIn
             FilePut(ff, Bin, -1)
@@ -135,12 +137,12 @@ Public Class YieldEditor
             If Not InputFileName = "" Then
                 inputFile = " /dIN=" & Chr(34) & InputFileName & Chr(34)
             Else
-                inputFile = "/dIN=" & Chr(34) & Chr(34)
+                inputFile = " /dIN=" & Chr(34) & Chr(34)
             End If
             If Not OutputFileName = "" Then
                 outputFile = " /dOUT=" & Chr(34) & OutputFileName & Chr(34)
             Else
-                outputFile = "/dOUT=" & Chr(34) & Chr(34)
+                outputFile = " /dOUT=" & Chr(34) & Chr(34)
             End If
             If Not InputSettingsFile = "" Then
                 inputSet = " /fIN=" & Chr(34) & InputSettingsFile & Chr(34)
@@ -150,7 +152,7 @@ Public Class YieldEditor
             If Not OutputSettingsFile = "" Then
                 outputSet = " /fOUT=" & Chr(34) & OutputSettingsFile & Chr(34)
             Else
-                outputSet = " /fOUT=" & Chr(34) & "C:\Program Files\Yield_Editor\default.set" & Chr(34)
+                outputSet = " /fOUT=" & Chr(34) & YeDir & "default.set" & Chr(34)
             End If
             execut = execut & inputFile & outputFile & inputSet & outputSet
             ' Waits until the editor process exits, so YieldEditorClosed is raised only
