@@ -438,8 +438,8 @@ Public Class dBaseIV
             'Write the last byte of the header, 13 = eof
             bw.Write(EndHeader)
         Else
-            ' On a duplicate name, only the message is shown. The file is left empty and True
-            ' is still returned.
+            ' On a duplicate name, only the message is shown. The file is left empty and False
+            ' is returned.
             MsgBox(errstr, MsgBoxStyle.OkOnly, "Dbase Create Error!")
         End If
 
@@ -448,7 +448,7 @@ Public Class dBaseIV
         bw.Close()
         bw = Nothing
         dbFile.Close()
-        Return True
+        Return errstr = ""
 
     End Function
 
@@ -533,9 +533,11 @@ Public Class dBaseIV
         Next
 
         ' OpenDatabase rebuilds Fields from the file. Its keys are the stored, possibly
-        ' truncated names, so a longer column name is not found in the row below.
+        ' truncated names, so each row value is looked up by its source column name in order.
         If CreateDatabase(DBFFileName) Then
             OpenDatabase(DBFFileName)
+        Else
+            Return False
         End If
 
         ''Add the records
@@ -552,15 +554,17 @@ Public Class dBaseIV
 
         For Each r As DataRow In SourceDataTable.Rows
             AddNew()
+            Dim fIdx As Integer = 0
             For Each f As KeyValuePair(Of String, dBaseField) In Fields
                 Try
                     ' The value is stored as trimmed text. WriteRecord converts it to the
                     ' field's stored format.
-                    f.Value.Value = Trim(r(f.Key).ToString)
+                    f.Value.Value = Trim(r(fldnames(fIdx)).ToString)
                 Catch ex As Exception
                     MessageBox.Show(ex.Message & vbCrLf & _
                          "The input column name is probably to long for a DBF file.")
                 End Try
+                fIdx += 1
             Next
             Update()
             CurrCount += 1
@@ -866,11 +870,11 @@ Public Class dBaseIV
                 found = True
                 Return CurrentRecord
             End If
-            MoveNext()
             If EOF Then
                 'Didn't find a match
                 Return -1
             End If
+            MoveNext()
         End While
         'Didn't find a match
         Return -1
@@ -888,11 +892,11 @@ Public Class dBaseIV
                 found = True
                 Return CurrentRecord
             End If
-            MoveNext()
             If EOF Then
                 'Didn't find a match
                 Return -1
             End If
+            MoveNext()
         End While
         'Didn't find a match
         Return -1
@@ -1054,7 +1058,7 @@ Public Class dBaseIV
                             Try
                                 ' The value goes through Single, which keeps only about 7
                                 ' significant digits before rounding.
-                                fNameandDef.Value.Value = Math.Round(Convert.ToSingle(vs), fNameandDef.Value.DecimalDigits)
+                                fNameandDef.Value.Value = Math.Round(Convert.ToSingle(vs, System.Globalization.CultureInfo.InvariantCulture), fNameandDef.Value.DecimalDigits)
                             Catch ex As Exception
                                 fNameandDef.Value.Value = 0
                             End Try
@@ -1112,11 +1116,14 @@ Public Class dBaseIV
             Select Case fNameandDef.Value.FieldDataType
                 Case dbaseDataTypes.xDate
                     Dim dVal As Date
+                    ' Text in the MM/DD/YYYY form produced by ReadRecord is read by that pattern
+                    ' whatever the machine's culture.
+                    Dim usDate As Boolean = Date.TryParseExact(Convert.ToString(fNameandDef.Value.Value), "MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, dVal)
                     ' A value that is not a date adds nothing, so the record comes out short
                     ' and is rejected below.
-                    If Information.IsDate(fNameandDef.Value.Value) Then
+                    If usDate OrElse Information.IsDate(fNameandDef.Value.Value) Then
                         Try
-                            dVal = Convert.ToDateTime(fNameandDef.Value.Value)
+                            If Not usDate Then dVal = Convert.ToDateTime(fNameandDef.Value.Value)
                             dVal = dVal.Date
                         Catch ex As Exception
                             dVal = Now
@@ -1186,6 +1193,8 @@ Public Class dBaseIV
                             ValStr = "F"
                         Case "1", "-1"
                             ValStr = "T"
+                        Case Else
+                            ValStr = " "
                     End Select
 
                     Rec += ValStr
@@ -1197,7 +1206,7 @@ Public Class dBaseIV
         Dim rLen As Integer = Rec.Length
 
         If rLen = NumBytesPerRec Then
-            Dim bRec() As Char = Rec.ToCharArray
+            Dim bRec() As Byte = System.Text.Encoding.ASCII.GetBytes(Rec)
             If NewRec Then
                 ' The record is appended after the last one and followed by the end-of-data
                 ' byte 26. The header count is then rewritten, so it always matches the
@@ -1405,7 +1414,7 @@ Public Class dBaseIV
                 If IsNothing(Var) Then Var = "0"
                 If DecPoints > 0 Then
                     ' Math.Round rounds midpoints to even, e.g. 2.5 to 0 places gives 2.
-                    sVal = Convert.ToString(Math.Round(Convert.ToDouble(Var), DecPoints))
+                    sVal = Math.Round(Convert.ToDouble(Var), DecPoints).ToString(System.Globalization.CultureInfo.InvariantCulture)
                     decPtPos = sVal.IndexOf(".")
                     ' Fractional digits are filled to DecPoints, e.g. 3.5 with 2 places
                     ' becomes "3.50".
