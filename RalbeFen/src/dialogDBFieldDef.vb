@@ -32,7 +32,7 @@ Public Class DialogDBFieldDef
         DestForm = "UserControl"
     End Sub
     Private Sub frmDBFieldDef_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyClass.FormClosing
-        DialogResult = DialogResult.Cancel
+        If DialogResult <> DialogResult.OK Then DialogResult = DialogResult.Cancel
     End Sub
     Private Sub frmDBFieldDef_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         txtColWidth.Enabled = False
@@ -41,7 +41,7 @@ Public Class DialogDBFieldDef
         Label4.Enabled = False
 
         ' Setting the index raises SelectedIndexChanged, which fills the width and decimal boxes;
-        ' the save paths convert both with Convert.ToInt32 and need them to hold numbers.
+        ' the save paths read both as whole numbers.
         cmbColType.SelectedIndex = 1
 
     End Sub
@@ -54,8 +54,10 @@ Public Class DialogDBFieldDef
 
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         FieldName = txtColName.Text.ToString
-        DecPoints = Convert.ToInt32(txtDecPoints.Text)
-        FieldWidth = Convert.ToInt32(txtColWidth.Text)
+        If Not Integer.TryParse(txtDecPoints.Text, DecPoints) OrElse Not Integer.TryParse(txtColWidth.Text, FieldWidth) Then
+            MessageBox.Show("Check the Values that you Entered")
+            Exit Sub
+        End If
         Dim DBType As New dbaseDataTypes
         ' Combo items are in dbaseDataTypes order, so the index plus one is the type value:
         ' "Numeric" at index 3 gives 4. Reordering the items in the designer changes which type is
@@ -136,12 +138,16 @@ Public Class DialogDBFieldDef
             Select Case Response
                 Case DialogResult.Yes
                     FieldName = txtColName.Text
-                    DecPoints = Convert.ToInt32(txtDecPoints.Text)
-                    FieldWidth = Convert.ToInt32(txtColWidth.Text)
+                    If Not Integer.TryParse(txtDecPoints.Text, DecPoints) OrElse Not Integer.TryParse(txtColWidth.Text, FieldWidth) Then
+                        MessageBox.Show("Check the Values that you Entered")
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                     Dim DBType As New dbaseDataTypes
                     DBType = cmbColType.SelectedIndex + 1
                     If FieldName = "" Then
                         MessageBox.Show("Check the Values that you Entered")
+                        e.Cancel = True
                         Exit Sub
                     End If
                     Select Case DestForm
@@ -154,6 +160,7 @@ Public Class DialogDBFieldDef
                         Case "UserControl"
                             CallForm_UserControlDB.AddField(FieldName, DBType, FieldWidth, DecPoints)
                     End Select
+                    bDirty = False
                     Me.Close()
                 Case DialogResult.No
                     ' Cleared so that the nested Close does not prompt again.
