@@ -151,9 +151,9 @@ Public Class frmDBEdit
         ' the rows that remain.
         DataGridView1.DataSource = Nothing
         BoundMap.DeleteSelectedObjects()
-        _SelectingRowsExternally = False
         DataGridView1.DataSource = dt
         Me.DataGridView1.Refresh()
+        _SelectingRowsExternally = False
     End Sub
 
     ''' <summary>
@@ -253,9 +253,12 @@ Public Class frmDBEdit
 
                 For Each row In dt.Rows
                     value = row.Item(colname)
+                    If IsDBNull(value) AndAlso type_value <> "System.String" Then
+                        Continue For
+                    End If
                     Select Case type_value
                         Case "System.Int32"
-                            ' Convert throws on a DBNull cell in Int32, Single or Double columns.
+                            ' Null cells are left out of the list, except in String columns.
                             value = Convert.ToInt32(value)
 
                         Case "System.Single"
@@ -335,7 +338,7 @@ Public Class frmDBEdit
                 Case "System.String"
                     QueryType = "String"
 
-                Case "System.Date"
+                Case "System.DateTime"
                     QueryType = "Date"
                 Case "System.Boolean"
                     QueryType = "Boolean"
@@ -394,6 +397,10 @@ Public Class frmDBEdit
                                     For Each brow As DataGridViewRow In br
                                         brow.Cells(fieldName).Value = stringValue
                                     Next
+                                    Dim dLayer As GK_DrawingLayer = _BoundMap.GetAccessToDrawing(_BoundLayer)
+                                    If dLayer IsNot Nothing Then
+                                        dLayer.IsDirty = True
+                                    End If
                                 End If
                             Catch ex As Exception
                                 MessageBox.Show("The text entered for the new values cannot " _
@@ -401,15 +408,19 @@ Public Class frmDBEdit
                             End Try
                         Case "Numeric"
                             Try
-                                ' The value passes through Single, so only about 7 significant
-                                ' digits survive. For example, "123456789" becomes "1.234568E+08".
-                                stringValue = Convert.ToSingle(tsbcboValue.Text)
+                                ' The value passes through Double, so about 15 significant
+                                ' digits survive. For example, "123456789" stays "123456789".
+                                stringValue = Convert.ToDouble(tsbcboValue.Text)
 
                                 Dim br As DataGridViewSelectedRowCollection = Me.DataGridView1.SelectedRows
                                 If br.Count > 0 Then
                                     For Each brow As DataGridViewRow In br
                                         brow.Cells(fieldName).Value = stringValue
                                     Next
+                                    Dim dLayer As GK_DrawingLayer = _BoundMap.GetAccessToDrawing(_BoundLayer)
+                                    If dLayer IsNot Nothing Then
+                                        dLayer.IsDirty = True
+                                    End If
                                 End If
                             Catch ex As Exception
                                 MessageBox.Show("The text entered for the new values cannot " _
@@ -451,6 +462,9 @@ Public Class frmDBEdit
                             Dim dTemp As Single
                             ' The cell is read as Single. Division by 0 gives Infinity or NaN
                             ' rather than an exception. For example, 10 * 1.5 writes 15.
+                            If IsDBNull(brow.Cells(fieldName).Value) Then
+                                Continue For
+                            End If
                             dTemp = brow.Cells(fieldName).Value
                             Select Case strOperator
                                 Case "+"
@@ -490,7 +504,7 @@ Public Class frmDBEdit
                 Dim InpValue As New DialogInputBox()
                 Dim curColumnName As String = dt.Columns(ClickedColNum).ColumnName
                 InpValue.SetCaptions(" Rename '" & curColumnName & "' to :", "Rename Column", curColumnName, False, False)
-                InpValue.ShowDialog()
+                If InpValue.ShowDialog() <> DialogResult.OK Then Exit Sub
 
 
                 Dim newName As String = InpValue.Value
@@ -625,7 +639,7 @@ Public Class frmDBEdit
                 Dim curColumnName As String = dt.Columns(ClickedColNum).ColumnName
                 Dim tType As Type = dt.Columns(ClickedColNum).DataType
                 InpValue.SetCaptions("Create a Copy of '" & curColumnName & "' to new column named:", "Create Copy of Column", curColumnName & "_2", False, False)
-                InpValue.ShowDialog()
+                If InpValue.ShowDialog() <> DialogResult.OK Then Exit Sub
                 Dim newName As String = InpValue.Value
                 dt.Columns.Add(newName, tType)
 
