@@ -122,9 +122,15 @@ Public Class frmExpRastersAsBinaryFloatGrid
         Dim SaveDLG As SaveFileDialog = New SaveFileDialog
         BuildArrays()
         If MasterFound Then
-            Dim CellX As Double = Convert.ToDouble(cmbResolution.Text)
+            Dim CellX As Double
+            If Not Double.TryParse(cmbResolution.Text, CellX) Then
+                MessageBox.Show("Invalid Resolution!")
+                MasterFound = False
+                SaveDLG.Dispose()
+                Exit Sub
+            End If
             ' Cells are square because X and Y take the same value.
-            Dim CellY As Double = Convert.ToDouble(cmbResolution.Text)
+            Dim CellY As Double = CellX
 
             SaveDLG.Filter = "FLT files (*.FLT)|*.FLT"
             SaveDLG.AddExtension = True
@@ -140,6 +146,7 @@ Public Class frmExpRastersAsBinaryFloatGrid
             ' next click.
             MasterFound = False
         End If
+        SaveDLG.Dispose()
     End Sub
 
     Private Sub radAverage_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radAverage.CheckedChanged
