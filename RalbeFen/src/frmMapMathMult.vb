@@ -200,6 +200,7 @@ Public Class frmMapMathMult
     End Sub
 
     Private Sub tsbRecentScripts_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbRecentScripts.SelectedIndexChanged
+        If tsbRecentScripts.SelectedIndex < 0 Then Exit Sub
         If IsDirty Then
             If AskToSaveChanges() = Windows.Forms.DialogResult.Yes Then
                 tsbSaveScript_Click(sender, e)
@@ -265,7 +266,6 @@ Public Class frmMapMathMult
             ' A loaded file already holds the full class, so the prefix and suffix are only
             ' rebuilt here, not inserted.
             GeneratePrefixAndSuffixCode()
-        End If
         CurrentScriptName = [of].FileName
         If Not RecScriptsFN.Contains([of].FileName) Then
             Me.RecScriptsFN.Add([of].FileName)
@@ -275,6 +275,7 @@ Public Class frmMapMathMult
         LoadedFileName = [of].FileName
         ExpandUserNodes()
         IsDirty = False
+        End If
     End Sub
 
     Private Sub tsbSaveScript_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbSaveScript.Click
@@ -312,15 +313,16 @@ Public Class frmMapMathMult
         End If
 
         Dim tr As DialogResult = sf.ShowDialog
-        If Not RecScriptsFN.Contains(sf.FileName) Then
-            Me.RecScriptsFN.Add(sf.FileName)
-            SaveMostRecentScripts()
-            GetMostRecentScripts()
-        End If
         If tr = DialogResult.OK And Not sf.FileName = "" Then
             testString = sf.FileName
             SyntaxEdit1.SaveFile(testString)
             CurrentScriptName = sf.FileName
+            IsDirty = False
+            If Not RecScriptsFN.Contains(sf.FileName) Then
+                Me.RecScriptsFN.Add(sf.FileName)
+                SaveMostRecentScripts()
+                GetMostRecentScripts()
+            End If
         End If
     End Sub
 
@@ -359,8 +361,8 @@ Public Class frmMapMathMult
             ' The +1 keeps a partial cell at the edge. For example, a span of 95 at resolution 2
             ' gives Ceiling(47.5) = 48, plus 1 = 49 columns; a resolution of 0 makes the division
             ' infinite and Convert.ToInt32 throws into the Catch below.
-            Wide = Convert.ToInt32(Math.Ceiling((LRX - ULX) / XRes)) + 1          'Global Variable - touching Global Variable
-            High = Convert.ToInt32(Math.Ceiling((ULY - LRY) / YRes)) + 1          'Global Variable - touching Global Variable
+            Wide = Convert.ToInt32(Math.Ceiling((_Extents.LowerRightX - ULX) / XRes)) + 1          'Global Variable - touching Global Variable
+            High = Convert.ToInt32(Math.Ceiling((ULY - _Extents.LowerRightY) / YRes)) + 1          'Global Variable - touching Global Variable
             ' The lower-right corner is moved to a whole number of cells from the upper-left: 49
             ' columns at 2 puts LRX at ULX + 98. This overwrites the values copied in by
             ' MapExtents.
@@ -499,7 +501,10 @@ Public Class frmMapMathMult
                 CustOutLayerNames(I) = "MultMapOut- & i "
             End If
             If CurrUnits Is Nothing Then
-                CurrUnits(I) = "na"
+                CurrUnits = New List(Of String)
+                For U As Integer = 0 To CurrLayerCount - 1
+                    CurrUnits.Add("na")
+                Next
             End If
             ' A precision of 0 is raised to 1.
             If CurrPrecision(I) = 0 Then
@@ -514,7 +519,7 @@ Public Class frmMapMathMult
             Dim ExsitingGKRasterLayer As GK_RasterLayer = CurrMapCtrl.GetAccessToRaster(Path.Combine(DestDir, CustOutLayerNames(I) + ".grd"))
             If Not ExsitingGKRasterLayer Is Nothing Then
                 ExsitingGKRasterLayer.IsDirty = False
-                CurrMapCtrl.RemoveLayer(OutRasName)
+                CurrMapCtrl.RemoveLayer(Path.Combine(DestDir, CustOutLayerNames(I) + ".grd"))
                 ExsitingGKRasterLayer = Nothing
                 OutRasName = Path.Combine(DestDir, CustOutLayerNames(I) + ".grd")
             Else
@@ -568,7 +573,7 @@ Public Class frmMapMathMult
 
         Next
         ' HistData is taken from the last output layer, so the logged area is that layer's.
-        CurrMapCtrl.SendProcessLoggingEvent("MapMath -" & Path.GetFileNameWithoutExtension(CurrentScriptName), HistData.TotalArea)
+        If Not HistData Is Nothing Then CurrMapCtrl.SendProcessLoggingEvent("MapMath -" & Path.GetFileNameWithoutExtension(CurrentScriptName), HistData.TotalArea)
         ProgressBar.Close()
 
     End Sub
@@ -590,11 +595,10 @@ Public Class frmMapMathMult
             CurrGKRaster = CurrMapCtrl.GetAccessToRaster(CurrRasDataLayers(I))
             If Not CurrGKRaster Is Nothing Then
                 If CurrGKRaster.CanGetValue Then
-                    ' DDRasName is filled in by GetRasterValue. Its file name without extension
-                    ' becomes the key passed to SetRasterValue, so it must match the short name
-                    ' used in AddRaster.
+                    ' DDRasName is filled in by GetRasterValue. The key passed to SetRasterValue is
+                    ' the layer's short name from LayerDictionary, the same name used in AddRaster.
                     RasVal = CurrGKRaster.GetRasterValue(Easting, Northing, DDRasName, DrawFileName, PFormat, BWArray)
-                    args(0) = Path.GetFileNameWithoutExtension(DDRasName)
+                    args(0) = LayerDictionary(CurrRasDataLayers(I))
                     args(1) = Convert.ToSingle(RasVal)
                     ' The three-argument RunFunction returns a failure as a message string instead
                     ' of throwing, so a missing key here does not reach the Catch in RunMapMath.
@@ -984,7 +988,7 @@ Public Class frmMapMathMult
                 For iRas = 0 To CurrRasDataLayers.Count - 1 Step 1
                     If Not CurrRasDataLayers(iRas) Is Nothing Then
                         PathName = CurrRasDataLayers(iRas)
-                        RasName = Path.GetFileNameWithoutExtension(CurrRasDataLayers(iRas))
+                        RasName = LayerDictionary(PathName)
                         Dim rasterlayer As GK_RasterLayer = CurrMapCtrl.GetAccessToRaster(PathName)
                         ' A path the map no longer holds gives Nothing here. The resulting
                         ' exception is reported as "Not Found" with a return of -1.
@@ -1057,6 +1061,7 @@ Public Class frmMapMathMult
 
 
         Dim RetVal = RunFunction("AddRaster", ScriptToSan, args)
+        If TypeOf RetVal Is String Then Throw New Exception(CStr(RetVal))
 
     End Sub
     Private Sub AddImageToScript(ByVal LayerName As String, ByVal RasterShortName As String)
@@ -1471,8 +1476,9 @@ Public Class frmMapMathMult
     Private Sub ButtonSaveQuickMath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSaveQuickMath.Click
         ' Compiling to a file is needed so that mAssembly.Location names a file that can be
         ' copied.
+        Dim PrevAssembly As Assembly = mAssembly
         CompileScript(True)
-        If Not mAssembly Is Nothing Then
+        If Not mAssembly Is Nothing AndAlso mAssembly IsNot PrevAssembly Then
             Dim assemblyPath As String = mAssembly.Location
 
             Dim Save As New SaveFileDialog
