@@ -57,9 +57,10 @@ Public Class imgARXLib
     ''' anywhere in the file.
     ''' </summary>
     Public Function Read_ARX_File(ByVal FileName As String) As ARXChannelRaster()
-        ARXFile = New IO.FileStream(FileName, IO.FileMode.Open)
+        ARXFile = New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
         BR = New IO.BinaryReader(ARXFile)
 
+        Try
         Call ReadMainHeader()
 
         ReDim ACR(0 To mHeadChannelCount - 1)
@@ -72,10 +73,12 @@ Public Class imgARXLib
             Call EPSG_ToDatumAndZone(mHeadEPSGCode, RateCRasters(i).PCSType, RateCRasters(i).ImgUTMZone)
         Next
 
+        Finally
         BR.Close()
         BR = Nothing
         ARXFile.Close()
         ARXFile = Nothing
+        End Try
 
         Return ACR
     End Function
@@ -449,6 +452,7 @@ Public Class ARXChannelRaster
         ' This must run before the statistics loop because it fills mFrequency while copying
         ' the pixels.
         Call CreateBitMapStream(BMStr, BR)
+        BMStr.Position = 0
         ' GDI+ reads from the stream for the bitmap's lifetime, so BMStr must stay open while
         ' mBitmap is in use.
         mBitmap = New Bitmap(BMStr)
