@@ -41,14 +41,19 @@ Partial Public Class imgLASTools
         For Each lasFile In FileNames
             Dim LasFileInfo As New LASFileInfo
             LasFileInfo.LasFileName = lasFile
-            FS = New FileStream(lasFile, FileMode.Open)
+            FS = New FileStream(lasFile, FileMode.Open, FileAccess.Read)
             BR = New BinaryReader(FS)
             ' 0 means the whole 227-byte public header was read. 1 means an exception occurred
             ' while reading it, such as a file shorter than the header.
             Dim ErrCode As Integer = LasFileInfo.ReadPublicHeader(BR)
             If ErrCode = 0 Then
                 'Read the Variable Length Records
-                LasFileInfo.ReadVarLengthRecords(BR)
+                Try
+                    LasFileInfo.ReadVarLengthRecords(BR)
+                Catch
+                    FS.Close()
+                    Throw
+                End Try
                 ' LAS stores bounds as min and max. Extents uses corners with Y growing
                 ' upward, so upper-left is (MinX, MaxY) and lower-right is (MaxX, MinY).
                 ' Header X 100 to 200 and Y 500 to 600 give UL (100, 600) and LR (200, 500).
@@ -337,6 +342,7 @@ Partial Public Class imgLASTools
     Private Sub ShowProgress(Operation As String)
         ' A new form is created on every call. prgFrm then refers only to the newest one, and
         ' that is the one HideProgress hides.
+        If prgFrm IsNot Nothing Then prgFrm.Close()
         prgFrm = New frmProgress
         ' Centres on the primary screen's working area: with a height of 1040 and a form 200
         ' high, Top is 420.
@@ -404,12 +410,17 @@ Public Class LASFileInfo
     ''' returning 1.
     ''' </summary>
     Public Function ReadHeader(FileName As String) As Integer
-        Dim FS As New FileStream(FileName, FileMode.Open)
+        Dim FS As New FileStream(FileName, FileMode.Open, FileAccess.Read)
         Dim BR As New BinaryReader(FS)
         Dim ErrCode As Integer = ReadPublicHeader(BR)
         If ErrCode = 0 Then
             'Read the Variable Length Records
-            ReadVarLengthRecords(BR)
+            Try
+                ReadVarLengthRecords(BR)
+            Catch
+                FS.Close()
+                Throw
+            End Try
         End If
         FS.Close()
         Return ErrCode
@@ -475,12 +486,13 @@ Public Class LASFileInfo
         End Try
     End Function
     ''' <summary>
-    ''' Replaces any earlier list. Reads VarLengthRecCount records back to back from the
-    ''' reader's current position, which is byte 227 after ReadPublicHeader. A count of 0 leaves
+    ''' Replaces any earlier list. Reads VarLengthRecCount records back to back starting at
+    ''' HeaderSize, where the public header ends. A count of 0 leaves
     ''' an empty list.
     ''' </summary>
     Public Sub ReadVarLengthRecords(BR As BinaryReader)
         VarLenRecs = New List(Of LASVarLengthRecord)
+        BR.BaseStream.Seek(HeaderSize, SeekOrigin.Begin)
         'Read the total number of Variable Length Records consecutively.
         For Cnt = 1 To VarLengthRecCount
             Dim ThisVarLengthRec As New LASVarLengthRecord
