@@ -32,7 +32,10 @@ Public Class ucClientDivPlot
 
 #Region " Component Initialization "
     Private Sub ucClientFarmField_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        Dim dpiX As Single = Me.CreateGraphics().DpiX
+        Dim dpiX As Single
+        Using g As System.Drawing.Graphics = Me.CreateGraphics()
+            dpiX = g.DpiX
+        End Using
         ' Fixed height of 130 pixels at 96 DPI, scaled to the screen; at 144 DPI it becomes 195.
         ' Setting Height raises Resize again, but the second pass sets the same value.
         Me.Height = CInt(130.0F * (dpiX / 96))
@@ -70,6 +73,7 @@ Public Class ucClientDivPlot
         Else
             MessageBox.Show("Problem with Path " & _BaseFolder & ". Client Not Created")
         End If
+        myNewInput.Dispose()
         myNewInput = Nothing
     End Sub
 
@@ -94,8 +98,9 @@ Public Class ucClientDivPlot
             Else
                 MessageBox.Show("Problem with Path " & _ClientPath & ". Farm Not Created")
             End If
-            myNewInput = Nothing
         End If
+        myNewInput.Dispose()
+        myNewInput = Nothing
     End Sub
 
     Private Sub btnNewField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewField.Click
@@ -117,8 +122,9 @@ Public Class ucClientDivPlot
             Else
                 MessageBox.Show("Problem with the Path " & _FarmPath & ". Field Not Created")
             End If
-            myNewInput = Nothing
         End If
+        myNewInput.Dispose()
+        myNewInput = Nothing
     End Sub
 #End Region
 
@@ -292,7 +298,7 @@ Public Class ucClientDivPlot
                 _ClientPath = _BaseFolder
                 _FarmPath = _ClientPath
                 _FieldPath = _FarmPath
-                ucDataTree1.LoadTreeView(_FieldPath)
+                If Not ucDataTree1 Is Nothing Then ucDataTree1.LoadTreeView(_FieldPath)
             Else
                 ' Names are joined by plain concatenation, so BaseFolder must end with a
                 ' backslash. For example, "C:\Data\" and client "North" give "C:\Data\North\", and
@@ -304,8 +310,12 @@ Public Class ucClientDivPlot
                     ' fires the farm handler. That handler then picks the first field and loads
                     ' the tree, so one client pick updates all three levels before the map gets
                     ' the paths below. If the new client has no farms, the farm and field paths
-                    ' keep their earlier values.
+                    ' fall back to the client path.
                     cmbFarm.SelectedIndex = 0
+                Else
+                    _FarmPath = _ClientPath
+                    _FieldPath = _ClientPath
+                    If Not ucDataTree1 Is Nothing Then ucDataTree1.LoadTreeView(_FieldPath)
                 End If
                 _SelectedClient = cmbClient.Text
             End If
@@ -366,12 +376,15 @@ Public Class ucClientDivPlot
             If cmbFarm.Text = "<All Farms>" Then
                 _FarmPath = _ClientPath
                 _FieldPath = _ClientPath
-                ucDataTree1.LoadTreeView(_FieldPath)
+                If Not ucDataTree1 Is Nothing Then ucDataTree1.LoadTreeView(_FieldPath)
             Else
                 _FarmPath = _ClientPath & cmbFarm.Text & "\"
                 LoadFieldsCombo()
                 If cmbField.Items.Count > 0 Then
                     cmbField.SelectedIndex = 0
+                Else
+                    _FieldPath = _FarmPath
+                    If Not ucDataTree1 Is Nothing Then ucDataTree1.LoadTreeView(_FieldPath)
                 End If
                 _SelectedFarm = cmbFarm.Text
             End If
