@@ -93,6 +93,7 @@ Public Class ucClientFarmField
         Else
             MessageBox.Show("Problem with Path " & _BaseFolder & ". Client Not Created")
         End If
+        MyInputBox.Dispose()
         MyInputBox = Nothing
     End Sub
     Private Sub btnNewFarm_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNewFarm.Click
@@ -103,7 +104,7 @@ Public Class ucClientFarmField
 
         ' The prompt comes before this check, so with no client chosen the typed name is
         ' discarded.
-        If _ClientPath Is Nothing Then Exit Sub
+        If _ClientPath Is Nothing Then MyInputBox.Dispose() : Exit Sub
         Dim DirectoryToSearch As DirectoryInfo = New DirectoryInfo(_ClientPath)
         If DirectoryToSearch.Exists = True Then
             If InputResult = Windows.Forms.DialogResult.OK AndAlso MyInputBox.Value <> "" Then
@@ -120,6 +121,7 @@ Public Class ucClientFarmField
         Else
             MessageBox.Show("Problem with Path " & _ClientPath & ". Farm Not Created")
         End If
+        MyInputBox.Dispose()
         MyInputBox = Nothing
     End Sub
     Private Sub btnNewField_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNewField.Click
@@ -127,7 +129,7 @@ Public Class ucClientFarmField
         Dim MyInputBox As New DialogInputBox()
 
         ' This checks for a farm before prompting for the name.
-        If _FarmPath Is Nothing Then Exit Sub
+        If _FarmPath Is Nothing Then MyInputBox.Dispose() : Exit Sub
 
         Dim DirectoryToSearch As DirectoryInfo = New DirectoryInfo(_FarmPath)
         If DirectoryToSearch.Exists = True Then
@@ -145,6 +147,7 @@ Public Class ucClientFarmField
         Else
             MessageBox.Show("Problem with Path " & _FarmPath & ". Field Not Created")
         End If
+        MyInputBox.Dispose()
         MyInputBox = Nothing
     End Sub
 
@@ -354,10 +357,12 @@ Public Class ucClientFarmField
         ElseIf cmbFarm.Text = "Z All Farms" Then
             _FarmPath = _ClientPath
             _FieldPath = _ClientPath
+            cmbField.Enabled = False
             If _BoundDataTree IsNot Nothing Then _BoundDataTree.LoadTreeView(_FieldPath)
         Else
             'Set up Load files for field
             _FarmPath = _ClientPath & cmbFarm.Text & "\"
+            cmbField.Enabled = True
             LoadFieldsCombo()
             If cmbField.Items.Count > 0 Then cmbField.SelectedIndex = 0
             _SelectedFarm = cmbFarm.Text
@@ -437,8 +442,8 @@ Public Class ucClientFarmField
         ' FieldInfo.xml is read or created only when a map is bound, because the UTM zone and the
         ' boundary search use it. An existing file is read as it is (only the field-option buttons
         ' below rewrite it), while a new one gets a fresh GUID. With "Z All Fields" selected,
-        ' _FieldPath is the farm folder, so the file is read or written there.
-        If BoundMap IsNot Nothing Then
+        ' _FieldPath is the farm folder, so no file is read or written.
+        If BoundMap IsNot Nothing AndAlso cmbField.Text <> "Z All Fields" Then
             FieldInfoDoc = New FieldInfo
             Dim fiFieldInfo As New FileInfo(_FieldPath & "FieldInfo.xml")
             If fiFieldInfo.Exists Then
