@@ -38,6 +38,7 @@ Public Class ucClientFarmFieldBdy
         Dim g As Graphics = Me.CreateGraphics
 
         Dim dpiX As Single = g.DpiX
+        g.Dispose()
 
         ' The height is fixed at 124 pixels at 96 dpi and scaled with the screen. For example, 124
         ' * (144 / 96) = 186 at 144 dpi. Setting Height here raises Resize again, and that second
@@ -82,6 +83,7 @@ Public Class ucClientFarmFieldBdy
             MessageBox.Show("Problem with Path " & _BaseFolder & ". Client Not Created")
         End If
 
+        inputbox.Dispose()
         inputbox = Nothing
 
 
@@ -124,8 +126,12 @@ Public Class ucClientFarmFieldBdy
                 MessageBox.Show("Problem with Path " & _ClientPath & ". Farm Not Created")
             End If
 
+            inputbox.Dispose()
             inputbox = Nothing
 
+        End If
+        If Not inputbox Is Nothing Then
+            inputbox.Dispose()
         End If
 
     End Sub
@@ -152,6 +158,7 @@ Public Class ucClientFarmFieldBdy
             Else
                 MessageBox.Show("Problem with Path " & _FarmPath & ". Field Not Created")
             End If
+            inputbox.Dispose()
             inputbox = Nothing
         End If
 
@@ -288,7 +295,9 @@ Public Class ucClientFarmFieldBdy
                 _ClientPath = _BaseFolder
                 _FarmPath = _ClientPath
                 _FieldPath = _FarmPath
-                _BoundDataTree.LoadTreeView(_FieldPath)
+                If Not IsNothing(_BoundDataTree) Then
+                    _BoundDataTree.LoadTreeView(_FieldPath)
+                End If
 
             Else
                 _ClientPath = IO.Path.Combine(_BaseFolder, cmbClient.Text)
@@ -385,6 +394,7 @@ Public Class ucClientFarmFieldBdy
             If cmbFarm.Text = "Z All Farms" Then
                 _FarmPath = _ClientPath
                 _FieldPath = _ClientPath
+                cmbField.Enabled = False
 
                 If Not IsNothing(_BoundDataTree) Then
                     _BoundDataTree.LoadTreeView(_FieldPath)
@@ -393,6 +403,7 @@ Public Class ucClientFarmFieldBdy
             Else
 
                 _FarmPath = IO.Path.Combine(_ClientPath, cmbFarm.Text)
+                cmbField.Enabled = True
                 LoadFieldsCombo()
                 If cmbField.Items.Count > 0 Then
                     cmbField.SelectedIndex = 0
@@ -514,7 +525,7 @@ Public Class ucClientFarmFieldBdy
         ' as it stands, so its grower, farm, UTM zone and boundary data are not refreshed from the
         ' current selection. This block needs BoundMap for UTMZone and for loading shapefiles, so
         ' without a map no file is read or written.
-        If Not BoundMap Is Nothing Then
+        If Not BoundMap Is Nothing AndAlso cmbField.Text <> "Z All Fields" Then
 
             _FieldInfoDoc = New FieldInfo
 
