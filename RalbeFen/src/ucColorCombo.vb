@@ -56,7 +56,9 @@ Public Class ucColorCombo
         r.Offset(1, 1)
         r.Width = 30
         r.Height -= 2
-        Grafic.DrawRectangle(New Pen(die.ForeColor), r)
+        Using ForePen As New Pen(die.ForeColor)
+            Grafic.DrawRectangle(ForePen, r)
+        End Using
 
         r.Offset(0, 0)
         r.Width -= 1
@@ -64,8 +66,10 @@ Public Class ucColorCombo
         Grafic.FillRectangle(BrushColor, r)
         ' Color.ToString gives "Color [Name]" for a named color, so skipping the 7-character
         ' "Color [" and the closing "]" leaves the name, e.g. "Color [Red]" becomes "Red".
-        Grafic.DrawString(BrushColor.Color.ToString.Substring(7, BrushColor.Color.ToString.Length - 8), Me.Font, _
-            New SolidBrush(die.ForeColor), CSng(die.Bounds.X + 30), CSng(die.Bounds.Y + 1))
+        Using ForeBrush As New SolidBrush(die.ForeColor)
+            Grafic.DrawString(BrushColor.Color.ToString.Substring(7, BrushColor.Color.ToString.Length - 8), Me.Font, _
+                ForeBrush, CSng(die.Bounds.X + 30), CSng(die.Bounds.Y + 1))
+        End Using
     End Sub
 
     Public Sub SetComboFromColor(ByVal InColor As Color)
