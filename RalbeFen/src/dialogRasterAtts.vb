@@ -111,6 +111,7 @@ Public Class DialogRasterAtts
     ''' </summary>
     Private Sub AdjGeoRef(ByVal XAmount As Single, ByVal YAmount As Single)
 
+        If Not BoxesHoldNumbers() Then Exit Sub
         Dim SelRaster As GK_RasterLayer
         SelRaster = BoundMap.GetAccessToRaster(RasterFile)
 
@@ -123,8 +124,7 @@ Public Class DialogRasterAtts
         txtYRes.Text = yRes.ToString
 
         ' WriteWorld re-reads every box, so edits to the data range, units or precision are
-        ' written here too. An empty or unparsable box, such as a lone "-", throws before the
-        ' layer is moved.
+        ' written here too.
         Call WriteWorld()
 
         SelRaster.UpperLeftX = East
@@ -155,6 +155,7 @@ Public Class DialogRasterAtts
         Dim Widthinkx As Double
         Dim Heightinky As Double
 
+        If Not BoxesHoldNumbers() Then Exit Sub
         SelRaster = BoundMap.GetAccessToRaster(RasterFile)
 
         ' The layer takes the position and resolution typed in the text boxes.
@@ -208,6 +209,22 @@ Public Class DialogRasterAtts
         Me.Close()
 
     End Sub
+
+    ''' <summary>
+    ''' The key filter below still lets through text such as a lone "-" or "1.2.", which the
+    ''' conversions cannot read, so the boxes are checked before any of them is read.
+    ''' </summary>
+    Private Function BoxesHoldNumbers() As Boolean
+        Dim Val As Double
+        For Each Box As TextBox In {txtNorthing, txtEasting, txtXRes, txtYRes, txtMinDataval, txtMaxDataVal}
+            If Not Double.TryParse(Box.Text, Val) Then
+                MessageBox.Show("Please enter a number")
+                Box.Focus()
+                Return False
+            End If
+        Next
+        Return True
+    End Function
 
 #Region "Decimal just and Focus to next Control Subs call from KeyPress Events"
 
@@ -271,6 +288,7 @@ Public Class DialogRasterAtts
 
         'Read data in textboxs and update the geo-ref infor for the data file and update the world file.
 
+        If Not BoxesHoldNumbers() Then Exit Sub
         Call WriteWorld()
 
         Dim SelRaster As GK_RasterLayer
