@@ -52,6 +52,16 @@ Public Class FormSetupData
     ''' tables are then written to the database.
     ''' </summary>
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
+        ' The key filter still lets through text such as a lone "-" or "1.2.", which CInt and CSng
+        ' cannot read, so nothing is saved until every number box holds a number.
+        Dim Val As Double
+        For Each Box As TextBox In {txtBaudRate, txtDataBits, txtParityBits, txtStopBits, txtRowCount, txtRowWidth, txtUTMZone, txtYMDelayTime, txtYMFilterPeriod, txtLowEndColorBarVal, txtHighEndColorBarVal, txtTarePercent}
+            If Not Double.TryParse(Box.Text, Val) Then
+                MessageBox.Show("Please enter a number")
+                Box.Focus()
+                Exit Sub
+            End If
+        Next
         With YMSet
             .GPSPort = Trim(cboGPSPort.Text)
             .BaudRate = CInt(txtBaudRate.Text)
