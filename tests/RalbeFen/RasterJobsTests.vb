@@ -169,6 +169,30 @@ Public Class RasterJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ThresholdDialog_LeavesTheRasterWhenTheValueIsALoneMinusSign()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd")
+            Map.AddRasterLayer(Ras)
+            Dim Failure As Exception = Nothing
+            ' The key filter lets a lone "-" into the box.
+            WhenShown(Of DialogApplyThreshold)(Sub(d)
+                                                   CType(Member(d, "txtThreshVal"), TextBox).Text = "-"
+                                                   Try
+                                                       CType(Member(d, "btnApply"), Button).PerformClick()
+                                                   Catch ex As Exception
+                                                       Failure = ex
+                                                   End Try
+                                                   d.Close()
+                                               End Sub)
+
+            Map.UIApplyThreshold(Ras.LayerName)
+
+            Assert.Null(Failure)
+            Assert.Equal(4.0F, Ras.RasterVals(4, 2))
+        End Using
+    End Sub
+
     ' Opens the multi-raster map math window on the map as its toolbar does, with Body put before the script's Return.
     Private Function MultMathForm(ByVal Map As MapDisplayControl, ByVal Body As String) As frmMapMathMult
         ' The window keeps its recent scripts under the settings folder.
