@@ -910,8 +910,8 @@ Public Module CommonFunctions
         ycenter = 0.0
         crossproduct = 0.0
         Ct = PointArray.GetLength(0) ' the number of points
-        If PointArray(0).X <> PointArray(Ct - 1).X Then
-            ' Only X is compared to decide whether the ring is already closed. PointArray is a
+        If PointArray(0).X <> PointArray(Ct - 1).X OrElse PointArray(0).Y <> PointArray(Ct - 1).Y Then
+            ' An open ring is closed here. PointArray is a
             ' ByVal array reference, so ReDim Preserve builds a new array and the caller's array
             ' keeps its length.
             ReDim Preserve PointArray(Ct)
@@ -957,8 +957,8 @@ Public Module CommonFunctions
         crossproduct = 0.0
         Ct = PointList.Count ' the number of points
         ' PointList is a reference, so the closing point is appended to the caller's list and
-        ' stays there after the call. Only X is compared here as well.
-        If PointList.Item(0).X <> PointList.Item(Ct - 1).X Then
+        ' stays there after the call.
+        If PointList.Item(0).X <> PointList.Item(Ct - 1).X OrElse PointList.Item(0).Y <> PointList.Item(Ct - 1).Y Then
             Dim tempItem As New Structures.PointZ
             tempItem.X = PointList.Item(0).X : tempItem.Y = PointList.Item(0).Y : tempItem.Z = PointList.Item(0).Z
             PointList.Add(tempItem) ' the last lines point matches up to the first line's point  so ad it again.
