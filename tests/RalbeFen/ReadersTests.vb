@@ -102,6 +102,9 @@ Public Class ReadersTests
         Assert.Equal(7.25, Convert.ToDouble(Table.Rows(1)("RATE")), 3)
         Assert.True(Table.Columns.Contains("GKT_Area"))
         Assert.Equal(500300, Layer(1).Vertices.Min(Function(v) v.X), 3)
+        ' The open square's first and last vertices share X; only Y shows the ring is open, and it is written closed.
+        Assert.Equal(5, Layer(0).Vertices.Length)
+        Assert.Equal(Layer(0).Vertices(0), Layer(0).Vertices(4))
     End Sub
 
     <Fact>
