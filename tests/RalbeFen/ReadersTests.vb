@@ -108,6 +108,20 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
+    Public Sub PointShapefileIndexGivesTheRecordsContentLength()
+        Dim ShpFile As String = TempFile("marks.shp")
+        Dim Writer As New SHPFileOps
+        Writer.CreateSHPFile(ShpFile, 1, New String() {"NAME"}, New dbaseDataTypes() {dbaseDataTypes.xCharacter}, New Integer() {10}, New Integer() {0}, True, 14)
+        Writer.OpenSHPFile(ShpFile, 14, True)
+        Writer.WritePoint(New GK_Point With {.Vertices = {New Structures.PointZ With {.X = 500000, .Y = 4000000}}})
+        Writer.CloseSHPFiles()
+
+        ' The index entry after the 100-byte header: offset 50 and 10 words (shape type, X and Y), big-endian.
+        Dim Shx As Byte() = File.ReadAllBytes(Path.ChangeExtension(ShpFile, ".shx"))
+        Assert.Equal(New Byte() {0, 0, 0, 50, 0, 0, 0, 10}, Shx.Skip(100).Take(8).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub DBaseIVTableSavedFromDataTableReadsBackWithCDLNFields()
         Dim DbfFile As String = TempFile("table.dbf")
         Dim Source As New DataTable("table")
