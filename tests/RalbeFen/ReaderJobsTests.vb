@@ -304,6 +304,11 @@ Public Class ReaderJobsTests
         Assert.Equal(Utm(-97.5, 35.2002), {Layer(2).Vertices(0).X, Layer(2).Vertices(0).Y})
         Assert.Equal(152.25, Layer.LayerDataTable.Rows(2)("WetYield"))
         Assert.Equal("7", Layer.LayerDataTable.Rows(2)("LoadID"))
+        ' Saving fewer records over the file leaves none of the old ones to be read back.
+        Out.YldRecs.RemoveAt(2)
+        Out.WriteToFile(ByfFile)
+        Back.ReadFromFile(ByfFile)
+        Assert.Equal(2, Back.YldRecs.Count)
     End Sub
 
     <Fact>
