@@ -80,6 +80,12 @@ Public Class AnalysisTests
         Dim Grid As GK_RasterLayer = CType(Krig, IKriging).Surface(New Extents(500000, 4000120, 500120, 4000000), 10, 10, "32614", -32768, GridPath)
         Assert.NotNull(Grid)
         Assert.True(File.Exists(GridPath))
+        ' The grid's corner is the padded extent's, 50 m west and north of the one asked for.
+        Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(GridPath, OSGeo.GDAL.Access.GA_ReadOnly)
+            Dim GT(5) As Double
+            DS.GetGeoTransform(GT)
+            Assert.Equal({499950.0, 4000170.0}, {GT(0), GT(3)})
+        End Using
     End Sub
 
     <Fact>
