@@ -40,11 +40,14 @@ Public Class MDBUtils
         cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;data Source=" & DataBaseName
         cnn.Open()
         ' Create an ADOX catalog on the connection.
-        Dim cat = CreateObject("ADOX.catalog")
-        cat.ActiveConnection = cnn
-        ' Rename the table.
-        cat.Tables(CurrentName).Name = NewName
-        cnn.Close()
+        Try
+            Dim cat = CreateObject("ADOX.catalog")
+            cat.ActiveConnection = cnn
+            ' Rename the table.
+            cat.Tables(CurrentName).Name = NewName
+        Finally
+            cnn.Close()
+        End Try
         cnn = Nothing
     End Sub
     Public Function AccessDate(ByVal dateandtime As DateTime) As String
