@@ -270,6 +270,7 @@ Public Class frmMain
                 CreateLoadsDatabase()
                 CreateFieldInfoDatabase()
             End If
+            If TypeOf Cat.ActiveConnection Is ADODB.Connection Then Cat.ActiveConnection.Close()
             Cat = Nothing
         End If
     End Sub
