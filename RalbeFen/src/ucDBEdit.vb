@@ -407,7 +407,7 @@ Public Class ucDBEdit
             Select Case DCType
                 Case "System.String"
                     QueryFieldType = "String"
-                Case "System.Date"
+                Case "System.DateTime"
                     QueryFieldType = "Date"
                 Case "System.Boolean"
                     QueryFieldType = "Boolean"
@@ -492,6 +492,10 @@ Public Class ucDBEdit
                                         DGV.Cells(colname).Value = dval
 
                                     Next
+                                    Dim lyr As GK_DrawingLayer = _BoundMap.GetAccessToDrawing(_BoundLayer)
+                                    If Not lyr Is Nothing Then
+                                        lyr.IsDirty = True
+                                    End If
                                 End If
                             Catch ex As Exception
                                 MessageBox.Show("The text entered for the new values cannot be converted to a date.")
@@ -499,15 +503,19 @@ Public Class ucDBEdit
 
                         Case "Numeric"
                             Try
-                                ' Convert.ToSingle keeps about seven significant digits, so larger
-                                ' or more precise entries are rounded before they are stored.
-                                Dim nval As String = Convert.ToSingle(tsbcboValue.Text)
+                                ' Convert.ToDouble keeps about fifteen significant digits, so whole
+                                ' numbers of more than seven digits are stored unrounded.
+                                Dim nval As String = Convert.ToDouble(tsbcboValue.Text)
                                 SelList = DataGridView1.SelectedRows
                                 If SelList.Count > 0 Then
                                     For Each DGV As DataGridViewRow In SelList
                                         DGV.Cells(colname).Value = nval
 
                                     Next
+                                    Dim lyr As GK_DrawingLayer = _BoundMap.GetAccessToDrawing(_BoundLayer)
+                                    If Not lyr Is Nothing Then
+                                        lyr.IsDirty = True
+                                    End If
                                 End If
                             Catch ex As Exception
                                 MessageBox.Show("The text entered for the new values cannot be converted to a number.")
@@ -550,10 +558,10 @@ Public Class ucDBEdit
                             SelList = DataGridView1.SelectedRows
                             If SelList.Count > 0 Then
                                 For Each DGV As DataGridViewRow In SelList
-                                    ' CSng throws on an empty cell, and the outer handler does not
-                                    ' catch it. Single division by zero gives Infinity or NaN, not
-                                    ' an exception. For example, a value of 10 with the operator /
-                                    ' and 4 stores "2.5".
+                                    ' Empty cells are skipped. Single division by zero gives
+                                    ' Infinity or NaN, not an exception. For example, a value of 10
+                                    ' with the operator / and 4 stores "2.5".
+                                    If IsDBNull(DGV.Cells(colname).Value) Then Continue For
                                     Dim ov As Single = CSng(DGV.Cells(colname).Value)
                                     Select Case MathOp
                                         Case "+"
@@ -722,7 +730,7 @@ Public Class ucDBEdit
                 Dim fieldname As String = dt.Columns(ClickedColNum).ColumnName
 
                 Dbin.SetCaptions(" Rename '" + fieldname + "' to :", "Rename Column", fieldname, False, False)
-                Dbin.ShowDialog()
+                If Dbin.ShowDialog() <> DialogResult.OK Then Exit Sub
 
                 Dim newname As String = Dbin.Value
                 dt.Columns(ClickedColNum).ColumnName = newname
@@ -789,7 +797,7 @@ Public Class ucDBEdit
                 Dim fieldtype As System.Type = dt.Columns(ClickedColNum).DataType
 
                 Dbin.SetCaptions("Create a Copy of '" + fieldname + "' to new column named:", "Create Copy of Column", fieldname + "_2", False, False)
-                Dbin.ShowDialog()
+                If Dbin.ShowDialog() <> DialogResult.OK Then Exit Sub
 
                 Dim fname As String = Dbin.Value
                 dt.Columns.Add(fname, fieldtype)
@@ -821,9 +829,9 @@ Public Class ucDBEdit
         _SelectingRowsExternally = True
         DataGridView1.DataSource = Nothing
         BoundMap.DeleteSelectedObjects()
-        _SelectingRowsExternally = False
         DataGridView1.DataSource = dt
         DataGridView1.Refresh()
+        _SelectingRowsExternally = False
     End Sub
 
     ''' <summary>
@@ -938,6 +946,7 @@ Public Class ucDBEdit
         'load the values into the combo
         For Each DR As DataRow In dt.Rows
             vunique = DR(CurColName)
+            If IsDBNull(vunique) AndAlso ColType <> "System.String" Then Continue For
             Select Case ColType
                 Case "System.Int32"
                     dval = Convert.ToInt32(vunique)
