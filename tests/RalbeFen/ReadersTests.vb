@@ -131,7 +131,8 @@ Public Class ReadersTests
         Source.Columns.Add("SAMPLED", GetType(DateTime))
         Source.Columns.Add("OK", GetType(Boolean))
         Source.Columns.Add("GKT_IDX", GetType(Integer))
-        Source.Rows.Add("Corn", 42, 3.125, New DateTime(2024, 3, 15), True, 1)
+        ' An accented name keeps the record length: it is written one byte a letter.
+        Source.Rows.Add("Maïs", 42, 3.125, New DateTime(2024, 3, 15), True, 1)
         Source.Rows.Add("Wheat", -7, 0.5, New DateTime(2023, 12, 1), False, 2)
 
         Assert.True((New dBaseIV).SaveDataTableToDBaseIV(DbfFile, Source, True))
