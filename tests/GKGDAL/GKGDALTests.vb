@@ -112,6 +112,8 @@ Public Class GKGDALTests
 
         Assert.Equal(635196.249, P(0), 2)
         Assert.Equal(3984988.804, P(1), 2)
+        ' An unknown code is the caller's error to handle, not the end of the process.
+        Assert.ThrowsAny(Of Exception)(Function() GdalVector.ReprojectPoints(-97.5, 36, 4326, 999999))
     End Sub
 
     <Fact>
