@@ -127,7 +127,7 @@ Public Class RasterJobsTests
     Public Sub GriddingPointsWithSurfer_PutsNodesOfTheResolutionAtTheCellCentres()
         Using Map As New MapDisplayControl
             Dim Points As New GK_DrawingLayer(TempFile("wells.shp"))
-            For Each P As Double() In {New Double() {500005, 4000015, 1}, New Double() {500105, 4000115, 9}}
+            For Each P As Double() In {New Double() {500005, 4000015, 1.5}, New Double() {500105, 4000115, 9.5}}
                 Dim Pt As New GK_PointZ With {.ObjType = Structures.DrawObjectType.PointZ, .Vertices = {New Structures.PointZ With {.X = P(0), .Y = P(1), .Z = P(2)}}}
                 Pt.CalcDrawingObjectExtents()
                 Points.Add(Pt)
@@ -146,6 +146,18 @@ Public Class RasterJobsTests
                 DS.GetGeoTransform(GT)
                 Assert.Equal({499955.0, 10.0, 4000165.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
             End Using
+
+            ' Under a comma locale the grid's values still lie between the points' 1.5 and 9.5, not between 1 and 9.
+            Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                Map.CreateGridWithSurfer(Points.LayerName, TempFile("decimals.grd"), 10, 0, 1, "m", Surfer.SrfGridAlgorithm.srfInverseDistance)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = Culture
+            End Try
+            Dim Vals As Single() = Map.GetAccessToRaster(TempFile("decimals.grd")).RasterVals.Cast(Of Single).Where(Function(V) V <> NullCell).ToArray
+            Assert.InRange(Vals.Min, 1.5F, 2.0F)
+            Assert.InRange(Vals.Max, 9.0F, 9.5F)
         End Using
     End Sub
 
