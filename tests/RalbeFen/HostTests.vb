@@ -265,6 +265,30 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub AMovedDbfFileSetTakesItsValueAttributeFileAlong()
+        Dim Dbf As String = Path.Combine(TempFolder, "yield.dbf"), Dest As String = Path.Combine(DataFolder, "yield.dbf")
+        File.WriteAllText(Dbf, "")
+        File.WriteAllText(Path.ChangeExtension(Dbf, ".GKT_VAF"), "")
+
+        Map.MoveDBFFileSet(Dbf, Dest)
+
+        Assert.True(File.Exists(Path.ChangeExtension(Dest, ".GKT_VAF")))
+    End Sub
+
+    <Fact>
+    Public Sub UnloadingAFolderKeepsTheLayersOfASiblingFolderWhoseNameItBegins()
+        Dim Sibling As String = DataFolder & "2\fields.shp"
+        Directory.CreateDirectory(DataFolder & "2")
+        Map.CopySHPFileSet(ShpFile, Sibling)
+        Map.LoadSHP(ShpFile)
+        Map.LoadSHP(Sibling)
+
+        Map.UnloadAllFilesLoadedFromPath(DataFolder)
+
+        Assert.Equal({Sibling}, Map.GetDrawingLayerList())
+    End Sub
+
+    <Fact>
     Public Sub AResizedScaledMapShowsTheLicenceMessageAndRedrawsOnZoomExtents()
         Map.LoadSHP(ShpFile)
         Map.ScaleToExtents()
