@@ -80,9 +80,9 @@ Namespace WebMap
 
                     Dim map As drawParameters = DestMapControl.ScreenExtents
 
-                    ' The zone is appended as text to 326, so zone 17 gives 32617, the WGS 84 UTM
+                    ' The zone is added to 32600, so zone 17 gives 32617, the WGS 84 UTM
                     ' north code.
-                    Dim epsg As Integer = CInt(326 & CommonFunctions.mUTMZone)
+                    Dim epsg As Integer = 32600 + CommonFunctions.mUTMZone
                     Dim extents As Extents = Tiling.TileCalculator.ReprojectExtents(map, epsg)
                     Dim zoomScales As List(Of Double) = Tiling.TileCalculator.DetermineZoomLevels(extents, mapBounds)
 
@@ -369,7 +369,7 @@ Namespace WebMap
                 ' Here the prefix is 269, so zone 17 gives 26917, the NAD83 UTM code. The server's
                 ' bounding-box CRS is tested against this code, not against the 326xx code used
                 ' for output.
-                Dim utm As Integer = CInt(269 & CommonFunctions.mUTMZone)
+                Dim utm As Integer = 26900 + CommonFunctions.mUTMZone
 
                 If EPSG <> utm Then
                     Dim wmsSel As Integer = CInt(tp.Data.CRS.Split(":"c)(1))
@@ -452,10 +452,10 @@ Namespace WebMap
 
                 Dim geoTransformResampled(5) As Double
 
-                ' The integer EPSG is compared with the 269xx code as a Double. Any other CRS,
+                ' The integer EPSG is compared with the 269xx code. Any other CRS,
                 ' including 326xx, takes the GDAL reprojection path. Only an exact 269xx match
                 ' keeps the bitmap in memory and writes it with a direct transform.
-                If EPSG <> CDbl(269 & CommonFunctions.mUTMZone) Then
+                If EPSG <> 26900 + CommonFunctions.mUTMZone Then
                     ' Need to write the stitched image to file
                     ' Typically when the orbital imagery has been provided by the KML link supplied by KMZ info
                     ' it is possible to receive over 50MB of imagery.
@@ -474,7 +474,7 @@ Namespace WebMap
 
                     If EPSG = 84 Then EPSG = 4326
 
-                    Dim utmEPSG As Integer = CInt(326 & CommonFunctions.mUTMZone)
+                    Dim utmEPSG As Integer = 32600 + CommonFunctions.mUTMZone
                     geoTransformResampled = ReprojectBasemap(strSaveFilenames(0), imageFilename, _
                                                                 {tilesToSave.TopLeftTile.UpperLeftX, _
                                                                  tilesToSave.TopLeftTile.UpperLeftY}, _
@@ -670,7 +670,7 @@ Namespace WebMap
 
             Dim newBounds As Extents
 
-            Dim epsg As Integer = CInt(326 & CommonFunctions.mUTMZone)
+            Dim epsg As Integer = 32600 + CommonFunctions.mUTMZone
             ' reprojected extents from UTM to LL
 
             Dim extentsLL() As Double = GK_GDAL.GdalVector.ReprojectPoints([TL].X, [TL].Y, epsg, 4326)
