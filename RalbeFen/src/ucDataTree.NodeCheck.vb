@@ -172,21 +172,25 @@ Partial Public Class ucDataTree
 
                         ' Only the first line is read here, to choose between the fixed
                         ' twelve-column layout and the header-driven setup; the file is reopened
-                        ' below for the latter. On an empty file ReadLine returns Nothing and
-                        ' Split throws.
+                        ' below for the latter. An empty file loads nothing.
                         Dim fReader As StreamReader = csvFile.OpenText
 
-                        Dim strLine() As String = fReader.ReadLine.Split(",")
+                        Dim firstLine As String = fReader.ReadLine
                         fReader.Close()
                         fReader.Dispose()
-                        ' Both IsNumeric tests run because And does not short-circuit, so a first
-                        ' line with a single field throws on strLine(1). The first field goes to
-                        ' fValue2 and the second to fValue1. The fallback of 1000 lies outside any
+                        If firstLine Is Nothing Then
+                            TreeView1.Enabled = True
+                            Cursor.Current = Cursors.Default
+                            Exit Sub
+                        End If
+                        Dim strLine() As String = firstLine.Split(",")
+                        ' A first line with a single field takes the fallback. The first field goes
+                        ' to fValue2 and the second to fValue1. The fallback of 1000 lies outside any
                         ' degree range for latitude or longitude.
                         Dim fValue1, fValue2 As Double
 
                         'check to see if we have two numeric values
-                        If IsNumeric(strLine(0)) And IsNumeric(strLine(1)) Then
+                        If strLine.Length > 1 AndAlso IsNumeric(strLine(0)) AndAlso IsNumeric(strLine(1)) Then
                             fValue2 = CDbl(strLine(0))
                             fValue1 = CDbl(strLine(1))
                         Else
@@ -244,19 +248,21 @@ Partial Public Class ucDataTree
                             decimalPoints(10) = 0
                             decimalPoints(11) = 11
                             Try
-                                ' By the argument order of the calls further down, columns 1, 0
+                                ' By the argument order of the calls further down, columns 0, 1
                                 ' and 2 go in as X, Y and thematic column, with False where the
-                                ' setup path passes True. A failed load ends the handler: the
-                                ' secondary map is not loaded, the error is not shown and
+                                ' setup path passes True. A failed load is shown and ends the
+                                ' handler: the secondary map is not loaded and
                                 ' SelectedItemChanged is not raised.
-                                _DestMapControl.LoadCSVFileAsPoints(strFullFilePath, ColumnNames, columnTypes, decimalPoints, 1, 0, 2, False)
+                                _DestMapControl.LoadCSVFileAsPoints(strFullFilePath, ColumnNames, columnTypes, decimalPoints, 0, 1, 2, False)
                             Catch ex As Exception
+                                MessageBox.Show(ex.Message)
+                                Cursor.Current = Cursors.Default
                                 TreeView1.Enabled = True
                                 _DestMapControl.CloseProgressCall()
                                 Exit Sub
                             End Try
                             If _SecondaryMap IsNot Nothing Then
-                                _SecondaryMap.LoadCSVFileAsPoints(strFullFilePath, ColumnNames, columnTypes, decimalPoints, 1, 0, 2, False)
+                                _SecondaryMap.LoadCSVFileAsPoints(strFullFilePath, ColumnNames, columnTypes, decimalPoints, 0, 1, 2, False)
                             End If
 
                         Else
@@ -287,8 +293,8 @@ Partial Public Class ucDataTree
                                     ' moves from Int32 to Double on a dotted value, and becomes
                                     ' String for good once any non-numeric value appears. For
                                     ' example, rows "12,3.25" then "7,4.5" give column 0 as Int32
-                                    ' with 0 decimals and column 1 as Double with 1 decimal, since
-                                    ' each dotted value sets the count from its own digits.
+                                    ' with 0 decimals and column 1 as Double with 2 decimals, the
+                                    ' most digits after the point in the column.
                                     Do Until fReader.EndOfStream 'not data remaining on the stream
                                         Dim thisLine() As String
                                         Try
@@ -300,12 +306,12 @@ Partial Public Class ucDataTree
                                         End Try
                                         i = 0 'reset the counting variable
                                         If thisLine IsNot Nothing Then
-                                            ' i follows the field position, so a row with more
-                                            ' fields than the header throws on the arrays, and a
-                                            ' shorter row leaves the trailing columns as they
-                                            ' were. A quoted field containing a comma is split
-                                            ' like any other.
+                                            ' i follows the field position, so fields past the
+                                            ' header's are skipped, and a shorter row leaves the
+                                            ' trailing columns as they were. A quoted field
+                                            ' containing a comma is split like any other.
                                             For Each value In thisLine
+                                                If i > columnTypes.GetUpperBound(0) Then Exit For
                                                 'check to see if the value is numeric... if so set as double, else set as string
                                                 If IsNumeric(value) Then
                                                     If columnTypes(i) IsNot Type.GetType("System.String") Then
@@ -314,7 +320,7 @@ Partial Public Class ucDataTree
                                                         If value.Contains(".") Then
                                                             columnTypes(i) = Type.GetType("System.Double")
                                                             Dim dArray() As String = value.Split(".")
-                                                            decimalPoints(i) = dArray(1).Length
+                                                            If dArray(1).Length > decimalPoints(i) Then decimalPoints(i) = dArray(1).Length
                                                         Else
                                                             If columnTypes(i) Is Type.GetType("System.Double") Then
                                                                 Dim dArray() As String = value.Split(".")
@@ -441,6 +447,9 @@ Partial Public Class ucDataTree
 
                         Cursor.Current = Cursors.WaitCursor
                         _DestMapControl.Load_ARX(strFullFilePath)
+                        If _SecondaryMap IsNot Nothing Then
+                            _SecondaryMap.Load_ARX(strFullFilePath)
+                        End If
 
                         If _DestMapControl.IsMapScaled Then
                             _DestMapControl.DrawMap()
@@ -925,8 +934,7 @@ Partial Public Class ucDataTree
 
                         Cursor.Current = Cursors.WaitCursor
                         Try
-                            ' A failed load ends the handler without a message, as for the
-                            ' fixed-layout CSV.
+                            ' A failed load ends the handler without a message.
                             _DestMapControl.LoadDBFFileAsPoints(strFullFilePath, Nothing, Nothing, Nothing)
                         Catch ex As Exception
                             TreeView1.Enabled = True
