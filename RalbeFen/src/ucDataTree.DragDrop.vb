@@ -7,9 +7,9 @@ Partial Public Class ucDataTree
     Inherits UserControl
 
     Private Sub InsertNullValsMenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertNullValsMenuItem7.Click
-        MessageBox.Show("This feature changes the Null or Transparent value in a source raster." + vbCrLf + _
+        If MessageBox.Show("This feature changes the Null or Transparent value in a source raster." + vbCrLf + _
                         "Use with care!, Left Click on the color to set to transparent." + vbCrLf + _
-                        "To Make Permanent Save to a New File?", "Set Null Value", MessageBoxButtons.OKCancel)
+                        "To Make Permanent Save to a New File?", "Set Null Value", MessageBoxButtons.OKCancel) = DialogResult.Cancel Then Exit Sub
         ' The target raster is set before the flag, so the next left click on the map picks the
         ' null colour for this layer.
         _DestMapControl.TargetImage = mActiveLayer
@@ -397,15 +397,16 @@ Partial Public Class ucDataTree
                 If Not draggedNode.Equals(destinationNode) AndAlso Not ContainsNode(draggedNode, destinationNode) Then
                     If e.Effect = DragDropEffects.Move Then
 
-                        MoveNode(draggedNode, destinationNode)
+                        If MoveNode(draggedNode, destinationNode) Then
 
-                        ' Dragged node move from treeview1 to treeview2.
-                        draggedNode.Remove()
-                        TreeView1.Nodes.Add(draggedNode)
+                            ' Dragged node move from treeview1 to treeview2.
+                            draggedNode.Remove()
+                            TreeView1.Nodes.Add(draggedNode)
 
-                        Dim FullName As String = Path.Combine(_TreeStartPath, draggedNode.FullPath)
-                        Dim LayerVis As Boolean = _DestMapControl.IsLayerSetToVisible(FullName)
-                        draggedNode.Checked = LayerVis
+                            Dim FullName As String = Path.Combine(_TreeStartPath, draggedNode.FullPath)
+                            Dim LayerVis As Boolean = _DestMapControl.IsLayerSetToVisible(FullName)
+                            draggedNode.Checked = LayerVis
+                        End If
 
                     Else
                         If (e.Effect = DragDropEffects.Copy) Then
@@ -658,10 +659,10 @@ Partial Public Class ucDataTree
                 CopyNode = DestMapControl.CopyECWFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
 
             Case LayerSource.Surfer7Grid
-                CopyNode = DestMapControl.CopyBMPFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopySurferGridFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
 
             Case LayerSource.BMPFile
-                CopyNode = DestMapControl.CopyTIFFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopyBMPFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
 
             Case LayerSource.Surfer6Grid
                 CopyNode = DestMapControl.CopySurferGridFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
