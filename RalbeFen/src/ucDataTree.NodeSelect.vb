@@ -582,7 +582,7 @@ Partial Public Class ucDataTree
             mRaster.LowPass3x3()
             _DestMapControl.DrawMap()
             If _SecondaryMap IsNot Nothing AndAlso _SecondaryMap.GetAccessToRaster(mActiveLayer) IsNot Nothing Then
-                mRaster.LowPass3x3()
+                _SecondaryMap.GetAccessToRaster(mActiveLayer).LowPass3x3()
                 _SecondaryMap.DrawMap()
             End If
         End If
@@ -594,7 +594,7 @@ Partial Public Class ucDataTree
             mRaster.LowPass5x5()
             _DestMapControl.DrawMap()
             If _SecondaryMap IsNot Nothing AndAlso _SecondaryMap.GetAccessToRaster(mActiveLayer) IsNot Nothing Then
-                mRaster.LowPass5x5()
+                _SecondaryMap.GetAccessToRaster(mActiveLayer).LowPass5x5()
                 _SecondaryMap.DrawMap()
             End If
         End If
@@ -605,7 +605,7 @@ Partial Public Class ucDataTree
         mRaster.MedianFilter5x5()
         _DestMapControl.DrawMap()
         If _SecondaryMap IsNot Nothing AndAlso _SecondaryMap.GetAccessToRaster(mActiveLayer) IsNot Nothing Then
-            mRaster.MedianFilter5x5()
+            _SecondaryMap.GetAccessToRaster(mActiveLayer).MedianFilter5x5()
             _SecondaryMap.DrawMap()
         End If
     End Sub
