@@ -634,6 +634,7 @@ Partial Public Class ucDataTree
 
         ' Cleared first so each opening lists the folder's current templates once.
         tsbCreateSHPFromTemplate.DropDownItems.Clear()
+        Directory.CreateDirectory(TemplateFolder)
         For Each TFile As String In Directory.GetFiles(TemplateFolder)
             Dim tFi As New FileInfo(TFile)
             ' Under Option Compare Text "=" ignores case, so ".gkt_tpl" also matches.
@@ -662,6 +663,7 @@ Partial Public Class ucDataTree
 
             fs = New FileStream(FileName, FileMode.OpenOrCreate)
             rdr = New BinaryReader(fs)
+            Try
 
             SHPType = rdr.ReadInt32
             Dim fieldcount As Integer
@@ -690,8 +692,10 @@ Partial Public Class ucDataTree
             Else
                 LineWidth = 1
             End If
+            Finally
             rdr.Close()
             fs.Close()
+            End Try
             rdr = Nothing
             fs = Nothing
 
@@ -889,7 +893,7 @@ Partial Public Class ucDataTree
         ' near the lower or upper edge scrolls the tree.
         If p.Y + 20.0F > TreeView1.Height Then
             SendMessage(TreeView1.Handle, &H115, 1, 1)
-        ElseIf p.Y < TreeView1.Top + 20.0F Then
+        ElseIf p.Y < 20.0F Then
             SendMessage(TreeView1.Handle, &H115, 0, 1)
         End If
     End Sub
