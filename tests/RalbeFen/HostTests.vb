@@ -340,6 +340,21 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheBoundaryChoosersAllFieldsEntryWritesNoFieldInfoInTheFarmFolder()
+        Dim FarmFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1")
+        Directory.CreateDirectory(Path.Combine(FarmFolder, "Field1"))
+        Dim Chooser As New ucClientFarmFieldBdy With {.Dock = DockStyle.Top, .BoundMap = Map, .BaseFolder = Path.Combine(TempFolder, "base") & "\"}
+        Host.Controls.Add(Chooser)
+        Chooser.LoadClientCombo()
+        Part(Of ComboBox)(Chooser, "cmbClient").SelectedIndex = 0
+
+        Dim Fields As ComboBox = Part(Of ComboBox)(Chooser, "cmbField")
+        Fields.SelectedIndex = Fields.Items.IndexOf("Z All Fields")
+
+        Assert.False(File.Exists(Path.Combine(FarmFolder, "FieldInfo.xml")))
+    End Sub
+
+    <Fact>
     Public Sub TheLayerToolBarsAutoZoneButtonShowsForAnImageAndSavesItsZoneGrid()
         ' A three-band image of the grid.
         RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
