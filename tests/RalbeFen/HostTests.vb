@@ -443,6 +443,25 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheNewDataTreePlacesAFixedLayoutCsvByItsLongitudeAndLatitude()
+        ' One row of the twelve-column layout: longitude, latitude, yield and the other values.
+        File.WriteAllText(Path.Combine(DataFolder, "yield.csv"), "-99.0,36.0,150.5,15.2,30,120,20.5,1000,1,A,1000,X" & vbLf)
+        Host.Controls.Remove(Tree)
+        Tree.DestMapControl = Nothing
+        Dim NewTree As New UcNewDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
+        Host.Controls.Add(NewTree)
+        NewTree.TreeStartPath = DataFolder & "/"
+        NewTree.UpdateTree()
+
+        Part(Of TreeView)(NewTree, "TreeView1").Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "yield.csv").Checked = True
+
+        ' 99° W is zone 14's central meridian; 36° N lies about 3985 km north.
+        Dim P As Structures.PointZ = Map.GetAccessToDrawing(DataFolder & "/yield.csv")(0).Vertices(0)
+        Assert.Equal(500000.0, P.X, 0)
+        Assert.InRange(P.Y, 3980000.0, 3990000.0)
+    End Sub
+
+    <Fact>
     Public Sub TheNewDataTreeListsTheFolderOnceAndLoadsTheTickedFiles()
         ' The new tree in the old one's place; it names a file by its start folder and the node's path.
         Host.Controls.Remove(Tree)
