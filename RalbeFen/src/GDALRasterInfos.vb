@@ -147,6 +147,7 @@ Public Class GDALRasterInfo
         ' The dataset is opened read-only, so nothing here can change the file; the handle stays
         ' open until Dispose below.
         DS = OSGeo.GDAL.Gdal.Open(FileName, OSGeo.GDAL.Access.GA_ReadOnly)
+        Try
         Proj = DS.GetProjection
 
         _BandCount = DS.RasterCount
@@ -177,8 +178,10 @@ Public Class GDALRasterInfo
             _SrcXRes = gt(1)
         End If
         DS.FlushCache()
+        Finally
         ' Dispose must stay after every read from DS, since it releases the file.
         DS.Dispose()
+        End Try
     End Sub
 
 End Class
