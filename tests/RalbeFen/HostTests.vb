@@ -442,16 +442,22 @@ Public Class HostTests
         Assert.Equal("Radius:" & Format(Radius, "##,###,##0.0") & " " & UOM.LinearMeasureUnit.Meter.ToString, StatusText("ToolStripStatusLabel5"))
     End Sub
 
-    <Fact>
-    Public Sub TheNewDataTreePlacesAFixedLayoutCsvByItsLongitudeAndLatitude()
-        ' One row of the twelve-column layout: longitude, latitude, yield and the other values.
-        File.WriteAllText(Path.Combine(DataFolder, "yield.csv"), "-99.0,36.0,150.5,15.2,30,120,20.5,1000,1,A,1000,X" & vbLf)
+    ' The new tree in the old one's place; it names a file by its start folder and the node's path.
+    Private Function NewTreeInTheOldOnesPlace() As UcNewDataTree
         Host.Controls.Remove(Tree)
         Tree.DestMapControl = Nothing
         Dim NewTree As New UcNewDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
         Host.Controls.Add(NewTree)
         NewTree.TreeStartPath = DataFolder & "/"
         NewTree.UpdateTree()
+        Return NewTree
+    End Function
+
+    <Fact>
+    Public Sub TheNewDataTreePlacesAFixedLayoutCsvByItsLongitudeAndLatitude()
+        ' One row of the twelve-column layout: longitude, latitude, yield and the other values.
+        File.WriteAllText(Path.Combine(DataFolder, "yield.csv"), "-99.0,36.0,150.5,15.2,30,120,20.5,1000,1,A,1000,X" & vbLf)
+        Dim NewTree As UcNewDataTree = NewTreeInTheOldOnesPlace()
 
         Part(Of TreeView)(NewTree, "TreeView1").Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "yield.csv").Checked = True
 
@@ -463,13 +469,7 @@ Public Class HostTests
 
     <Fact>
     Public Sub TheNewDataTreeListsTheFolderOnceAndLoadsTheTickedFiles()
-        ' The new tree in the old one's place; it names a file by its start folder and the node's path.
-        Host.Controls.Remove(Tree)
-        Tree.DestMapControl = Nothing
-        Dim NewTree As New UcNewDataTree With {.Dock = DockStyle.Left, .DestMapControl = Map}
-        Host.Controls.Add(NewTree)
-        NewTree.TreeStartPath = DataFolder & "/"
-        NewTree.UpdateTree()
+        Dim NewTree As UcNewDataTree = NewTreeInTheOldOnesPlace()
         Dim View As TreeView = Part(Of TreeView)(NewTree, "TreeView1")
         Dim Listed As TreeNode() = View.Nodes.Cast(Of TreeNode).ToArray
 
