@@ -911,9 +911,8 @@ Public Module CommonFunctions
         crossproduct = 0.0
         Ct = PointArray.GetLength(0) ' the number of points
         If PointArray(0).X <> PointArray(Ct - 1).X OrElse PointArray(0).Y <> PointArray(Ct - 1).Y Then
-            ' An open ring is closed here. PointArray is a
-            ' ByVal array reference, so ReDim Preserve builds a new array and the caller's array
-            ' keeps its length.
+            ' An open ring is closed here. PointArray is a ByVal array reference, so ReDim Preserve
+            ' builds a new array and the caller's array keeps its length.
             ReDim Preserve PointArray(Ct)
             PointArray(Ct) = PointArray(0)
         End If
