@@ -86,7 +86,9 @@ Partial Public Class ucDataTree
             ' so the extent matches the bitmap exactly after rounding.
             InpRas.LowerRightX = InpRas.UpperLeftX + (NewWidth * InpRas.XResolution)
             InpRas.LowerRightY = InpRas.UpperLeftY - (NewHeight * InpRas.YResolution)
+            Dim OldBMap As Bitmap = InpRas.emBitmap
             InpRas.emBitmap = NewBMap
+            OldBMap.Dispose()
             InpRas.RasterHeight = InpRas.emBitmap.Height
             InpRas.RasterWidth = InpRas.emBitmap.Width
             InpRas.RasterSource = Structures.LayerSource.MB_TIFFile
@@ -105,6 +107,9 @@ Partial Public Class ucDataTree
             _DestMapControl.ZoomToLayer(InpRas.LayerName)
             InpRas.SaveBitmapChangesToFile(InpRas.LayerName, InpRas.RasterSource)
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        Finally
+            NewGraphic.Dispose()
         End Try
     End Sub
 #End Region
@@ -273,6 +278,7 @@ Partial Public Class ucDataTree
             End If
         Next
 
+        If DrawList.Count = 0 Then Exit Sub
         'Setting merged filename
         Dim tmpPath = Path.GetDirectoryName(DrawList.Item(0))
         If Not tmpPath.EndsWith("\") Then tmpPath &= "\"
@@ -379,7 +385,7 @@ Partial Public Class ucDataTree
                 dt.Columns.Add(dc)
             End If
             For Each r As DataRow In dt.Rows
-                r("AINAME") = field
+                r("AINAME") = If(field IsNot Nothing AndAlso field.Length > 30, field.Substring(0, 30), field)
             Next
             ' Changes are accepted before the layer is written back over the same shapefile.
             dt.AcceptChanges()
@@ -421,6 +427,8 @@ Partial Public Class ucDataTree
         Dim kmlFile As String = ""
         If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             kmlFile = dlg.FileName
+        Else
+            Exit Sub
         End If
 
         GK_GDAL.GdalVector.ShpToKml(mActiveLayer, kmlFile)
@@ -449,11 +457,12 @@ Partial Public Class ucDataTree
         Dim tmpBasemap As GK_RasterLayer
         If DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing Then
             tmpBasemap = Nothing
+            Exit Sub
         Else
             tmpBasemap = DestMapControl.GetAccessToRasterByTag("BasemapLayer")
         End If
-        ' A layer tagged "BasemapLayer" must be loaded; without one tmpBasemap is Nothing and
-        ' reading LayerName throws.
+        ' A layer tagged "BasemapLayer" must be loaded; without one the handler returns without
+        ' exporting.
         Dim tmpTifnm As String = WebMap.SaveBasemap.SaveWebmap(DestMapControl, tmpBasemap.LayerName, ".tif", False)
 
         DestMapControl.LoadGeoTIF(tmpTifnm)
@@ -466,6 +475,7 @@ Partial Public Class ucDataTree
         Dim tmpBasemap As GK_RasterLayer
         If DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing Then
             tmpBasemap = Nothing
+            Exit Sub
         Else
             tmpBasemap = DestMapControl.GetAccessToRasterByTag("BasemapLayer")
         End If
@@ -478,6 +488,7 @@ Partial Public Class ucDataTree
         Dim tmpBasemap As GK_RasterLayer
         If DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing Then
             tmpBasemap = Nothing
+            Exit Sub
         Else
             tmpBasemap = DestMapControl.GetAccessToRasterByTag("BasemapLayer")
         End If
@@ -491,6 +502,7 @@ Partial Public Class ucDataTree
         Dim tmpBasemap As GK_RasterLayer
         If DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing Then
             tmpBasemap = Nothing
+            Exit Sub
         Else
             tmpBasemap = DestMapControl.GetAccessToRasterByTag("BasemapLayer")
         End If
@@ -503,6 +515,7 @@ Partial Public Class ucDataTree
         Dim tmpBasemap As GK_RasterLayer
         If DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing Then
             tmpBasemap = Nothing
+            Exit Sub
         Else
             tmpBasemap = DestMapControl.GetAccessToRasterByTag("BasemapLayer")
         End If
@@ -517,6 +530,7 @@ Partial Public Class ucDataTree
         Dim tmpBasemap As GK_RasterLayer
         If DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing Then
             tmpBasemap = Nothing
+            Exit Sub
         Else
             tmpBasemap = DestMapControl.GetAccessToRasterByTag("BasemapLayer")
         End If
