@@ -67,7 +67,7 @@ Partial Public Class ucDataTree
             wordDocument.MainDocumentPart.Document = New DocumentFormat.OpenXml.Wordprocessing.Document(New DocumentFormat.OpenXml.Wordprocessing.Body(New DocumentFormat.OpenXml.Wordprocessing.Paragraph(New DocumentFormat.OpenXml.Wordprocessing.Run(New DocumentFormat.OpenXml.Wordprocessing.Text(TextforHeader)))))
 
             '############################ Apply Paragraph and Run properties####################################
-            Dim tRun As New DocumentFormat.OpenXml.Wordprocessing.Run
+            Dim tRun As DocumentFormat.OpenXml.Wordprocessing.Run = wordDocument.MainDocumentPart.Document.Body.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.Run)().First()
             Dim runProperties As New DocumentFormat.OpenXml.Wordprocessing.RunProperties()
             Dim runFont As New DocumentFormat.OpenXml.Wordprocessing.RunFonts()
             runFont.Ascii = "Arial"
