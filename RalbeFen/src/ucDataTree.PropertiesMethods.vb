@@ -66,7 +66,7 @@ Partial Public Class ucDataTree
     Public Property GeneralDataPath() As String
         Get
             If _GeneralDataPath IsNot Nothing Then
-                If Not _GeneralDataPath.EndsWith("\") Then _AppendedDataPath += "\"
+                If Not _GeneralDataPath.EndsWith("\") Then _GeneralDataPath += "\"
                 Return _GeneralDataPath
             Else : Return ""
             End If
@@ -223,13 +223,13 @@ Partial Public Class ucDataTree
         ' A Nothing or missing folder leaves the current tree untouched.
         If StartPath IsNot Nothing AndAlso New System.IO.DirectoryInfo(StartPath).Exists Then
             Loading = True
-            _TreeStartPath = StartPath
+            TreeStartPath = StartPath
             ' Suppresses redrawing while nodes are cleared and re-added, so the tree repaints
             ' once.
             TreeView1.BeginUpdate()
             TreeView1.Nodes.Clear()
             TreeView1.ShowRootLines = True
-            _TreeStartPath = StartPath
+            TreeStartPath = StartPath
             ' Root files are added before the folders.
             AddRootFiles(StartPath)
             Dim Dirs() As String = System.IO.Directory.GetDirectories(NormalizedPath)
