@@ -165,7 +165,7 @@ Partial Public Class ucDataTree
                 If _DestMapControl.GetLayerInfo(StrFile, StrFullVisibleKey, objLayerSource) <> -1 Then OBJNode.Checked = _DestMapControl.IsLayerSetToVisible(StrFile)
             Case ".TAB"
                 OBJNode = TreeView1.Nodes.Add(Path.GetFileName(StrFile))
-                OBJNode.Tag = LayerSource.MAPINFOMidMif
+                OBJNode.Tag = LayerSource.MAPINFOTab
                 OBJNode.ImageIndex = 16
                 If _DestMapControl.GetLayerInfo(StrFile, StrFullVisibleKey, objLayerSource) <> -1 Then OBJNode.Checked = _DestMapControl.IsLayerSetToVisible(StrFile)
             Case ".SHP"
