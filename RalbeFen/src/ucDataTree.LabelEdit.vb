@@ -61,10 +61,12 @@ Partial Public Class ucDataTree
                                 di = New DirectoryInfo(OldLoc)
                                 Try
 
-                                    ' A failed move shows a message and does not end the method.
+                                    ' A failed move shows a message, keeps the old label and ends the method.
                                     di.MoveTo(NewLoc)
                                 Catch ex As System.Exception
                                     MessageBox.Show("Move Failed")
+                                    e.CancelEdit = True
+                                    Exit Sub
 
                                 End Try
                                 ' Loaded layers are found by matching their parent folder to the
@@ -127,6 +129,7 @@ Partial Public Class ucDataTree
 
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a Directory.", "Edit Canceled")
+                                e.CancelEdit = True
                                 ' The old name is put back so the tree keeps showing what is still
                                 ' on disk.
                                 e.Node.Text = OldName
@@ -164,6 +167,7 @@ Partial Public Class ucDataTree
 
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -189,6 +193,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -215,6 +220,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -240,6 +246,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -264,6 +271,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -288,6 +296,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.EndEdit(True)
                                 e.Node.Text = OldName
                             End If
@@ -312,6 +321,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.EndEdit(True)
                                 e.Node.Text = OldName
                             End If
@@ -336,6 +346,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -360,6 +371,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -383,6 +395,7 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
@@ -406,18 +419,20 @@ Partial Public Class ucDataTree
                                 e.Node.EndEdit(True)
                             Else
                                 MessageBox.Show("The proposed file name contained illegal characters for a FileName.", "Edit Canceled")
+                                e.CancelEdit = True
                                 e.Node.Text = OldName
                                 e.Node.EndEdit(True)
                             End If
                         End If
                     ' Node types without a rename routine keep their old text.
                     Case Else
+                        e.CancelEdit = True
                         e.Node.Text = OldName
                         e.Node.EndEdit(True)
 
                 End Select
-                ' Reached for every edit, including a cancelled one, so the edit is always closed
-                ' and the tree repainted.
+                ' Reached for every edit but a failed folder move, including a cancelled one, so the
+                ' edit is closed and the tree repainted.
                 e.Node.EndEdit(True)
                 TreeView1.Refresh()
             End If
