@@ -97,14 +97,14 @@ Partial Public Class ucDataTree
                     .SelectedImageIndex = 0
                     If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
-                        For Each item As ToolStripItem In ContextMenuStripRaster.Items
+                        For Each item As ToolStripItem In ContextMenuMBRaster.Items
                             item.Enabled = False
                         Next
 
                         mnuRecycleMBRaster.Enabled = True
                     Else
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
-                        For Each item As ToolStripItem In ContextMenuStripRaster.Items
+                        For Each item As ToolStripItem In ContextMenuMBRaster.Items
                             item.Enabled = True
                         Next
                     End If
