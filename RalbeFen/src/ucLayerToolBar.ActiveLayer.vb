@@ -192,8 +192,8 @@ Partial Public Class ucLayerToolBar
                                 ' This is a poor-man's fix. Some image files have incomplete
                                 ' info in their tab files.  This should probably give a 
                                 ' warning to the user and disable the Extract buttons.
-                                If Raster.BandOrder Is Nothing Then ReDim Raster.BandOrder(2)
-                                If Raster.BandData Is Nothing Then ReDim Raster.BandData(2)
+                                If Raster.BandOrder Is Nothing OrElse Raster.BandOrder.Length < bandIndex + 3 Then ReDim Preserve Raster.BandOrder(bandIndex + 2)
+                                If Raster.BandData Is Nothing OrElse Raster.BandData.Length < bandIndex + 3 Then ReDim Preserve Raster.BandData(bandIndex + 2)
                                 Raster.BandOrder(bandIndex) = 1
                                 Raster.BandOrder(bandIndex + 1) = 2
                                 Raster.BandOrder(bandIndex + 2) = 3
@@ -391,6 +391,7 @@ Partial Public Class ucLayerToolBar
                         tsDrawing.Visible = True
 
                         tsbMultiPoint.Visible = False
+                        tsbDrawObject.Visible = True
                         ToolStripButtonExplodePolyPolygon.Visible = False
                         'Skip SHP Saving, if we are working with a Log File
                         If LayerSource.PFR_LOG = pLayerType Or LayerSource.MAPINFOMidMif = pLayerType Or LayerSource.MAPINFOTab = pLayerType Then tsbButtonSave.Enabled = False
@@ -439,6 +440,7 @@ Partial Public Class ucLayerToolBar
                         tsWMS.Visible = False
                     Case LayerSource.DBFFile, LayerSource.CSVFile
                         tsbDrawCircle.Visible = False
+                        tsbDrawObject.Visible = True
                         tsbDrawObject.Image = My.Resources.zshppoint
                         mDestMapControl.DrawingType = DrawObjectType.Point
                         tsbSaveAs.Visible = True
@@ -450,6 +452,7 @@ Partial Public Class ucLayerToolBar
                         tsWMS.Visible = False
                     Case LayerSource.YieldFile
                         tsbDrawCircle.Visible = False
+                        tsbDrawObject.Visible = True
                         tsbDrawObject.Image = My.Resources.zshppoint
                         mDestMapControl.DrawingType = DrawObjectType.Point
                         'Update Visibility
@@ -581,7 +584,7 @@ Partial Public Class ucLayerToolBar
                 ' Save WMS image
                 Dim BasemapLayerObject As GK_RasterLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
                 ' Saves the layer tagged "BasemapLayer", not necessarily the active layer.
-                SaveBasemap.SaveWebmap(DestMapControl, BasemapLayerObject.LayerName, ".tif", False)
+                If BasemapLayerObject IsNot Nothing Then SaveBasemap.SaveWebmap(DestMapControl, BasemapLayerObject.LayerName, ".tif", False)
             End If
         Else
             ' A layer with no file behind it, such as an analysis output, goes to Save As instead.
