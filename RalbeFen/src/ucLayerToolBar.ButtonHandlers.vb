@@ -85,7 +85,7 @@ Partial Public Class ucLayerToolBar
                                 mDestMapControl.SaveLayerToDBF(mActiveLayer, sSavePath)
                         End Select
                     End If
-                    mActiveLayer = sSavePath
+                    If res = Windows.Forms.DialogResult.OK Then mActiveLayer = sSavePath
             End Select
 
         End If
@@ -93,7 +93,7 @@ Partial Public Class ucLayerToolBar
         If tsSurface.Visible Then
             Dim sSavePath As String = ""
             Dim dlgSaveFileDest As New SaveFileDialog
-            dlgSaveFileDest.Filter = "Surfer 6 GRD files (*.grd)|*.grd|Windows BMP files (*.bmp)|*.bmp|Tif Files (*.tif)|*.tif"
+            dlgSaveFileDest.Filter = "Surfer 6 GRD files (*.grd)|*.grd|Windows BMP files (*.bmp)|*.bmp|Tif Files (*.tif)|*.tif|JPG Files (*.jpg)|*.jpg"
             dlgSaveFileDest.AddExtension = True
             dlgSaveFileDest.InitialDirectory = Path.GetDirectoryName(mActiveLayer)
             If dlgSaveFileDest.InitialDirectory = "" Then
@@ -140,7 +140,7 @@ Partial Public Class ucLayerToolBar
                 With dlgSaveFileDest
                     .DefaultExt = ".jpg"
                     .AddExtension = True
-                    .FilterIndex = 3
+                    .FilterIndex = 4
                     res = .ShowDialog()
                     If res = Windows.Forms.DialogResult.OK Then
                         sSavePath = dlgSaveFileDest.FileName
@@ -414,7 +414,9 @@ Partial Public Class ucLayerToolBar
 
     Private Sub ucLayerToolBar_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Dim DpiX As Single
-        DpiX = CreateGraphics.DpiX
+        Using g As System.Drawing.Graphics = CreateGraphics()
+            DpiX = g.DpiX
+        End Using
         Dim controlHeight As Integer
         ' Adds 31 pixels at 96 DPI, scaled to the screen: at 144 DPI that is 46.5, which CType
         ' rounds to 46 because ties go to even.
@@ -644,15 +646,18 @@ Partial Public Class ucLayerToolBar
         ' Returns before the table file is opened when the active layer is not a raster.
         If TempRaster Is Nothing Then Exit Sub
         Dim loadedThemes As New ThematicRanges
-        Dim xmlTextReader As New StreamReader(tablePath)
-        Dim xmlSerialize As New Xml.Serialization.XmlSerializer(loadedThemes.GetType())
-        Dim xmlSettings As New Xml.XmlReaderSettings
-        xmlSettings.DtdProcessing = Xml.DtdProcessing.Prohibit
-        xmlSettings.XmlResolver = Nothing
-        ' DTDs are prohibited and no resolver is set, so a table file that declares a DOCTYPE
-        ' makes Deserialize throw instead of being read.
-        loadedThemes = CType(xmlSerialize.Deserialize(Xml.XmlReader.Create(xmlTextReader, xmlSettings)), ThematicRanges)
-        xmlTextReader.Close()
+        Using xmlTextReader As New StreamReader(tablePath)
+            Dim xmlSerialize As New Xml.Serialization.XmlSerializer(loadedThemes.GetType())
+            Dim xmlSettings As New Xml.XmlReaderSettings
+            xmlSettings.DtdProcessing = Xml.DtdProcessing.Prohibit
+            xmlSettings.XmlResolver = Nothing
+            ' DTDs are prohibited and no resolver is set, so a table file that declares a DOCTYPE
+            ' makes Deserialize throw instead of being read.
+            Using themeReader As Xml.XmlReader = Xml.XmlReader.Create(xmlTextReader, xmlSettings)
+                loadedThemes = CType(xmlSerialize.Deserialize(themeReader), ThematicRanges)
+            End Using
+            xmlTextReader.Close()
+        End Using
         ' Sized Count - 1, so an empty range list gives a zero-length array and an empty theme is
         ' loaded.
         Dim tempThemes(loadedThemes.Ranges.Count - 1) As Structures.ColorByValItemWin
