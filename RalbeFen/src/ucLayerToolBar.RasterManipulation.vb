@@ -648,8 +648,9 @@ Partial Public Class ucLayerToolBar
     Private Sub tsWMSExtractRGB_Click(sender As Object, e As EventArgs) Handles tsWMSExtractRGB.Click
         Dim BasemapLayer As GK_RasterLayer
         ' This needs a raster tagged "BasemapLayer". The If returns that lookup either way, and
-        ' LayerName is read from it without a check.
+        ' nothing is saved when no such raster exists.
         BasemapLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
+        If BasemapLayer Is Nothing Then Exit Sub
         WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
     End Sub
 
