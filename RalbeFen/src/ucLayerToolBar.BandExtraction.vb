@@ -97,12 +97,14 @@ Partial Public Class ucLayerToolBar
 
             Call TrimMinMaxValAt3SD(strRGBVIGrid)
             Dim RGBVIRas = Me.DestMapControl.GetAccessToRaster(strRGBVIGrid)
-            'Provide double-low pass filtering for smoothing.
-            RGBVIRas.LowPass5x5()
-            RGBVIRas.LowPass5x5()
-            Me.DestMapControl.SaveSurfaceAsSurferGrid(strRGBVIGrid, strRGBVIGrid)
-            Me.DestMapControl.SetActiveLayer(strRGBVIGrid, LayerSource.Surfer6Grid)
-            Me.DestMapControl.ExtCallToRaiseLayerAddedEvent(strRGBVIGrid)
+            If RGBVIRas Is Nothing = False Then
+                'Provide double-low pass filtering for smoothing.
+                RGBVIRas.LowPass5x5()
+                RGBVIRas.LowPass5x5()
+                Me.DestMapControl.SaveSurfaceAsSurferGrid(strRGBVIGrid, strRGBVIGrid)
+                Me.DestMapControl.SetActiveLayer(strRGBVIGrid, LayerSource.Surfer6Grid)
+                Me.DestMapControl.ExtCallToRaiseLayerAddedEvent(strRGBVIGrid)
+            End If
             Me.DestMapControl.DrawMap()
         Else
             MessageBox.Show("No Boundary Selected")
