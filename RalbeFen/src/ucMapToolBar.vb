@@ -472,7 +472,9 @@ Public Class ucMapToolBar
 
     Private Sub ucMapToolbar_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         Dim DpiX As Single
-        DpiX = Me.CreateGraphics.DpiX
+        Using g As System.Drawing.Graphics = Me.CreateGraphics
+            DpiX = g.DpiX
+        End Using
         ' Keeps the height at 55 pixels at 96 DPI, scaled by the screen DPI. At 144 DPI that is 55
         ' * 1.5 = 82.5, stored as 82. Setting Height here raises Resize again, but the second pass
         ' computes the same value, so it settles.
