@@ -27,6 +27,7 @@ Public Class ucMultiDataTree
     ''' The combo is cleared first because the new plugin is handed this same combo box.
     ''' </summary>
     Private Sub LoadWebMap(ByVal filepath As String)
+        RemoveHandler cb_WebServices.SelectedIndexChanged, AddressOf cb_WebServices_SelectedIndexChanged
         cb_WebServices.Items.Clear()
         MappingService = New RalbeFen.WebMapPlugin(_DestMapControl, cb_WebServices, filepath)
         CountyDataTree.MappingService = MappingService
@@ -222,7 +223,7 @@ Public Class ucMultiDataTree
         ' Splits the width across the three fixed-size tabs. For example, 316 / 3.2 = 98.75, and
         ' CInt rounds that to 99 per tab.
         Dim wid As Integer = CInt(TabControl1.Width / 3.2)
-        Dim sz As New Size(wid, 36)
+        Dim sz As New Size(wid, If(_SmallFormat, 24, 36))
         TabControl1.ItemSize = sz
     End Sub
 
