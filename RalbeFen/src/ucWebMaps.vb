@@ -48,6 +48,7 @@ Public Class ucWebMaps
     End Property
 
     Private Sub LoadWebMap(ByVal filepath As String)
+        RemoveHandler ComboBoxWebLayers.SelectedIndexChanged, AddressOf ComboBoxWebLayers_SelectedIndexChanged
         ComboBoxWebLayers.Items.Clear()
 
         MappingService = New WebMapPlugin(_DestMapControl, ComboBoxWebLayers, filepath)
