@@ -53,7 +53,7 @@ Friend Class wsFillDepressions
 
         Dim SingleSCCRangeOut As Single
         For i = 0 To nx
-            For j = 1 To ny
+            For j = 0 To ny
                 If Not InternalDEM(i, j) = SingleNullVal Then
                     InternalDEM(i, j) = Convert.ToSingle(InternalDEM(i, j) * -1.0 + DEM_Max * 2.0)
                 End If
@@ -319,8 +319,8 @@ Label1:
                     Next
                 Next
             End If
-            Depth -= 1
         End If
+        Depth -= 1
     End Sub
 
     Private Function nextCell(ByRef X As Integer,
