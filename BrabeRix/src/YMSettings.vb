@@ -134,8 +134,11 @@ Public Class YMSettings
             ' SetDefaults does not run on this path. Elements missing from an older file stay at
             ' the type default, so settings added after that file was written come back as 0,
             ' Nothing or False.
-            NewSettingsClass = CType(XDeserializer.Deserialize(XFS), YMSettings)
-            XFS.Close()
+            Try
+                NewSettingsClass = CType(XDeserializer.Deserialize(XFS), YMSettings)
+            Finally
+                XFS.Close()
+            End Try
             Return NewSettingsClass
         Else
             ' Without SetDefaultsBeforeSave the new file holds whatever Me already has. For a
