@@ -801,8 +801,8 @@ Partial Class frmMain
         Me.MDC1.MinMarkingSpeed = 0!
         Me.MDC1.MoveSelectedObjectWithMouse = False
         Me.MDC1.Name = "MDC1"
-        Me.MDC1.PalettePath = "C:\Users\fieldtech\AppData\Local\Microsoft\VisualStudio\9.0\ProjectAssemblies\yovlxxqe01\C" & _
-            "olor Tables\"
+        Me.MDC1.PalettePath = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "Color Tables") & _
+            "\"
         Me.MDC1.PanOnClick = False
         Me.MDC1.Position = Nothing
         Me.MDC1.PreventFocusChangeAndMouseScollZoom = False
