@@ -132,7 +132,7 @@ Module modCommonFunctions
                     tempDblVar = System.Convert.ToDouble(Var)
                     tempDblVar = System.Math.Round(tempDblVar, DecPoints)
                     'setup for padding out decimal places
-                    pstring = System.Convert.ToString(tempDblVar)
+                    pstring = System.Convert.ToString(tempDblVar, System.Globalization.CultureInfo.InvariantCulture)
                     'now get number of decimal places
                     Dim pvalue As Integer = pstring.IndexOf(".")
                     If pvalue = -1 Then
@@ -161,6 +161,7 @@ Module modCommonFunctions
         Return outstring
     End Function
     Public Sub EnumPorts(ByVal DestCombo As ComboBox)
+        DestCombo.DataSource = Nothing
         DestCombo.Items.Clear()
         Dim sPorts() As String = SerialPort.GetPortNames
         ' The sort is by text, so "COM10" comes before "COM2".
