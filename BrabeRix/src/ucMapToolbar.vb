@@ -157,9 +157,9 @@ Public Class ucMapToolbar
                     ToolBar1.Buttons(16).Pushed = True
             End Select
         Else
-            ToolBar1.Buttons(10).Pushed = False
-            ToolBar1.Buttons(11).Pushed = False
-            ToolBar1.Buttons(12).Pushed = False
+            ToolBar1.Buttons(14).Pushed = False
+            ToolBar1.Buttons(15).Pushed = False
+            ToolBar1.Buttons(16).Pushed = False
 
         End If
 
