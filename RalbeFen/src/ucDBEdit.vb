@@ -32,6 +32,7 @@ Public Class ucDBEdit
     Private bDirty As Boolean = False
     Private _SelectingRowsExternally As Boolean
     Private _PreventUpdate As Boolean
+    Private ReadOnly _GridFont As New Font("Tahoma", 8, FontStyle.Regular)
 
     ''' <summary>
     ''' When true, assigning BoundLayer does nothing, so the grid keeps showing the previous layer.
@@ -97,7 +98,7 @@ Public Class ucDBEdit
             End If
 
             '*****************************************************
-            Dim fnt As New Font("Tahoma", 8, FontStyle.Regular)
+            Dim fnt As Font = _GridFont
 
             If Not dt Is Nothing Then
                 DataGridView1.Text = dt.TableName
@@ -258,6 +259,8 @@ Public Class ucDBEdit
                     lblAverage.Text = Math.Round(stat.Mean(), 2)
                     lblMax.Text = Math.Round(stat.MaximumValue, 2)
                     lblWgtAvg.Text = Math.Round(stat.WeightedAverage(), 2)
+                    lblGISStat.Text = ""
+                    lblGISTot.Text = ""
 
                 Case Else
                     lblSum.Text = ""
@@ -730,7 +733,9 @@ Public Class ucDBEdit
                 Dim fieldname As String = dt.Columns(ClickedColNum).ColumnName
 
                 Dbin.SetCaptions(" Rename '" + fieldname + "' to :", "Rename Column", fieldname, False, False)
-                If Dbin.ShowDialog() <> DialogResult.OK Then Exit Sub
+                Dim Response As DialogResult = Dbin.ShowDialog()
+                Dbin.Dispose()
+                If Response <> DialogResult.OK Then Exit Sub
 
                 Dim newname As String = Dbin.Value
                 dt.Columns(ClickedColNum).ColumnName = newname
@@ -748,6 +753,7 @@ Public Class ucDBEdit
         Dim Ddef As New DialogDBFieldDef
         Ddef.SetCallForm_UserControlDB(Me)
         Ddef.ShowDialog()
+        Ddef.Dispose()
     End Sub
 
     Private Sub DeleteColumnToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteColumnToolStripMenuItem.Click
@@ -797,7 +803,9 @@ Public Class ucDBEdit
                 Dim fieldtype As System.Type = dt.Columns(ClickedColNum).DataType
 
                 Dbin.SetCaptions("Create a Copy of '" + fieldname + "' to new column named:", "Create Copy of Column", fieldname + "_2", False, False)
-                If Dbin.ShowDialog() <> DialogResult.OK Then Exit Sub
+                Dim Response As DialogResult = Dbin.ShowDialog()
+                Dbin.Dispose()
+                If Response <> DialogResult.OK Then Exit Sub
 
                 Dim fname As String = Dbin.Value
                 dt.Columns.Add(fname, fieldtype)
