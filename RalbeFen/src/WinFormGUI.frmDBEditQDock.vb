@@ -30,6 +30,7 @@ Public Class frmDBEditQDock
     Dim PrecSelect() As Integer
 
     Private bDirty As Boolean = False
+    Private ReadOnly _SmallFont As New Font("Tahoma", 8, FontStyle.Regular)
 
     ''' <summary>
     ''' True while this form changes the grid selection itself, so SelectionChanged does not echo
@@ -88,7 +89,7 @@ Public Class frmDBEditQDock
 
             End Select
 
-            Dim SmallFont As New Font("Tahoma", 8, FontStyle.Regular)
+            Dim SmallFont As Font = _SmallFont
 
 
             If Not dt Is Nothing Then
