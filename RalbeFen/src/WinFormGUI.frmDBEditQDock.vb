@@ -232,6 +232,8 @@ Public Class frmDBEditQDock
                             lblAverage.Text = Math.Round(pStats.Mean(), 2)
                             lblMax.Text = Math.Round(pStats.MaximumValue, 2)
                             lblWgtAvg.Text = Math.Round(pStats.WeightedAverage(), 2)
+                            lblGISStat.Text = ""
+                            lblGISTot.Text = ""
 
                         Case Else
                             'Blank out all values displayed on the bottom,
