@@ -504,7 +504,9 @@ Public Class frmDBEdit
                 Dim InpValue As New DialogInputBox()
                 Dim curColumnName As String = dt.Columns(ClickedColNum).ColumnName
                 InpValue.SetCaptions(" Rename '" & curColumnName & "' to :", "Rename Column", curColumnName, False, False)
-                If InpValue.ShowDialog() <> DialogResult.OK Then Exit Sub
+                Dim Response As DialogResult = InpValue.ShowDialog()
+                InpValue.Dispose()
+                If Response <> DialogResult.OK Then Exit Sub
 
 
                 Dim newName As String = InpValue.Value
@@ -525,6 +527,7 @@ Public Class frmDBEdit
         Dim DlgField As New DialogDBFieldDef
         DlgField.SetCallForm_DBFEdit(Me)
         DlgField.ShowDialog()
+        DlgField.Dispose()
 
     End Sub
 
@@ -639,7 +642,9 @@ Public Class frmDBEdit
                 Dim curColumnName As String = dt.Columns(ClickedColNum).ColumnName
                 Dim tType As Type = dt.Columns(ClickedColNum).DataType
                 InpValue.SetCaptions("Create a Copy of '" & curColumnName & "' to new column named:", "Create Copy of Column", curColumnName & "_2", False, False)
-                If InpValue.ShowDialog() <> DialogResult.OK Then Exit Sub
+                Dim Response As DialogResult = InpValue.ShowDialog()
+                InpValue.Dispose()
+                If Response <> DialogResult.OK Then Exit Sub
                 Dim newName As String = InpValue.Value
                 dt.Columns.Add(newName, tType)
 
