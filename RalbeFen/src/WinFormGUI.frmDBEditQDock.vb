@@ -800,7 +800,9 @@ Public Class frmDBEditQDock
                 Dim OldName As String = dt.Columns(ClickedColNum).ColumnName
                 myDlg.SetCaptions(" Rename '" & OldName & "' to :", "Rename Column", OldName, False, False)
 
-                If myDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+                Dim Response As DialogResult = myDlg.ShowDialog()
+                myDlg.Dispose()
+                If Response <> DialogResult.OK Then Exit Sub
 
                 Dim NewField As String = myDlg.Value
                 dt.Columns(ClickedColNum).ColumnName = NewField
@@ -820,6 +822,7 @@ Public Class frmDBEditQDock
         pDlg.SetCallForm_DBFEditQDock(Me)
 
         pDlg.ShowDialog()
+        pDlg.Dispose()
 
     End Sub
 
@@ -936,7 +939,9 @@ Public Class frmDBEditQDock
 
                 myDlg.SetCaptions("Create a Copy of '" & OldName & "' to new column named:", "Create Copy of Column", OldName & "_2", False, False)
 
-                If myDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+                Dim Response As DialogResult = myDlg.ShowDialog()
+                myDlg.Dispose()
+                If Response <> DialogResult.OK Then Exit Sub
                 Dim NewField As String = myDlg.Value
                 'Add new column to table
                 dt.Columns.Add(NewField, oldtype)
