@@ -254,6 +254,28 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheAttributeGridShowsNoAreaTotalForALineLayerAfterAPolygonLayer()
+        Dim Csv As String = Path.Combine(TempFolder, "lanes.csv")
+        File.WriteAllText(Csv, "WKT,Name" & vbLf & """LINESTRING(500050 4000050,500350 4000050)"",Lane" & vbLf)
+        RunGdal("ogr2ogr", "-q -f ""ESRI Shapefile"" -a_srs EPSG:32614 -oo GEOM_POSSIBLE_NAMES=WKT -oo KEEP_GEOM_COLUMNS=NO """ & Path.Combine(DataFolder, "lanes.shp") & """ """ & Csv & """")
+        Map.LoadSHP(ShpFile)
+        Map.LoadSHP(DataFolder & "\lanes.shp")
+        Dim Grid As New ucDBEdit With {.Dock = DockStyle.Bottom, .BoundMap = Map}
+        Host.Controls.Add(Grid)
+        Dim Table As DataGridView = Part(Of DataGridView)(Grid, "DataGridView1")
+        ' A click on the GKT_Length header, as the user gives it.
+        Dim ClickLength As Action = Sub() GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Table, {New DataGridViewCellMouseEventArgs(Table.Columns("GKT_Length").Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+
+        Grid.BoundLayer = ShpFile
+        ClickLength()
+        Assert.Equal("Total Area:", Part(Of Label)(Grid, "lblGISStat").Text)
+        Grid.BoundLayer = DataFolder & "\lanes.shp"
+        ClickLength()
+
+        Assert.Equal("", Part(Of Label)(Grid, "lblGISTot").Text)
+    End Sub
+
+    <Fact>
     Public Sub TheShapefileSetIsNotCopiedRenamedOrMovedFromAMissingSource()
         Dim Missing As String = Path.Combine(DataFolder, "gone.shp"), Dest As String = Path.Combine(TempFolder, "dest.shp")
 
