@@ -109,6 +109,7 @@ Partial Public Class ucDataTree
                                         iTest.Tag = RalbeFen.Structures.LayerSource.Directory
                                         iTest.ImageIndex = 11
                                     Else
+                                        currentNode = GetIconIndexAndTag(LayerName, tIconIndex, tLayerType)
                                         iTest.Tag = tLayerType
                                         iTest.ImageIndex = tIconIndex
                                     End If
@@ -181,9 +182,9 @@ Partial Public Class ucDataTree
                                         tn = LookForNode(System.IO.Path.GetDirectoryName(LayerName))
                                         If tn Is Nothing Then
                                         Else
-                                            tn.Nodes.Add(System.IO.Path.GetFileName(LayerName))
-                                            tn.Tag = tLayerType
-                                            tn.ImageIndex = tIconIndex
+                                            Dim tFileNode As TreeNode = tn.Nodes.Add(System.IO.Path.GetFileName(LayerName))
+                                            tFileNode.Tag = tLayerType
+                                            tFileNode.ImageIndex = tIconIndex
 
                                         End If
                                     End If
@@ -608,7 +609,7 @@ Partial Public Class ucDataTree
 
     ''' <summary>
     ''' TemplateName is a template file path, and its base name names a new shape file in the tree
-    ''' root. Returns 0 when the template cannot be read.
+    ''' root. Returns 1 once the layer is made, or 0 when the template cannot be read.
     ''' </summary>
     Public Function CreateLayerFromTemplate(ByVal TemplateName As String) As Integer
         Dim SHPPath As String
@@ -617,7 +618,7 @@ Partial Public Class ucDataTree
         If ReadTemplateFile(TemplateName) = 0 Then
             CreateFiles(SHPPath)
             Me.DestMapControl.LoadSHP(SHPPath)
-            Return SHPPath
+            Return 1
         Else
             Return 0
         End If
