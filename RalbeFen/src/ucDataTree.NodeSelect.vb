@@ -602,6 +602,7 @@ Partial Public Class ucDataTree
 
     Private Sub MedianToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MedianToolStripMenuItem.Click
         Dim mRaster As GK_RasterLayer = _DestMapControl.GetAccessToRaster(mActiveLayer)
+        If mRaster Is Nothing Then Exit Sub
         mRaster.MedianFilter5x5()
         _DestMapControl.DrawMap()
         If _SecondaryMap IsNot Nothing AndAlso _SecondaryMap.GetAccessToRaster(mActiveLayer) IsNot Nothing Then
