@@ -46,12 +46,12 @@ Partial Public Class ucDataTree
             'Set up the color directory
             Dim ColorDir As New DirectoryInfo(ColorFilePath)
             If Not ColorDir.Exists Then
-                ColorDir.CreateSubdirectory("Color Tables")
+                ColorDir.Create()
             End If
             .DefaultExt = "COL_PAL"
             .Filter = "Palette Files (*.COL_TAB)|*.COL_TAB"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
             FullPalFilename = .FileName
         End With
 
@@ -411,11 +411,12 @@ Partial Public Class ucDataTree
                     Else
                         If (e.Effect = DragDropEffects.Copy) Then
                             ' Dragged node copy from treeview1 to treeview2. 
-                            CopyNode(draggedNode, destinationNode)
-                            TreeView1.Nodes.Add(CType(draggedNode.Clone(), TreeNode))
-                            Dim FullName As String = Path.Combine(_TreeStartPath, draggedNode.FullPath)
-                            Dim LayerVis As Boolean = _DestMapControl.IsLayerSetToVisible(FullName)
-                            draggedNode.Checked = LayerVis
+                            If CopyNode(draggedNode, destinationNode) Then
+                                TreeView1.Nodes.Add(CType(draggedNode.Clone(), TreeNode))
+                                Dim FullName As String = Path.Combine(_TreeStartPath, draggedNode.FullPath)
+                                Dim LayerVis As Boolean = _DestMapControl.IsLayerSetToVisible(FullName)
+                                draggedNode.Checked = LayerVis
+                            End If
 
                         End If
                     End If
@@ -595,80 +596,59 @@ Partial Public Class ucDataTree
         End Select
     End Function
     ''' <summary>
-    ''' Layer types not listed return the default False, so the caller adds no node.
+    ''' Copies the files behind SourceNode into DestNode's folder, or into the root when DestNode is
+    ''' Nothing, under the same name. Layer types not listed return the default False, so the
+    ''' caller adds no node.
     ''' </summary>
     Private Function CopyNode(ByVal SourceNode As TreeNode, ByVal DestNode As TreeNode) As Boolean
-        Dim DrawList, DataList As List(Of String)
         Dim TLDSource As LayerSource = CType(SourceNode.Tag, LayerSource)
+        ' The file-set routines take the new file's full name, built as in MoveNode.
+        Dim JustName As String = Path.GetFileName(_TreeStartPath & SourceNode.FullPath)
+        Dim NewNodePath As String
+        If DestNode Is Nothing Then
+            NewNodePath = _TreeStartPath & JustName
+        Else
+            NewNodePath = _TreeStartPath & DestNode.FullPath & "\" & JustName
+        End If
         Select Case TLDSource
             Case LayerSource.Directory
-                'Actually Move the directory
-                Dim PreviousDirName As String = _TreeStartPath & SourceNode.FullPath
-                Dim NewDirName As String = _TreeStartPath & DestNode.FullPath
-                If Not NewDirName.EndsWith("\") Then NewDirName = NewDirName & "\"
-                Dim DirInfo As New DirectoryInfo(PreviousDirName)
-                DirInfo.MoveTo(NewDirName)
-                'Move Displayed Layer Location
-                DrawList = DestMapControl.GetDrawingLayerList()
-                If Not DrawList Is Nothing Then
-                    For Each LayerFileName In DrawList
-                        If Path.GetDirectoryName(LayerFileName) = PreviousDirName Then
-                            Dim justName As String = Path.GetFileName(LayerFileName)
-                            If Not NewDirName.EndsWith("\") Then NewDirName = NewDirName & "\"
-                            DestMapControl.RenameDrawingLayer(LayerFileName, NewDirName & justName)
-                        End If
-                    Next
-
-                End If
-                DataList = DestMapControl.GetDisplayRasterList()
-                If Not DataList Is Nothing Then
-                    For Each LayerFileName In DataList
-                        If Path.GetDirectoryName(LayerFileName) = PreviousDirName Then
-                            Dim justName As String = Path.GetFileName(LayerFileName)
-                            If Not NewDirName.EndsWith("\") Then NewDirName = NewDirName & "\"
-                            DestMapControl.RenameRasterLayer(LayerFileName, NewDirName & justName)
-                        End If
-                    Next
-                End If
-                DataList = DestMapControl.GetDataRasterList()
-                If Not DataList Is Nothing Then
-                    For Each LayerFileName In DataList
-                        If Path.GetDirectoryName(LayerFileName) = PreviousDirName Then
-                            Dim justName As String = Path.GetFileName(LayerFileName)
-                            If Not NewDirName.EndsWith("\") Then NewDirName = NewDirName & "\"
-                            DestMapControl.RenameRasterLayer(LayerFileName, NewDirName & justName)
-                        End If
-                    Next
-                End If
+                'Copy the directory under its own name; the loaded layers keep the source's paths
+                Try
+                    ' CopyDirectory throws if a file of the folder already exists at the target.
+                    My.Computer.FileSystem.CopyDirectory(_TreeStartPath & SourceNode.FullPath, NewNodePath)
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message)
+                    Exit Function
+                End Try
 
                 CopyNode = True
 
             Case LayerSource.SHPFile
-                CopyNode = DestMapControl.CopySHPFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopySHPFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.CSVFile
-                CopyNode = DestMapControl.CopyCSVFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopyCSVFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.DBFFile
-                CopyNode = DestMapControl.CopyDBFFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopyDBFFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.JPGFile
-                CopyNode = DestMapControl.CopyJPGFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopyJPGFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.ECWFile
-                CopyNode = DestMapControl.CopyECWFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopyECWFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.Surfer7Grid
-                CopyNode = DestMapControl.CopySurferGridFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopySurferGridFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.BMPFile
-                CopyNode = DestMapControl.CopyBMPFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopyBMPFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.Surfer6Grid
-                CopyNode = DestMapControl.CopySurferGridFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopySurferGridFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
             Case LayerSource.SIDFile
-                CopyNode = DestMapControl.CopySIDFileSet(_TreeStartPath & SourceNode.FullPath, _TreeStartPath & DestNode.FullPath)
+                CopyNode = DestMapControl.CopySIDFileSet(_TreeStartPath & SourceNode.FullPath, NewNodePath)
 
         End Select
     End Function
