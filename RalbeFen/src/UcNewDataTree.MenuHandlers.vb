@@ -204,9 +204,8 @@ Partial Public Class UcNewDataTree
 
 
     ''' <summary>
-    ''' Copies the file set behind SourceNode into the folder of DestNode. DestNode must not be
-    ''' Nothing, because its FullPath is read in every branch that does work. Source types without a
-    ''' case return False.
+    ''' Copies the file set behind SourceNode into the folder of DestNode under the same name. A
+    ''' DestNode of Nothing means the tree root. Source types without a case return False.
     ''' </summary>
     Private Function CopyNode(ByVal SourceNode As System.Windows.Forms.TreeNode, ByVal DestNode As System.Windows.Forms.TreeNode) As Boolean
 
@@ -219,18 +218,21 @@ Partial Public Class UcNewDataTree
 
         Dim mCopy As Boolean
 
+        ' The file-set calls take the new file's full name, built as in MoveNode.
+        Dim SelFileName As String = IO.Path.GetFileName(Me._TreeStartPath & SourceNode.FullPath)
+
+        If DestNode Is Nothing Then
+            DestFullPath = Me._TreeStartPath & SelFileName
+        Else
+            DestFullPath = Me._TreeStartPath & DestNode.FullPath & "\" & SelFileName
+        End If
+
 
         Select Case LaySource
 
             Case RalbeFen.Structures.LayerSource.Directory
 
                 SourceFullPath = Me._TreeStartPath & SourceNode.FullPath
-                DestFullPath = Me._TreeStartPath & DestNode.FullPath
-
-                If DestFullPath.EndsWith("\") = False Then
-                    DestFullPath &= "\"
-                End If
-                DestFullPath &= SourceNode.Text
 
                 Dim SourceDir As System.IO.DirectoryInfo
 
@@ -243,42 +245,41 @@ Partial Public Class UcNewDataTree
 
             Case RalbeFen.Structures.LayerSource.SHPFile
 
-                ' Only the destination folder is passed, not a file name.
-                mCopy = Me.DestMapControl.CopySHPFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopySHPFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
 
             Case RalbeFen.Structures.LayerSource.CSVFile
 
-                mCopy = Me.DestMapControl.CopyCSVFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopyCSVFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
             Case RalbeFen.Structures.LayerSource.DBFFile
 
-                mCopy = Me.DestMapControl.CopyDBFFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopyDBFFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
 
             Case RalbeFen.Structures.LayerSource.JPGFile
 
-                mCopy = Me.DestMapControl.CopyJPGFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopyJPGFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
             Case RalbeFen.Structures.LayerSource.ECWFile
 
-                mCopy = Me.DestMapControl.CopyECWFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopyECWFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
             Case RalbeFen.Structures.LayerSource.Surfer7Grid
 
-                mCopy = Me.DestMapControl.CopySurferGridFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopySurferGridFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
             Case RalbeFen.Structures.LayerSource.BMPFile
 
-                mCopy = Me.DestMapControl.CopyBMPFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopyBMPFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
             Case RalbeFen.Structures.LayerSource.Surfer6Grid
 
-                mCopy = Me.DestMapControl.CopySurferGridFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopySurferGridFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
             Case RalbeFen.Structures.LayerSource.SIDFile
 
-                mCopy = Me.DestMapControl.CopySIDFileSet(Me._TreeStartPath & SourceNode.FullPath, Me._TreeStartPath & DestNode.FullPath)
+                mCopy = Me.DestMapControl.CopySIDFileSet(Me._TreeStartPath & SourceNode.FullPath, DestFullPath)
 
         End Select
 
