@@ -518,8 +518,9 @@ Partial Public Class UcNewDataTree
                     End If
 
                 ElseIf e.Effect = DragDropEffects.Copy Then
-                    CopyNode(DestinationNode, targetNode)
-                    TreeView1.Nodes.Add(DirectCast(DestinationNode.Clone(), TreeNode))
+                    If CopyNode(DestinationNode, targetNode) Then
+                        TreeView1.Nodes.Add(DirectCast(DestinationNode.Clone(), TreeNode))
+                    End If
                 End If
                 Return
             End If
