@@ -110,7 +110,7 @@ Public Class frmMapMathMult
             Next
 
         Else
-            dirinfo.CreateSubdirectory("Color Tables")
+            dirinfo.Create()
         End If
         ' FindString returns -1 when the default table is not listed, which leaves no selection.
         cmbColorTab.SelectedIndex = cmbColorTab.FindString(Path.GetFileNameWithoutExtension(CommonFunctions.mDefColorTable))
