@@ -123,7 +123,7 @@ Public Class frmMapMathSng
                 If mFiles(mCtIdx).Extension = ".COL_TAB" Then cmbColorTab.Items.Add(IO.Path.GetFileNameWithoutExtension(mFiles(mCtIdx).Name))
             Next mCtIdx
         Else
-            palDir.CreateSubdirectory("Color Tables")
+            palDir.Create()
         End If
         cmbColorTab.SelectedIndex = cmbColorTab.FindString(IO.Path.GetFileNameWithoutExtension(mDefColorTable))
         If CurrMapCtrl.IsConsultantPackage Then
