@@ -30,7 +30,7 @@ Public Class DialogSelPalette
             Next
             Me.ListBox1.EndUpdate()
         Else
-            DI.CreateSubdirectory("Color Tables")
+            DI.Create()
         End If
     End Sub
 
