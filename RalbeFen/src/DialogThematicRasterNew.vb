@@ -83,7 +83,7 @@ Public Class DialogThematicRasterNew
                 End If
             Next
         Else
-            DirInfo.CreateSubdirectory("Color Tables")
+            DirInfo.Create()
         End If
 
         cmbColSelect.SelectedIndex = cmbColSelect.FindString(IO.Path.GetFileNameWithoutExtension(mDefColorTable))
