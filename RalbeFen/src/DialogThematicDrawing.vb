@@ -79,7 +79,7 @@ Public Class DialogThematicDrawing
         End If
       Next
     Else
-      Dir.CreateSubdirectory("Color Tables")
+      Dir.Create()
     End If
     CurrTR = New ThematicRanges
     CurrTR.Ranges = New List(Of ThemeRange)
