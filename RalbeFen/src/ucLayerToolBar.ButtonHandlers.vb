@@ -611,9 +611,9 @@ Partial Public Class ucLayerToolBar
                 End If
             Next
         Else
-            ' When the palette folder is missing, it is created along with a "Color Tables"
-            ' subfolder, and the menu items are left as they were.
-            ColorTableFolder.CreateSubdirectory("Color Tables")
+            ' When the palette folder is missing, it is created, and the menu items are left as
+            ' they were.
+            ColorTableFolder.Create()
         End If
     End Sub
 
@@ -681,7 +681,7 @@ Partial Public Class ucLayerToolBar
                 End If
             Next
         Else
-            ColorTableFolder.CreateSubdirectory("Color Tables")
+            ColorTableFolder.Create()
         End If
     End Sub
 End Class
