@@ -297,6 +297,35 @@ Public Class HostTests
         Assert.True(File.Exists(Path.ChangeExtension(Dest, ".GKT_VAF")))
     End Sub
 
+    ' Drops Node on Target (Nothing: the tree's empty lower edge) as a left (move) or right (copy) drag gives it.
+    Private Shared Sub DropOnTree(ByVal View As TreeView, ByVal Node As TreeNode, ByVal Target As TreeNode, ByVal Effect As DragDropEffects)
+        Dim At As Point = View.PointToScreen(If(Target Is Nothing, New Point(5, View.ClientSize.Height - 5), Target.Bounds.Location + New Size(5, 5)))
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, {New DragEventArgs(New DataObject(Node), 0, At.X, At.Y, Effect, Effect)})
+    End Sub
+
+    <Fact>
+    Public Sub AFileOrFolderCopiedInTheDataTreeLandsUnderItsNameOnAFolderOrOnTheEmptySpace()
+        Directory.CreateDirectory(Path.Combine(DataFolder, "archive"))
+        Directory.CreateDirectory(Path.Combine(DataFolder, "sub"))
+        File.WriteAllText(Path.Combine(DataFolder, "sub", "yield.csv"), "X,Y" & vbLf & "1,2" & vbLf)
+        Tree.LoadTreeView(DataFolder)
+        Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
+        Dim Folder As Func(Of String, TreeNode) = Function(Name) View.Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = Name)
+        Folder("sub").Expand()
+        Dim Csv As TreeNode = Folder("sub").Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "yield.csv")
+
+        DropOnTree(View, Csv, Folder("archive"), DragDropEffects.Copy)
+        DropOnTree(View, Csv, Nothing, DragDropEffects.Copy)
+        DropOnTree(View, Folder("sub"), Folder("archive"), DragDropEffects.Copy)
+
+        Assert.True(File.Exists(Path.Combine(DataFolder, "archive", "yield.csv")))
+        Assert.True(File.Exists(Path.Combine(DataFolder, "yield.csv")))
+        Assert.Contains("yield.csv", View.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text))
+        ' A folder copy leaves the folder where it was.
+        Assert.True(File.Exists(Path.Combine(DataFolder, "sub", "yield.csv")))
+        Assert.True(File.Exists(Path.Combine(DataFolder, "archive", "sub", "yield.csv")))
+    End Sub
+
     <Fact>
     Public Sub UnloadingAFolderKeepsTheLayersOfASiblingFolderWhoseNameItBegins()
         Dim Sibling As String = DataFolder & "2\fields.shp"
