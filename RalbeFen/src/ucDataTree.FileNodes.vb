@@ -81,7 +81,7 @@ Partial Public Class ucDataTree
                         End If
                     Case ".TAB"
                         Dim fileNode = TreeView1.Nodes.Add(System.IO.Path.GetFileName(filePath))
-                        fileNode.Tag = Structures.LayerSource.MAPINFOMidMif
+                        fileNode.Tag = Structures.LayerSource.MAPINFOTab
                         fileNode.ImageIndex = 16
 
                         version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
@@ -406,7 +406,7 @@ Partial Public Class ucDataTree
                 End If
             Case ".TAB"
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
-                fileNode.Tag = Structures.LayerSource.MAPINFOMidMif
+                fileNode.Tag = Structures.LayerSource.MAPINFOTab
                 fileNode.ImageIndex = 16
 
                 version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
