@@ -51,7 +51,7 @@ Partial Public Class UcNewDataTree
 						End With
 					Case ".TAB"
 						With TreeView1.Nodes.Add(Path.GetFileName(FilePath), Path.GetFileName(FilePath))
-							.Tag = Structures.LayerSource.MAPINFOMidMif
+							.Tag = Structures.LayerSource.MAPINFOTab
 							.ImageIndex = 16
 							.SelectedImageIndex = .ImageIndex
 							If _DestMapControl.GetLayerInfo(FilePath, StoredMapName, StoredLayerSource) = -1 Then Continue For
@@ -318,7 +318,7 @@ Partial Public Class UcNewDataTree
 						End With
 					Case ".TAB"
 						With nod.Nodes.Add(Path.GetFileName(FilePath), Path.GetFileName(FilePath))
-							.Tag = Structures.LayerSource.MAPINFOMidMif
+							.Tag = Structures.LayerSource.MAPINFOTab
 							.ImageIndex = 16
 							.SelectedImageIndex = .ImageIndex
 							If _DestMapControl.GetLayerInfo(FilePath, StoredMapName, StoredLayerSource) = -1 Then Continue For
