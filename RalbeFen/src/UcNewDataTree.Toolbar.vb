@@ -686,7 +686,9 @@ Partial Public Class UcNewDataTree
             InpRas.LowerRightX = InpRas.UpperLeftX + PxWidth * InpRas.XResolution
             InpRas.LowerRightY = InpRas.UpperLeftY - PxHeight * InpRas.YResolution
 
+            Dim OldImg As Bitmap = InpRas.emBitmap
             InpRas.emBitmap = NewImg
+            OldImg.Dispose()
             InpRas.RasterHeight = InpRas.emBitmap.Height
             InpRas.RasterWidth = InpRas.emBitmap.Width
 
