@@ -182,6 +182,16 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub ALayerTheMapLoadsFromTheTreesFolderTicksItsNode()
+        Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
+
+        Map.LoadSHP(ShpFile)
+
+        Assert.Equal({"elevation.tif", "fields.shp"}, View.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text).ToArray)
+        Assert.True(View.Nodes(1).Checked)
+    End Sub
+
+    <Fact>
     Public Sub TickingAWmsFileInTheTreeLoadsItsLayerThroughTheWebMaps()
         ' A WMS server of one's own on 127.0.0.1: layer "fields" in EPSG:32614, every map blank.
         Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
