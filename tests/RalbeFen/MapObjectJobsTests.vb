@@ -396,6 +396,38 @@ Public Class MapObjectJobsTests
         Assert.InRange(CType(Buffer(0), GK_Polygon).Area, 100 * 100 + 4 * 100 * 20 + 3.0 * 400, 100 * 100 + 4 * 100 * 20 + Math.PI * 400)
     End Sub
 
+    <Fact>
+    Public Sub UploadingABoundaryNamesItByTheFieldFolderCutToThirtyCharacters()
+        Dim Tree As New ucDataTree With {.Dock = DockStyle.Left}
+        Host.Controls.Add(Tree)
+        Tree.DestMapControl = Map
+        Dim Name As String = TempFolder & "\pivot.shp"
+        AddSquareLayer(Name, 500000, 4000000, 100, Color.Green)
+        Map.UpdateSelectedObjects(Name, 0, 0)
+        CommonFunctions.mActiveLayer = Name
+        CommonFunctions.mGrowerFolder = TempFolder & "\Grower\"
+        CommonFunctions.mFarmFolder = TempFolder & "\Grower\Farm\"
+        CommonFunctions.mFieldFolder = TempFolder & "\Grower\Farm\North Pivot By The Old Windmill Road\"
+        Dim Uploaded As String = Nothing
+        AddHandler Tree.OpenAgriImagis, Sub(Client, Grower, Farm, Field, SHPFile, OutPath) Uploaded = SHPFile
+
+        MenuItem(Tree, "UploadBoundarytoAgriImaGISToolStripMenuItem").PerformClick()
+
+        Assert.Equal(TempFolder & "\pivot-Satshot.shp", Uploaded)
+        Assert.Equal("North Pivot By The Old Windmil", Map.GetAccessToDrawing(Uploaded).LayerDataTable.Rows(0)("AINAME"))
+    End Sub
+
+    <Fact>
+    Public Sub ExtractingABasemapBandWithNoBasemapLoadedLeavesTheMapAsItWas()
+        Dim Tree As New ucDataTree With {.Dock = DockStyle.Left}
+        Host.Controls.Add(Tree)
+        Tree.DestMapControl = Map
+
+        MenuItem(Tree, "NRGTifWithNIRBandToolStripMenuItem").PerformClick()
+
+        Assert.Empty(Map.GetDisplayRasterList())
+    End Sub
+
     ' A menu item of the data tree, reached by its name, as the tree holds it.
     Private Shared Function MenuItem(ByVal Tree As ucDataTree, ByVal Name As String) As ToolStripMenuItem
         Return CType(GetType(ucDataTree).GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(Tree), ToolStripMenuItem)
