@@ -192,6 +192,20 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub AFileNameWithAnIllegalCharacterLeavesTheNodesLabelAsItWas()
+        Dim View As TreeView = Part(Of TreeView)(Tree, "TreeView1")
+        Dim Node As TreeNode = View.Nodes(1)
+
+        Node.BeginEdit()
+        View.Controls.OfType(Of TextBox).Single.Text = "north/south.shp"
+        Dim Messages As List(Of String) = Answered(Sub() Node.EndEdit(False))
+
+        Assert.Equal({"The proposed file name contained illegal characters for a FileName."}, Messages)
+        Assert.Equal("fields.shp", Node.Text)
+        Assert.True(File.Exists(ShpFile))
+    End Sub
+
+    <Fact>
     Public Sub TickingAWmsFileInTheTreeLoadsItsLayerThroughTheWebMaps()
         ' A WMS server of one's own on 127.0.0.1: layer "fields" in EPSG:32614, every map blank.
         Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
