@@ -326,8 +326,8 @@ Partial Public Class ucLayerToolBar
                                 ' This is a poor-man's fix. Some image files have incomplete
                                 ' info in their tab files.  This should probably give a 
                                 ' warning to the user and disable the Extract buttons.
-                                If Raster.BandOrder Is Nothing Then ReDim Raster.BandOrder(2)
-                                If Raster.BandData Is Nothing Then ReDim Raster.BandData(2)
+                                If Raster.BandOrder Is Nothing OrElse Raster.BandOrder.Length < bandIndex + 3 Then ReDim Preserve Raster.BandOrder(bandIndex + 2)
+                                If Raster.BandData Is Nothing OrElse Raster.BandData.Length < bandIndex + 3 Then ReDim Preserve Raster.BandData(bandIndex + 2)
                                 Raster.BandOrder(bandIndex) = 1
                                 Raster.BandOrder(bandIndex + 1) = 2
                                 Raster.BandOrder(bandIndex + 2) = 3
