@@ -657,6 +657,7 @@ Partial Public Class ucLayerToolBar
     Private Sub tsWMSExtractRGBAndVisVI_Click(sender As Object, e As EventArgs) Handles tsWMSExtractRGBAndVisVI.Click
         Dim BasemapLayer As GK_RasterLayer
         BasemapLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
+        If BasemapLayer Is Nothing Then Exit Sub
         Dim FileName As String
         FileName = WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
         ' The saved TIF is loaded first, because the extraction looks up its interpolation mode by
@@ -669,6 +670,7 @@ Partial Public Class ucLayerToolBar
     Private Sub tsWMSExtractNRG_Click(sender As Object, e As EventArgs) Handles tsWMSExtractNRG.Click
         Dim BasemapLayer As GK_RasterLayer
         BasemapLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
+        If BasemapLayer Is Nothing Then Exit Sub
         ' This is the same call as the RGB handler; which bands the file holds depends on the
         ' tagged basemap.
         WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
@@ -677,6 +679,7 @@ Partial Public Class ucLayerToolBar
     Private Sub tsWMSExtractNRGandNDVIR_Click(sender As Object, e As EventArgs) Handles tsWMSExtractNRGandNDVIR.Click
         Dim BasemapLayer As GK_RasterLayer
         BasemapLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
+        If BasemapLayer Is Nothing Then Exit Sub
         Dim FileName As String
         FileName = WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
         DestMapControl.LoadGeoTIF(FileName)
@@ -686,6 +689,7 @@ Partial Public Class ucLayerToolBar
     Private Sub tsWMSExtractNRGandNDVIG_Click(sender As Object, e As EventArgs) Handles tsWMSExtractNRGandNDVIG.Click
         Dim BasemapLayer As GK_RasterLayer
         BasemapLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
+        If BasemapLayer Is Nothing Then Exit Sub
         Dim FileName As String
         FileName = WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
         DestMapControl.LoadGeoTIF(FileName)
