@@ -599,6 +599,7 @@ Partial Public Class ucLayerToolBar
             ' reach the new grid.
             Call mDestMapControl.SetActiveLayer(destFileName, Structures.LayerSource.Surfer6Grid)
             Dim newImageLayer As GK_RasterLayer = _mDestMapControl.GetAccessToRaster(destFileName)
+            If newImageLayer Is Nothing Then Return ""
 
             ' Display interpolation is nearest neighbour. The smoothing comes from the two
             ' LowPass5x5 passes on the data, which run before the trim.
