@@ -197,7 +197,7 @@ Partial Public Class ucLayerToolBar
         ' is always written as ".tif".
         If tsWMS.Visible Then
             Dim BasemapLayer As GK_RasterLayer = If(DestMapControl.GetAccessToRasterByTag("BasemapLayer") Is Nothing, Nothing, DestMapControl.GetAccessToRasterByTag("BasemapLayer"))
-            WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
+            If BasemapLayer IsNot Nothing Then WebMap.SaveBasemap.SaveWebmap(DestMapControl, BasemapLayer.LayerName, ".tif", False)
         End If
 
     End Sub
