@@ -300,6 +300,23 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheLayerToolBarOffersDrawingOnAShapefileAfterALogLayer()
+        ' A copy of the fields taken as a GKT log layer, which has no draw button.
+        Dim LogFile As String = DataFolder & "\track.shp"
+        Map.CopySHPFileSet(ShpFile, LogFile)
+        Map.LoadSHP(ShpFile)
+        Map.LoadSHP(LogFile)
+        Map.GetAccessToDrawing(LogFile).LayerSource = Structures.LayerSource.GKT_LOG
+        Dim DrawObject As ToolStripItem = Part(Of ToolStrip)(LayerBar, "tsDrawing").Items("tsbDrawObject")
+        Map.ActiveLayer = LogFile
+        Assert.False(DrawObject.Available)
+
+        Map.ActiveLayer = ShpFile
+
+        Assert.True(DrawObject.Available)
+    End Sub
+
+    <Fact>
     Public Sub TheShapefileSetIsNotCopiedRenamedOrMovedFromAMissingSource()
         Dim Missing As String = Path.Combine(DataFolder, "gone.shp"), Dest As String = Path.Combine(TempFolder, "dest.shp")
 
