@@ -317,6 +317,24 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub CancellingSaveAsOfATableLayerKeepsItTheActiveLayer()
+        Dim Csv As String = Path.Combine(TempFolder, "points.csv")
+        File.WriteAllText(Csv, "EAST,NORTH" & vbLf & "500100,4000100" & vbLf)
+        Dim DbfFile As String = DataFolder & "\points.dbf"
+        RunGdal("ogr2ogr", "-q -f ""ESRI Shapefile"" -oo AUTODETECT_TYPE=YES """ & Path.Combine(DataFolder, "points.dbf") & """ """ & Csv & """")
+        Map.LoadDBFFileAsPoints(DbfFile)
+        Map.ActiveLayer = DbfFile
+        ' The save dialog is closed as a user cancels it.
+        Dim Cancel As EventHandler = Sub(s, e) Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "DialogForm")?.Close()
+        AddHandler Application.Idle, Cancel
+
+        Part(Of ToolStrip)(LayerBar, "tsLayer").Items("tsbSaveAs").PerformClick()
+
+        RemoveHandler Application.Idle, Cancel
+        Assert.Equal(DbfFile, Map.ActiveLayer)
+    End Sub
+
+    <Fact>
     Public Sub TheShapefileSetIsNotCopiedRenamedOrMovedFromAMissingSource()
         Dim Missing As String = Path.Combine(DataFolder, "gone.shp"), Dest As String = Path.Combine(TempFolder, "dest.shp")
 
