@@ -150,6 +150,7 @@ Public Class AnalysisTests
             Next
         Next
         Dem(3, 3) = 5
+        Dem(3, 1) = 20
         GreyPalette()
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(GridOf("dem.grd", Dem))
@@ -162,6 +163,9 @@ Public Class AnalysisTests
             ' The topographic features give the pit as a negative depth and a plain cell as 0.
             Assert.InRange(Map.GetAccessToRaster("topo.grd").RasterVals(3, 3), -7.01F, -7.0F)
             Assert.Equal(0.0F, Map.GetAccessToRaster("topo.grd").RasterVals(1, 1))
+            ' Flipped, the knoll beside the first row is a pit that spills east over the 14 m cell
+            ' beside it: 6 m high.
+            Assert.InRange(Map.GetAccessToRaster("hills.grd").RasterVals(3, 1), 6.0F, 6.01F)
         End Using
     End Sub
 
