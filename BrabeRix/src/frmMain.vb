@@ -444,7 +444,7 @@ Public Class frmMain
         ' ComboBoxFields_SelectedIndexChanged builds the same name, and both must agree or the map
         ' and the logging use different tables.
         Dim YieldMapName As String = Trim(ComboBoxFields.Text) & "_" & Trim(ComboBoxCrops.Text) & "_" & YMSet.HarvesterID & "_TCYM"
-        YieldTables = ctl.GetTableListFromAccess(YDataDIR & "YieldMon.mdb")
+        YieldTables = ctl.GetTableListFromAccess(_MDBName)
         If Not YieldTables.Contains(YieldMapName) Then CreateYieldTable(YieldMapName)
         YieldMon.YieldMapName = YieldMapName
         btnStartGPS.Enabled = False
