@@ -7,7 +7,7 @@ Public Class MDBUtils
     Public Function GetTableListFromAccess(ByVal DBFullName As String) As ArrayList
         GetTableListFromAccess = New ArrayList
         Dim cnn As New OleDbConnection
-        cnn.ConnectionString = CNString
+        cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;data Source=" & DBFullName
         cnn.Open()
         Dim dt As DataTable
         ' The fourth restriction filters on table type, so only user tables are listed and system
@@ -22,7 +22,7 @@ Public Class MDBUtils
     Public Function ContainsTable(ByVal DBFullName As String, ByVal TableName As String) As Boolean
         Dim TableList As New ArrayList
         Dim cnn As New OleDbConnection
-        cnn.ConnectionString = CNString
+        cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;data Source=" & DBFullName
         cnn.Open()
         Dim dt As DataTable
         dt = cnn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
@@ -42,7 +42,7 @@ Public Class MDBUtils
         ' Create an ADOX catalog on the connection.
         Try
             Dim cat = CreateObject("ADOX.catalog")
-            cat.ActiveConnection = cnn
+            cat.ActiveConnection = cnn.ConnectionString
             ' Rename the table.
             cat.Tables(CurrentName).Name = NewName
         Finally
