@@ -467,9 +467,9 @@ Partial Public Class MapDisplayControl
                 End If
                 Dim Fl As String = CommonFunctions.mSettingsFolder + "Settings\MapUnitLabels.xml"
                 Dim UnitListSerializer As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
-                Dim UnitListStream As FileStream = New FileStream(Fl, FileMode.Open)
-                CommonFunctions.MapUnitList = UnitListSerializer.Deserialize(UnitListStream)
-                UnitListStream.Close()
+                Using UnitListStream As FileStream = New FileStream(Fl, FileMode.Open)
+                    CommonFunctions.MapUnitList = UnitListSerializer.Deserialize(UnitListStream)
+                End Using
             End If
 
         End Set
@@ -482,9 +482,9 @@ Partial Public Class MapDisplayControl
             If CommonFunctions.MapUnitList Is Nothing Then
                 Dim Fl As String = CommonFunctions.mSettingsFolder + "Settings\MapUnitLabels.xml"
                 Dim UnitListSerializer As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
-                Dim UnitListStream As FileStream = New FileStream(Fl, FileMode.Open)
-                CommonFunctions.MapUnitList = UnitListSerializer.Deserialize(UnitListStream)
-                UnitListStream.Close()
+                Using UnitListStream As FileStream = New FileStream(Fl, FileMode.Open)
+                    CommonFunctions.MapUnitList = UnitListSerializer.Deserialize(UnitListStream)
+                End Using
             End If
             Return CommonFunctions.MapUnitList
         End Get
