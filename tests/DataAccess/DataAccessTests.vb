@@ -108,6 +108,20 @@ Public Class DataAccessTests
         Assert.Equal(3, ctl.GetRecordCount(MDBName, "Crop"))
     End Sub
 
+    ''' <summary>
+    ''' BrabeRix's own MDBUtils, as frmMain asks it whether a field's yield table is there yet: it reads the database
+    ''' file it is given.
+    ''' </summary>
+    <Fact>
+    Public Sub BrabeRixMDBUtilsReadsTheDatabaseItIsGiven()
+        CreateDataBase()
+        Execute("Create Table [North_Beets_A_TCYM] (ID int IDENTITY(1,1), Yield Single)")
+
+        Dim ctl As New BrabeRix.MDBUtils
+        Assert.Contains("North_Beets_A_TCYM", ctl.GetTableListFromAccess(MDBName).Cast(Of String))
+        Assert.True(ctl.ContainsTable(MDBName, "North_Beets_A_TCYM"))
+    End Sub
+
     <Fact>
     Public Sub YieldRecordWithDateLiteralsAndPositionalParameterReadsBack()
         CreateDataBase()
