@@ -385,7 +385,7 @@ Partial Public Class ucDataTree
                 dt.Columns.Add(dc)
             End If
             For Each r As DataRow In dt.Rows
-                r("AINAME") = If(field IsNot Nothing AndAlso field.Length > 30, field.Substring(0, 30), field)
+                r("AINAME") = Strings.Left(field, 30)
             Next
             ' Changes are accepted before the layer is written back over the same shapefile.
             dt.AcceptChanges()

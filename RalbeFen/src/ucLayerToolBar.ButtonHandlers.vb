@@ -656,7 +656,6 @@ Partial Public Class ucLayerToolBar
             Using themeReader As Xml.XmlReader = Xml.XmlReader.Create(xmlTextReader, xmlSettings)
                 loadedThemes = CType(xmlSerialize.Deserialize(themeReader), ThematicRanges)
             End Using
-            xmlTextReader.Close()
         End Using
         ' Sized Count - 1, so an empty range list gives a zero-length array and an empty theme is
         ' loaded.
