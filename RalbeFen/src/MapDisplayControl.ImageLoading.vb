@@ -610,8 +610,8 @@ Partial Public Class MapDisplayControl
         Dim ULx As Double
         Dim ULy As Double
         Dim WldFilename As String
-        Dim BandOrderArray(2) As String
-        Dim BandDataArray(2) As Integer
+        Dim BandDataArray(2) As String
+        Dim BandOrderArray(2) As Integer
         Dim UseTransparencyRange As Boolean
         Dim BrightAdj As Single
         Dim LowerX As Double
@@ -628,7 +628,7 @@ Partial Public Class MapDisplayControl
             ' ReadWorldFile24 takes the upper left Y before X; band order and data go into local
             ' arrays and are not stored on the layer.
             oWorldFile.ReadWorldFile24(WldFilename, ULy, ULx, _
-                                       XResolution, YResolution, BandDataArray, BandOrderArray, _
+                                       XResolution, YResolution, BandOrderArray, BandDataArray, _
                                        UseTransparencyRange, JpegRaster.InterpolationMode, BrightAdj)
 
 
