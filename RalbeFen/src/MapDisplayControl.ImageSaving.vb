@@ -104,7 +104,7 @@ Partial Public Class MapDisplayControl
                     ' CreateWorldFile24 takes the Y origin before the X origin. The .tfw shares
                     ' the TIFF's base name so readers can pair them.
                     WorldFileMaker.CreateWorldFile24(Path.ChangeExtension(OutFile, ".tfw"), lyr.UpperLeftY, lyr.UpperLeftX, _
-                                              lyr.XResolution, lyr.YResolution, lyr.BandOrder, lyr.BandData, False, 7, 0.0F)
+                                              lyr.XResolution, lyr.YResolution, lyr.BandOrder, lyr.BandData, False, Drawing2D.InterpolationMode.HighQualityBicubic, 0.0F)
 
                     RaiseEvent LayerAdded(OutFile)
 
@@ -149,7 +149,7 @@ Partial Public Class MapDisplayControl
                 lyr.emBitmap.Save(OutFile, EncoderInfo, Params)
 
                 WorldFileMaker.CreateWorldFile24(Path.ChangeExtension(OutFile, ".tfw"), lyr.UpperLeftY, lyr.UpperLeftX, _
-                                   lyr.XResolution, lyr.YResolution, lyr.BandOrder, lyr.BandData, False, 7, 0.0F)
+                                   lyr.XResolution, lyr.YResolution, lyr.BandOrder, lyr.BandData, False, Drawing2D.InterpolationMode.HighQualityBicubic, 0.0F)
 
                 RaiseEvent LayerAdded(OutFile)
 
