@@ -91,7 +91,7 @@ Partial Public Class MapDisplayControl
         WFS.CreateWorldFile24(TmpString, TmpRaster.UpperLeftY,
                                   TmpRaster.UpperLeftX,
                                   TmpRaster.XResolution, TmpRaster.YResolution,
-                                  TmpRaster.BandOrder, TmpRaster.BandData, True, 5, 0)
+                                  TmpRaster.BandOrder, TmpRaster.BandData, True, InterpolationMode.NearestNeighbor, 0)
 
         DrawMap()
         Return
