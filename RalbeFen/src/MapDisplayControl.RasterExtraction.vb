@@ -119,15 +119,15 @@ Partial Public Class MapDisplayControl
         TmpFileName &= System.IO.Path.GetFileName(DestFileName)
         Dim DestWorkingDirectory As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(DestFileName))
         If DestWorkingDirectory.Exists = False Then DestWorkingDirectory.Create()
-        Dim UpperLeftX As Double
-        Dim UpperLeftY As Double
-        Dim LowerRightX As Double
-        Dim LowerRightY As Double
+        Dim Northing As Double
+        Dim Easting As Double
+        Dim XResolution As Double
+        Dim YResolution As Double
         Dim Bands() As Integer
-        Dim NoData() As String
-        Dim SelectBands As Boolean
+        Dim BandData() As String
+        Dim Equalize As Boolean
         Dim ResampleMode As InterpolationMode
-        Dim Angle As Single
+        Dim BrightnessAdj As Single
 
         ' Only .JP2 and .SID sources are opened. Any other extension leaves Ext unopened.
         Select Case System.IO.Path.GetExtension(SourceFileName).ToUpper
@@ -138,10 +138,10 @@ Partial Public Class MapDisplayControl
         End Select
         Dim WorldFiles As New WorldFileSubs
         Bands = Nothing
-        NoData = Nothing
-        ' Only the band list and NoData from the source world file are used. The extraction bounds
+        BandData = Nothing
+        ' Only the band list and band data from the source world file are used. The extraction bounds
         ' come from the parameters.
-        WorldFiles.ReadWorldFile24(WorldFiles.GetWorldFileName(SourceFileName), UpperLeftX, UpperLeftY, LowerRightX, LowerRightY, Bands, NoData, SelectBands, ResampleMode, Angle)
+        WorldFiles.ReadWorldFile24(WorldFiles.GetWorldFileName(SourceFileName), Northing, Easting, XResolution, YResolution, Bands, BandData, Equalize, ResampleMode, BrightnessAdj)
         If Bands Is Nothing Then ReDim Bands(2)
         ' Bands is an Integer array, so comparing it to Nothing tests for 0, meaning no band was
         ' set. Band numbers are 1-based. One band is repeated into all three channels, several
@@ -218,7 +218,7 @@ Partial Public Class MapDisplayControl
                     Ext.Bitmap.Dispose()
                     Cursor.Current = Cursors.Default
                     Dim TmpWorldFileSubs As New WorldFileSubs
-                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), ClipULY, ClipULX, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, NoData, False, 0, 1)
+                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), ClipULY, ClipULX, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, BandData, False, 0, 1)
                     If DestFileName.ToUpper.EndsWith("TIF") Then
                         ' 32600 + zone is the EPSG code for WGS 84 / UTM north in that zone, for
                         ' example zone 17 gives 32617. The Y pixel size is passed as a positive
@@ -260,15 +260,15 @@ Partial Public Class MapDisplayControl
         Dim ImageWidth As Integer
         Dim ImageHeight As Integer
         Dim tmpFileName As String
-        Dim UpperLeftX As Double
-        Dim UpperLeftY As Double
-        Dim LowerRightX As Double
-        Dim LowerRightY As Double
+        Dim Northing As Double
+        Dim Easting As Double
+        Dim XResolution As Double
+        Dim YResolution As Double
         Dim Bands() As Integer
-        Dim NoData() As String
-        Dim SelectBands As Boolean
+        Dim BandData() As String
+        Dim Equalize As Boolean
         Dim ResampleMode As InterpolationMode
-        Dim Angle As Single
+        Dim BrightnessAdj As Single
 
         Select Case System.IO.Path.GetExtension(SourceFileName).ToUpper
             Case ".JP2"
@@ -278,8 +278,8 @@ Partial Public Class MapDisplayControl
         End Select
         Dim WorldFiles As New WorldFileSubs
         Bands = Nothing
-        NoData = Nothing
-        WorldFiles.ReadWorldFile24(WorldFiles.GetWorldFileName(SourceFileName), UpperLeftX, UpperLeftY, LowerRightX, LowerRightY, Bands, NoData, SelectBands, ResampleMode, Angle)
+        BandData = Nothing
+        WorldFiles.ReadWorldFile24(WorldFiles.GetWorldFileName(SourceFileName), Northing, Easting, XResolution, YResolution, Bands, BandData, Equalize, ResampleMode, BrightnessAdj)
         If Bands Is Nothing Then ReDim Bands(2)
         If Bands(0) = Nothing Then
             'assume that is is gray scale
@@ -320,7 +320,7 @@ Partial Public Class MapDisplayControl
                     .emBitmap = Ext.Bitmap
                     ' BandCount is always 3. A grey source is shown through bands 1, 1, 1.
                     .BandCount = 3
-                    .BandData = NoData
+                    .BandData = BandData
                     .BandOrder = Bands
                     .UpperLeftX = ClipULX
                     .UpperLeftY = ClipULY
