@@ -101,7 +101,7 @@ Partial Public Class MapDisplayControl
                 Else
                     ' Worked example: NIR = 200, Red = 50, Blue = 30 gives 2.5 * 150 / (1 + 200 +
                     ' 300 - 225) = 2.5 * 150 / 276, about 1.36.
-                    EVIValue = c2 * (CSng((NIRValue - RedValue) / (v + NIRValue + Soil * RedValue - c1 * BlueValue)))
+                    EVIValue = c2 * ((NIRValue - RedValue) / (v + NIRValue + Soil * RedValue - c1 * BlueValue))
                     If EVIValue > MaxVal Then
                         MaxVal = EVIValue
                     End If
