@@ -709,7 +709,7 @@ Partial Public Class MapDisplayControl
 
                     ' Only indices 0 to 254 are looked up, so ImageValues needs at least 255
                     ' entries; index 255 is stored as 1.70141E+38.
-                    If BandValue < 255 Then
+                    If BandValue < ByteNullVal Then
                         .RasterVals(x, y) = Convert.ToSingle(.ImageValues(BandValue))
                     Else
                         .RasterVals(x, y) = SingleNullVal
