@@ -218,7 +218,7 @@ Partial Public Class MapDisplayControl
                     Ext.Bitmap.Dispose()
                     Cursor.Current = Cursors.Default
                     Dim TmpWorldFileSubs As New WorldFileSubs
-                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), ClipULY, ClipULX, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, BandData, False, 0, 1)
+                    TmpWorldFileSubs.CreateWorldFile24(TmpWorldFileSubs.GetWorldFileName(DestFileName), ClipULY, ClipULX, Ext.XRes * Mag, Math.Abs(Ext.YRes * Mag), {1, 2, 3}, BandData, False, InterpolationMode.Default, 1)
                     If DestFileName.ToUpper.EndsWith("TIF") Then
                         ' 32600 + zone is the EPSG code for WGS 84 / UTM north in that zone, for
                         ' example zone 17 gives 32617. The Y pixel size is passed as a positive
