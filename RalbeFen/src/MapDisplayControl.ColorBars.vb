@@ -592,16 +592,16 @@ Partial Public Class MapDisplayControl
         If rl.RasterSource = LayerSource.SIDFile Then Exit Sub
 
         If Not rl.emBitmap.PixelFormat = Drawing.Imaging.PixelFormat.Format8bppIndexed Then
-            Dim iXScale As Double
-            Dim iYScale As Double
-            Dim Left As Double
-            Dim Top As Double
+            Dim Easting As Double
+            Dim XRes As Double
+            Dim Northing As Double
+            Dim YRes As Double
             Dim blBandOrder() As Integer = Nothing
             Dim blBandData() As String = Nothing
             Dim blEqual As Boolean
             Dim blIntMode As Integer
             Dim BrightFl As Single
-            wFileSub.ReadWorldFile24(WorldFilename, Left, iXScale, iYScale, Top, blBandOrder, blBandData, blEqual, blIntMode, BrightFl)
+            wFileSub.ReadWorldFile24(WorldFilename, Northing, Easting, XRes, YRes, blBandOrder, blBandData, blEqual, blIntMode, BrightFl)
             ' Equalize is an Object so a caller can pass Nothing to keep the flag read from the
             ' file. Any other value goes through CBool.
             If Not Equalize Is Nothing Then blEqual = CBool(Equalize)
@@ -618,18 +618,18 @@ Partial Public Class MapDisplayControl
             ' file.
             wFileSub.CreateWorldFile24(WorldFilename, rl.UpperLeftY, rl.UpperLeftX, rl.XResolution, rl.YResolution, rl.BandOrder, rl.BandData, blEqual, rl.InterpolationMode, Brightness)
         Else
-            Dim iXScale As Double
-            Dim iYScale As Double
-            Dim Left As Double
-            Dim Top As Double
-            Dim xRot As Single
-            Dim yRot As Single
-            Dim blMap As String = ""
-            Dim blInt As Integer
+            Dim Easting As Double
+            Dim XRes As Double
+            Dim Northing As Double
+            Dim YRes As Double
+            Dim MinVal As Single
+            Dim MaxVal As Single
+            Dim Units As String = ""
+            Dim DecimalPrecision As Integer
             ' For 8-bit indexed images the plain world file is read and written back with the same
             ' values, so Brightness and Equalize have no effect here.
-            wFileSub.ReadWorldFile(WorldFilename, Left, iXScale, iYScale, Top, xRot, yRot, blMap, blInt)
-            wFileSub.CreateWorldFile(WorldFilename, Left, iXScale, iYScale, Top, xRot, yRot, blMap, blInt)
+            wFileSub.ReadWorldFile(WorldFilename, Northing, Easting, XRes, YRes, MinVal, MaxVal, Units, DecimalPrecision)
+            wFileSub.CreateWorldFile(WorldFilename, Northing, Easting, XRes, YRes, MinVal, MaxVal, Units, DecimalPrecision)
         End If
 
 
