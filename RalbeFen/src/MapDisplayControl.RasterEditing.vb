@@ -38,13 +38,13 @@ Partial Public Class MapDisplayControl
         If Not TmpRaster Is Nothing Then 'if the raster layer was found proceed
             'First, lets update the variables for the current active raster
             With TmpRaster
-                Dim Rot As Double,
-                    Shear As Double
+                Dim MinVal As Double,
+                    MaxVal As Double
 
-                ' Rotation and shear are read into locals and dropped. The layer keeps only
+                ' The value range is read into locals and dropped. The layer keeps only
                 ' origin, resolution, units and precision. The argument order is Y before X.
                 WFS.ReadWorldFile(WFS.GetWorldFileName(LayerName), .UpperLeftY, .UpperLeftX,
-                                  .XResolution, .YResolution, Rot, Shear, .Units,
+                                  .XResolution, .YResolution, MinVal, MaxVal, .Units,
                                   .DecimalPrecision)
 
             End With
