@@ -116,11 +116,11 @@ Partial Public Class MapDisplayControl
                     If mFindDrawingOn = True Then
 
                         Dim currDest As String = mActiveLayer
-                        Dim RetVert As Integer = HitTest(e.X, e.Y, currDest)
+                        Dim FoundIndex As Integer = HitTest(e.X, e.Y, currDest)
 
                         ' HitTest returns -1 when nothing is hit.
-                        If RetVert <> -1 Then
-                            UpdateSelectedDrawings(currDest, RetVert)
+                        If FoundIndex <> -1 Then
+                            UpdateSelectedDrawings(currDest, FoundIndex)
                             DrawSelectedObjects()
                         End If
 
