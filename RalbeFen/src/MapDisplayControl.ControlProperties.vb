@@ -33,14 +33,14 @@ Partial Public Class MapDisplayControl
         ' The point file has a fixed name in the user's application data folder, so every gridding
         ' run reuses and overwrites the same file.
         Dim TempPointFile As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
-        Dim TempDBFInfo As New IO.FileInfo(TempPointFile)
+        Dim TempPointFileInfo As New IO.FileInfo(TempPointFile)
         Dim drawatts As New DrawingAttributes
 
 
         ' FileMode.CreateNew below throws if the file already exists, so a file left by an earlier
         ' run has to be removed first.
-        If TempDBFInfo.Exists = True Then
-            TempDBFInfo.Delete()
+        If TempPointFileInfo.Exists = True Then
+            TempPointFileInfo.Delete()
         End If
 
         Dim TempFileStream As New System.IO.FileStream(TempPointFile, IO.FileMode.CreateNew)
@@ -192,8 +192,8 @@ Partial Public Class MapDisplayControl
 
         ' This cleanup is reached after gridding and when the layer is missing. It is not reached
         ' when the user declines to replace an existing grid.
-        If TempDBFInfo.Exists = True Then
-            TempDBFInfo.Delete()
+        If TempPointFileInfo.Exists = True Then
+            TempPointFileInfo.Delete()
         End If
         CommonFunctions.CloseProgress()
     End Sub
@@ -212,12 +212,12 @@ Partial Public Class MapDisplayControl
         Dim SrfLib As New SurferOperations.SurferLib
         Dim targetLayer As GK_DrawingLayer
         Dim TempPointFile As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp.dat"
-        Dim TempDBFInfo As New IO.FileInfo(TempPointFile)
+        Dim TempPointFileInfo As New IO.FileInfo(TempPointFile)
         Dim drawatts As New DrawingAttributes
 
 
-        If TempDBFInfo.Exists = True Then
-            TempDBFInfo.Delete()
+        If TempPointFileInfo.Exists = True Then
+            TempPointFileInfo.Delete()
         End If
 
         Dim TempFileStream As New System.IO.FileStream(TempPointFile, IO.FileMode.CreateNew)
@@ -337,8 +337,8 @@ Partial Public Class MapDisplayControl
             CommonFunctions.CloseProgress()
         End If
 
-        If TempDBFInfo.Exists = True Then
-            TempDBFInfo.Delete()
+        If TempPointFileInfo.Exists = True Then
+            TempPointFileInfo.Delete()
         End If
         CommonFunctions.CloseProgress()
     End Sub
