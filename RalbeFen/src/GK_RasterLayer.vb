@@ -2653,7 +2653,7 @@ Partial Public Class GK_RasterLayer
                 If mycell = SingleNullVal Then
                     Return SingleNullVal
                 Else
-                    Return CType(mycell, Single)
+                    Return mycell
                 End If
 
             End If
