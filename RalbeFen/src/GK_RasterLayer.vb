@@ -1856,11 +1856,11 @@ Partial Public Class GK_RasterLayer
         Dim ActualCount As Integer
         Dim i As Integer
         Dim mybytes(8) As Single
-        Dim Col As Integer
+        Dim LeftOff As Integer
         Dim RightOff As Integer
         Dim I2 As Integer
         Dim J2 As Integer
-        Dim Status As Integer
+        Dim BottomOff As Integer
         Dim NewVals(,) As Single
         Dim mypal As ColorPalette
         mypal = GetColorPalette(256)
@@ -1882,18 +1882,18 @@ Partial Public Class GK_RasterLayer
                 TopOff = 0
             End If
             If J2 < myRow Then
-                Status = 1
+                BottomOff = 1
             Else
-                Status = 0
+                BottomOff = 0
             End If
             pixT = J2 - TopOff
             pixM = J2
-            pixB = J2 + Status
+            pixB = J2 + BottomOff
             For I2 = 0 To mxCol
                 If I2 = 0 Then
-                    Col = 0
+                    LeftOff = 0
                 Else
-                    Col = 1
+                    LeftOff = 1
                 End If
 
                 If I2 < mxCol Then
@@ -1902,13 +1902,13 @@ Partial Public Class GK_RasterLayer
                     RightOff = 0
                 End If
 
-                mybytes(0) = mRasterVals(I2 - Col, pixT)
+                mybytes(0) = mRasterVals(I2 - LeftOff, pixT)
                 mybytes(1) = mRasterVals(I2, pixT)
                 mybytes(2) = mRasterVals(I2 + RightOff, pixT)
-                mybytes(3) = mRasterVals(I2 - Col, pixM)
+                mybytes(3) = mRasterVals(I2 - LeftOff, pixM)
                 mybytes(4) = mRasterVals(I2, pixM)
                 mybytes(5) = mRasterVals(I2 + RightOff, pixM)
-                mybytes(6) = mRasterVals(I2 - Col, pixB)
+                mybytes(6) = mRasterVals(I2 - LeftOff, pixB)
                 mybytes(7) = mRasterVals(I2, pixB)
                 mybytes(8) = mRasterVals(I2 + RightOff, pixB)
                 tempavg = 0
