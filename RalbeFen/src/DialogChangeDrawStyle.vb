@@ -84,16 +84,16 @@ Public Class DialogChangeDrawStyle
     ''' The handler does not test Checked, so it also runs when this button is cleared.
     ''' </summary>
     Private Sub radPointSquare_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radPointSquare.CheckedChanged
-        TempDrwAtts.PointStyle = 1
+        TempDrwAtts.PointStyle = CInt(Structures.PointStyleEnum.Square)
     End Sub
     Private Sub radPointCircle_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radPointCircle.CheckedChanged
-        TempDrwAtts.PointStyle = 0
+        TempDrwAtts.PointStyle = CInt(Structures.PointStyleEnum.Circle)
     End Sub
     Private Sub radPointTriangle_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radPointTriangle.CheckedChanged
-        TempDrwAtts.PointStyle = 2
+        TempDrwAtts.PointStyle = CInt(Structures.PointStyleEnum.Triangle)
     End Sub
     Private Sub radPointCrossHair_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radPointCrossHair.CheckedChanged
-        TempDrwAtts.PointStyle = 3
+        TempDrwAtts.PointStyle = CInt(Structures.PointStyleEnum.CrossHair)
     End Sub
     Private Sub ColorComboLine_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ColorComboLine.SelectedIndexChanged
         Dim CurrentColor As Drawing.Color
