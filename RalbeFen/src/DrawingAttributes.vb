@@ -281,7 +281,7 @@ Public Class DrawingAttributes
             GetFromFile.LabelFont = "Arial"
             GetFromFile.LabelSize = 500
             GetFromFile.LabelField = "Notta"
-            GetFromFile.PointStyle = 2
+            GetFromFile.PointStyle = CInt(Structures.PointStyleEnum.Triangle)
             GetFromFile.PointWorldSize = 10
             GetFromFile.PointFixedSize = 2
             GetFromFile.DrawWithWorldSize = False
@@ -335,7 +335,7 @@ Public Class DrawingAttributes
                 GetFromFile.LabelSize = 500
                 GetFromFile.LabelField = "Notta"
                 GetFromFile.LabelPrecision = 0
-                GetFromFile.PointStyle = 2
+                GetFromFile.PointStyle = CInt(Structures.PointStyleEnum.Triangle)
                 GetFromFile.PointWorldSize = 10
                 GetFromFile.PointFixedSize = 2
                 GetFromFile.DrawWithWorldSize = False
