@@ -429,7 +429,7 @@ Public Class DialogCreateNewSHP
         VA.DrawingFillColor = lFillColor
         VA.DrawingLineColor = lLnColor
         VA.DrawingLineWidth = llnWidth
-        VA.PointStyle = 1 'round fill point
+        VA.PointStyle = CInt(Structures.PointStyleEnum.Square)
         VA.PointWorldSize = 10 '10 meters
         ' The drawing attributes are written only after the shape file is created, and are keyed
         ' to the same path.
