@@ -135,7 +135,7 @@ Public Class DialogCreateNewSHP
 
         Dim FS As FileStream
         Dim BW As BinaryWriter
-        Dim bCount As Integer = 0
+        Dim shpType As Integer = 0
         Dim fld As dBaseField
         Dim lColBG As Integer
         Dim lColLN As Integer
@@ -159,11 +159,11 @@ Public Class DialogCreateNewSHP
         lFillPolys = Convert.ToInt32(chkFillPolys.Checked)
         llnWidth = Convert.ToInt32(NumericUpDownLineWidth.Value)
 
-        If radPoint.Checked = True Then bCount = 1
-        If radLine.Checked = True Then bCount = 3
-        If radArea.Checked = True Then bCount = 5
+        If radPoint.Checked = True Then shpType = 1
+        If radLine.Checked = True Then shpType = 3
+        If radArea.Checked = True Then shpType = 5
 
-        If bCount = 0 Then
+        If shpType = 0 Then
             MessageBox.Show("SHP Type Not Selected", "Cannot Create Files")
             Exit Sub
         End If
@@ -174,7 +174,7 @@ Public Class DialogCreateNewSHP
         BW = New BinaryWriter(FS)
         BW.BaseStream.Position = 0
         l2store = Convert.ToInt32(flds.Count)
-        BW.Write(bCount) 'shp type 1 or 3 or 5
+        BW.Write(shpType) 'shp type 1 or 3 or 5
         BW.Write(l2store)   'store the fld count
         BW.Write(lColLN)
         BW.Write(lColBG)
