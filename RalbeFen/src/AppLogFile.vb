@@ -791,9 +791,7 @@ Partial Public Class AppLogFile
         End Sub
         Public Property DateAndTimeOfRecord() As DateTime
             Get
-                Dim StartTime As DateTime
-                StartTime = New DateTime(2000, 1, 1, 0, 0, 0, 0).Add(New TimeSpan(0, 0, _TimeOfRecord))
-                Return StartTime
+                Return New DateTime(2000, 1, 1, 0, 0, 0, 0).Add(New TimeSpan(0, 0, _TimeOfRecord))
             End Get
             Set(ByVal Value As DateTime)
                 'Time value in seconds since "1 / 1 / 2000 00:00:00" stored as an integer value.
@@ -1286,9 +1284,7 @@ Partial Public Class AppLogFile
     Private Shared Function Int32ToDateTime(ByVal Int32DateIn As Integer) As DateTime
         Dim StartTime As New DateTime(2000, 1, 1)
         Dim Timeval As New TimeSpan(0, 0, Int32DateIn)
-        Dim DateOut As DateTime
-        DateOut = StartTime.Add(Timeval)
-        Return DateOut
+        Return StartTime.Add(Timeval)
     End Function
     ''' <summary>
     ''' On entry X is longitude and Y is latitude in decimal degrees. On return they hold UTM
