@@ -9,12 +9,10 @@ Public Class DialogChangeDrawStyle
     Private BoundMap As RalbeFen.MapDisplayControl
 
     Private Function GetColorName(ByVal ColorIn As Color) As String
-        Dim TempString As String
         ColorIn.ToKnownColor()
         ' Strips the "Color [" prefix and the closing bracket from Color.ToString, so "Color
         ' [Red]" (11 chars) gives Substring(7, 3) = "Red".
-        TempString = ColorIn.ToString.Substring(7, ColorIn.ToString.Length - 8)
-        Return TempString
+        Return ColorIn.ToString.Substring(7, ColorIn.ToString.Length - 8)
     End Function
     Public Sub LoadSettings(ByVal LayerName As String, ByVal BM As RalbeFen.MapDisplayControl)
         'Load the settings for a layer and configure the dialog box 
