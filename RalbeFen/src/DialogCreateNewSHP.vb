@@ -276,9 +276,7 @@ Public Class DialogCreateNewSHP
     End Sub
 
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-        Dim fl As IEnumerator
-        fl = flds.GetEnumerator
-        Return fl
+        Return flds.GetEnumerator
     End Function
 
     Public Sub AddField(ByVal FieldName As String, ByVal DataType As dbaseDataTypes, ByVal FieldWidth As Integer, ByVal DecPoints As Integer)
