@@ -679,7 +679,7 @@ Imports System.Math
         Dim PtAngle As Single
         Dim I As Integer
         Dim MaxVert As Integer = Vertices.Count - 1
-        Dim Miss As Integer = 0
+        Dim Hits As Integer = 0
         For Each item As GK_Polygon In GetExteriorPolysFromPolyPolygon()
             Dim RingVerts() As PointZ = item.Vertices
             MaxVert = RingVerts.GetUpperBound(0)
@@ -692,10 +692,10 @@ Imports System.Math
             ' The threshold π sits between an angle sum of 0 (outside) and 2π (inside). One pass
             ' over the threshold makes the result True.
             If Math.Abs(PtAngle) > Math.PI Then
-                Miss += 1
+                Hits += 1
             End If
         Next
-        If Miss > 0 Then
+        If Hits > 0 Then
             Return True
         Else
             Return False
