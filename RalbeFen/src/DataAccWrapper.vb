@@ -334,7 +334,7 @@ Public Class DataAccWrapper
             ' column.
             Dim cb As OleDbCommandBuilder = New OleDbCommandBuilder(DA)
             connection.Open()
-            Dim insertCommand As OleDbCommand = cb.GetDeleteCommand()
+            Dim deleteCommand As OleDbCommand = cb.GetDeleteCommand()
             Dim updCom As OleDbCommand = cb.GetUpdateCommand()
             DA.Update(DS, TableName)
         End Using
