@@ -208,13 +208,11 @@ Public Class DialogLayList
 
         Dim I As Integer
 
-        ' This collection holds listDataRas indices and is paired with DataRasLink.
-        ' SelecteListIndexData holds listDrawings indices and is paired with VecListLink.
-        Dim SelecteListIndexVec As New ListBox.SelectedIndexCollection(Me.listDataRas)
+        Dim SelecteListIndexData As New ListBox.SelectedIndexCollection(Me.listDataRas)
         Dim SelecteListIndexMB As New ListBox.SelectedIndexCollection(Me.listMBRas)
-        Dim SelecteListIndexData As New ListBox.SelectedIndexCollection(Me.listDrawings)
+        Dim SelecteListIndexVec As New ListBox.SelectedIndexCollection(Me.listDrawings)
 
-        For Each Ind As Integer In SelecteListIndexData
+        For Each Ind As Integer In SelecteListIndexVec
             I = Ind
             DestMapControl.SetObjectVisible(VecListLink(I), True)
         Next
@@ -222,7 +220,7 @@ Public Class DialogLayList
             I = Ind
             DestMapControl.SetObjectVisible(DispRasLink(I), True)
         Next
-        For Each Ind As Integer In SelecteListIndexVec
+        For Each Ind As Integer In SelecteListIndexData
             I = Ind
             DestMapControl.SetObjectVisible(DataRasLink(I), True)
         Next
@@ -234,12 +232,11 @@ Public Class DialogLayList
     Private Sub btnSetVisibleFalse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetVisibleFalse.Click
         Dim I As Integer
 
-        ' Same list-to-array pairing as the Show handler.
-        Dim SelecteListIndexVec As New ListBox.SelectedIndexCollection(Me.listDataRas)
+        Dim SelecteListIndexData As New ListBox.SelectedIndexCollection(Me.listDataRas)
         Dim SelecteListIndexMB As New ListBox.SelectedIndexCollection(Me.listMBRas)
-        Dim SelecteListIndexData As New ListBox.SelectedIndexCollection(Me.listDrawings)
+        Dim SelecteListIndexVec As New ListBox.SelectedIndexCollection(Me.listDrawings)
 
-        For Each Ind As Integer In SelecteListIndexData
+        For Each Ind As Integer In SelecteListIndexVec
             I = Ind
             DestMapControl.SetObjectVisible(VecListLink(I), False)
         Next
@@ -247,7 +244,7 @@ Public Class DialogLayList
             I = Ind
             DestMapControl.SetObjectVisible(DispRasLink(I), False)
         Next
-        For Each Ind As Integer In SelecteListIndexVec
+        For Each Ind As Integer In SelecteListIndexData
             I = Ind
             DestMapControl.SetObjectVisible(DataRasLink(I), False)
         Next
