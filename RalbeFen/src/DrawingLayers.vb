@@ -129,14 +129,14 @@ Public Class DrawingLayers
         ' long as the starting Extents lies inside both. With layers present but none visible,
         ' the fresh Extents is returned as it is.
         mDrawingsExtents = New Extents
-        For Each tile In colDrawings
-            If tile.Visible And tile.LowerRightX <> Double.MinValue Then
-                If tile.UpperLeftY <> Double.MinValue Then mDrawingsExtents.UpperLeftY = Math.Max(tile.UpperLeftY, mDrawingsExtents.UpperLeftY)
-                If tile.UpperLeftX <> Double.MaxValue Then mDrawingsExtents.UpperLeftX = Math.Min(tile.UpperLeftX, mDrawingsExtents.UpperLeftX)
-                If tile.LowerRightX <> Double.MinValue Then mDrawingsExtents.LowerRightX = Math.Max(tile.LowerRightX, mDrawingsExtents.LowerRightX)
-                If tile.LowerRightY <> Double.MaxValue Then mDrawingsExtents.LowerRightY = Math.Min(tile.LowerRightY, mDrawingsExtents.LowerRightY)
+        For Each mDrawing In colDrawings
+            If mDrawing.Visible And mDrawing.LowerRightX <> Double.MinValue Then
+                If mDrawing.UpperLeftY <> Double.MinValue Then mDrawingsExtents.UpperLeftY = Math.Max(mDrawing.UpperLeftY, mDrawingsExtents.UpperLeftY)
+                If mDrawing.UpperLeftX <> Double.MaxValue Then mDrawingsExtents.UpperLeftX = Math.Min(mDrawing.UpperLeftX, mDrawingsExtents.UpperLeftX)
+                If mDrawing.LowerRightX <> Double.MinValue Then mDrawingsExtents.LowerRightX = Math.Max(mDrawing.LowerRightX, mDrawingsExtents.LowerRightX)
+                If mDrawing.LowerRightY <> Double.MaxValue Then mDrawingsExtents.LowerRightY = Math.Min(mDrawing.LowerRightY, mDrawingsExtents.LowerRightY)
             End If
-            tile = Nothing
+            mDrawing = Nothing
         Next
         ' An empty list returns Nothing. The field is left inverted so that a later Min/Max
         ' merge takes the first real value.
