@@ -118,7 +118,7 @@ Public Class DrawingLayers
         Next
     End Sub
     ''' <summary>
-    ''' replaces GetDrawingTilesExtents.
+    ''' The combined extents of the visible drawing layers.
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
