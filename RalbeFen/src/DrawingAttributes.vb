@@ -255,7 +255,7 @@ Public Class DrawingAttributes
     ''' unreadable file is replaced with defaults, which are then written back.
     ''' </summary>
     Public Function GetFromFile(ByVal LayerName As String) As DrawingAttributes
-        Dim oFileOut As IO.FileStream
+        Dim oFileIn As IO.FileStream
         Dim oXMLser As Xml.Serialization.XmlSerializer
 
         ' Only the extension changes, so "roads.shp" maps to "roads.GKT_VAF" in the same folder.
@@ -293,24 +293,24 @@ Public Class DrawingAttributes
             ' The FileStream(path, FileMode) overload asks for read/write access, which a
             ' read-only file refuses, so only read access is requested here.
             If (oFInf.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then
-                oFileOut = New IO.FileStream(strLayerName, IO.FileMode.Open, Security.AccessControl.FileSystemRights.Read, IO.FileShare.Read, 8, IO.FileOptions.None)
+                oFileIn = New IO.FileStream(strLayerName, IO.FileMode.Open, Security.AccessControl.FileSystemRights.Read, IO.FileShare.Read, 8, IO.FileOptions.None)
             Else
-                oFileOut = New IO.FileStream(strLayerName, IO.FileMode.Open)
+                oFileIn = New IO.FileStream(strLayerName, IO.FileMode.Open)
             End If
 
             oXMLser = New Xml.Serialization.XmlSerializer(GetType(DrawingAttributes))
-            oFileOut.Position = 0
+            oFileIn.Position = 0
 
             ' Any deserialisation error gives Nothing, which sends the code to the defaults below.
             Try
-                GetFromFile = CType(oXMLser.Deserialize(oFileOut), DrawingAttributes)
+                GetFromFile = CType(oXMLser.Deserialize(oFileIn), DrawingAttributes)
             Catch ex As Exception
                 GetFromFile = Nothing
             End Try
 
             ' This is reached whether or not deserialisation failed, because the exception is
             ' caught above.
-            oFileOut.Close()
+            oFileIn.Close()
 
             ' A zero size is what XmlSerializer leaves when the element is absent, so it is
             ' treated as unset.
