@@ -206,7 +206,7 @@ Public Class DialogCreateNewSHP
         Dim fi As New FileInfo(FileName)
         Dim i As Integer
         Dim FS As FileStream
-        Dim BW As BinaryReader
+        Dim BR As BinaryReader
         Dim shpType As Integer  '(1 OR 3 OR 5)
         Dim FC As Integer   'FieldCount
         Dim DBF_FName As String
@@ -226,25 +226,25 @@ Public Class DialogCreateNewSHP
 
         If fi.Exists Then
             FS = New FileStream(FileName, FileMode.OpenOrCreate)
-            BW = New BinaryReader(FS)
-            shpType = BW.ReadInt32()
-            FC = BW.ReadInt32()
-            lColLN = BW.ReadInt32()
-            lColBG = BW.ReadInt32()
-            lFillPolys = BW.ReadInt32()
+            BR = New BinaryReader(FS)
+            shpType = BR.ReadInt32()
+            FC = BR.ReadInt32()
+            lColLN = BR.ReadInt32()
+            lColBG = BR.ReadInt32()
+            lFillPolys = BR.ReadInt32()
 
             For i = 0 To FC - 1
-                DBF_FName = BW.ReadString     'fieldname
-                DBFDT = BW.ReadInt32()        'fieldType
-                FW = BW.ReadInt32()           'fieldWidth
-                DC = BW.ReadInt32()           'decPoints
+                DBF_FName = BR.ReadString     'fieldname
+                DBFDT = BR.ReadInt32()        'fieldType
+                FW = BR.ReadInt32()           'fieldWidth
+                DC = BR.ReadInt32()           'decPoints
                 AddField(DBF_FName, DBFDT, FW, DC)
             Next
 
             ' The line width is read only if bytes remain after the fields. A file that ends after
             ' the field list still loads, with width 1.
-            If FS.Length > BW.BaseStream.Position Then
-                llnWidth = BW.ReadInt32()       '(1-20 to account for all possible widths )
+            If FS.Length > BR.BaseStream.Position Then
+                llnWidth = BR.ReadInt32()       '(1-20 to account for all possible widths )
             Else
                 llnWidth = 1
             End If
@@ -252,9 +252,9 @@ Public Class DialogCreateNewSHP
             ' width outside that range stops the load before the colors and type are applied.
             NumericUpDownLineWidth.Value = llnWidth
 
-            BW.Close()
+            BR.Close()
             FS.Close()
-            BW = Nothing
+            BR = Nothing
             FS = Nothing
 
             ' A shape type other than 1, 3 or 5 leaves the current radio selection unchanged.
