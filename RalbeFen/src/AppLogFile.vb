@@ -495,7 +495,7 @@ Partial Public Class AppLogFile
         _AppInfoRecordCount += CShort(1)
 
         With BW 'write the information
-            .Write(CShort(1000))
+            .Write(CShort(ALF_RecordTypeEnum.AppInfoVers1))
             .Write(AIRecord.Client)
             .Write(AIRecord.Division)
             .Write(AIRecord.SubDivision)
@@ -541,7 +541,7 @@ Partial Public Class AppLogFile
 
 #Region "Application Log Record Manipulations - Write"
     Public Class ALF_AppLogRecord
-        Private _ObjectID As Short = 1001
+        Private _ObjectID As Short = ALF_RecordTypeEnum.AppRecordVers1
         Private _Longitude As Integer
         Private _Latitude As Integer
         Private _Altitude As Integer
@@ -759,7 +759,7 @@ Partial Public Class AppLogFile
 
 #Region "Weather Info Manipulations - Write and Read"
     Public Class ALF_Weather
-        Private _ObjectID As Short = 1004
+        Private _ObjectID As Short = ALF_RecordTypeEnum.WeatherRecordObject
         Private _TimeOfRecord As Integer
         Private _Temperature As Short
         Private _WindDirection As String
@@ -867,7 +867,7 @@ Partial Public Class AppLogFile
 
 #Region "Vehicle Info Manipulations - Write and Read"
     Public Class ALF_Vehicle
-        Private _ObjectID As Short = 1003
+        Private _ObjectID As Short = ALF_RecordTypeEnum.VehicleObjectVersion1
         Private _VehicleName As String
         Private _VehicleBoomCount As Short
         Private _FlowMeterSlope(4) As Single '@ 100 //x 0.2 x1-x0/y1-y0
