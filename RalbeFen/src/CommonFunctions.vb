@@ -154,7 +154,7 @@ Public Module CommonFunctions
     ''' <remarks></remarks>
     Public Sub ConvertGeotoUTM(ByRef X As Double, ByRef Y As Double, ByVal UTMZone As Integer)
         ' declare all variables necessary for calculation
-        Dim MidLatitude, CentralMeridian As Double
+        Dim LatRad, LonRad As Double
         ' On entry X is longitude and Y latitude in decimal degrees. Both are overwritten with
         ' easting and northing in meters. No false northing is added, so southern latitudes give
         ' negative northings.
@@ -174,22 +174,22 @@ Public Module CommonFunctions
         e4 = 3.90652237294388E-11
         e5 = 7.10845322887022E-14
         ' convert decimal degrees to radians
-        MidLatitude = Y / 57.29577951308238
-        CentralMeridian = X / 57.29577951308238
+        LatRad = Y / 57.29577951308238
+        LonRad = X / 57.29577951308238
         ' preliminary calcs
-        M = ScaleFactorWGS84 * MajorAxisMeters * (e0 * MidLatitude - e1 * Math.Sin(2 * MidLatitude) + e2 * Math.Sin(4 * MidLatitude) - e3 * Math.Sin(6 * MidLatitude) + e4 * Math.Sin(8 * MidLatitude) - e5 * Math.Sin(10 * MidLatitude))
+        M = ScaleFactorWGS84 * MajorAxisMeters * (e0 * LatRad - e1 * Math.Sin(2 * LatRad) + e2 * Math.Sin(4 * LatRad) - e3 * Math.Sin(6 * LatRad) + e4 * Math.Sin(8 * LatRad) - e5 * Math.Sin(10 * LatRad))
         ' figure out the lambda naught by subtracting off the prime meridian, and finding central meridian of utm zone
         Dim LambdaNaught As Integer
         ' Central meridian of the zone in degrees: zone 15 gives -93 and zone 31 gives 3.
         LambdaNaught = (UTMZone * 6) - 183
 
-        L2 = (X - LambdaNaught) / 57.29577951308238 * Math.Cos(MidLatitude)
+        L2 = (X - LambdaNaught) / 57.29577951308238 * Math.Cos(LatRad)
 
         ' 0.00669437999013 is the WGS84 first eccentricity squared, and 0.99330562000987 is one
         ' minus it.
-        Rho = ScaleFactorWGS84 * MajorAxisMeters / Math.Sqrt(1 - 0.00669437999013 * (Math.Sin(MidLatitude) ^ 2))
-        A = 0.00669437999013 * Math.Cos(MidLatitude) ^ 2 / 0.99330562000987
-        Z = Math.Tan(MidLatitude) ^ 2
+        Rho = ScaleFactorWGS84 * MajorAxisMeters / Math.Sqrt(1 - 0.00669437999013 * (Math.Sin(LatRad) ^ 2))
+        A = 0.00669437999013 * Math.Cos(LatRad) ^ 2 / 0.99330562000987
+        Z = Math.Tan(LatRad) ^ 2
         ' calculate Easting
         Dim Easting As Double = (((2 * Z - 58) * Z + 14) * A + (Z - 18) * Z + 5) * (L2 ^ 2 / 20) + A - Z + 1
         ' The false easting puts the central meridian at 500000, so eastings within a zone stay
@@ -198,7 +198,7 @@ Public Module CommonFunctions
 
         ' calculate Northing
         Dim Northing As Double = ((Z - 58) * Z + 61) * (L2 ^ 2 / 30) + (9 + 4 * A) * A - Z + 5
-        Northing = (Northing * (L2 ^ 2 / 12) + 1) * Rho * (L2 ^ 2 / 2) * Math.Tan(MidLatitude) + M
+        Northing = (Northing * (L2 ^ 2 / 12) + 1) * Rho * (L2 ^ 2 / 2) * Math.Tan(LatRad) + M
 
         '''''''''''''Add Offset to comply with round numbers:
         If Int(Easting + 0.01) = Int(Easting) + 1 Then Easting += 0.01
@@ -415,16 +415,16 @@ Public Module CommonFunctions
     End Function
 
     Private Function gcxtrackdist(ByRef Lat1 As Double, ByRef Lon1 As Double, ByRef Tc As Double, ByRef Lat As Double, ByRef Lon As Double) As Double
-        Dim dist_AD As Double = gcbearing(Lat1, Lon1, Lat, Lon)
+        Dim crs_AD As Double = gcbearing(Lat1, Lon1, Lat, Lon)
         Dim d_AD As Double = gcdist(Lat1, Lon1, Lat, Lon)
-        Return Asn(Math.Sin(dist_AD - Tc) * Math.Sin(d_AD))
+        Return Asn(Math.Sin(crs_AD - Tc) * Math.Sin(d_AD))
     End Function
 
     Private Function gcaltrackdist(ByRef Lat1 As Double, ByRef Lon1 As Double, ByRef Tc As Double, ByRef Lat As Double, ByRef Lon As Double) As Double
-        Dim dist_AD As Double = gcbearing(Lat1, Lon1, Lat, Lon)
+        Dim crs_AD As Double = gcbearing(Lat1, Lon1, Lat, Lon)
         Dim d_AD As Double = gcdist(Lat1, Lon1, Lat, Lon)
-        Dim XTD As Double = Asn(Math.Sin(dist_AD - Tc) * Math.Sin(d_AD))
-        Return Math.Sign(Math.Cos(Tc - dist_AD)) * Acs(Math.Cos(d_AD) / Math.Cos(XTD))
+        Dim XTD As Double = Asn(Math.Sin(crs_AD - Tc) * Math.Sin(d_AD))
+        Return Math.Sign(Math.Cos(Tc - crs_AD)) * Acs(Math.Cos(d_AD) / Math.Cos(XTD))
     End Function
 
     Private Function gcv(ByRef Lat1 As Double, ByRef Lon1 As Double, ByRef Lat2 As Double, ByRef Lon2 As Double) As Double()
