@@ -1517,24 +1517,24 @@ Public Module CommonFunctions
     ''' <returns>A new point located on the line between the 2 points</returns>
     ''' <remarks></remarks>
     Public Function MidLine(ByRef P1 As PointD, ByRef P2 As PointD) As PointD
-        Dim xembed, yembed, DifX, DifY, NewX, NewY As Double
+        Dim MidX, MidY, MinX, MinY, MaxX, MaxY As Double
         Dim PointC As PointD
         ' Each branch gives the plain average (P1 + P2) / 2: (2, 8) and (6, 4) give (4, 6).
         If P1.X = P2.X Then
-            yembed = Math.Max(P1.Y, P2.Y) - Math.Abs(P1.Y - P2.Y) * 0.5
+            MidY = Math.Max(P1.Y, P2.Y) - Math.Abs(P1.Y - P2.Y) * 0.5
             PointC.X = P2.X
-            PointC.Y = yembed
+            PointC.Y = MidY
         ElseIf P1.Y = P2.Y Then
-            xembed = Math.Max(P1.X, P2.X) - Math.Abs(P1.X - P2.X) * 0.5
-            PointC.X = xembed
+            MidX = Math.Max(P1.X, P2.X) - Math.Abs(P1.X - P2.X) * 0.5
+            PointC.X = MidX
             PointC.Y = P2.Y
         Else
-            DifX = Math.Min(P1.X, P2.X)
-            DifY = Math.Min(P1.Y, P2.Y)
-            NewX = Math.Max(P1.X, P2.X)
-            NewY = Math.Max(P1.Y, P2.Y)
-            PointC.X = NewX - ((NewX - DifX) * 0.5)
-            PointC.Y = NewY - ((NewY - DifY) * 0.5)
+            MinX = Math.Min(P1.X, P2.X)
+            MinY = Math.Min(P1.Y, P2.Y)
+            MaxX = Math.Max(P1.X, P2.X)
+            MaxY = Math.Max(P1.Y, P2.Y)
+            PointC.X = MaxX - ((MaxX - MinX) * 0.5)
+            PointC.Y = MaxY - ((MaxY - MinY) * 0.5)
         End If
         Return PointC
     End Function
@@ -1547,23 +1547,23 @@ Public Module CommonFunctions
     ''' <returns>A new point located on the line between the 2 points</returns>
     ''' <remarks></remarks>
     Public Function MidLine(ByRef P1 As Structures.PointZ, ByRef P2 As Structures.PointZ) As Structures.PointZ
-        Dim xembed, yembed, DifX, DifY, NewX, NewY As Double
+        Dim MidX, MidY, MinX, MinY, MaxX, MaxY As Double
         Dim PointC As Structures.PointZ
         If P1.X = P2.X Then
-            yembed = Math.Max(P1.Y, P2.Y) - Math.Abs(P1.Y - P2.Y) * 0.5
+            MidY = Math.Max(P1.Y, P2.Y) - Math.Abs(P1.Y - P2.Y) * 0.5
             PointC.X = P2.X
-            PointC.Y = yembed
+            PointC.Y = MidY
         ElseIf P1.Y = P2.Y Then
-            xembed = Math.Max(P1.X, P2.X) - Math.Abs(P1.X - P2.X) * 0.5
-            PointC.X = xembed
+            MidX = Math.Max(P1.X, P2.X) - Math.Abs(P1.X - P2.X) * 0.5
+            PointC.X = MidX
             PointC.Y = P2.Y
         Else
-            DifX = Math.Min(P1.X, P2.X)
-            DifY = Math.Min(P1.Y, P2.Y)
-            NewX = Math.Max(P1.X, P2.X)
-            NewY = Math.Max(P1.Y, P2.Y)
-            PointC.X = NewX - ((NewX - DifX) * 0.5)
-            PointC.Y = NewY - ((NewY - DifY) * 0.5)
+            MinX = Math.Min(P1.X, P2.X)
+            MinY = Math.Min(P1.Y, P2.Y)
+            MaxX = Math.Max(P1.X, P2.X)
+            MaxY = Math.Max(P1.Y, P2.Y)
+            PointC.X = MaxX - ((MaxX - MinX) * 0.5)
+            PointC.Y = MaxY - ((MaxY - MinY) * 0.5)
         End If
         Return PointC
     End Function
