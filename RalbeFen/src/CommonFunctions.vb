@@ -1699,12 +1699,12 @@ Public Module CommonFunctions
         Dim TSingleVal As Single
         Dim mProg As frmProgress
         Dim ArrayPoint As Integer 'Points to the specific point in the buffer  each scan line is stride wide wich can be longer than bitmap wid
-        Dim UBoundY As Integer = SingleArray.GetUpperBound(0)
-        Dim UBoundX As Integer = SingleArray.GetUpperBound(1)
+        Dim UBoundX As Integer = SingleArray.GetUpperBound(0)
+        Dim UBoundY As Integer = SingleArray.GetUpperBound(1)
 
         ' The first array dimension becomes the bitmap width and the second the height, so cells
         ' are read as (column, row).
-        Dim ZBit As New Bitmap(UBoundY + 1, UBoundX + 1, Imaging.PixelFormat.Format8bppIndexed)
+        Dim ZBit As New Bitmap(UBoundX + 1, UBoundY + 1, Imaging.PixelFormat.Format8bppIndexed)
         Dim TmpBmp As Imaging.BitmapData = ZBit.LockBits(New Rectangle(0, 0, ZBit.Width, ZBit.Height), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
         Dim ColorPal As Imaging.ColorPalette
         Dim Buffer() As Byte
@@ -1718,15 +1718,15 @@ Public Module CommonFunctions
             ' MinVal and MaxVal.
             MaxVal = Single.NegativeInfinity : MinVal = Single.PositiveInfinity
             mProg = New frmProgress : mProg.Label1.Text = "Calculating Bitmap Values" : mProg.Show() : mProg.TopMost = True : Application.DoEvents()
-            For J = 0 To UBoundX
-                For I = 0 To UBoundY
+            For J = 0 To UBoundY
+                For I = 0 To UBoundX
                     TSingleVal = SingleArray(I, J)
                     If TSingleVal <> SingleNullVal Then
                         If TSingleVal > MaxVal Then MaxVal = TSingleVal
                         If TSingleVal < MinVal Then MinVal = TSingleVal
                     End If
                 Next
-                mProg.ProgressBar1.Value = Convert.ToInt32((J / UBoundX) * 100)
+                mProg.ProgressBar1.Value = Convert.ToInt32((J / UBoundY) * 100)
             Next
             mProg.Close() : mProg = Nothing
         End If
@@ -1752,8 +1752,8 @@ Public Module CommonFunctions
         End If
         mProg = New frmProgress : mProg.Label1.Text = "Creating Display Bitmap" : mProg.Show() : Application.DoEvents()
 
-        For J = 0 To UBoundX
-            For I = 0 To UBoundY
+        For J = 0 To UBoundY
+            For I = 0 To UBoundX
                 SingleValue = SingleArray(I, J)
                 If SingleValue = SingleNullVal Then
                     tVal = ByteNullVal 'Make nulls transparent.  This means the NullValue To timesliceData's nv property must ALWAYS be 255 instead of a variable
@@ -1781,7 +1781,7 @@ Public Module CommonFunctions
                     End If
                 End If
             Next
-            mProg.ProgressBar1.Value = Convert.ToInt32((J / UBoundX) * 100)
+            mProg.ProgressBar1.Value = Convert.ToInt32((J / UBoundY) * 100)
         Next
         Marshal.Copy(Buffer, 0, TmpBmp.Scan0, Buffer.Length)
         ZBit.UnlockBits(TmpBmp)
