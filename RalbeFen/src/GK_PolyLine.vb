@@ -262,7 +262,7 @@ Public Class GK_PolyLine
 
                 'This code is for drawing text along the side of a line instead of just placing a label in the center
                 labelStartingDist = LineLength / 2
-                Dim test As Single
+                Dim DistanceSoFar As Single
                 Dim count As Integer
 
 
@@ -271,14 +271,14 @@ Public Class GK_PolyLine
                         Label.LabelPoint = MidLine(Vertices(0), Vertices(1))
                         Label.LabelHeading = CalcBearingUTMCoord(Vertices(0).X, Vertices(0).Y, Vertices(1).X, Vertices(1).Y)
                     Else
-                        test = 0.0
+                        DistanceSoFar = 0.0
                         count = 0
                         ' This walks whole segments until the running length reaches half of
                         ' LineLength. For segment lengths 3, 4 and 5 the half is 6, so the
                         ' loop stops with count = 2 and the label sits on the segment from
                         ' vertex 1 to vertex 2.
-                        While test < labelStartingDist
-                            test = test + DistancePythag(Vertices(count), Vertices(count + 1))
+                        While DistanceSoFar < labelStartingDist
+                            DistanceSoFar = DistanceSoFar + DistancePythag(Vertices(count), Vertices(count + 1))
                             count = count + 1
                         End While
                         If Vertices.Count > 1 Then
