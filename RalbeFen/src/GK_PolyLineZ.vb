@@ -73,7 +73,7 @@
         Dim Pen As Pen
         Dim TempPoints() As Structures.PointZ
         Dim numPntsInLine As Integer
-        Dim lastVert As Integer
+        Dim lastLine As Integer
         Dim VertsInPix() As Point
 
         If Selected = True Then
@@ -83,14 +83,14 @@
         End If
 
         ' StartingVertIndexOfPoly must be set, with at least one entry, before drawing.
-        lastVert = mStartingVertIndexOfPoly.GetUpperBound(0)
+        lastLine = mStartingVertIndexOfPoly.GetUpperBound(0)
         J = Me.Vertices.GetUpperBound(0)
         mLineLength = 0
         ' Each part runs from its start index to the next start, and the last part runs to the end
         ' of the array. Starts {0, 3, 7} with 10 vertices give parts of 3, 4 and 3 points. Parts
         ' are drawn separately, so no line joins one part's end to the next part's start.
-        For I = 0 To lastVert
-            If I = lastVert Then
+        For I = 0 To lastLine
+            If I = lastLine Then
                 'handle last polyline in the array
                 numPntsInLine = J - mStartingVertIndexOfPoly(I) + 1
             Else
