@@ -327,7 +327,7 @@ Imports OSGeo.OSR
         Dim ScrnVert As Point()
         Dim NumPointsInPoly As Integer
         Dim ExtG As New drwExtGraphics(DrawParam.DestGraphics)
-        Dim SelectionColor As Brush
+        Dim FillBrush As Brush
         Dim DrawPen As Pen
         Dim OldFill As Boolean
         OldFill = Me.FillPolys
@@ -336,10 +336,10 @@ Imports OSGeo.OSR
         If Me.Selected = True Then
             Me.FillPolys = True
             DrawPen = New Pen(CommonFunctions.SelectionColor, Me.PenWidth)
-            SelectionColor = New Drawing2D.HatchBrush(CommonFunctions.SelectionFillStyle, CommonFunctions.SelectionColor, Color.FromArgb(0, 0, 0, 0))
+            FillBrush = New Drawing2D.HatchBrush(CommonFunctions.SelectionFillStyle, CommonFunctions.SelectionColor, Color.FromArgb(0, 0, 0, 0))
         Else
             DrawPen = New Pen(Me.LineColor, Me.PenWidth)
-            SelectionColor = New SolidBrush(Me.FillColor)
+            FillBrush = New SolidBrush(Me.FillColor)
         End If
         ' Call the method to calulate the area of the polypoly
         Me._Area = CommonFunctions.CalcPolygonArea(Me.Vertices(), AreaCentroid)
@@ -408,7 +408,7 @@ Imports OSGeo.OSR
         ScrnVert = CommonFunctions.ConvertToScreenCoord(Me.Vertices(), DrawParam)
         If Me._Editing = False Then
             If Me.FillPolys = True Then
-                ExtG.FillPolyPolygon(DrawPen, SelectionColor, ScrnVert, NumOfVertPerPoly)
+                ExtG.FillPolyPolygon(DrawPen, FillBrush, ScrnVert, NumOfVertPerPoly)
 
             Else
                 ExtG.DrawPolyPolygon(DrawPen, ScrnVert, NumOfVertPerPoly)
@@ -416,7 +416,7 @@ Imports OSGeo.OSR
 
         Else
             If Me.FillPolys = True Then
-                ExtG.FillPolyPolygon(DrawPen, SelectionColor, ScrnVert, NumOfVertPerPoly)
+                ExtG.FillPolyPolygon(DrawPen, FillBrush, ScrnVert, NumOfVertPerPoly)
             Else
                 ExtG.DrawPolyPolygon(DrawPen, ScrnVert, NumOfVertPerPoly)
             End If
@@ -444,7 +444,7 @@ Imports OSGeo.OSR
 
         Me.FillPolys = OldFill
         DrawPen.Dispose()
-        SelectionColor.Dispose()
+        FillBrush.Dispose()
 
     End Sub
     ''' <summary>
