@@ -275,9 +275,9 @@ Imports System.Math
         Dim Temp As PointZ()
         Dim CentroidPoint As PointZ
         Dim AreaCentroid As PointZ
-        Dim GBP As Boolean
+        Dim OldFill As Boolean
         ' Selected overrides FillPolys for this draw only. This copy restores it.
-        GBP = FillPolys 'store the fill polys boolean in case it changed
+        OldFill = FillPolys 'store the fill polys boolean in case it changed
         Dim PolyB As Brush
         Dim PolyP As Pen
         If Selected = True Then
@@ -375,7 +375,7 @@ Imports System.Math
 
         End If
         If Label.Visible Then Label.Draw(DrawParam, DrawObjectType.PolyPolygon)
-        FillPolys = GBP 'reset the fill polys bolean
+        FillPolys = OldFill 'reset the fill polys bolean
         ' A new pen and brush are created on each draw, so both are disposed here.
         PolyP.Dispose()
         PolyB.Dispose()
