@@ -668,7 +668,7 @@ Imports NetTopologySuite
         Me._DataTab.Columns("GKT_IDX").ReadOnly = False
 
         'Here we renumber the ROW_ID for each row
-        Dim orginal As Integer = _
+        Dim IdxOrdinal As Integer = _
             _DataTab.Columns("GKT_IDX").Ordinal
         Dim Crow As DataRow
 
@@ -678,7 +678,7 @@ Imports NetTopologySuite
             ' throws. A failed assignment still advances idx, which leaves a gap in the numbering.
             If Not Crow.RowState = DataRowState.Deleted Then
                 Try
-                    Crow(orginal) = idx
+                    Crow(IdxOrdinal) = idx
                     idx += 1
 
                 Catch ex As Exception
