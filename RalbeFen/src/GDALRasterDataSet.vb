@@ -525,15 +525,12 @@ Public Class GDALRasterDataSet
         Dim PercentComplete As Integer
         Dim PercentCoInt As Integer = CInt(NumsCoInt / 10)
         If Min = NoDataFloat Then
-            ' The names are reversed here: FMin tracks the running maximum and starts at
-            ' Single.MinValue, while FMax tracks the running minimum. The two assignments below
-            ' put them back in order.
-            Dim FMin As Single = Single.MinValue
-            Dim FMax As Single = Single.MaxValue
+            Dim FMax As Single = Single.MinValue
+            Dim FMin As Single = Single.MaxValue
             For Each value In Raster
                 If Not value = Single.MinValue Then
-                    If value > FMin Then FMin = value
-                    If value < FMax Then FMax = value
+                    If value > FMax Then FMax = value
+                    If value < FMin Then FMin = value
                 End If
                 PercentComplete += 1
                 If PercentComplete >= PercentCoInt Then
@@ -542,8 +539,8 @@ Public Class GDALRasterDataSet
                     PercentComplete = 0
                 End If
             Next
-            Min = FMax
-            Max = FMin
+            Min = FMin
+            Max = FMax
         End If
 
         Dim Increment As Double = (Max - Min) / 254
