@@ -1594,20 +1594,20 @@ Partial Public Class GK_RasterLayer
     ''' unfiltered grid. At the grid edges, missing neighbours are replaced by the edge cell itself.
     ''' </summary>
     Private Sub MedianFilter3x3OnGridData()
-        Dim pixW As Integer 'offset to the column right of the target pixel, zero on the east edge
-        Dim pixE As Integer 'offset to the column left of the target pixel, zero on the west edge
-        Dim pixSW As Integer 'the row above the target pixel
-        Dim pixS As Integer 'the row of the target pixel
-        Dim pixSE As Integer 'the row below the target pixel
+        Dim RightOff As Integer 'offset to the column right of the target pixel, zero on the east edge
+        Dim LeftOff As Integer 'offset to the column left of the target pixel, zero on the west edge
+        Dim pixT As Integer 'the row above the target pixel
+        Dim pixM As Integer 'the row of the target pixel
+        Dim pixB As Integer 'the row below the target pixel
 
         Dim mybytes(8) As Single 'array for storing pixels to be sorted to find median- so this is basically a subraster
 
         Dim i As Integer 'indexes (used to index through columns and rows of the source array)
         Dim j As Integer
 
-        Dim OnEdge As Integer  'Variable to hold value to tell code whether we are on the top edge
+        Dim TopOff As Integer  'Variable to hold value to tell code whether we are on the top edge
 
-        Dim s5t As Integer ' Variable to Hold Values which tell code whether we are on the bottom edge
+        Dim BottomOff As Integer ' Variable to Hold Values which tell code whether we are on the bottom edge
 
         Dim StartVal As Single = Single.PositiveInfinity
         Dim endval As Single = Single.NegativeInfinity
@@ -1629,43 +1629,43 @@ Partial Public Class GK_RasterLayer
             ProgForm.ProgressBar1.Value = CInt((j / numRows) * 100) 'just increase the value of the progressbar(visual thing only)- dont worry about it
             System.Windows.Forms.Application.DoEvents() 'makes the program not lock when processing all this data (i'm serious, without this line the code locks)
             If j > 0 Then 'if we are below the top edge
-                OnEdge = 1 'well we are no longer top edge, so on edge equals one, so in following lines indexes will not go below zero.
+                TopOff = 1 'well we are no longer top edge, so TopOff equals one, so in following lines indexes will not go below zero.
             Else
-                OnEdge = 0 'if we are on the edge , on edge variable is zero, causing following lines in some cases not to index below zero
+                TopOff = 0 'if we are on the edge , TopOff is zero, causing following lines in some cases not to index below zero
             End If
             If j < numRows Then 'if we are still above the southern edge
-                s5t = 1 ' s5 will equal one, so no below numrows will ever be indexed
+                BottomOff = 1 ' BottomOff will equal one, so no below numrows will ever be indexed
             Else
-                s5t = 0 'if we are at the edge, s5 will equal zero, making no index below numrows
+                BottomOff = 0 'if we are at the edge, BottomOff will equal zero, making no index below numrows
             End If
-            pixSW = j - OnEdge
-            pixS = j
-            pixSE = j + s5t
+            pixT = j - TopOff
+            pixM = j
+            pixB = j + BottomOff
             For i = 0 To numCols 'then for the current row, move through each column
 
                 If i = 0 Then
-                    pixE = 0
+                    LeftOff = 0
                 Else
-                    pixE = 1
+                    LeftOff = 1
 
                 End If
                 If i < numCols Then
-                    pixW = 1
+                    RightOff = 1
                 Else
-                    pixW = 0
+                    RightOff = 0
 
                 End If
-                mybytes(0) = mRasterVals(i - pixE, pixSW)
-                mybytes(1) = mRasterVals(i, pixSW)
-                mybytes(2) = mRasterVals(i + pixW, pixSW)
+                mybytes(0) = mRasterVals(i - LeftOff, pixT)
+                mybytes(1) = mRasterVals(i, pixT)
+                mybytes(2) = mRasterVals(i + RightOff, pixT)
 
-                mybytes(3) = mRasterVals(i - pixE, pixS)
-                mybytes(4) = mRasterVals(i, pixS)
-                mybytes(5) = mRasterVals(i + pixW, pixS)
+                mybytes(3) = mRasterVals(i - LeftOff, pixM)
+                mybytes(4) = mRasterVals(i, pixM)
+                mybytes(5) = mRasterVals(i + RightOff, pixM)
 
-                mybytes(6) = mRasterVals(i - pixE, pixSE)
-                mybytes(7) = mRasterVals(i, pixSE)
-                mybytes(8) = mRasterVals(i + pixW, pixSE)
+                mybytes(6) = mRasterVals(i - LeftOff, pixB)
+                mybytes(7) = mRasterVals(i, pixB)
+                mybytes(8) = mRasterVals(i + RightOff, pixB)
 
 
                 ' A null centre cell stays null. Null neighbours take part in the sort as very
