@@ -1701,15 +1701,15 @@ Partial Public Class GK_RasterLayer
     ''' stay null.
     ''' </summary>
     Private Sub MedianFilter5x5OnGridData()
-        Dim LL As Integer 'the row two above the target pixel
-        Dim ll2 As Integer 'the row one above the target pixel
-        Dim llMid As Integer 'the row of the target pixel
-        Dim pixNN As Integer 'left offset correction near the west edge
-        Dim rcol As Integer 'left offset correction near the west edge
-        Dim pixSW As Integer 'right offset correction near the east edge
-        Dim pixE As Integer 'right offset correction near the east edge
-        Dim pixS As Integer 'the row one below the target pixel
-        Dim pixS2 As Integer 'the row two below the target pixel
+        Dim pixT2 As Integer 'the row two above the target pixel
+        Dim pixT1 As Integer 'the row one above the target pixel
+        Dim pixM As Integer 'the row of the target pixel
+        Dim colLeft1 As Integer 'left offset correction near the west edge
+        Dim colLeft2 As Integer 'left offset correction near the west edge
+        Dim colRight1 As Integer 'right offset correction near the east edge
+        Dim colRight2 As Integer 'right offset correction near the east edge
+        Dim pixB1 As Integer 'the row one below the target pixel
+        Dim pixB2 As Integer 'the row two below the target pixel
         Dim mybytes(24) As Single
         Dim I As Integer
         Dim J As Integer
@@ -1723,97 +1723,97 @@ Partial Public Class GK_RasterLayer
         Dim numCols As Integer = mRasterVals.GetUpperBound(0)
         Dim numRows As Integer = mRasterVals.GetUpperBound(1)
         Dim newVals(numCols, numRows) As Single
-        Dim OnEdge As Integer
-        Dim OnEdge2 As Integer
-        Dim OnEdge3 As Integer
-        Dim OnEdge4 As Integer
+        Dim rowUp2 As Integer
+        Dim rowDown1 As Integer
+        Dim rowDown2 As Integer
+        Dim rowUp1 As Integer
 
         For J = 0 To numRows
             If J = 0 Then
-                OnEdge = 0
-                OnEdge4 = 0
+                rowUp2 = 0
+                rowUp1 = 0
             End If
             If J = 1 Then
-                OnEdge = 1
-                OnEdge4 = 0
+                rowUp2 = 1
+                rowUp1 = 0
             End If
             If J >= 2 Then
-                OnEdge = 2
-                OnEdge4 = 1
+                rowUp2 = 2
+                rowUp1 = 1
             End If
             If J = numRows - 1 Then
-                OnEdge3 = 0
-                OnEdge2 = 0
+                rowDown2 = 0
+                rowDown1 = 0
             End If
             If J = numRows - 2 Then
-                OnEdge3 = 0
-                OnEdge2 = 1
+                rowDown2 = 0
+                rowDown1 = 1
             End If
             If J < numRows - 2 Then
-                OnEdge3 = 2
-                OnEdge2 = 1
+                rowDown2 = 2
+                rowDown1 = 1
             End If
 
-            LL = J - OnEdge
-            ll2 = J - OnEdge4
-            llMid = J
-            pixS = J + OnEdge2
-            pixS2 = J + OnEdge3
+            pixT2 = J - rowUp2
+            pixT1 = J - rowUp1
+            pixM = J
+            pixB1 = J + rowDown1
+            pixB2 = J + rowDown2
             For I = 0 To numCols
                 If I = 0 Then
-                    rcol = 2
-                    pixNN = 1
+                    colLeft2 = 2
+                    colLeft1 = 1
                 End If
                 If I = 1 Then
-                    rcol = 1
-                    pixNN = 0
+                    colLeft2 = 1
+                    colLeft1 = 0
                 End If
                 If I >= 2 And I < numCols - 3 Then
-                    rcol = 0
-                    pixNN = 0
+                    colLeft2 = 0
+                    colLeft1 = 0
                 End If
                 If I = numCols - 1 Then
-                    pixE = 2
-                    pixSW = 1
+                    colRight2 = 2
+                    colRight1 = 1
                 End If
                 If I = numCols - 2 Then
-                    pixE = 1
-                    pixSW = 0
+                    colRight2 = 1
+                    colRight1 = 0
                 End If
                 If I > 2 And I <= numCols - 3 Then
-                    pixE = 0
-                    pixSW = 0
+                    colRight2 = 0
+                    colRight1 = 0
                 End If
 
-                mybytes(0) = mRasterVals(I - 2 + rcol, LL)
-                mybytes(1) = mRasterVals(I - 1 + pixNN, LL)
-                mybytes(2) = mRasterVals(I, LL)
-                mybytes(3) = mRasterVals(I + 1 - pixSW, LL)
-                mybytes(4) = mRasterVals(I + 2 - pixE, LL)
+                mybytes(0) = mRasterVals(I - 2 + colLeft2, pixT2)
+                mybytes(1) = mRasterVals(I - 1 + colLeft1, pixT2)
+                mybytes(2) = mRasterVals(I, pixT2)
+                mybytes(3) = mRasterVals(I + 1 - colRight1, pixT2)
+                mybytes(4) = mRasterVals(I + 2 - colRight2, pixT2)
 
-                mybytes(5) = mRasterVals(I - 2 + rcol, ll2)
-                mybytes(6) = mRasterVals(I - 1 + pixNN, ll2)
-                mybytes(7) = mRasterVals(I, ll2)
-                mybytes(8) = mRasterVals(I + 1 - pixSW, ll2)
-                mybytes(9) = mRasterVals(I + 2 - pixE, ll2)
+                mybytes(5) = mRasterVals(I - 2 + colLeft2, pixT1)
+                mybytes(6) = mRasterVals(I - 1 + colLeft1, pixT1)
+                mybytes(7) = mRasterVals(I, pixT1)
+                mybytes(8) = mRasterVals(I + 1 - colRight1, pixT1)
+                mybytes(9) = mRasterVals(I + 2 - colRight2, pixT1)
 
-                mybytes(10) = mRasterVals(I - 2 + rcol, llMid)
-                mybytes(11) = mRasterVals(I - 1 + pixNN, llMid)
-                mybytes(12) = mRasterVals(I, llMid)
-                mybytes(13) = mRasterVals(I + 1 - pixSW, llMid)
-                mybytes(14) = mRasterVals(I + 2 - pixE, llMid)
+                mybytes(10) = mRasterVals(I - 2 + colLeft2, pixM)
+                mybytes(11) = mRasterVals(I - 1 + colLeft1, pixM)
+                mybytes(12) = mRasterVals(I, pixM)
+                mybytes(13) = mRasterVals(I + 1 - colRight1, pixM)
+                mybytes(14) = mRasterVals(I + 2 - colRight2, pixM)
 
-                mybytes(15) = mRasterVals(I - 2 + rcol, pixS)
-                mybytes(16) = mRasterVals(I - 1 + pixNN, pixS)
-                mybytes(17) = mRasterVals(I, pixS)
-                mybytes(18) = mRasterVals(I + 1 - pixSW, pixS)
-                mybytes(19) = mRasterVals(I + 2 - pixE, pixS)
+                mybytes(15) = mRasterVals(I - 2 + colLeft2, pixB1)
+                mybytes(16) = mRasterVals(I - 1 + colLeft1, pixB1)
+                mybytes(17) = mRasterVals(I, pixB1)
+                mybytes(18) = mRasterVals(I + 1 - colRight1, pixB1)
+                mybytes(19) = mRasterVals(I + 2 - colRight2, pixB1)
 
-                mybytes(20) = mRasterVals(I - 2 + rcol, pixS2)
-                mybytes(21) = mRasterVals(I - 1 + pixNN, pixS2)
-                mybytes(22) = mRasterVals(I, pixS2)
-                mybytes(23) = mRasterVals(I + 1 - pixSW, pixS2)
-                mybytes(24) = mRasterVals(I + 2 - pixE, pixS2)
+                mybytes(20) = mRasterVals(I - 2 + colLeft2, pixB2)
+                mybytes(21) = mRasterVals(I - 1 + colLeft1, pixB2)
+                mybytes(22) = mRasterVals(I, pixB2)
+                mybytes(23) = mRasterVals(I + 1 - colRight1, pixB2)
+                mybytes(24) = mRasterVals(I + 2 - colRight2, pixB2)
                 If mybytes(12) <> SingleNullVal Then
 
                     Array.Sort(Of Single)(mybytes)
@@ -1957,25 +1957,25 @@ Partial Public Class GK_RasterLayer
     ''' </summary>
     Public Sub LowPass5x5OnGridData(ByVal FillNulls As Boolean, ByVal CreateBitmap As Boolean)
 
-        Dim LL As Integer 'the row two above the target pixel
-        Dim ll2 As Integer 'the row one above the target pixel
-        Dim llMid As Integer 'the row of the target pixel
-        Dim pixE As Integer 'right offset correction near the east edge
-        Dim pixSW As Integer 'right offset correction near the east edge
-        Dim pixS As Integer 'the row one below the target pixel
-        Dim pixS2 As Integer 'the row two below the target pixel
+        Dim pixT2 As Integer 'the row two above the target pixel
+        Dim pixT1 As Integer 'the row one above the target pixel
+        Dim pixM As Integer 'the row of the target pixel
+        Dim colRight2 As Integer 'right offset correction near the east edge
+        Dim colRight1 As Integer 'right offset correction near the east edge
+        Dim pixB1 As Integer 'the row one below the target pixel
+        Dim pixB2 As Integer 'the row two below the target pixel
         Dim tempavg As Single
         Dim j As Integer
         Dim ActualCount As Integer
         Dim i As Integer
         Dim k As Integer
         Dim mybytes(24) As Single
-        Dim ileft As Integer
-        Dim colright As Integer
-        Dim OnEdge2 As Integer
-        Dim OnEdge3 As Integer
-        Dim OnEdge4 As Integer
-        Dim OnEdge5 As Integer
+        Dim colLeft1 As Integer
+        Dim colLeft2 As Integer
+        Dim rowUp2 As Integer
+        Dim rowDown2 As Integer
+        Dim rowUp1 As Integer
+        Dim rowDown1 As Integer
         Dim NewVals(,) As Single
         Dim mypal As ColorPalette = Nothing
         If CreateBitmap = True Then
@@ -1994,86 +1994,86 @@ Partial Public Class GK_RasterLayer
 
         For j = 0 To myRow
             If j = 0 Then
-                OnEdge2 = 0
-                OnEdge4 = 0
+                rowUp2 = 0
+                rowUp1 = 0
             End If
             If j = 1 Then
-                OnEdge2 = 1
-                OnEdge4 = 0
+                rowUp2 = 1
+                rowUp1 = 0
             End If
             If j >= 2 Then
-                OnEdge2 = 2
-                OnEdge4 = 1
+                rowUp2 = 2
+                rowUp1 = 1
             End If
             If j = myRow - 1 Then
-                OnEdge3 = 0
-                OnEdge5 = 0
+                rowDown2 = 0
+                rowDown1 = 0
             End If
             If j = myRow - 2 Then
-                OnEdge3 = 0
-                OnEdge5 = 1
+                rowDown2 = 0
+                rowDown1 = 1
             End If
             If j < myRow - 2 Then
-                OnEdge3 = 2
-                OnEdge5 = 1
+                rowDown2 = 2
+                rowDown1 = 1
             End If
 
-            LL = j - OnEdge2
-            ll2 = j - OnEdge4
-            llMid = j
-            pixS = j + OnEdge5
-            pixS2 = j + OnEdge3
+            pixT2 = j - rowUp2
+            pixT1 = j - rowUp1
+            pixM = j
+            pixB1 = j + rowDown1
+            pixB2 = j + rowDown2
             For i = 0 To mxCol
                 If i = 0 Then
-                    colright = 2
-                    ileft = 1
+                    colLeft2 = 2
+                    colLeft1 = 1
                 End If
                 If i = 1 Then
-                    colright = 1
-                    ileft = 0
+                    colLeft2 = 1
+                    colLeft1 = 0
                 End If
                 If i >= 2 And i < mxCol - 3 Then
-                    colright = 0
-                    ileft = 0
+                    colLeft2 = 0
+                    colLeft1 = 0
                 End If
                 If i = mxCol - 1 Then
-                    pixE = 2
-                    pixSW = 1
+                    colRight2 = 2
+                    colRight1 = 1
                 End If
                 If i = mxCol - 2 Then
-                    pixE = 1
-                    pixSW = 0
+                    colRight2 = 1
+                    colRight1 = 0
                 End If
                 If i > 2 And i <= mxCol - 3 Then
-                    pixE = 0
-                    pixSW = 0
+                    colRight2 = 0
+                    colRight1 = 0
                 End If
 
-                mybytes(0) = mRasterVals(i - 2 + colright, LL)
-                mybytes(1) = mRasterVals(i - 1 + ileft, LL)
-                mybytes(2) = mRasterVals(i, LL)
-                mybytes(3) = mRasterVals(i + 1 - pixSW, LL)
-                mybytes(4) = mRasterVals(i + 2 - pixE, LL)
-                mybytes(5) = mRasterVals(i - 2 + colright, ll2)
-                mybytes(6) = mRasterVals(i - 1 + ileft, ll2)
-                mybytes(7) = mRasterVals(i, ll2)
-                mybytes(8) = mRasterVals(i + 1 - pixSW, ll2)
-                mybytes(9) = mRasterVals(i + 2 - pixE, ll2)
-                mybytes(10) = mRasterVals(i - 2 + colright, llMid)
-                mybytes(11) = mRasterVals(i - 1 + ileft, llMid)
-                mybytes(12) = mRasterVals(i, llMid)
-                mybytes(13) = mRasterVals(i + 1 - pixSW, llMid)
-                mybytes(14) = mRasterVals(i + 2 - pixE, llMid)
-                mybytes(15) = mRasterVals(i - 2 + colright, pixS)
-                mybytes(16) = mRasterVals(i - 1 + ileft, pixS)
-                mybytes(17) = mRasterVals(i, pixS)
-                mybytes(18) = mRasterVals(i + 1 - pixSW, pixS)
-                mybytes(19) = mRasterVals(i + 2 - pixE, pixS)
-                mybytes(20) = mRasterVals(i - 2 + colright, pixS2)
-                mybytes(21) = mRasterVals(i - 1 + ileft, pixS2)
-                mybytes(22) = mRasterVals(i, pixS2)
-                mybytes(23) = mRasterVals(i + 1 - pixSW, pixS2)
-                mybytes(24) = mRasterVals(i + 2 - pixE, pixS2)
+                mybytes(0) = mRasterVals(i - 2 + colLeft2, pixT2)
+                mybytes(1) = mRasterVals(i - 1 + colLeft1, pixT2)
+                mybytes(2) = mRasterVals(i, pixT2)
+                mybytes(3) = mRasterVals(i + 1 - colRight1, pixT2)
+                mybytes(4) = mRasterVals(i + 2 - colRight2, pixT2)
+                mybytes(5) = mRasterVals(i - 2 + colLeft2, pixT1)
+                mybytes(6) = mRasterVals(i - 1 + colLeft1, pixT1)
+                mybytes(7) = mRasterVals(i, pixT1)
+                mybytes(8) = mRasterVals(i + 1 - colRight1, pixT1)
+                mybytes(9) = mRasterVals(i + 2 - colRight2, pixT1)
+                mybytes(10) = mRasterVals(i - 2 + colLeft2, pixM)
+                mybytes(11) = mRasterVals(i - 1 + colLeft1, pixM)
+                mybytes(12) = mRasterVals(i, pixM)
+                mybytes(13) = mRasterVals(i + 1 - colRight1, pixM)
+                mybytes(14) = mRasterVals(i + 2 - colRight2, pixM)
+                mybytes(15) = mRasterVals(i - 2 + colLeft2, pixB1)
+                mybytes(16) = mRasterVals(i - 1 + colLeft1, pixB1)
+                mybytes(17) = mRasterVals(i, pixB1)
+                mybytes(18) = mRasterVals(i + 1 - colRight1, pixB1)
+                mybytes(19) = mRasterVals(i + 2 - colRight2, pixB1)
+                mybytes(20) = mRasterVals(i - 2 + colLeft2, pixB2)
+                mybytes(21) = mRasterVals(i - 1 + colLeft1, pixB2)
+                mybytes(22) = mRasterVals(i, pixB2)
+                mybytes(23) = mRasterVals(i + 1 - colRight1, pixB2)
+                mybytes(24) = mRasterVals(i + 2 - colRight2, pixB2)
                 tempavg = 0
                 ActualCount = 0
                 For k = 0 To 24
