@@ -396,13 +396,13 @@ Public Class DialogThematicRasterNew
                 ' After ApplyPalette, rows are refreshed with the measured minimum, maximum, area
                 ' and CV. This only happens when NewTR has one range per row.
                 If NewTR.Ranges.Count = lstColorEntries.Items.Count Then
-                    Dim Array As Double
+                    Dim Area As Double
                     Dim idx As Integer
                     For Each ZoneDef As ThemeRange In NewTR.Ranges
-                        Array = UOMConvert.ConvertArea(ZoneDef.RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit)
+                        Area = UOMConvert.ConvertArea(ZoneDef.RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit)
                         lstColorEntries.Items(idx).SubItems(1).Text = Math.Round(ZoneDef.RangeStats.MinimumValue, SrcRaster.DecimalPrecision + 2)
                         lstColorEntries.Items(idx).SubItems(2).Text = Math.Round(ZoneDef.RangeStats.MaximumValue, SrcRaster.DecimalPrecision + 2)
-                        lstColorEntries.Items(idx).SubItems(3).Text = Math.Round(Array, 3).ToString
+                        lstColorEntries.Items(idx).SubItems(3).Text = Math.Round(Area, 3).ToString
                         lstColorEntries.Items(idx).SubItems(4).Text = Math.Round(ZoneDef.RangeStats.CoeffiecentOfVariation(), 3)
                         idx += 1
                     Next
