@@ -300,22 +300,22 @@ Public Class DialogThematicRasterNew
         Dim LVSISTART As ListViewItem.ListViewSubItem = New ListViewItem.ListViewSubItem()
         Dim LVSISTOP As ListViewItem.ListViewSubItem = New ListViewItem.ListViewSubItem()
         Dim LVAreaIS As ListViewItem.ListViewSubItem = New ListViewItem.ListViewSubItem()
-        Dim LVFileds As ListViewItem.ListViewSubItem = New ListViewItem.ListViewSubItem()
+        Dim LVCV As ListViewItem.ListViewSubItem = New ListViewItem.ListViewSubItem()
 
         LVItem.UseItemStyleForSubItems = False
         LVItem.BackColor = IntegerToColor(TR.ThemeColor)
         LVSISTART.Text = Math.Round(LastMaxVal, SrcRaster.DecimalPrecision + 2)
         LVSISTOP.Text = Math.Round(TR.RangeStats.MaximumValue, SrcRaster.DecimalPrecision + 2)
         LVAreaIS.Text = Math.Round(UOMConvert.ConvertArea(TR.RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit), 2).ToString
-        LVFileds.Text = Math.Round(TR.RangeStats.CoeffiecentOfVariation(), 1)
+        LVCV.Text = Math.Round(TR.RangeStats.CoeffiecentOfVariation(), 1)
         LVSISTART.BackColor = Color.White
         LVSISTOP.BackColor = Color.White
         LVAreaIS.BackColor = Color.White
-        LVFileds.BackColor = Color.White
+        LVCV.BackColor = Color.White
         LVItem.SubItems.Add(LVSISTART)
         LVItem.SubItems.Add(LVSISTOP)
         LVItem.SubItems.Add(LVAreaIS)
-        LVItem.SubItems.Add(LVFileds)
+        LVItem.SubItems.Add(LVCV)
         lstColorEntries.Items.Add(LVItem)
     End Sub
     ''' <summary>
