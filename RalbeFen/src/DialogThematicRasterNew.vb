@@ -1155,7 +1155,7 @@ Public Class DialogThematicRasterNew
             Dim LVSISTART As ListViewItem.ListViewSubItem
             Dim LVSISTOP As ListViewItem.ListViewSubItem
             Dim LVAreaIS As ListViewItem.ListViewSubItem
-            Dim LVFields As ListViewItem.ListViewSubItem
+            Dim LVCV As ListViewItem.ListViewSubItem
             IsLoading = True
             If Not ZoneDefs Is Nothing Then
                 ZoneDefs.Clear()
@@ -1175,19 +1175,19 @@ Public Class DialogThematicRasterNew
                 LVSISTART = New ListViewItem.ListViewSubItem
                 LVSISTOP = New ListViewItem.ListViewSubItem
                 LVAreaIS = New ListViewItem.ListViewSubItem
-                LVFields = New ListViewItem.ListViewSubItem
+                LVCV = New ListViewItem.ListViewSubItem
 
                 LVI.UseItemStyleForSubItems = False
                 LVI.BackColor = IntegerToColor(TRRange.ThemeColor)
                 LVSISTART.Text = Math.Round(TRRange.RangeStats.MinimumValue, SrcRaster.DecimalPrecision + 2)
                 LVSISTOP.Text = Math.Round(TRRange.RangeStats.MaximumValue, SrcRaster.DecimalPrecision + 2)
                 LVAreaIS.Text = 0
-                LVFields.Text = 0
+                LVCV.Text = 0
 
                 LVI.SubItems.Add(LVSISTART)
                 LVI.SubItems.Add(LVSISTOP)
                 LVI.SubItems.Add(LVAreaIS)
-                LVI.SubItems.Add(LVFields)
+                LVI.SubItems.Add(LVCV)
                 lstColorEntries.Items.Add(LVI)
             Next
             ' ZoneDefs is rebuilt from the row text so it matches the rows one to one, which
