@@ -642,7 +642,7 @@ Public Class GDALRasterDataSet
         ' Wider band types go into 48bpp, which uses 6 bytes per pixel with channels 2 bytes
         ' apart.
         If GetByteSize(RasterBand1.DataType) > 1 Then
-            Dim dataTypeN As Integer = 6
+            Dim PixelSpace As Integer = 6
             DataTypeSize = 2
 
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
@@ -652,24 +652,24 @@ Public Class GDALRasterDataSet
                                                   Imaging.PixelFormat.Format48bppRgb)
             ' Band 1's data type is used as the buffer type for all three reads, so GDAL converts
             ' the other bands to it.
-            Dim DIM1 = RasterBand1.DataType
+            Dim BandDataType = RasterBand1.DataType
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
                 Dim scan0 As System.IntPtr = bmd_Out.Scan0
                 RaiseEvent ProgressShowHide(False, "Loading Blue Band")
                 RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DIM1, dataTypeN, stride)
+                                scan0, X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Green Band", 30)
                 ' DoEvents lets the progress display repaint between the blocking reads on the UI
                 ' thread.
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -679,29 +679,29 @@ Public Class GDALRasterDataSet
         Else
             ' 8-bit bands go into 24bpp, using 3 bytes per pixel. For example, column 10 of a row
             ' starts at byte 30.
-            Dim dataTypeN As Integer = 3
+            Dim PixelSpace As Integer = 3
             DataTypeSize = 1
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
                                          CurrentDataSet.RasterYSize, Imaging.PixelFormat.Format24bppRgb)
             Dim bmd_Out = _OutRas.emBitmap.LockBits(New Rectangle(0, 0, X, Y),
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format24bppRgb)
-            Dim DIM1 = RasterBand1.DataType
+            Dim BandDataType = RasterBand1.DataType
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
                 Dim scan0 As System.IntPtr = bmd_Out.Scan0
                 RaiseEvent ProgressShowHide(False, "Loading Blue Band")
                 RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DIM1, dataTypeN, stride)
+                                scan0, X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -779,7 +779,7 @@ Public Class GDALRasterDataSet
 
 
         If DataTypeSize > 1 Then
-            Dim dataTypeN As Integer = 6
+            Dim PixelSpace As Integer = 6
             DataTypeSize = 2
 
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
@@ -795,15 +795,15 @@ Public Class GDALRasterDataSet
                 RaiseEvent ProgressShowHide(False, "Loading Red Band")
                 Application.DoEvents()
                 If Not (RasterBand3 Is Nothing) Then RasterBand3.ReadRaster(0, 0, X, Y,
-                                                   scan0, X, Y, DataType, dataTypeN, stride)
+                                                   scan0, X, Y, DataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 If Not (RasterBand2 Is Nothing) Then RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DataType, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Blue Band", 60)
                 Application.DoEvents()
                 If Not (RasterBand1 Is Nothing) Then RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DataType, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DataType, PixelSpace, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -811,7 +811,7 @@ Public Class GDALRasterDataSet
                 RaiseEvent ProgressShowHide(True, "")
             End Try
         Else
-            Dim dataTypeN As Integer = 3
+            Dim PixelSpace As Integer = 3
             DataTypeSize = 1
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
                                          CurrentDataSet.RasterYSize, Imaging.PixelFormat.Format24bppRgb)
@@ -826,15 +826,15 @@ Public Class GDALRasterDataSet
                 RaiseEvent ProgressShowHide(False, "Loading Blue Band")
                 Application.DoEvents()
                 If Not (RasterBand3 Is Nothing) Then RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DataType, dataTypeN, stride)
+                                scan0, X, Y, DataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 If Not (RasterBand2 Is Nothing) Then RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DataType, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 If Not (RasterBand1 Is Nothing) Then RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DataType, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DataType, PixelSpace, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
 
@@ -896,7 +896,7 @@ Public Class GDALRasterDataSet
         Dim DataTypeSize As Integer
 
         If GetByteSize(RasterBand1.DataType) > 1 Then
-            Dim dataTypeN As Integer = 6
+            Dim PixelSpace As Integer = 6
             DataTypeSize = 2
 
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
@@ -905,32 +905,32 @@ Public Class GDALRasterDataSet
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format48bppRgb)
 
-            Dim DIM1 = RasterBand1.DataType
+            Dim BandDataType = RasterBand1.DataType
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
                 Dim scan0 As System.IntPtr = bmd_Out.Scan0
 
                 RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DIM1, dataTypeN, stride)
+                                scan0, X, Y, BandDataType, PixelSpace, stride)
 
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, BandDataType, PixelSpace, stride)
 
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, BandDataType, PixelSpace, stride)
             Finally
                 _OutRas.emBitmap.UnlockBits(bmd_Out)
             End Try
         Else
-            Dim dataTypeN As Integer = 3
+            Dim PixelSpace As Integer = 3
             DataTypeSize = 1
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
                                          CurrentDataSet.RasterYSize, Imaging.PixelFormat.Format24bppRgb)
             Dim bmd_Out = _OutRas.emBitmap.LockBits(New Rectangle(0, 0, X, Y),
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format24bppRgb)
-            Dim DIM1 = RasterBand1.DataType
+            Dim BandDataType = RasterBand1.DataType
             Try
 
 
@@ -938,13 +938,13 @@ Public Class GDALRasterDataSet
                 Dim scan0 As System.IntPtr = bmd_Out.Scan0
 
                 RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DIM1, dataTypeN, stride)
+                                scan0, X, Y, BandDataType, PixelSpace, stride)
 
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, BandDataType, PixelSpace, stride)
 
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, BandDataType, PixelSpace, stride)
 
             Finally
                 _OutRas.emBitmap.UnlockBits(bmd_Out)
@@ -999,7 +999,7 @@ Public Class GDALRasterDataSet
         Dim DataTypeSize As Integer
 
         If GetByteSize(RasterBand1.DataType) > 1 Then
-            Dim dataTypeN As Integer = 6
+            Dim PixelSpace As Integer = 6
             DataTypeSize = 2
 
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
@@ -1007,7 +1007,7 @@ Public Class GDALRasterDataSet
             Dim bmd_Out = _OutRas.emBitmap.LockBits(New Rectangle(0, 0, X, Y),
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format48bppRgb)
-            Dim DIM1 = RasterBand1.DataType
+            Dim BandDataType = RasterBand1.DataType
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
@@ -1015,15 +1015,15 @@ Public Class GDALRasterDataSet
                 RaiseEvent ProgressShowHide(False, "Loading Blue Band")
                 Application.DoEvents()
                 RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DIM1, dataTypeN, stride)
+                                scan0, X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
@@ -1031,14 +1031,14 @@ Public Class GDALRasterDataSet
                 RaiseEvent ProgressShowHide(True, "")
             End Try
         Else
-            Dim dataTypeN As Integer = 3
+            Dim PixelSpace As Integer = 3
             DataTypeSize = 1
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
                                          CurrentDataSet.RasterYSize, Imaging.PixelFormat.Format24bppRgb)
             Dim bmd_Out = _OutRas.emBitmap.LockBits(New Rectangle(0, 0, X, Y),
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format24bppRgb)
-            Dim DIM1 = RasterBand1.DataType
+            Dim BandDataType = RasterBand1.DataType
             Try
 
 
@@ -1046,15 +1046,15 @@ Public Class GDALRasterDataSet
                 Dim scan0 As System.IntPtr = bmd_Out.Scan0
                 RaiseEvent ProgressShowHide(False, "Loading Blue Band")
                 RasterBand3.ReadRaster(0, 0, X, Y,
-                                scan0, X, Y, DIM1, dataTypeN, stride)
+                                scan0, X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Green Band", 30)
                 Application.DoEvents()
                 RasterBand2.ReadRaster(0, 0, X, Y,
-                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, DIM1, dataTypeN, stride)
+                                       New IntPtr(scan0.ToInt64 + DataTypeSize), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Loading Red Band", 60)
                 Application.DoEvents()
                 RasterBand1.ReadRaster(0, 0, X, Y,
-                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, DIM1, dataTypeN, stride)
+                        New IntPtr(scan0.ToInt64 + (DataTypeSize * 2)), X, Y, BandDataType, PixelSpace, stride)
                 RaiseEvent Progress("Finalizing", 90)
                 Application.DoEvents()
             Finally
