@@ -402,11 +402,11 @@ Public Class GDALRasterDataSet
         If HasNoData = 0 Then NoDataValue = Single.MinValue
         Dim NoDataFloat As Single = CSng(NoDataValue)
         Dim i As Integer
-        Dim NumsCoInt As Integer = Raster.GetUpperBound(0)
+        Dim LastIndex As Integer = Raster.GetUpperBound(0)
         Dim ProgVal As Integer
-        Dim PercentComplete As Integer
+        Dim StepsSinceReport As Integer
         ' Progress is raised about every tenth of the pixels, so roughly ten times per pass.
-        Dim PercentCoInt As Integer = CInt(NumsCoInt / 10)
+        Dim ReportStep As Integer = CInt(LastIndex / 10)
         ' When the reported minimum is the no-data value, min and max are found by scanning all
         ' pixels instead.
         If Min = NoDataFloat Then
@@ -417,11 +417,11 @@ Public Class GDALRasterDataSet
                     If value > IMax Then IMax = CInt(value)
                     If value < IMin Then IMin = CInt(value)
                 End If
-                PercentComplete += 1
-                If PercentComplete >= PercentCoInt Then
-                    ProgVal = CInt(i / NumsCoInt * 100)
+                StepsSinceReport += 1
+                If StepsSinceReport >= ReportStep Then
+                    ProgVal = CInt(i / LastIndex * 100)
                     RaiseEvent Progress("Computing Min/Max", ProgVal)
-                    PercentComplete = 0
+                    StepsSinceReport = 0
                 End If
             Next
             Min = IMin
@@ -433,12 +433,12 @@ Public Class GDALRasterDataSet
         Dim Increment As Double = (Max - Min) / 254
         Dim stride As Integer = bmd_Out.Stride
         ProgVal = 0
-        PercentCoInt = CInt(NumsCoInt / 10)
+        ReportStep = CInt(LastIndex / 10)
         Dim Value1 As Integer
         Dim Row As Integer
         Dim col As Integer
         Dim Idx As Integer
-        For i = 0 To NumsCoInt
+        For i = 0 To LastIndex
             Value1 = Raster(i)
             Row = Floor(i / X)
             col = i - Row * X
@@ -453,11 +453,11 @@ Public Class GDALRasterDataSet
                 ' 0 to 255.
                 RGB(Idx) = Convert.ToByte(NewValue)
             End If
-            PercentComplete += 1
-            If PercentComplete >= PercentCoInt Then
-                ProgVal = CInt(i / NumsCoInt * 100)
+            StepsSinceReport += 1
+            If StepsSinceReport >= ReportStep Then
+                ProgVal = CInt(i / LastIndex * 100)
                 RaiseEvent Progress("Loading Image", ProgVal)
-                PercentComplete = 0
+                StepsSinceReport = 0
             End If
         Next
 
@@ -520,10 +520,10 @@ Public Class GDALRasterDataSet
         If HasNoData = 0 Then NoDataValue = Single.MinValue
         Dim NoDataFloat As Single = Single.MinValue
         Dim i As Integer
-        Dim NumsCoInt As Integer = Raster.GetUpperBound(0)
+        Dim LastIndex As Integer = Raster.GetUpperBound(0)
         Dim ProgVal As Integer
-        Dim PercentComplete As Integer
-        Dim PercentCoInt As Integer = CInt(NumsCoInt / 10)
+        Dim StepsSinceReport As Integer
+        Dim ReportStep As Integer = CInt(LastIndex / 10)
         If Min = NoDataFloat Then
             Dim FMax As Single = Single.MinValue
             Dim FMin As Single = Single.MaxValue
@@ -532,11 +532,11 @@ Public Class GDALRasterDataSet
                     If value > FMax Then FMax = value
                     If value < FMin Then FMin = value
                 End If
-                PercentComplete += 1
-                If PercentComplete >= PercentCoInt Then
-                    ProgVal = CInt(i / NumsCoInt * 100)
+                StepsSinceReport += 1
+                If StepsSinceReport >= ReportStep Then
+                    ProgVal = CInt(i / LastIndex * 100)
                     RaiseEvent Progress("Computing Min/Max", ProgVal)
-                    PercentComplete = 0
+                    StepsSinceReport = 0
                 End If
             Next
             Min = FMin
@@ -546,12 +546,12 @@ Public Class GDALRasterDataSet
         Dim Increment As Double = (Max - Min) / 254
         Dim stride As Integer = bmd_Out.Stride
         ProgVal = 0
-        PercentCoInt = CInt(NumsCoInt / 10)
+        ReportStep = CInt(LastIndex / 10)
         Dim Value1 As Single
         Dim Row As Integer
         Dim col As Integer
         Dim Idx As Integer
-        For i = 0 To NumsCoInt
+        For i = 0 To LastIndex
             Value1 = Raster(i)
             Row = Floor(i / X)
             col = i - Row * X
@@ -562,11 +562,11 @@ Public Class GDALRasterDataSet
                 Dim NewValue As Double = (Value1 - Min) / Increment
                 RGB(Idx) = Convert.ToByte(NewValue)
             End If
-            PercentComplete += 1
-            If PercentComplete >= PercentCoInt Then
-                ProgVal = CInt(i / NumsCoInt * 100)
+            StepsSinceReport += 1
+            If StepsSinceReport >= ReportStep Then
+                ProgVal = CInt(i / LastIndex * 100)
                 RaiseEvent Progress("Loading Image", ProgVal)
-                PercentComplete = 0
+                StepsSinceReport = 0
             End If
         Next
 
