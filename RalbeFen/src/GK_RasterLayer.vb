@@ -1569,7 +1569,7 @@ Partial Public Class GK_RasterLayer
                     ' Pixels with index 255 (null) keep 255. Otherwise the median is the middle
                     ' element (12) of the 25 sorted bytes, and null neighbours sort to the top as
                     ' 255.
-                    If mybytes(12) <> 255 Then
+                    If mybytes(12) <> ByteNullVal Then
 
                         Array.Sort(mybytes)
                         newval = (J * .Stride) + (I * 1)
@@ -1578,7 +1578,7 @@ Partial Public Class GK_RasterLayer
 
 
                         newval = (J * .Stride) + (I * 1)
-                        WriteByte(.Scan0, newval, 255)
+                        WriteByte(.Scan0, newval, ByteNullVal)
 
                     End If
                 Next I
@@ -2470,7 +2470,7 @@ Partial Public Class GK_RasterLayer
             For i = 0 To ImageData.Width - 1
                 Value = Buffer((j * ImageData.Stride) + i)
 
-                If Value < 255 Then
+                If Value < ByteNullVal Then
                     SingleArray(i, j) = mImageValues(Value)
                 Else
                     SingleArray(i, j) = SingleNullVal
@@ -2550,7 +2550,7 @@ Partial Public Class GK_RasterLayer
             For j = 0 To Xsize 'through each column 
                 IndexVal = SingleArray(j, i)  'get the value at that position 
                 If IndexVal = SingleNullVal Then
-                    ImageValue = 255 'set the value to the mask value 
+                    ImageValue = ByteNullVal 'set the value to the mask value 
                     ScanPosition = i * myBits.Stride + j 'set the position to be printed based on stride and index 
                     Buffer(ScanPosition) = ImageValue  'save that pixel to my buffer 
                 Else
@@ -2560,7 +2560,7 @@ Partial Public Class GK_RasterLayer
                     If MaxVal + MinVal + ValRange = 0 Then
                         IndexVal = SingleNullVal
                         SingleArray(j, i) = SingleNullVal
-                        ImageValue = 255     'set the value to the mask value 
+                        ImageValue = ByteNullVal     'set the value to the mask value 
                         ScanPosition = i * myBits.Stride + j      'set the position to be printed based on stride and index 
                         Buffer(ScanPosition) = ImageValue   'save that pixel to my buffer 
                     Else
@@ -2674,7 +2674,7 @@ Partial Public Class GK_RasterLayer
                     mBitmap.UnlockBits(ImgData)
                     ImgType = mBitmap.PixelFormat
                     ReDim BandVals(0)
-                    If bVal < 255 Then
+                    If bVal < ByteNullVal Then
                         BandVals(0) = CType(mImageValues(bVal), Single)
                         Return CType(mImageValues(bVal), Single)
                     Else
@@ -3092,7 +3092,7 @@ Partial Public Class GK_RasterLayer
                 If mRasterVals IsNot Nothing Then
                     HasData = mRasterVals(X, Y) <> SingleNullVal
                 ElseIf BytesPerPixel = 1 Then
-                    HasData = SrcBytes(Y * SrcStride + X) <> 255
+                    HasData = SrcBytes(Y * SrcStride + X) <> ByteNullVal
                 Else
                     Dim P As Integer = Y * SrcStride + X * BytesPerPixel
                     HasData = SrcBytes(P) <> 0 Or SrcBytes(P + 1) <> 0 Or SrcBytes(P + 2) <> 0
