@@ -446,7 +446,7 @@ Public Class GDALRasterDataSet
             ' 1004, i = 1001 is row 1, col 0, Idx 1004.
             Idx = Row * stride + col
             If Value1 = NoDataValue Or Value1 = Single.MinValue Then
-                RGB(Idx) = 255
+                RGB(Idx) = ByteNullVal
             Else
                 Dim NewValue As Double = (Value1 - Min) / Increment
                 ' Convert.ToByte rounds to the nearest even integer and throws for results outside
@@ -557,7 +557,7 @@ Public Class GDALRasterDataSet
             col = i - Row * X
             Idx = Row * stride + col
             If Value1 = NoDataValue Or Value1 = Single.MinValue Then
-                RGB(Idx) = 255
+                RGB(Idx) = ByteNullVal
             Else
                 Dim NewValue As Double = (Value1 - Min) / Increment
                 RGB(Idx) = Convert.ToByte(NewValue)
