@@ -81,24 +81,24 @@ Public Class QuickScriptClass
                 If Not CurrRasDataLayers(LayerIndex) Is Nothing Then
                     Dim NotUsed As Boolean = True
                     Dim ShortName As String = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
-                    Dim JulyFourth As String = ShortName
+                    Dim UniqueName As String = ShortName
                     Dim Counter = 1
                     Do While NotUsed
 
                         ' List.Contains compares case-sensitively regardless of Option Compare
                         ' Text, so "DEM" and "dem" keep their own names.
-                        NotUsed = LayerShortNames.Contains(JulyFourth)
+                        NotUsed = LayerShortNames.Contains(UniqueName)
                         If Not NotUsed Then Exit Do
 
-                        JulyFourth = ShortName & "-" & Counter
+                        UniqueName = ShortName & "-" & Counter
                         Counter += 1
 
                     Loop
 
-                    LayerShortNames.Add(JulyFourth)
+                    LayerShortNames.Add(UniqueName)
                     ' Dictionary.Add throws ArgumentException if the same full path appears twice
                     ' in the list.
-                    Dict.Add(CurrRasDataLayers(LayerIndex), JulyFourth)
+                    Dict.Add(CurrRasDataLayers(LayerIndex), UniqueName)
                 End If
 
             Next
@@ -789,20 +789,20 @@ Public Class QuickScriptClass
                         '*********Renaming layers when they confict with a Layer Already been named
                         Dim NotUsed As Boolean = True
                         Dim ShortName As String = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
-                        Dim JulyFourth As String = ShortName
+                        Dim UniqueName As String = ShortName
                         Dim Counter = 1
                         Do While NotUsed
 
-                            NotUsed = LayerNames.Contains(JulyFourth)
+                            NotUsed = LayerNames.Contains(UniqueName)
                             If Not NotUsed Then Exit Do
 
-                            JulyFourth = ShortName & "-" & Counter
+                            UniqueName = ShortName & "-" & Counter
                             Counter += 1
 
                         Loop
 
-                        LayerNames.Add(JulyFourth)
-                        LayerShortName = JulyFourth
+                        LayerNames.Add(UniqueName)
+                        LayerShortName = UniqueName
 
 
                         AddRasterToScript(LayerName, LayerShortName, RasMin, RasMax, RasMean, RasStdDev)
@@ -868,20 +868,20 @@ Public Class QuickScriptClass
                         '*********Renaming layers when they confict with a Layer Already been named
                         Dim NotUsed As Boolean = True
                         Dim ShortName As String = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
-                        Dim JulyFourth As String = ShortName
+                        Dim UniqueName As String = ShortName
                         Dim Counter = 1
                         Do While NotUsed
 
-                            NotUsed = LayerNames.Contains(JulyFourth)
+                            NotUsed = LayerNames.Contains(UniqueName)
                             If Not NotUsed Then Exit Do
 
-                            JulyFourth = ShortName & "-" & Counter
+                            UniqueName = ShortName & "-" & Counter
                             Counter += 1
 
                         Loop
 
-                        LayerNames.Add(JulyFourth)
-                        LayerShortName = JulyFourth
+                        LayerNames.Add(UniqueName)
+                        LayerShortName = UniqueName
 
 
                         AddRasterToMultiScript(LayerName, LayerShortName, RasMin, RasMax, RasMean, RasStdDev)
