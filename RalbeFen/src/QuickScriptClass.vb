@@ -79,16 +79,16 @@ Public Class QuickScriptClass
         If CurrRasDataLayers IsNot Nothing Then
             For LayerIndex = 0 To CurrRasDataLayers.Count - 1
                 If Not CurrRasDataLayers(LayerIndex) Is Nothing Then
-                    Dim NotUsed As Boolean = True
+                    Dim NameTaken As Boolean = True
                     Dim ShortName As String = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
                     Dim UniqueName As String = ShortName
                     Dim Counter = 1
-                    Do While NotUsed
+                    Do While NameTaken
 
                         ' List.Contains compares case-sensitively regardless of Option Compare
                         ' Text, so "DEM" and "dem" keep their own names.
-                        NotUsed = LayerShortNames.Contains(UniqueName)
-                        If Not NotUsed Then Exit Do
+                        NameTaken = LayerShortNames.Contains(UniqueName)
+                        If Not NameTaken Then Exit Do
 
                         UniqueName = ShortName & "-" & Counter
                         Counter += 1
@@ -787,14 +787,14 @@ Public Class QuickScriptClass
 
 
                         '*********Renaming layers when they confict with a Layer Already been named
-                        Dim NotUsed As Boolean = True
+                        Dim NameTaken As Boolean = True
                         Dim ShortName As String = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
                         Dim UniqueName As String = ShortName
                         Dim Counter = 1
-                        Do While NotUsed
+                        Do While NameTaken
 
-                            NotUsed = LayerNames.Contains(UniqueName)
-                            If Not NotUsed Then Exit Do
+                            NameTaken = LayerNames.Contains(UniqueName)
+                            If Not NameTaken Then Exit Do
 
                             UniqueName = ShortName & "-" & Counter
                             Counter += 1
@@ -866,14 +866,14 @@ Public Class QuickScriptClass
                         RasStdDev = CType(tRas.STDDev, Single)
 
                         '*********Renaming layers when they confict with a Layer Already been named
-                        Dim NotUsed As Boolean = True
+                        Dim NameTaken As Boolean = True
                         Dim ShortName As String = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
                         Dim UniqueName As String = ShortName
                         Dim Counter = 1
-                        Do While NotUsed
+                        Do While NameTaken
 
-                            NotUsed = LayerNames.Contains(UniqueName)
-                            If Not NotUsed Then Exit Do
+                            NameTaken = LayerNames.Contains(UniqueName)
+                            If Not NameTaken Then Exit Do
 
                             UniqueName = ShortName & "-" & Counter
                             Counter += 1
