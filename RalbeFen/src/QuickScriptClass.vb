@@ -760,7 +760,7 @@ Public Class QuickScriptClass
 
         RunFunction("ClearRasters", scriptType)
         If Not CurrRasDataLayers Is Nothing Then
-            Dim LayerInDex As Integer
+            Dim LayerIndex As Integer
             Dim LayerName As String
             Dim LayerShortName As String
 
@@ -812,9 +812,9 @@ Public Class QuickScriptClass
 
             Catch exc As Exception
 
-                ' LayerInDex is the same variable as the loop counter, since VB names ignore case,
-                ' so this names the layer whose statistics could not be read.
-                Dim ShortLayerName = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerInDex))
+                ' LayerIndex is the loop counter above, so this names the layer whose statistics
+                ' could not be read.
+                Dim ShortLayerName = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
 
                 MessageBox.Show("Layer '" & ShortLayerName & "' Not Found")
                 Return -1
@@ -840,7 +840,7 @@ Public Class QuickScriptClass
 
         RunFunction("ClearRasters", scriptType)
         If Not CurrRasDataLayers Is Nothing Then
-            Dim LayerInDex As Integer
+            Dim LayerIndex As Integer
             Dim LayerName As String
             Dim LayerShortName As String
 
@@ -891,7 +891,7 @@ Public Class QuickScriptClass
 
             Catch exc As Exception
 
-                Dim ShortLayerName = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerInDex))
+                Dim ShortLayerName = System.IO.Path.GetFileNameWithoutExtension(CurrRasDataLayers(LayerIndex))
 
                 MessageBox.Show("Layer '" & ShortLayerName & "' Not Found")
                 Return -1
