@@ -445,7 +445,7 @@ Partial Public Class UcNewDataTree
 
 
     Private Sub TreeView1_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TreeView1.DragDrop
-        Dim DestinationNode As TreeNode = Nothing
+        Dim DraggedNode As TreeNode = Nothing
         Dim files() As String = Nothing
 
 
@@ -479,27 +479,26 @@ Partial Public Class UcNewDataTree
         End If
 
         Try
-            ' DestinationNode holds the dragged node, not the target. It is Nothing for a file
-            ' drop from outside.
-            DestinationNode = e.Data.GetData(GetType(TreeNode))
+            ' DraggedNode is Nothing for a file drop from outside.
+            DraggedNode = e.Data.GetData(GetType(TreeNode))
         Catch ex As Exception
 
         End Try
-        If Not DestinationNode Is Nothing Then
+        If Not DraggedNode Is Nothing Then
             ' A node may only land on a folder entry (Tag 1) and never on itself.
-            If Not targetNode Is Nothing AndAlso CInt(targetNode.Tag) = 1 AndAlso Not DestinationNode.Equals(targetNode) AndAlso Not ContainsNode(DestinationNode, targetNode) Then
+            If Not targetNode Is Nothing AndAlso CInt(targetNode.Tag) = 1 AndAlso Not DraggedNode.Equals(targetNode) AndAlso Not ContainsNode(DraggedNode, targetNode) Then
                 If e.Effect = DragDropEffects.Move Then
                     ' The tree is changed only when MoveNode reports success, so the nodes keep
                     ' matching the folders on disk.
-                    If MoveNode(DestinationNode, targetNode) Then
-                        DestinationNode.Remove()
-                        targetNode.Nodes.Add(DestinationNode)
+                    If MoveNode(DraggedNode, targetNode) Then
+                        DraggedNode.Remove()
+                        targetNode.Nodes.Add(DraggedNode)
                     End If
                 ElseIf e.Effect = DragDropEffects.Copy Then
-                    If CopyNode(DestinationNode, targetNode) Then
+                    If CopyNode(DraggedNode, targetNode) Then
                         ' Clone copies the node with its whole subtree, and the original stays in
                         ' place.
-                        targetNode.Nodes.Add(DirectCast(DestinationNode.Clone(), TreeNode))
+                        targetNode.Nodes.Add(DirectCast(DraggedNode.Clone(), TreeNode))
                     End If
                 End If
                 ' Ensure that the target node is expanded.
@@ -508,18 +507,18 @@ Partial Public Class UcNewDataTree
         End If
         ' When dropped on empty space, the node goes to the top level of the tree.
         If targetNode Is Nothing Then
-            DestinationNode = e.Data.GetData(GetType(TreeNode))
-            If Not DestinationNode Is Nothing AndAlso Not DestinationNode.Equals(targetNode) AndAlso Not ContainsNode(DestinationNode, targetNode) Then
+            DraggedNode = e.Data.GetData(GetType(TreeNode))
+            If Not DraggedNode Is Nothing AndAlso Not DraggedNode.Equals(targetNode) AndAlso Not ContainsNode(DraggedNode, targetNode) Then
 
                 If e.Effect = DragDropEffects.Move Then
-                    If MoveNode(DestinationNode, targetNode) Then
-                        DestinationNode.Remove()
-                        TreeView1.Nodes.Add(DestinationNode)
+                    If MoveNode(DraggedNode, targetNode) Then
+                        DraggedNode.Remove()
+                        TreeView1.Nodes.Add(DraggedNode)
                     End If
 
                 ElseIf e.Effect = DragDropEffects.Copy Then
-                    If CopyNode(DestinationNode, targetNode) Then
-                        TreeView1.Nodes.Add(DirectCast(DestinationNode.Clone(), TreeNode))
+                    If CopyNode(DraggedNode, targetNode) Then
+                        TreeView1.Nodes.Add(DirectCast(DraggedNode.Clone(), TreeNode))
                     End If
                 End If
                 Return
