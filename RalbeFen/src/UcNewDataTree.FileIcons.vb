@@ -145,7 +145,7 @@ Partial Public Class UcNewDataTree
         ' yields "C:\Maps\Farm".
         If Not mActiveLayer.EndsWith("\") Then mActiveLayer += "\"
         ' Convert.ToInt32 turns a missing Tag into 0, so untagged nodes take the Else branch.
-        If Convert.ToInt32(e.Node.Tag) = Convert.ToInt32(1) Then
+        If Convert.ToInt32(e.Node.Tag) = LayerSource.Directory Then
             _SelItemPath = mActiveLayer
         Else
             _SelItemPath = Path.GetDirectoryName(mActiveLayer)

@@ -486,7 +486,7 @@ Partial Public Class UcNewDataTree
         End Try
         If Not DraggedNode Is Nothing Then
             ' A node may only land on a folder entry (Tag 1) and never on itself.
-            If Not targetNode Is Nothing AndAlso CInt(targetNode.Tag) = 1 AndAlso Not DraggedNode.Equals(targetNode) AndAlso Not ContainsNode(DraggedNode, targetNode) Then
+            If Not targetNode Is Nothing AndAlso CInt(targetNode.Tag) = LayerSource.Directory AndAlso Not DraggedNode.Equals(targetNode) AndAlso Not ContainsNode(DraggedNode, targetNode) Then
                 If e.Effect = DragDropEffects.Move Then
                     ' The tree is changed only when MoveNode reports success, so the nodes keep
                     ' matching the folders on disk.
@@ -533,7 +533,7 @@ Partial Public Class UcNewDataTree
         ' Select the node under the mouse pointer.
         TreeView1.SelectedNode = TreeView1.GetNodeAt(targetPoint)
         If Not TreeView1.SelectedNode Is Nothing Then
-            If CInt(TreeView1.SelectedNode.Tag) = 1 Then ' Allow drop only the Directory
+            If CInt(TreeView1.SelectedNode.Tag) = LayerSource.Directory Then ' Allow drop only the Directory
                 e.Effect = e.AllowedEffect
             Else
                 e.Effect = DragDropEffects.None
