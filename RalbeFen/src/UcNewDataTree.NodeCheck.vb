@@ -500,12 +500,11 @@ Partial Public Class UcNewDataTree
                             ' is still not a layer, the handler leaves early and skips the
                             ' selection event.
                             If _DestMapControl.GetLayerInfo(FileName, LayInfo, LayerSource) <> -1 Then
-                                Dim nodeTemp = e.Node
                                 ' NodeLaySource was read from the tag at the start of this
                                 ' handler, so the SelectedItemChanged event and SelItemLaySource
                                 ' below still carry the tag the node had before this load, not the
                                 ' source stored here.
-                                nodeTemp.Tag = LayerSource
+                                e.Node.Tag = LayerSource
                                 If _DestMapControl.IsMapScaled = True Then
                                     _DestMapControl.DrawMap()
                                     If _SecondaryMap IsNot Nothing Then
@@ -630,8 +629,7 @@ Partial Public Class UcNewDataTree
                             ' LayerSource is refreshed for the newly loaded TIF and then stored in
                             ' the node's tag.
                             _DestMapControl.GetLayerInfo(FileName, LayInfo, LayerSource)
-                            Dim nodeTemp = e.Node
-                            nodeTemp.Tag = LayerSource
+                            e.Node.Tag = LayerSource
                             If _DestMapControl.IsMapScaled = True Then
                                 _DestMapControl.DrawMap()
                                 If _SecondaryMap IsNot Nothing Then
