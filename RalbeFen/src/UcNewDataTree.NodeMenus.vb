@@ -6,8 +6,8 @@ Partial Public Class UcNewDataTree
     Inherits System.Windows.Forms.UserControl
 
 #Region "Menu items of the node menus"
-    ' The items below sat in the node menus with nothing behind them; each leads to the job its
-    ' text names, through the map calls ucDataTree uses for the same items.
+    ' Each item below leads to the job its text names, through the map calls ucDataTree uses for
+    ' the same items.
 
     Private Sub MenuExpBMP_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuExpBMP.Click
         _DestMapControl.SaveImageAsBMP(mActiveLayer, "NotSet", Nothing, Nothing)
