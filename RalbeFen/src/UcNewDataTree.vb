@@ -80,8 +80,7 @@ Partial Public Class UcNewDataTree
     End Function
 
     ''' <summary>
-    ''' The comment above explains the dummy node. A node whose only child carries this text has not
-    ''' been filled from disk yet.
+    ''' A node whose only child carries this text has not been filled from disk yet.
     ''' </summary>
     Private Const DUMMY As String = "DUMMY"     'this is the value of a dummy node that is inserted into unopened treenodes that contain sub-directories
     Private Clearing As Boolean
