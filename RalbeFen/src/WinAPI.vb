@@ -332,16 +332,16 @@ Public Module WinAPI
         Dim mRGB As Structures.RGBQuad
         Dim InInt As Integer = InColor.ToArgb
 
-        Dim Bits As Long
         Dim Blu As Long
+        Dim Rd As Long
         Dim Grn As Long
-        Blu = (InInt And &HFF0000) \ 65536
+        Rd = (InInt And &HFF0000) \ 65536
         Grn = (InInt And &HFF00L) \ 256L
-        Bits = InInt And &HFF
+        Blu = InInt And &HFF
 
-        mRGB.Red = CType(Blu, Byte)
+        mRGB.Red = CType(Rd, Byte)
         mRGB.Green = CType(Grn, Byte)
-        mRGB.Blue = CType(Bits, Byte)
+        mRGB.Blue = CType(Blu, Byte)
         mRGB.Reserved = Nothing
 
         Return mRGB
