@@ -1694,7 +1694,7 @@ Partial Public Class SHPFileOps
             Exit Sub
         End If
 
-        Dim psnt As New Structures.PointZ
+        Dim Centroid As New Structures.PointZ
         With PolygonObject
             ' A ring whose last vertex differs from the first is closed by appending a copy of the
             ' first vertex, so 4 vertices become 5.
@@ -1708,7 +1708,7 @@ Partial Public Class SHPFileOps
         ' The ring is reversed when its signed area is negative, so every ring written has the
         ' winding of a non-negative area. Extents were taken just before, and reversal does not
         ' change them.
-        If CalcPolygonArea(PolygonObject.Vertices, psnt) < 0 Then Array.Reverse(PolygonObject.Vertices, 0, VertCount)
+        If CalcPolygonArea(PolygonObject.Vertices, Centroid) < 0 Then Array.Reverse(PolygonObject.Vertices, 0, VertCount)
 
 
         With PolygonObject
