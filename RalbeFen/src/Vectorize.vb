@@ -379,7 +379,7 @@ Public Class Vectorize
                         Else
                             m3 = tri Mod 4 + 1
                         End If
-                        case_value = System.Convert.ToInt32(castab(sh(m1), sh(m2), sh(m3)))
+                        case_value = castab(sh(m1), sh(m2), sh(m3))
 
                         Select Case case_value
 
