@@ -266,7 +266,7 @@ Public Class MDBUtils
         Dim time As String
         time = dateandtime.ToShortTimeString
 
-        AccessDateTime = yearPart & "-" & month & "-" & day & " " & time.ToString
+        AccessDateTime = yearPart & "-" & month & "-" & day & " " & time
     End Function
 
     'This code will format a system.datetime into an access compatable 
