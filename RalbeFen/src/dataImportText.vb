@@ -508,10 +508,10 @@ Public Class dataImportText
             ' Readings are clamped to three standard deviations either side of the mean before
             ' normalising. With mean 20 and StdDev 2 the allowed range is 14 to 26, so a
             ' reading of 30 becomes 26 and gets NormSurf 26 / 20 = 1.3.
-            Dim UpperSrfBound As Single = SrfStat.Mean - (SrfStat.StdDev * 3)
-            Dim UpperDeepBound As Single = DeepStat.Mean - (DeepStat.StdDev * 3)
-            Dim LowerSrfBound As Single = SrfStat.Mean + (SrfStat.StdDev * 3)
-            Dim LowerDeepBound As Single = DeepStat.Mean + (DeepStat.StdDev * 3)
+            Dim LowerSrfBound As Single = SrfStat.Mean - (SrfStat.StdDev * 3)
+            Dim LowerDeepBound As Single = DeepStat.Mean - (DeepStat.StdDev * 3)
+            Dim UpperSrfBound As Single = SrfStat.Mean + (SrfStat.StdDev * 3)
+            Dim UpperDeepBound As Single = DeepStat.Mean + (DeepStat.StdDev * 3)
 
 
             ' This second pass runs after every input file is written, because the mean and
@@ -519,10 +519,10 @@ Public Class dataImportText
             For r = 0 To Db.RecordCount
                 DbSurf = CType(Db.Fields("Surface").Value, Single)
                 DbDeep = CType(Db.Fields("Deep").Value, Single)
-                If DbSurf < UpperSrfBound Then DbSurf = UpperSrfBound
-                If DbDeep < UpperDeepBound Then DbDeep = UpperDeepBound
-                If DbSurf > LowerSrfBound Then DbSurf = LowerSrfBound
-                If DbDeep > LowerDeepBound Then DbDeep = LowerDeepBound
+                If DbSurf < LowerSrfBound Then DbSurf = LowerSrfBound
+                If DbDeep < LowerDeepBound Then DbDeep = LowerDeepBound
+                If DbSurf > UpperSrfBound Then DbSurf = UpperSrfBound
+                If DbDeep > UpperDeepBound Then DbDeep = UpperDeepBound
 
 
                 'Write Normalised Data
