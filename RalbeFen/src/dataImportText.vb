@@ -20,7 +20,7 @@ Public Class dataImportText
         Dim CurrRecOut As New IO.StreamWriter(StartPath & FileName, True)
         Dim CurrLine As String = ""
         Dim iFields As Integer = 0
-        Dim TPlim As String = ""
+        Dim FieldSeparator As String = ""
         Dim ColTypes As New List(Of String)
         If DT IsNot Nothing Then
             'Write the field Names
@@ -43,17 +43,17 @@ Public Class dataImportText
                 CurrLine = ""
                 For Each DV In DR.ItemArray
                     If iFields = DT.Columns.Count - 1 Then
-                        TPlim = ""
+                        FieldSeparator = ""
                     Else
-                        TPlim = ","
+                        FieldSeparator = ","
                     End If
                     ' String columns are wrapped in double quotes and all other types are
                     ' written with ToString. ColTypes is indexed by position because ItemArray
                     ' follows the column order.
                     If ColTypes(iFields) = "System.String" Then
-                        CurrLine &= Chr(34) & DV.ToString & Chr(34) & TPlim
+                        CurrLine &= Chr(34) & DV.ToString & Chr(34) & FieldSeparator
                     Else
-                        CurrLine &= DV.ToString & TPlim
+                        CurrLine &= DV.ToString & FieldSeparator
                     End If
                     iFields += 1
                 Next
