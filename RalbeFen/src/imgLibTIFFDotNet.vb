@@ -31,10 +31,10 @@ Public Class imgLibTiffDotNet
     ''' GeoTIFF ModelPixelScale, ModelTiepoint, GeoKeyDirectory and GeoAsciiParams tag numbers;
     ''' TagExtender declares their types and counts.
     ''' </summary>
-    Private Const TIFFTAG_PIXSCALE As TiffTag = CType(33550, TiffTag)
-    Private Const TIFFTAG_TIEPOINT As TiffTag = CType(33922, TiffTag)
-    Private Const TIFFTAG_GEOKEYS As TiffTag = CType(34735, TiffTag)
-    Private Const TIFFTAG_GEOASCII As TiffTag = CType(34737, TiffTag)
+    Private Const TIFFTAG_PIXSCALE As TiffTag = TiffTag.GEOTIFF_MODELPIXELSCALETAG
+    Private Const TIFFTAG_TIEPOINT As TiffTag = TiffTag.GEOTIFF_MODELTIEPOINTTAG
+    Private Const TIFFTAG_GEOKEYS As TiffTag = TiffTag.GEOTIFF_GEOKEYDIRECTORYTAG
+    Private Const TIFFTAG_GEOASCII As TiffTag = TiffTag.GEOTIFF_GEOASCIIPARAMSTAG
 
     Public ReadOnly Property EPSGCode() As Integer
         Get
