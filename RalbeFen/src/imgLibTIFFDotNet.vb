@@ -1113,7 +1113,7 @@ Public Class imgLibTiffDotNet
             OutputTifImg.SetField(TiffTag.ARTIST, "SELSAVIO Technology, ADMS")
 
 
-            Dim PixelScaleTag As TiffTag = 33550
+            Dim PixelScaleTag As TiffTag = TIFFTAG_PIXSCALE
             Dim PixelScaleValue As FieldValue()
             PixelScaleValue = InputTifRed.GetField(PixelScaleTag)
             ' Pixel scale is copied only when the red file has it.
@@ -1121,15 +1121,15 @@ Public Class imgLibTiffDotNet
                 OutputTifImg.SetField(PixelScaleTag, CObj(PixelScaleValue))
             End If
 
-            Dim TiePoinTag As TiffTag = 33922
+            Dim TiePoinTag As TiffTag = TIFFTAG_TIEPOINT
             Dim TiePointVAlue As FieldValue()
             TiePointVAlue = InputTifRed.GetField(TiePoinTag)
 
-            Dim GeoKeysTag As TiffTag = 34735
+            Dim GeoKeysTag As TiffTag = TIFFTAG_GEOKEYS
             Dim GeoKeysValue As FieldValue()
             GeoKeysValue = InputTifRed.GetField(GeoKeysTag)
 
-            Dim GeoAsciiParamsTag As TiffTag = 34737
+            Dim GeoAsciiParamsTag As TiffTag = TIFFTAG_GEOASCII
             Dim GeoAsciiParamsValue As FieldValue()
             GeoAsciiParamsValue = InputTifRed.GetField(GeoAsciiParamsTag)
 
