@@ -1042,13 +1042,13 @@ Public Class frmMapMathMult
 
     End Function
     Private Sub AddRasterToScript(ByVal LayerName As String, ByVal RasterShortName As String, ByVal RasMin As Single, ByVal RasMax As Single, ByVal RasMean As Single, ByVal RasStdDev As Single, ByVal Visible As Boolean)
-        Dim ScriptToSan As Type
+        Dim MapMathType As Type
         Dim args(5) As Object
         If mAssembly Is Nothing Then
             MessageBox.Show("Compile first!")
             Exit Sub
         End If
-        ScriptToSan = mAssembly.GetType("MapMath")
+        MapMathType = mAssembly.GetType("MapMath")
         ' A new instance replaces the form's instance on every add. The properties read Shared
         ' fields, so later reads are unaffected.
         instance = mAssembly.CreateInstance("MapMath")
@@ -1060,32 +1060,32 @@ Public Class frmMapMathMult
         args(5) = RasStdDev
 
 
-        Dim RetVal = RunFunction("AddRaster", ScriptToSan, args)
+        Dim RetVal = RunFunction("AddRaster", MapMathType, args)
         If TypeOf RetVal Is String Then Throw New Exception(CStr(RetVal))
 
     End Sub
     Private Sub AddImageToScript(ByVal LayerName As String, ByVal RasterShortName As String)
-        Dim ScriptToSan As Type
+        Dim MapMathType As Type
         Dim args(1) As Object
         If mAssembly Is Nothing Then
             MessageBox.Show("Compile first!")
             Exit Sub
         End If
-        ScriptToSan = mAssembly.GetType("MapMath")
+        MapMathType = mAssembly.GetType("MapMath")
         instance = mAssembly.CreateInstance("MapMath")
         args(0) = LayerName
         args(1) = RasterShortName
 
 
-        Dim RetVal = RunFunction("AddImage", ScriptToSan, args)
+        Dim RetVal = RunFunction("AddImage", MapMathType, args)
 
     End Sub
     Private Sub RunInit(ByVal instance As Object, ByVal Script As Type)
 
         Dim Parameters() As Object = Nothing ' Array of objects to be passed to 
-        Dim uSanFilename As String = "LayerInit" ' Name of function to be called
+        Dim FunctionName As String = "LayerInit" ' Name of function to be called
 
-        Script.InvokeMember(uSanFilename, _
+        Script.InvokeMember(FunctionName, _
                     BindingFlags.GetProperty Or _
                     BindingFlags.Instance Or _
                     BindingFlags.Public, _
