@@ -443,7 +443,7 @@ Public Class frmMapMathSng
             MP.ProgressBar1.Value = CInt(CurWide / High * 100)
             For CurHigh As Integer = 0 To ArrayVals.GetUpperBound(0)
                 Try
-                    layerValue1 = CSng(SetInputValues(CDbl(ULY - (CurWide * YRes)), CDbl(ULX + (CurHigh * XRes))))
+                    layerValue1 = CSng(SetInputValues(ULY - (CurWide * YRes), ULX + (CurHigh * XRes)))
                 Catch ex As Exception
                     MessageBox.Show(ex.Message & vbCrLf & "Error Setting Input Layers, Check the Layer Names Assigned in your script.")
                     MP.Close()
