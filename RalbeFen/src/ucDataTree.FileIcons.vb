@@ -135,7 +135,7 @@ Partial Public Class ucDataTree
         Dim objLayerSource As LayerSource
         Dim StrFullVisibleKey As String = ""
         Dim strExt As String = Path.GetExtension(StrFile)
-        Dim photoInternal As Structures.DrawObjectType
+        Dim ShapeType As Structures.DrawObjectType
 
         ' Option Compare Text already makes this Select Case ignore case, and ToUpper keeps that
         ' true if the option is removed.
@@ -173,8 +173,8 @@ Partial Public Class ucDataTree
                 OBJNode.Tag = LayerSource.SHPFile
                 ' This uses the same geometry-to-icon mapping as GetIconIndexAndTag. Both tables
                 ' have to change together.
-                photoInternal = _DestMapControl.GetSHPType(StrFile)
-                Select Case photoInternal
+                ShapeType = _DestMapControl.GetSHPType(StrFile)
+                Select Case ShapeType
                     Case DrawObjectType.Point
                         OBJNode.ImageIndex = 8
                     Case DrawObjectType.Line
