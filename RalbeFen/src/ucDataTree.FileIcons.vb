@@ -36,7 +36,7 @@ Partial Public Class ucDataTree
 
         ' GetExtension returns only the last extension with its dot, so "field.gkt_log" gives
         ' ".GKT_LOG". A path with no extension gives an empty string and falls to Case Else.
-        Select Case Path.GetExtension(FileName).ToUpper.ToUpper
+        Select Case Path.GetExtension(FileName).ToUpper
             Case ".WMS"
                 FileTag = LayerSource.WMSLayer
                 ImageIndex = 4
