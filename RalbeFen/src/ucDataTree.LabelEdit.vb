@@ -57,7 +57,7 @@ Partial Public Class ucDataTree
                                 If (Not NewLoc.EndsWith("\")) Then
                                     NewLoc += "\"
                                 End If
-                                NewLoc += (e.Label.ToString())
+                                NewLoc += e.Label
                                 di = New DirectoryInfo(OldLoc)
                                 Try
 
@@ -153,7 +153,7 @@ Partial Public Class ucDataTree
                                 ' Any extension the user types is dropped and the type's own
                                 ' extension is forced. Label "Roads.txt" in "C:\Maps" becomes
                                 ' "C:\Maps\Roads.shp". A label without a dot is kept whole.
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".shp"
                                 FileName = PathName + FileName
                                 ' The old path still carries its original extension, so the set is
@@ -184,7 +184,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".bmp"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameBMPFileSet(FullPathName, FileName)
@@ -211,7 +211,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".grd"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameSurferGridFileSet(FullPathName, FileName)
@@ -237,7 +237,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".tif"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameTIFFileSet(FullPathName, FileName)
@@ -262,7 +262,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".jpg"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameJPGFileSet(FullPathName, FileName)
@@ -287,7 +287,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".sid"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameSIDFileSet(FullPathName, FileName)
@@ -312,7 +312,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".jp2"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameJP2FileSet(FullPathName, FileName)
@@ -337,7 +337,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".ecw"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameECWFileSet(FullPathName, FileName)
@@ -362,7 +362,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".csv"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameCSVFileSet(FullPathName, FileName)
@@ -386,7 +386,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".dbf"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameDBFFileSet(FullPathName, FileName)
@@ -410,7 +410,7 @@ Partial Public Class ucDataTree
                                 If (Not PathName.EndsWith("\")) Then
                                     PathName += "\"
                                 End If
-                                FileName = Path.GetFileNameWithoutExtension(e.Label.ToString())
+                                FileName = Path.GetFileNameWithoutExtension(e.Label)
                                 FileName += ".asc"
                                 FileName = PathName + FileName
                                 DestMapControl.RenameASCFileSet(FullPathName, FileName)
