@@ -282,7 +282,7 @@ Partial Public Class ucDataTree
         For Each s As String In FileList
             Dim destDir As DirectoryInfo
             'Directories First
-            Dim tmpDir As New DirectoryInfo(s.ToString)
+            Dim tmpDir As New DirectoryInfo(s)
             If tmpDir.Exists Then
                 ' The folder name is the text after the last backslash. A path ending in "\" gives
                 ' an empty name, so that copy lands in the target folder itself.
@@ -305,12 +305,12 @@ Partial Public Class ucDataTree
                 End If
 
             Else  'then try files
-                Dim tmpFile As New FileInfo(s.ToString)
+                Dim tmpFile As New FileInfo(s)
                 ' Dropped paths that are neither an existing folder nor an existing file are
                 ' skipped.
                 If tmpFile.Exists Then
                     destDir = New DirectoryInfo(_TreeStartPath & "\" & TargetNodeFullPath)
-                    Dim NewFullName As String = destDir.FullName & "\" & Path.GetFileName(s.ToString)
+                    Dim NewFullName As String = destDir.FullName & "\" & Path.GetFileName(s)
                     My.Computer.FileSystem.CopyFile(tmpFile.FullName, NewFullName, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
                 End If
             End If
