@@ -588,7 +588,7 @@ Partial Public Class ucDataTree
         MyName = HandleDuplicateFileNameByNumberedAppendages(MyName)
 
         ' Menu items hold template base names, so adding ".GKT_TPL" gives back the template file.
-        TFile = Path.Combine(TemplateFolder, e.ClickedItem.Text.ToString & TFE)
+        TFile = Path.Combine(TemplateFolder, e.ClickedItem.Text & TFE)
 
 
         ' ReadTemplateFile must run first, because CreateFiles works from the fields it fills.
