@@ -33,9 +33,9 @@ Partial Public Class ucDataTree
             RaiseEvent SelectedItemChanged(mActiveLayer, clickedNodeTag)
 
             DestMapControl.ActiveLayer = mActiveLayer
-            ' Tag 1 makes the clicked entry itself the selection folder. For any other tag the
-            ' entry's parent directory is used.
-            If clickedNodeTag = 1 Then
+            ' A Directory tag makes the clicked entry itself the selection folder. For any other tag
+            ' the entry's parent directory is used.
+            If clickedNodeTag = LayerSource.Directory Then
                 _SelItemPath = mActiveLayer
                 ' A later case that matches the same tag replaces this menu.
                 TreeView1.ContextMenuStrip = ContextMenuStripFolder
@@ -108,8 +108,8 @@ Partial Public Class ucDataTree
                             item.Enabled = True
                         Next
                     End If
-                ' Tags 14 and 15 share icon 5 and the raster menu.
-                Case 14, 15
+                ' Surfer 6 and 7 grids share icon 5 and the raster menu.
+                Case LayerSource.Surfer6Grid, LayerSource.Surfer7Grid
                     .ImageIndex = 5
                     .SelectedImageIndex = 5
                     If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
@@ -125,8 +125,8 @@ Partial Public Class ucDataTree
                             item.Enabled = True
                         Next
                     End If
-                ' Tags 18 and 31 use the same icon and menu as 14 and 15.
-                Case 18, 31
+                ' ESRI float and ASCII grids use the same icon and menu as the Surfer grids.
+                Case LayerSource.ESRIFLT, LayerSource.ESRI_ASC_GRID
                     .ImageIndex = 5
                     .SelectedImageIndex = 5
                     If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
