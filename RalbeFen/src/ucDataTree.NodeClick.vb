@@ -57,7 +57,7 @@ Partial Public Class ucDataTree
                     ' Then every item in the chosen menu is switched off and only the recycle
                     ' entry is switched back on. A loaded layer gets the whole menu enabled. The
                     ' same pattern repeats in the cases below.
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
                         ' The disable loop must run before the single item is re-enabled; if the
                         ' order were swapped, the loop would switch that item off again whenever
@@ -77,7 +77,7 @@ Partial Public Class ucDataTree
                     ' ECW entries show image 1 when unselected and image 0 when selected.
                     .ImageIndex = 1
                     .SelectedImageIndex = 0
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuStripRaster
                         For Each item As ToolStripItem In ContextMenuStripRaster.Items
                             item.Enabled = False
@@ -95,7 +95,7 @@ Partial Public Class ucDataTree
                 Case enuItemType.PourointRaster
                     .ImageIndex = 0
                     .SelectedImageIndex = 0
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
                         For Each item As ToolStripItem In ContextMenuMBRaster.Items
                             item.Enabled = False
@@ -112,7 +112,7 @@ Partial Public Class ucDataTree
                 Case LayerSource.Surfer6Grid, LayerSource.Surfer7Grid
                     .ImageIndex = 5
                     .SelectedImageIndex = 5
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuStripRaster
                         For Each item As ToolStripItem In ContextMenuStripRaster.Items
                             item.Enabled = False
@@ -129,7 +129,7 @@ Partial Public Class ucDataTree
                 Case LayerSource.ESRIFLT, LayerSource.ESRI_ASC_GRID
                     .ImageIndex = 5
                     .SelectedImageIndex = 5
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuStripRaster
                         For Each item As ToolStripItem In ContextMenuStripRaster.Items
                             item.Enabled = False
@@ -145,7 +145,7 @@ Partial Public Class ucDataTree
                 Case enuItemType.DEM
                     .ImageIndex = enuTreeItemType.DEMRaster
                     .SelectedImageIndex = enuTreeItemType.DEMRaster
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuStripRaster
                         For Each item As ToolStripItem In ContextMenuStripRaster.Items
                             item.Enabled = False
@@ -161,7 +161,7 @@ Partial Public Class ucDataTree
                 Case enuItemType.DEMBasin
                     .ImageIndex = enuTreeItemType.DEMBasinRaster
                     .SelectedImageIndex = enuTreeItemType.DEMBasinRaster
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
                         For Each item As ToolStripMenuItem In ContextMenuMBRaster.Items
                             item.Enabled = False
@@ -177,7 +177,7 @@ Partial Public Class ucDataTree
                 Case enuItemType.DEMWatershped
                     .ImageIndex = enuTreeItemType.DEMWatershedded
                     .SelectedImageIndex = enuTreeItemType.DEMWatershedded
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
                         For Each item As ToolStripMenuItem In ContextMenuMBRaster.Items
                             item.Enabled = False
@@ -215,7 +215,7 @@ Partial Public Class ucDataTree
                             .SelectedImageIndex = 12
 
                     End Select
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuStripDrawing
                         For Each item As ToolStripItem In ContextMenuStripDrawing.Items
                             item.Enabled = False
@@ -247,7 +247,7 @@ Partial Public Class ucDataTree
 
                     .ImageIndex = enuTreeItemType.ArcGrid
                     .SelectedImageIndex = enuTreeItemType.ArcGrid
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuStripRaster
                         For Each item As ToolStripItem In ContextMenuStripRaster.Items
                             item.Enabled = False
@@ -267,7 +267,7 @@ Partial Public Class ucDataTree
                     ' The menu is assigned before the load check. When the layer is not loaded,
                     ' the extract-from-TIF entry stays usable along with recycle.
                     TreeView1.ContextMenuStrip = ContextMenuMBRaster
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
 
                         For Each item As ToolStripMenuItem In ContextMenuMBRaster.Items
                             item.Enabled = False
@@ -285,7 +285,7 @@ Partial Public Class ucDataTree
                 Case enuItemType.WMTS
                     .ImageIndex = enuTreeItemType.WMTSImage
                     .SelectedImageIndex = enuTreeItemType.WMTSImage
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         TreeView1.ContextMenuStrip = ContextMenuMBRaster
                         For Each item As ToolStripMenuItem In ContextMenuMBRaster.Items
                             item.Enabled = False
@@ -300,7 +300,7 @@ Partial Public Class ucDataTree
                     End If
                 ' No icon is set for this tag, so the node keeps its current image.
                 Case Structures.enuItemType.ShapeNoFild
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         Me.TreeView1.ContextMenuStrip = Me.ContextMenuStripDrawing
                         For Each item As ToolStripItem In ContextMenuStripDrawing.Items
                             item.Enabled = False
@@ -315,7 +315,7 @@ Partial Public Class ucDataTree
                     End If
                 ' No icon is set for this tag, so the node keeps its current image.
                 Case Structures.enuItemType.ShapeFile_SinglePoint
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         Me.TreeView1.ContextMenuStrip = Me.ContextMenuStripDrawing
                         For Each item As ToolStripItem In ContextMenuStripDrawing.Items
                             item.Enabled = False
@@ -333,7 +333,7 @@ Partial Public Class ucDataTree
                 Case Structures.enuItemType.CHANGING
                     .ImageIndex = 17
                     .SelectedImageIndex = 17
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         Me.TreeView1.ContextMenuStrip = Me.ContextMenuStripDrawing
                         For Each item As ToolStripItem In ContextMenuStripDrawing.Items
                             item.Enabled = False
@@ -349,7 +349,7 @@ Partial Public Class ucDataTree
                 Case Structures.enuItemType.LayoutTemplate_Landscape
                     .ImageIndex = 17
                     .SelectedImageIndex = 17
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         Me.TreeView1.ContextMenuStrip = Me.ContextMenuStripDrawing
                         For Each item As ToolStripItem In ContextMenuStripDrawing.Items
                             item.Enabled = False
@@ -365,7 +365,7 @@ Partial Public Class ucDataTree
                 Case Structures.enuItemType.LayoutTemplate_Portrait
                     .ImageIndex = 17
                     .SelectedImageIndex = 17
-                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = -1 Then
+                    If _DestMapControl.GetLayerInfo(mActiveLayer, pLayerNickName, pLaySource) = eResult.Failure Then
                         Me.TreeView1.ContextMenuStrip = Me.ContextMenuStripDrawing
                         For Each item As ToolStripItem In ContextMenuStripDrawing.Items
                             item.Enabled = False
