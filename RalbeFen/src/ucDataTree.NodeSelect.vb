@@ -32,12 +32,12 @@ Partial Public Class ucDataTree
         If TreeView1 Is Nothing Then Exit Sub
 
         'check if use shift key for adding layers
-        Dim mLayerType As Integer
+        Dim mIconIndex As Integer
         Dim mLayerTypeSource As LayerSource '= 1 .xml /7 .gkg /11 .jpg /1 .Directory /255 .drive
-        GetIconIndexAndTag(mActiveLayer, mLayerType, mLayerTypeSource)
+        GetIconIndexAndTag(mActiveLayer, mIconIndex, mLayerTypeSource)
         With e.Node
             .Tag = mLayerTypeSource
-            .ImageIndex = mLayerType
+            .ImageIndex = mIconIndex
             ' Tag now holds the LayerSource value, so levelNumber is its numeric value and the
             ' Select below compares it against LayerSource members.
             levelNumber = .Tag
