@@ -21,7 +21,7 @@ Partial Public Class ucDataTree
     ''' </summary>
     Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         Dim mFileName As String = ""
-        Dim levelNumber As Integer
+        Dim selectedNodeTag As Integer
         Dim ShapeType As DrawObjectType = DrawObjectType.NotSet
         SelShpType = DrawObjectType.NotSet
 
@@ -38,9 +38,9 @@ Partial Public Class ucDataTree
         With e.Node
             .Tag = mLayerTypeSource
             .ImageIndex = mIconIndex
-            ' Tag now holds the LayerSource value, so levelNumber is its numeric value and the
+            ' Tag now holds the LayerSource value, so selectedNodeTag is its numeric value and the
             ' Select below compares it against LayerSource members.
-            levelNumber = .Tag
+            selectedNodeTag = .Tag
             ' A legacy ContextMenu takes precedence over ContextMenuStrip when both are set, so it
             ' is cleared first. ContextMenuStrip itself is not reset, so a layer type with no case
             ' below keeps the strip chosen for the previous selection.
@@ -48,11 +48,11 @@ Partial Public Class ucDataTree
 
             ' Listeners run before DestMapControl.ActiveLayer and _SelItemPath are updated, so
             ' they still see the previous values of both.
-            RaiseEvent SelectedItemChanged(mActiveLayer, levelNumber)
+            RaiseEvent SelectedItemChanged(mActiveLayer, selectedNodeTag)
             DestMapControl.ActiveLayer = mActiveLayer
             ' Only a value of 1 is treated as a directory. Every other type takes the folder
             ' containing the selected entry as _SelItemPath.
-            If levelNumber = LayerSource.Directory Then
+            If selectedNodeTag = LayerSource.Directory Then
                 'selected item is a direcory
                 _SelItemPath = mActiveLayer
                 'Set ContextMenu
@@ -68,7 +68,7 @@ Partial Public Class ucDataTree
             ' For each layer type the node icon is fixed and a context menu chosen. When
             ' GetLayerInfo returns Failure for the path, every item is disabled and at most the
             ' recycle item is turned back on.
-            Select Case levelNumber
+            Select Case selectedNodeTag
 
                 Case LayerSource.WMSLayer 'WMS
                     .ImageIndex = 4
@@ -437,7 +437,7 @@ Partial Public Class ucDataTree
         End With
 
         ' Stored after the menu is set up; it holds the same numeric type as the node's Tag.
-        SelItemLaySource = levelNumber
+        SelItemLaySource = selectedNodeTag
     End Sub
 
     ''' <summary>
