@@ -20,16 +20,14 @@ Partial Public Class ucDataTree
         Dim OrigHeight As Integer
         Dim NewWidth As Integer
         Dim NewHeight As Integer
-        ' UR_X/UR_Y start as the left-bottom corner and LL_X/LL_Y as the right-top corner. The
-        ' edge picks below and the destination points depend on that pairing.
         Dim UL_X As Double = InpRas.UpperLeftX
         Dim UL_Y As Double = InpRas.UpperLeftY
-        Dim UR_X As Double = InpRas.UpperLeftX
-        Dim UR_Y As Double = InpRas.LowerRightY
+        Dim LL_X As Double = InpRas.UpperLeftX
+        Dim LL_Y As Double = InpRas.LowerRightY
         Dim LR_X As Double = InpRas.LowerRightX
         Dim LR_Y As Double = InpRas.LowerRightY
-        Dim LL_X As Double = InpRas.LowerRightX
-        Dim LL_Y As Double = InpRas.UpperLeftY
+        Dim UR_X As Double = InpRas.LowerRightX
+        Dim UR_Y As Double = InpRas.UpperLeftY
         Dim NewBMap As Bitmap
         Dim NewGraphic As Graphics
         Dim SrcPixelFormat As System.Drawing.Imaging.PixelFormat
@@ -42,14 +40,14 @@ Partial Public Class ucDataTree
 
         'Reproject a layer into another UTM zone
         ChangeUTMZone(UL_X, UL_Y, CurrentUTMZone, mUTMZone)
-        ChangeUTMZone(UR_X, UR_Y, CurrentUTMZone, mUTMZone)
-        ChangeUTMZone(LR_X, LR_Y, CurrentUTMZone, mUTMZone)
         ChangeUTMZone(LL_X, LL_Y, CurrentUTMZone, mUTMZone)
+        ChangeUTMZone(LR_X, LR_Y, CurrentUTMZone, mUTMZone)
+        ChangeUTMZone(UR_X, UR_Y, CurrentUTMZone, mUTMZone)
 
-        Dim tmpTop As Double = Math.Max(UL_Y, LL_Y)
-        Dim tmpLft As Double = Math.Min(UL_X, UR_X)
-        Dim tmpRgt As Double = Math.Max(LL_X, LR_X)
-        Dim tmpBot As Double = Math.Min(LR_Y, UR_Y)
+        Dim tmpTop As Double = Math.Max(UL_Y, UR_Y)
+        Dim tmpLft As Double = Math.Min(UL_X, LL_X)
+        Dim tmpRgt As Double = Math.Max(UR_X, LR_X)
+        Dim tmpBot As Double = Math.Min(LR_Y, LL_Y)
 
         ' Left, right, top and bottom each come from the two reprojected corners on that edge, so
         ' the new box holds the whole reprojected image. The output keeps the source resolution.
@@ -65,16 +63,14 @@ Partial Public Class ucDataTree
         'Set dest Points
         DestPoints(0).X = CType(Math.Floor((UL_X - tmpLft) / InpRas.XResolution), Integer)
         ' GDI+ takes three destination points in the order upper-left, upper-right, lower-left.
-        ' The LL variables hold the right-top corner and the UR variables the left-bottom corner,
-        ' so points 1 and 2 line up with that order.
         DestPoints(0).Y = CType(-Math.Floor((UL_Y - tmpTop) / InpRas.YResolution), Integer)
-        DestPoints(1).X = CType(Math.Floor((LL_X - tmpLft) / InpRas.XResolution), Integer)
+        DestPoints(1).X = CType(Math.Floor((UR_X - tmpLft) / InpRas.XResolution), Integer)
         ' Map Y grows north but pixel rows grow down, so the offset from the top is negated.
         ' Example: a corner 6 below the top with YResolution 3 gives -2, floored to -2, then row
         ' 2.
-        DestPoints(1).Y = CType(-Math.Floor((LL_Y - tmpTop) / InpRas.YResolution), Integer)
-        DestPoints(2).X = CType(Math.Floor((UR_X - tmpLft) / InpRas.XResolution), Integer)
-        DestPoints(2).Y = CType(-Math.Floor((UR_Y - tmpTop) / InpRas.YResolution), Integer)
+        DestPoints(1).Y = CType(-Math.Floor((UR_Y - tmpTop) / InpRas.YResolution), Integer)
+        DestPoints(2).X = CType(Math.Floor((LL_X - tmpLft) / InpRas.XResolution), Integer)
+        DestPoints(2).Y = CType(-Math.Floor((LL_Y - tmpTop) / InpRas.YResolution), Integer)
         NewGraphic.InterpolationMode = Drawing2D.InterpolationMode.Bicubic
         Try
             NewGraphic.DrawImage(InpRas.emBitmap, DestPoints, DestRect, GraphicsUnit.Pixel)
