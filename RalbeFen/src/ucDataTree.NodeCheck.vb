@@ -76,15 +76,15 @@ Partial Public Class ucDataTree
 
             Dim strFilename As String
             Dim strFullFilePath As String
-            Dim tableNameLength As Integer
+            Dim prefixLength As Integer
             Dim strExtension As String
             If lLyrSource = Structures.LayerSource.AccessFile Then
                 'unpack the filename from the listing in the datatree
                 strFilename = e.Node.Text
                 ' The node text is cut off the end together with the one separator before it. For
                 ' a path ending in "\Fields" (text length 6), the last 7 characters are dropped.
-                tableNameLength = (mActiveLayer.Length - strFilename.Length)
-                strFullFilePath = mActiveLayer.Substring(0, tableNameLength - 1)
+                prefixLength = (mActiveLayer.Length - strFilename.Length)
+                strFullFilePath = mActiveLayer.Substring(0, prefixLength - 1)
             Else
                 strFullFilePath = Path.Combine(_TreeStartPath, e.Node.FullPath)
             End If
@@ -158,8 +158,8 @@ Partial Public Class ucDataTree
                             ' Reached for any unchecked .WMS node, and also for a checked one
                             ' whose path is already loaded. Both remove the raster carrying the
                             ' BasemapLayer tag, by its layer name.
-                            Dim tableName = _DestMapControl.GetAccessToRasterByTag("BasemapLayer").LayerName
-                            _DestMapControl.RemoveLayer(tableName)
+                            Dim basemapName = _DestMapControl.GetAccessToRasterByTag("BasemapLayer").LayerName
+                            _DestMapControl.RemoveLayer(basemapName)
                             _DestMapControl.DrawMap()
                         End If
                     End If
