@@ -62,8 +62,8 @@ Partial Public Class ucDataTree
     End Sub
 
 #Region "Menu items of the node menus"
-    ' The items below sat in the node menus with nothing behind them; each leads to the job its
-    ' text names, through the same map calls the neighbouring items use.
+    ' Each item below leads to the job its text names, through the same map calls the
+    ' neighbouring items use.
 
     Private Sub mnuMBRasterAttributes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMBRasterAttributes.Click
         _DestMapControl.SetRasterAttributes(mActiveLayer)
