@@ -129,9 +129,9 @@ Partial Public Class ucLayerToolBar
                         ' For example, 0.75 becomes "75". Convert.ToInt32 rounds halves to even,
                         ' so 0.125 becomes "12". When no matrix is returned, the box keeps the
                         ' previous layer's text.
-                        Dim ButtonWithColorMatrix As System.Drawing.Imaging.ColorMatrix = Me.mDestMapControl.RasterColorMatrix(mActiveLayer)
-                        If Not ButtonWithColorMatrix Is Nothing Then
-                            cboTransparencySurf.Text = CStr(Convert.ToInt32(ButtonWithColorMatrix.Matrix33 * 100))
+                        Dim colorMatrix As System.Drawing.Imaging.ColorMatrix = Me.mDestMapControl.RasterColorMatrix(mActiveLayer)
+                        If Not colorMatrix Is Nothing Then
+                            cboTransparencySurf.Text = CStr(Convert.ToInt32(colorMatrix.Matrix33 * 100))
                         End If
 
 
@@ -167,11 +167,11 @@ Partial Public Class ucLayerToolBar
                         ' If you don't do this before setting Visible = True then
                         ' the textbox will display "False".
 
-                        Dim ButtonWithColorMatrix As System.Drawing.Imaging.ColorMatrix = Me.mDestMapControl.RasterColorMatrix(mActiveLayer)
+                        Dim colorMatrix As System.Drawing.Imaging.ColorMatrix = Me.mDestMapControl.RasterColorMatrix(mActiveLayer)
 
                         Loading = True
-                        If Not ButtonWithColorMatrix Is Nothing Then
-                            cboTransparencyImg.Text = CStr(Convert.ToInt32(ButtonWithColorMatrix.Matrix33 * 100))
+                        If Not colorMatrix Is Nothing Then
+                            cboTransparencyImg.Text = CStr(Convert.ToInt32(colorMatrix.Matrix33 * 100))
                         End If
 
                         ' Get the interpolation mode.
