@@ -598,7 +598,7 @@ Partial Public Class ucLayerToolBar
             ' Made active before GetAccessToRaster(destFileName), which is how the following steps
             ' reach the new grid.
             Call mDestMapControl.SetActiveLayer(destFileName, Structures.LayerSource.Surfer6Grid)
-            Dim newImageLayer As GK_RasterLayer = _mDestMapControl.GetAccessToRaster(destFileName)
+            Dim newImageLayer As GK_RasterLayer = mDestMapControl.GetAccessToRaster(destFileName)
             If newImageLayer Is Nothing Then Return ""
 
             ' Display interpolation is nearest neighbour. The smoothing comes from the two
