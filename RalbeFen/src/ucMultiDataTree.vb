@@ -201,7 +201,7 @@ Public Class ucMultiDataTree
         End Get
         Set(ByVal value As String)
             _CountyDataTreeStartPath = value
-            _CountyDataTree.TreeStartPath = value
+            CountyDataTree.TreeStartPath = value
             ' Setting a non-null path builds a new web map plugin from that path. Setting Nothing
             ' clears the tree path but leaves the current plugin in place.
             If _CountyDataTreeStartPath IsNot Nothing Then LoadWebMap(value)
