@@ -384,9 +384,9 @@ Partial Public Class ucLayerToolBar
         End With
         ' The layer made active again is the source (sID), not the new TIF, and the layer-added
         ' event carries the source layer's name.
-        Dim newLayer As GK_RasterLayer = DestMapControl.GetAccessToRaster(sID)
-        DestMapControl.SetActiveLayer(sID, newLayer.RasterSource)
-        DestMapControl.ExtCallToRaiseLayerAddedEvent(newLayer.LayerName)
+        Dim oldLayer As GK_RasterLayer = DestMapControl.GetAccessToRaster(sID)
+        DestMapControl.SetActiveLayer(sID, oldLayer.RasterSource)
+        DestMapControl.ExtCallToRaiseLayerAddedEvent(oldLayer.LayerName)
     End Sub
 
     Private Sub ExtractCIRImageToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExtractCIRImageToolStripMenuItem.Click
@@ -413,9 +413,9 @@ Partial Public Class ucLayerToolBar
             .ExtractFromSid(mActiveLayer, ImageFileName, .ScaleLeft, .ScaleTop, .ScaleLeft + .ScaleWidth, .ScaleTop - .ScaleHeight, 1)
         End With
 
-        Dim newLayer As GK_RasterLayer = DestMapControl.GetAccessToRaster(sID)
-        DestMapControl.SetActiveLayer(sID, newLayer.RasterSource)
-        DestMapControl.ExtCallToRaiseLayerAddedEvent(newLayer.LayerName)
+        Dim oldLayer As GK_RasterLayer = DestMapControl.GetAccessToRaster(sID)
+        DestMapControl.SetActiveLayer(sID, oldLayer.RasterSource)
+        DestMapControl.ExtCallToRaiseLayerAddedEvent(oldLayer.LayerName)
 
     End Sub
 
