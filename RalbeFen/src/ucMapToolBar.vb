@@ -103,11 +103,11 @@ Public Class ucMapToolBar
     ''' here, and other layer sources, leave the filter unchanged.
     ''' </summary>
     Private Sub mDestMapControl_ActiveLayerChanged(ByVal LayerName As String) Handles mDestMapControl.ActiveLayerChanged
-        ' LayerType and LayerSource are filled in by GetLayerInfo, which takes them by reference.
-        Dim LayerType As Structures.LayerSource
-        Dim LayerSource As String = ""
-        mDestMapControl.GetLayerInfo(LayerName, LayerSource, LayerType)
-        Select Case LayerType
+        ' LayerType and LaySource are filled in by GetLayerInfo, which takes them by reference.
+        Dim LaySource As Structures.LayerSource
+        Dim LayerType As String = ""
+        mDestMapControl.GetLayerInfo(LayerName, LayerType, LaySource)
+        Select Case LaySource
             Case Structures.LayerSource.SHPFile
                 Select Case mDestMapControl.GetSHPType(LayerName)
                     Case Structures.DrawObjectType.Point, Structures.DrawObjectType.PointZ
