@@ -326,12 +326,12 @@ Label1:
     Private Function nextCell(ByRef X As Integer,
                               ByRef Y As Integer,
                               ByRef scan As Integer) As Boolean
-        X = Convert.ToInt32(X + dx(scan))
-        Y = Convert.ToInt32(Y + dy(scan))
+        X = X + dx(scan)
+        Y = Y + dy(scan)
         If X < LeftS Or X > RightS Or Y < Top Or Y > Bottom Then
             ' wrap the cell
-            X = Convert.ToInt32(X + px(scan))
-            Y = Convert.ToInt32(Y + py(scan))
+            X = X + px(scan)
+            Y = Y + py(scan)
         End If
         ' A wrap that still falls outside the interior ends the current sweep.
         If X < LeftS Or X > RightS Or Y < Top Or Y > Bottom Then
