@@ -21,7 +21,7 @@ Partial Public Class ucDataTree
         Dim ext As String
         Dim LS As Structures.LayerSource
         Dim tmp As String = ""
-        Dim version As Integer
+        Dim layerIndex As Integer
 
         If System.IO.Directory.Exists(RootPath) Then
             Dim fileE = System.IO.Directory.GetFiles(RootPath)
@@ -44,9 +44,9 @@ Partial Public Class ucDataTree
                         ' Only the return value is used. When it is -1 the node keeps its default
                         ' unchecked state, and when the layer is open the check mirrors its
                         ' visibility.
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".ASC"
@@ -54,9 +54,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.ESRI_ASC_GRID
                         fileNode.ImageIndex = 5
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".GRD"
@@ -64,9 +64,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.Surfer6Grid
                         fileNode.ImageIndex = 5
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".MIF"
@@ -74,9 +74,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.MAPINFOMidMif
                         fileNode.ImageIndex = 15
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".TAB"
@@ -84,9 +84,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.MAPINFOTab
                         fileNode.ImageIndex = 16
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".SHP"
@@ -114,9 +114,9 @@ Partial Public Class ucDataTree
                             Case 14 'Multipatch
                         End Select
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -127,9 +127,9 @@ Partial Public Class ucDataTree
                             fileNode.Tag = Structures.LayerSource.DBFFile
                             fileNode.ImageIndex = 17
 
-                            version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                            layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                            If version <> -1 Then   'Layer is opened
+                            If layerIndex <> -1 Then   'Layer is opened
                                 fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                             End If
                         End If
@@ -137,8 +137,8 @@ Partial Public Class ucDataTree
                         Dim fileNode = TreeView1.Nodes.Add(System.IO.Path.GetFileName(filePath))
                         fileNode.Tag = Structures.LayerSource.CSVFile
                         fileNode.ImageIndex = 17
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
-                        If version <> -1 Then   'Layer is opened
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -146,8 +146,8 @@ Partial Public Class ucDataTree
                         Dim fileNode = TreeView1.Nodes.Add(System.IO.Path.GetFileName(filePath))
                         fileNode.Tag = Structures.LayerSource.PFR_LOG
                         fileNode.ImageIndex = 17
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
-                        If version <> -1 Then   'Layer is opened
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -155,8 +155,8 @@ Partial Public Class ucDataTree
                         Dim fileNode = TreeView1.Nodes.Add(System.IO.Path.GetFileName(filePath))
                         fileNode.Tag = Structures.LayerSource.SHPFile
                         fileNode.ImageIndex = 14
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
-                        If version <> -1 Then   'Layer is opened
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".GKT_YLD"
@@ -167,8 +167,8 @@ Partial Public Class ucDataTree
                         ' selected. Nodes that don't set it fall back to the tree's
                         ' SelectedImageIndex.
                         fileNode.SelectedImageIndex = 14
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
-                        If version <> -1 Then   'Layer is opened
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".BYF", ".GKT_BYF"
@@ -176,8 +176,8 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.YieldFile
                         fileNode.ImageIndex = 14
                         fileNode.SelectedImageIndex = 14
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
-                        If version <> -1 Then   'Layer is opened
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -187,9 +187,9 @@ Partial Public Class ucDataTree
                         fileNode.ImageIndex = 1
                         fileNode.SelectedImageIndex = 1
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -198,9 +198,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.ECWFile
                         fileNode.ImageIndex = 7
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".JP2"
@@ -208,9 +208,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.JPEG2000
                         fileNode.ImageIndex = 19
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
                     Case ".BMP"
@@ -218,9 +218,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.BMPFile
                         fileNode.ImageIndex = 0
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -229,9 +229,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.TIFFile
                         fileNode.ImageIndex = 2
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -240,9 +240,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.SIDFile
                         fileNode.ImageIndex = 4
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -251,9 +251,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.ARXFile
                         fileNode.ImageIndex = 3
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -262,9 +262,9 @@ Partial Public Class ucDataTree
                         fileNode.Tag = Structures.LayerSource.GKT_DRW
                         fileNode.ImageIndex = 3
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -280,9 +280,9 @@ Partial Public Class ucDataTree
                         End If
                         fileNode.ImageIndex = 3
 
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -294,7 +294,7 @@ Partial Public Class ucDataTree
 
                         ' The layer info is read before the table list, and the check below still
                         ' applies to the .mdb node itself.
-                        version = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
+                        layerIndex = _DestMapControl.GetLayerInfo(filePath, tmp, LS)
 
                         'Try to add Variety Sublayers
                         Dim mdbu As New MDBUtils
@@ -315,7 +315,7 @@ Partial Public Class ucDataTree
                             Next
                         End If
 
-                        If version <> -1 Then   'Layer is opened
+                        If layerIndex <> -1 Then   'Layer is opened
                             fileNode.Checked = _DestMapControl.IsLayerSetToVisible(filePath)
                         End If
 
@@ -357,7 +357,7 @@ Partial Public Class ucDataTree
         Dim ext As String
         Dim LS As Structures.LayerSource
         Dim tmp As String = ""
-        Dim version As Integer
+        Dim layerIndex As Integer
 
         'Filters
         ext = System.IO.Path.GetExtension(FileName)
@@ -369,9 +369,9 @@ Partial Public Class ucDataTree
 
                 ' Only the return value is used. When it is -1 the node stays unchecked, and when
                 ' the layer is open the check shows its visibility.
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".ASC"
@@ -379,9 +379,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.ESRI_ASC_GRID
                 fileNode.ImageIndex = 5
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".GRD"
@@ -389,9 +389,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.Surfer6Grid
                 fileNode.ImageIndex = 5
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".MIF"
@@ -399,9 +399,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.MAPINFOMidMif
                 fileNode.ImageIndex = 15
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".TAB"
@@ -409,9 +409,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.MAPINFOTab
                 fileNode.ImageIndex = 16
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".SHP"
@@ -437,9 +437,9 @@ Partial Public Class ucDataTree
                     Case 14 'Multipatch
                 End Select
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -450,9 +450,9 @@ Partial Public Class ucDataTree
                     fileNode.Tag = Structures.LayerSource.DBFFile
                     fileNode.ImageIndex = 17
 
-                    version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                    layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                    If version <> -1 Then   'Layer is opened
+                    If layerIndex <> -1 Then   'Layer is opened
                         fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                     End If
                 End If
@@ -460,32 +460,32 @@ Partial Public Class ucDataTree
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.CSVFile
                 fileNode.ImageIndex = 17
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
-                If version <> -1 Then   'Layer is opened
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".PFR_LOG"
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.PFR_LOG
                 fileNode.ImageIndex = 17
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
-                If version <> -1 Then   'Layer is opened
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".GKT_LOG"
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.SHPFile
                 fileNode.ImageIndex = 14
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
-                If version <> -1 Then   'Layer is opened
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".GKT_YLD"
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.YieldFile
                 fileNode.ImageIndex = 14
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
-                If version <> -1 Then   'Layer is opened
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".BYF", ".GKT_BYF"
@@ -493,8 +493,8 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.YieldFile
                 fileNode.ImageIndex = 14
                 fileNode.SelectedImageIndex = 14
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
-                If version <> -1 Then   'Layer is opened
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -503,9 +503,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.JPGFile
                 fileNode.ImageIndex = 1
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".ECW"
@@ -513,9 +513,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.ECWFile
                 fileNode.ImageIndex = 7
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             Case ".JP2"
@@ -523,9 +523,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.JPEG2000
                 fileNode.ImageIndex = 19
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -533,9 +533,9 @@ Partial Public Class ucDataTree
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.BMPFile
                 fileNode.ImageIndex = 0
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -559,9 +559,9 @@ Partial Public Class ucDataTree
                         fileNode.ImageIndex = 2
                 End Select
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -570,9 +570,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.SIDFile
                 fileNode.ImageIndex = 4
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -581,9 +581,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.ARXFile
                 fileNode.ImageIndex = 3
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -592,9 +592,9 @@ Partial Public Class ucDataTree
                 fileNode.Tag = Structures.LayerSource.GKT_DRW
                 fileNode.ImageIndex = 3
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
 
@@ -608,9 +608,9 @@ Partial Public Class ucDataTree
                 End If
                 fileNode.ImageIndex = 3
 
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
-                If version <> -1 Then   'Layer is opened
+                If layerIndex <> -1 Then   'Layer is opened
                     fileNode.Checked = _DestMapControl.IsLayerSetToVisible(FileName)
                 End If
             ' Here the .mdb gets no table sub-nodes and no checked state, unlike in AddRootFiles.
@@ -619,7 +619,7 @@ Partial Public Class ucDataTree
                 Dim fileNode = Nod.Nodes.Add(System.IO.Path.GetFileName(FileName))
                 fileNode.Tag = Structures.LayerSource.AccessFile
                 fileNode.ImageIndex = 18
-                version = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
+                layerIndex = _DestMapControl.GetLayerInfo(FileName, tmp, LS)
 
         End Select
     End Sub
