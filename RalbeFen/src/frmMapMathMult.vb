@@ -564,7 +564,6 @@ Public Class frmMapMathMult
             gRasterLayer.HistogramData.SrcMap = CurrMapCtrl
             gRasterLayer.HistogramData.SourceRasterLayer = gRasterLayer
             HistData = gRasterLayer.HistogramData
-            Dim DefTable As String = CommonFunctions.mDefColorTable
             gRasterLayer.LoadColorPalFromFile(Me.cmbColorTab.Text)
             CurrMapCtrl.LoadRaster(gRasterLayer)
             CurrMapCtrl.SaveSurfaceAsSurferGrid(gRasterLayer.LayerName, gRasterLayer.LayerName)
@@ -633,8 +632,7 @@ Public Class frmMapMathMult
         sb.Append("" & vbCrLf)
         sb.Append("" & vbCrLf)
         sb.Append(ScriptSuffix)         'Add any remaining Hidden code
-        Dim strScript As String = sb.ToString()
-        SyntaxEdit1.Text = strScript
+        SyntaxEdit1.Text = sb.ToString()
         SyntaxEdit1.Select()
     End Sub
 
@@ -964,8 +962,6 @@ Public Class frmMapMathMult
     End Sub
 
     Private Sub Doh()
-        Dim Info As Assembly
-        Info = Assembly.GetExecutingAssembly
         Dim StrmYes As IO.Stream = My.Resources.Doh
         Dim PlayYes As System.Media.SoundPlayer = New System.Media.SoundPlayer(StrmYes)
         PlayYes.Play()
