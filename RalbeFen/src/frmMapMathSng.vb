@@ -530,7 +530,6 @@ Public Class frmMapMathSng
         outRas.RasterSource = Structures.LayerSource.Surfer6Grid
         outRas.IsDirty = True
 
-        Dim saveFilename As String = mDefColorTable
         outRas.LoadColorPalFromFile(cmbColorTab.Text)
 
         Dim histo As HistogramData = outRas.HistogramData
@@ -587,8 +586,7 @@ Public Class frmMapMathSng
         SB.Append(vbCrLf)
         SB.Append(vbCrLf)
         SB.Append(ScriptSuffix)
-        Dim strScript As String = SB.ToString
-        Me.SyntaxEdit1.Text = strScript
+        Me.SyntaxEdit1.Text = SB.ToString
         SyntaxEdit1.Select()
     End Sub
 
@@ -775,7 +773,6 @@ Public Class frmMapMathSng
     End Sub
 
     Private Sub Doh()
-        Dim asMB As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
         Dim stream As System.IO.Stream = My.Resources.doh
         Dim SP As New System.Media.SoundPlayer(stream)
         SP.Play()
