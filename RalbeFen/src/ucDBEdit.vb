@@ -98,8 +98,6 @@ Public Class ucDBEdit
             End If
 
             '*****************************************************
-            Dim fnt As Font = _GridFont
-
             If Not dt Is Nothing Then
                 DataGridView1.Text = dt.TableName
                 lblRecCount.Text = dt.Rows.Count
@@ -111,7 +109,7 @@ Public Class ucDBEdit
                     ' suppresses.
                     .DataSource = dt
                     .MultiSelect = True
-                    .Font = fnt
+                    .Font = _GridFont
                     .RowTemplate.Height = 18
                 End With
 
@@ -454,7 +452,7 @@ Public Class ucDBEdit
                     Try
                         RowList = dt.Select(Str)
                     Catch ex As Exception
-                        MessageBox.Show(ex.Message.ToString)
+                        MessageBox.Show(ex.Message)
                         RowList = Nothing
                         Exit Sub
                     End Try
