@@ -195,12 +195,12 @@ Partial Public Class ucDataTree
         Dim Path As String = Nod.FullPath.ToUpper
         ' Both sides are upper-cased, so the match ignores case. The start path must end with a
         ' backslash for the concatenation to form a valid path.
-        If (_TreeStartPath.ToUpper & Path.ToUpper) = NodeName.ToUpper Then
+        If (_TreeStartPath.ToUpper & Path) = NodeName.ToUpper Then
             Return Nod
         End If
         For Each subn As TreeNode In Nod.Nodes
             Path = subn.FullPath.ToUpper
-            If (_TreeStartPath.ToUpper & Path.ToUpper) = NodeName.ToUpper Then
+            If (_TreeStartPath.ToUpper & Path) = NodeName.ToUpper Then
                 Return subn
             End If
             Dim FoundNod As TreeNode = LookForNode(subn, NodeName)
