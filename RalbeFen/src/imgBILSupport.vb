@@ -200,7 +200,7 @@ Partial Public Class imgBILSupport
             If Params(ci) Is Nothing Then
                 CrLbl = " "
             Else
-                CrLbl = Params(ci).ToUpper.ToString
+                CrLbl = Params(ci).ToUpper
             End If
             Select Case CrLbl
                 Case "BYTEORDER"
