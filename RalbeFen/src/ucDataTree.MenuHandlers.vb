@@ -454,29 +454,29 @@ Partial Public Class ucDataTree
     End Sub
 
     Private Sub SendToRecycleBinToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendToRecycleBinToolStripMenuItem.Click
-        Dim tExtent As String
+        Dim tLayerFile As String
         Dim tExtension As String
-        tExtent = mActiveLayer
-        tExtension = Path.GetExtension(tExtent)
+        tLayerFile = mActiveLayer
+        tExtension = Path.GetExtension(tLayerFile)
         ' The layer leaves the map before its files are recycled. Any extension other than .SHP,
         ' .CSV or .DBF only unloads it.
-        _DestMapControl.RemoveLayer(tExtent)
+        _DestMapControl.RemoveLayer(tLayerFile)
         Select Case tExtension.ToUpper
             Case ".SHP"
                 'add It to the recycle Bin
-                _DestMapControl.SendSHPFileSetToRecycleBin(tExtent, True)
+                _DestMapControl.SendSHPFileSetToRecycleBin(tLayerFile, True)
                 'Dont clear the map object because we dont want to deal with associated names
-                RemoveNode(tExtent)
+                RemoveNode(tLayerFile)
             Case ".CSV"
                 'add It to the recycle Bin
-                _DestMapControl.SendCSVFileSetToRecycleBin(tExtent, True)
+                _DestMapControl.SendCSVFileSetToRecycleBin(tLayerFile, True)
                 'Dont clear the map object because we dont want to deal with associated names
-                RemoveNode(tExtent)
+                RemoveNode(tLayerFile)
             Case ".DBF"
                 'add It to the recycle Bin
-                _DestMapControl.SendDBFFileSetToRecycleBin(tExtent, True)
+                _DestMapControl.SendDBFFileSetToRecycleBin(tLayerFile, True)
                 'Dont clear the map object because we dont want to deal with associated names
-                RemoveNode(tExtent)
+                RemoveNode(tLayerFile)
         End Select
     End Sub
 
