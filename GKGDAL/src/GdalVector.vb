@@ -12,14 +12,14 @@ Public Class GdalVector
         Try
             Dim sourceSpatialRef As SpatialReference = New SpatialReference("")
             sourceSpatialRef.ImportFromEPSG(srcEPSGCode)
-            Dim wkt As String = ""
+            Dim proj4 As String = ""
             ' Holds PROJ.4 text, used only for logging.
-            sourceSpatialRef.ExportToProj4(wkt)
-            Console.Out.WriteLine("SOURCE IsGeographic:" & sourceSpatialRef.IsGeographic() & " IsProjected:" & sourceSpatialRef.IsProjected() & " prj:" & wkt)
+            sourceSpatialRef.ExportToProj4(proj4)
+            Console.Out.WriteLine("SOURCE IsGeographic:" & sourceSpatialRef.IsGeographic() & " IsProjected:" & sourceSpatialRef.IsProjected() & " prj:" & proj4)
             Dim destSpatialRef As SpatialReference = New SpatialReference("")
             destSpatialRef.ImportFromEPSG(destEPSGCode)
-            destSpatialRef.ExportToProj4(wkt)
-            Console.Out.WriteLine("DEST IsGeographic:" & destSpatialRef.IsGeographic() & " IsProjected:" & destSpatialRef.IsProjected() & " prj:" & wkt)
+            destSpatialRef.ExportToProj4(proj4)
+            Console.Out.WriteLine("DEST IsGeographic:" & destSpatialRef.IsGeographic() & " IsProjected:" & destSpatialRef.IsProjected() & " prj:" & proj4)
             Dim coordinateTransform As CoordinateTransformation = New CoordinateTransformation(sourceSpatialRef, destSpatialRef)
             dst(0) = x
             dst(1) = y
