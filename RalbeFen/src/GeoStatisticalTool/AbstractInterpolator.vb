@@ -186,7 +186,7 @@ Namespace GeoStatisticalTool
 
             ' Giving the same code as source and target asks for no change of coordinate system.
             ' resampleSize is passed on for the file written to outGridPath.
-            GK_GDAL.GdalRaster.ReprojectRaster(tmpGridPath, outGridPath, CInt(projection), CInt(projection), Nothing, True, resampleSize, 2)
+            GK_GDAL.GdalRaster.ReprojectRaster(tmpGridPath, outGridPath, CInt(projection), CInt(projection), Nothing, True, resampleSize, GK_GDAL.GdalRaster.resample_type.Cubic)
             ' The returned layer describes the padded extent at cellSize, not the resampled file
             ' on disk.
             Return outGrid
