@@ -222,7 +222,6 @@ Namespace GeoStatisticalTool
             Dim bottomExtent As Double = raster.LowerRightY
             Dim cellSizeX As Double = raster.XResolution
             Dim cellSizeY As Double = cellSizeX
-            Dim inRows As Integer = raster.RasterWidth
             Dim y As Double = ((raster.RasterHeight - row) * cellSizeY) + bottomExtent
             Dim x As Double = (col * cellSizeX) + leftExtent
 
