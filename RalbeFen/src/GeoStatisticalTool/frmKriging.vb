@@ -100,7 +100,7 @@ Namespace GeoStatisticalTool
             If TheoreticalModelControl1.KrigingModel.Name = "Spherical" Then
                 valModel = 3
             End If
-            Dim parameters As Double() = New Double() {CDbl(valModel), Convert.ToDouble(TheoreticalModelControl1.MajorRange), Convert.ToDouble(TheoreticalModelControl1.Sill), Convert.ToDouble(TheoreticalModelControl1.Nugget), 0, 0, env.MeanValue}
+            Dim parameters As Double() = New Double() {valModel, Convert.ToDouble(TheoreticalModelControl1.MajorRange), Convert.ToDouble(TheoreticalModelControl1.Sill), Convert.ToDouble(TheoreticalModelControl1.Nugget), 0, 0, env.MeanValue}
 
             Return parameters
         End Function
