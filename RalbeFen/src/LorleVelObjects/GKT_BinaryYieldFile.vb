@@ -176,7 +176,7 @@ Public Class GKT_BinaryYieldFile
             aByfRec.YEflag = aGKTRec.DeletedCode
             TempByfList.Add(aByfRec)
         Next
-        Dim aWinMobileLogReader As New YieldEditor
+        Dim aYieldEditor As New YieldEditor
         Dim ByfFileName As String
         Dim ProjName As String = My.Computer.FileSystem.GetTempFileName
         ' GetTempFileName creates an empty .tmp file, deleted once the name is taken; ChangeExtension
@@ -184,8 +184,8 @@ Public Class GKT_BinaryYieldFile
         ByfFileName = IO.Path.ChangeExtension(ProjName, ".BYF")
         IO.File.Delete(ProjName)
         ProjName = IO.Path.ChangeExtension(ProjName, ".BYF")
-        aWinMobileLogReader.WriteYieldSitesYEFormat(ByfFileName, TempByfList)
-        aWinMobileLogReader.OpenYieldEditor(ByfFileName, ProjName, "", "")
+        aYieldEditor.WriteYieldSitesYEFormat(ByfFileName, TempByfList)
+        aYieldEditor.OpenYieldEditor(ByfFileName, ProjName, "", "")
     End Sub
 
 #Region "Embedded Classes"
