@@ -157,11 +157,8 @@ Namespace SurferOperations
                 Dim objplotdoc As Surfer.IPlotDocument = SurferApp.Documents.Add(Surfer.SrfDocTypes.srfDocPlot)
                 SurferApp.Visible = False
 
-                Dim NewGridName As String = InFileName
-                Dim InputGridName As String = OutFileName
-
                 Try
-                    SurferApp.GridData(NewGridName, 0, 0, 0, , , , , Width, Height, ULX + xRes / 2, ULX + (Width - 0.5) * xRes, ULY - (Height - 0.5) * yRes, ULY - yRes / 2, Algorith, , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , InputGridName, Surfer.SrfGridFormat.srfGridFmtBinary, , , , , , )
+                    SurferApp.GridData(InFileName, 0, 0, 0, , , , , Width, Height, ULX + xRes / 2, ULX + (Width - 0.5) * xRes, ULY - (Height - 0.5) * yRes, ULY - yRes / 2, Algorith, , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , OutFileName, Surfer.SrfGridFormat.srfGridFmtBinary, , , , , , )
                     CreateGridFromSurfer = True
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
