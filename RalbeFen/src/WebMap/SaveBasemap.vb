@@ -530,14 +530,14 @@ Namespace WebMap
                     ' The pixel width comes from the tile corners, e.g. 500000 to 501024 over 2048
                     ' pixels gives 0.5.
                     geoTransformResampled(1) = (tilesToSave.BottomRightTile.LowerRightX - _
-                                              tilesToSave.TopLeftTile.UpperLeftX) / CDbl(stitchedBasemap.Width)
+                                              tilesToSave.TopLeftTile.UpperLeftX) / stitchedBasemap.Width
                     geoTransformResampled(2) = 0
                     geoTransformResampled(3) = tilesToSave.TopLeftTile.UpperLeftY
                     geoTransformResampled(4) = 0
                     ' The pixel height is negative, as in GDAL's transform, which the world file,
                     ' the GeoTIFF and the layer below all negate.
                     geoTransformResampled(5) = (tilesToSave.BottomRightTile.LowerRightY - _
-                                              tilesToSave.TopLeftTile.UpperLeftY) / CDbl(stitchedBasemap.Height)
+                                              tilesToSave.TopLeftTile.UpperLeftY) / stitchedBasemap.Height
 
 
                     Dim ext As String = System.IO.Path.GetExtension(imageFilename)
