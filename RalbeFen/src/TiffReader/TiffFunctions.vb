@@ -103,7 +103,7 @@ Public Class TiffFunctions
         End With
 
         Dim BitDepth As Integer = Convert.ToInt32(TifTags(258).Values(0))
-        Dim BandCount As Integer = Convert.ToInt32(TifTags(259).Values(0))
+        Dim Compression As Integer = Convert.ToInt32(TifTags(259).Values(0))
         Dim PhotoInt As Integer = Convert.ToInt32(TifTags(262).Values(0))
         Dim SamplesPerPixel As Integer = Convert.ToInt32(TifTags(277).Values(0))
 
@@ -2633,7 +2633,7 @@ NextRow:
         Dim BndInterleaved As Boolean
         Dim InterpMode As Drawing2D.InterpolationMode
         Dim Opacity As Single
-        Dim BandCount As Integer
+        Dim Compression As Integer
         Dim PhotoInt As Integer
         Dim BitDepth As Integer
         Dim SamplesPerPixel As Integer
@@ -2656,7 +2656,7 @@ NextRow:
             FI = New IO.FileInfo(TfwFileName)
 
             AssignGeoTagsGK_MBImage(CurRas)
-            BandCount = Convert.ToInt32(TifTags(259).Values(0))
+            Compression = Convert.ToInt32(TifTags(259).Values(0))
 
             BitDepth = Convert.ToInt32(TifTags(258).Values(0))
             PhotoInt = Convert.ToInt32(TifTags(262).Values(0))
