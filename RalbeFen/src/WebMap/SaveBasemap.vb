@@ -825,10 +825,10 @@ Namespace WebMap
             Dim GDAL As New GK_GDAL.GDAL_Functions
 
             ' determine appropriate Zone Value
-            Dim epsgGEO As Integer = 32600 + CommonFunctions.mUTMZone
+            Dim epsgUtm As Integer = 32600 + CommonFunctions.mUTMZone
             Dim tempFile As String = System.IO.Path.ChangeExtension(System.IO.Path.GetTempFileName, ".tif")
             Dim gdalResultCode As Integer = GDAL.ConvertTiffToGeoTiffGDAL(imageFilename, tempFile, _
-             epsgGEO, geoTransformResampled(0), geoTransformResampled(3), geoTransformResampled(5) * -1, geoTransformResampled(1))
+             epsgUtm, geoTransformResampled(0), geoTransformResampled(3), geoTransformResampled(5) * -1, geoTransformResampled(1))
 
             ' The GeoTIFF is written to a temp path and replaces imageFilename only when GDAL
             ' returns 0. On any other code the file from ReprojectBasemap stays in place.
