@@ -99,17 +99,17 @@ Namespace WebMap
                     Loop
 
                     ' adjust scale window to tile the zoom level
-                    Dim additionalPixelsX As Integer = 0
-                    Dim additionalPixelsY As Integer = 0
+                    Dim tileCountX As Integer = 0
+                    Dim tileCountY As Integer = 0
 
                     ' This holds the count of 256-pixel tiles across the view, rounded up. A 3000
                     ' m wide view at a 1 m cell size gives 3000 / 1 / 256 = 11.7, so 12 tiles, and
                     ' newRight moves to left + 3072 m.
-                    additionalPixelsX = Math.Ceiling((map.grScaleWidth / cellSize) / 256)
-                    additionalPixelsY = Math.Ceiling((map.grScaleHeight / cellSize) / 256)
+                    tileCountX = Math.Ceiling((map.grScaleWidth / cellSize) / 256)
+                    tileCountY = Math.Ceiling((map.grScaleHeight / cellSize) / 256)
 
-                    Dim newRight As Double = map.grScaleLeft + (256 * additionalPixelsX * cellSize)
-                    Dim newBottom As Double = map.grScaleTop - (256 * additionalPixelsY * cellSize)
+                    Dim newRight As Double = map.grScaleLeft + (256 * tileCountX * cellSize)
+                    Dim newBottom As Double = map.grScaleTop - (256 * tileCountY * cellSize)
 
                     ' mapBounds becomes 256 times the tile counts, e.g. 3072 × 2048 pixels for 12
                     ' × 8 tiles, because the span is divided back by the same cell size.
