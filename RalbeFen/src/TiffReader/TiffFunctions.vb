@@ -3072,49 +3072,49 @@ NextRow:
                             TempTag = New ByteTag()
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, Me.IByteOrd)
                         Case Is = 2
                             TempTag = New AsciiTag
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, IByteOrd)
                         Case Is = 3
                             TempTag = New ShortTag
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, IByteOrd)
                         Case Is = 4
                             TempTag = New UInt32Tag
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, IByteOrd)
                         Case Is = 5
                             TempTag = New RationalTag
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, IByteOrd)
                         Case Is = 11
                             TempTag = New SingleTag
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, IByteOrd)
                         Case Is = 12
                             TempTag = New DoubleTag
                             TempTag.TagNum = TagID
                             TempTag.IFDType = TagType
-                            TempTag.ValCount = Convert.ToInt32(ValCount)
+                            TempTag.ValCount = ValCount
                             TempTag.IFDOffset = IFDOffset
                             TempTag.ReadVals(br, IByteOrd)
                     End Select
@@ -3130,7 +3130,7 @@ NextRow:
             End If 'If PointerToFirstIFD is Valid then
         End Sub
         Private Function GetTagName(ByVal Num As Int32) As String
-            Select Case Convert.ToInt32(Num)
+            Select Case Num
                 Case Is = 254
                     Return "NewSubFileType"
                 Case Is = 255
