@@ -2972,9 +2972,7 @@ NextRow:
         End Property
         Public Property ByteOrder() As String
             Get
-                Dim tmpVal As String
-                tmpVal = m_ByteOrder
-                Return tmpVal
+                Return m_ByteOrder
             End Get
             Set(ByVal value As String)
                 m_ByteOrder = value
@@ -2984,9 +2982,7 @@ NextRow:
             'equal to 42 for the TIF file format
             'returns a string
             Get
-                Dim tmpstr As String
-                tmpstr = m_MagicNumber.ToString
-                Return tmpstr
+                Return m_MagicNumber.ToString
             End Get
             Set(ByVal value As String)
                 m_MagicNumber = CType(value, Int16)
@@ -2994,9 +2990,7 @@ NextRow:
         End Property
         Public Property OffsetToFirstIFD() As Int32
             Get
-                Dim tmpval As Int32
-                tmpval = m_OffsetToFirstIFD
-                Return tmpval
+                Return m_OffsetToFirstIFD
             End Get
             Set(ByVal value As Int32)
                 m_OffsetToFirstIFD = value
@@ -3246,9 +3240,7 @@ NextRow:
             Private m_TagName As String
             Public Overridable Property TagName() As String
                 Get
-                    Dim tmpnm As String
-                    tmpnm = m_TagName
-                    Return tmpnm
+                    Return m_TagName
                 End Get
                 Set(ByVal value As String)
                     m_TagName = value
@@ -3257,9 +3249,7 @@ NextRow:
             Private m_TagNum As Int32
             Public Overridable Property TagNum() As Int32
                 Get
-                    Dim tmpnum As Int32
-                    tmpnum = m_TagNum
-                    Return tmpnum
+                    Return m_TagNum
                 End Get
                 Set(ByVal value As Int32)
                     m_TagNum = value
@@ -3268,9 +3258,7 @@ NextRow:
             Dim m_IFDType As Int16
             Public Overridable Property IFDType() As Int16
                 Get
-                    Dim tmptyp As Int16
-                    tmptyp = m_IFDType
-                    Return tmptyp
+                    Return m_IFDType
                 End Get
                 Set(ByVal value As Int16)
                     m_IFDType = value
@@ -3279,9 +3267,7 @@ NextRow:
             Private m_IFDOffset As Int64
             Public Overridable Property IFDOffset() As Int64
                 Get
-                    Dim tmpOff As Int64
-                    tmpOff = m_IFDOffset
-                    Return tmpOff
+                    Return m_IFDOffset
                 End Get
                 Set(ByVal value As Int64)
                     m_IFDOffset = value
@@ -3290,9 +3276,7 @@ NextRow:
             Private m_ValCount As Int32
             Public Overridable Property ValCount() As Int32
                 Get
-                    Dim tmpValCnt As Integer
-                    tmpValCnt = m_ValCount
-                    Return tmpValCnt
+                    Return m_ValCount
                 End Get
                 Set(ByVal value As Int32)
                     m_ValCount = value
@@ -3301,9 +3285,7 @@ NextRow:
             Private m_Values As Object()
             Public Overridable Property Values() As Object()
                 Get
-                    Dim retvals As Object()
-                    retvals = m_Values
-                    Return retvals
+                    Return m_Values
                 End Get
                 Set(ByVal value As Object())
                     m_Values = value
