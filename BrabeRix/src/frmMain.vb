@@ -229,8 +229,6 @@ Public Class frmMain
         Me.FieldsTableAdapter.Fill(Me.YieldMonDataSet.Fields)
         Me.CropTableAdapter.Fill(Me.YieldMonDataSet.Crop)
         Me.TrucksTableAdapter.Fill(Me.YieldMonDataSet.Trucks)
-        Dim STest As String
-        STest = Trim(YMSet.LastLoadedField)
         If YMSet.LastLoadedField <> "" Then
             ' FindString returns -1 when the saved name is no longer in the list, which leaves
             ' nothing selected.
@@ -621,7 +619,6 @@ Public Class frmMain
                 lblLoadAvgTons.Text = Format(.LoadAvgYld, "####.0")
             End With
         End If
-        Dim bc As String = GPS1.BadGPSCriteria
 
         DelayedPos.Dispose()
         GPSObj.Dispose()
