@@ -964,7 +964,6 @@ Public Class GPSReader
                 Next
 
             Catch ex As Exception
-                Dim ExMess As String = ex.Message
 
             End Try
 
@@ -1265,7 +1264,6 @@ Public Class GPSReader
     Private Sub ParseRMC(ByRef inrmc As String)
         Dim BufIn() As String
         Dim GmtTime As DateTime
-        Dim TempDateLocal As DateTime
 
         ' Now is the fallback. It is replaced only when the ddmmyy date field in field 9 parses.
         Pos.DateOfFix = Now
@@ -1317,10 +1315,8 @@ Public Class GPSReader
                 Year = CInt(BufIn(9).Substring(4, 2)) + 2000
                 GmtTime = New Date(Year, Month, Day, Hour, Minute, Second)
 
-                TempDateLocal = GmtTime.ToLocalTime
-
                 'can put near noon sanity check, but problaby not needed, GPS time
-                Pos.DateOfFix = TempDateLocal
+                Pos.DateOfFix = GmtTime.ToLocalTime
             End If
 
         Catch ex As Exception
