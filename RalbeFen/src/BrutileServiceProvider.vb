@@ -11,10 +11,10 @@ Public Class BrutileServiceProvider
     Protected Property TileSource() As ITileSource
     Protected Property TileCache() As ITileCache(Of Byte())
 
-    Public Sub New(name As String, tileSource__1 As ITileSource, tileCache__2 As ITileCache(Of Byte()))
+    Public Sub New(name As String, source As ITileSource, cache As ITileCache(Of Byte()))
         MyBase.New(name)
-        TileCache = tileCache__2
-        TileSource = tileSource__1
+        TileCache = cache
+        TileSource = source
     End Sub
 
     Public Overrides Function GetBitmap(x As Integer, y As Integer, envelope As Extents, zoom As Integer) As Bitmap
