@@ -530,7 +530,7 @@ Partial Public Class MapDisplayControl
 
     Public Sub LoadMapLayout(ByVal FileName As String)
         Dim formatter As New BinaryFormatter()
-        formatter.Binder = New LayoutBinder()
+        formatter.Binder = New SavedFileBinder(GetType(MapLayout), GetType(Extents), GetType(List(Of String)))
         FileName = Path.ChangeExtension(FileName, ".GKT_MAP")
         Dim Stream As New FileStream(FileName, FileMode.Open)
         Try
@@ -547,14 +547,19 @@ Partial Public Class MapDisplayControl
     End Sub
 
 
-    Private Class LayoutBinder
+    'Only the types that the saved file holds may be read back (layout, thematic ranges)
+    Private Class SavedFileBinder
         Inherits System.Runtime.Serialization.SerializationBinder
+        Private ReadOnly FileTypes() As Type
+        Public Sub New(ByVal ParamArray FileTypes() As Type)
+            Me.FileTypes = FileTypes
+        End Sub
         Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
             Dim t As Type = Type.GetType(typeName & ", " & assemblyName)
-            If t IsNot Nothing AndAlso (t.Assembly Is GetType(MapLayout).Assembly OrElse t.Assembly Is GetType(Extents).Assembly OrElse t Is GetType(List(Of String)) OrElse t Is GetType(String) OrElse t Is GetType(String()) OrElse t Is GetType(Boolean())) Then
+            If t IsNot Nothing AndAlso Array.IndexOf(FileTypes, t) >= 0 Then
                 Return t
             End If
-            Throw New System.Runtime.Serialization.SerializationException("Unexpected type in layout file")
+            Throw New System.Runtime.Serialization.SerializationException("Unexpected type in file: " & typeName)
         End Function
     End Class
 

@@ -520,6 +520,9 @@ Public Class HostTests
         Assert.Equal({"Incorrect Control Licence"}, Answered(Sub() Buttons("tsbLoadDefaultView").PerformClick()))
         Assert.Equal({ShpFile}, Map.GetDrawingLayerList())
         Assert.NotNull(Map.GetAccessToRaster(TifFile))
+        ' A file of thematic ranges in the layout's place is refused.
+        Map.SaveThematicRangeToFile(Path.Combine(FieldFolder, "DefaultView.GKT_MAP"), New ThematicRanges)
+        Assert.Equal({"Error Loading Layout"}, Answered(Sub() Buttons("tsbLoadDefaultView").PerformClick()))
     End Sub
 
     <Fact>
