@@ -671,6 +671,7 @@ Partial Public Class MapDisplayControl
         '' ********************************************************************************************************************
         Dim fs As New FileStream(FileName, FileMode.Open)
         Dim rf As New BinaryFormatter()
+        rf.Binder = New SavedFileBinder(GetType(ThematicRanges), GetType(List(Of ThemeRange)), GetType(ThemeRange), GetType(Stats))
         Dim HistData As ThematicRanges
 
         fs.Position = 0

@@ -346,6 +346,23 @@ Public Class RasterJobsTests
     End Sub
 
     <Fact>
+    Public Sub ThematicRanges_ReadBackFromTheirFileAndAFileOfAnotherTypeIsRefused()
+        Using Map As New MapDisplayControl
+            Dim Ras As GK_RasterLayer = EastRamp("ramp.grd", 6, 1)
+            Map.AddRasterLayer(Ras)
+            Dim Ranges As ThematicRanges = Map.GetThematicRangesFromRaster(Ras)
+            Map.SaveThematicRangeToFile(TempFile("ranges.thm"), Ranges)
+
+            Dim Back As ThematicRanges = Map.ReadThematicRangeFromFile(TempFile("ranges.thm"))
+            Assert.Equal(Ranges.Ranges.Select(Function(R) R.RangeStats.MaximumValue), Back.Ranges.Select(Function(R) R.RangeStats.MaximumValue))
+            Assert.Equal(Ranges.LayerStats.Mean, Back.LayerStats.Mean)
+            ' A map layout file, picked in its place, is not read.
+            Map.SaveMapLayout(TempFile("layout"))
+            Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() Map.ReadThematicRangeFromFile(TempFile("layout.GKT_MAP")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Watersheds_SplitTwoBasinsAtTheirRidge()
         ' Two valleys running south, with a ridge in column 4 between them.
         Dim Dem(8, 8) As Single
