@@ -731,9 +731,9 @@ Partial Public Class MapDisplayControl
         Dim Mask As New System.Drawing.Rectangle
         Dim DispParams As New drawParameters
         Dim RstLayer As GK_RasterLayer = RasterCollection.Item(InputRaster)
-        Dim TmpImage As Bitmap = RstLayer.emBitmap
-        RstLayer.IsDirty = True
         If RstLayer IsNot Nothing And SelDrawItems IsNot Nothing Then
+            Dim TmpImage As Bitmap = RstLayer.emBitmap
+            RstLayer.IsDirty = True
             'Create a new image with the size of this layers bounding box and fill it with black.
             Dim MaskImage As New Bitmap(RstLayer.RasterWidth, RstLayer.RasterHeight, PixelFormat.Format24bppRgb)
             Dim OldImageGfx As Graphics = Graphics.FromImage(MaskImage)

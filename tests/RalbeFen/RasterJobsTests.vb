@@ -297,6 +297,8 @@ Public Class RasterJobsTests
             Dim Cropped As GK_RasterLayer = Map.GetAccessToRaster(Ras.LayerName)
             Assert.Equal(New Double() {500020, 4000080, 5, 5}, New Double() {Cropped.UpperLeftX, Cropped.UpperLeftY, Cropped.RasterWidth, Cropped.RasterHeight})
             Assert.Equal(New Single() {2, 3, 4, 5, 6}, Enumerable.Range(0, 5).Select(Function(C) Cropped.RasterVals(C, 4)).ToArray())
+            ' A raster name not on the map is answered with the message, not a crash.
+            ClosingShownWindows(Sub() Map.CropDataRasterToPolys("missing.grd", Field.LayerName, {0}))
         End Using
     End Sub
 
