@@ -175,7 +175,7 @@ Partial Public Class MapDisplayControl
         Dim Rast As GK_RasterLayer
         Rast = RasterCollection.Item(SourceRaster)
         If Not Rast Is Nothing Then
-            Width = Rast.RasterHeight
+            Width = Rast.RasterWidth
             Height = Rast.RasterHeight
             MinVal = Rast.MinValue
             MaxVal = Rast.MaxValue

@@ -267,6 +267,9 @@ Public Class RasterJobsTests
             ' Passing cells hold 0 in the mask, the others null; the mask has the raster's size.
             Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 30.5, ">"))
             Assert.Equal({12, 10}, {Map.MaskRaster.RasterVals.GetLength(0), Map.MaskRaster.RasterVals.GetLength(1)})
+            Dim W, H As Integer, Min, Max As Double, Units As String = Nothing
+            Map.GetRasterInfo(Ras.LayerName, W, H, Min, Max, Units)
+            Assert.Equal({12, 10}, {W, H})
             Assert.Equal(New Single() {NullCell, 0, 0}, New Single() {Map.MaskRaster.RasterVals(0, 3), Map.MaskRaster.RasterVals(1, 3), Map.MaskRaster.RasterVals(11, 9)})
             ' Both clauses must hold; the saved mask grid gives the passing cells the value asked for.
             Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 30.5, ">", 59.5, "<"))
