@@ -297,8 +297,8 @@ Partial Public Class MapDisplayControl
             Dim GDAL_Tool As New GK_GDAL.GDAL_Functions
             Dim FirstResult As Integer =
                 GDAL_Tool.ConvertTiffToGeoTiffGDAL(TempTif, TempGeoTif, 32600 + mUTMZone,
-                                                   Lyr.UpperLeftX, Lyr.UpperLeftY, Lyr.XResolution,
-                                                   Lyr.YResolution)
+                                                   Lyr.UpperLeftX, Lyr.UpperLeftY, Lyr.YResolution,
+                                                   Lyr.XResolution)
             Dim delUnused As New IO.FileInfo(TempTif)
             If delUnused.Exists Then
                 delUnused.Delete()

@@ -465,6 +465,14 @@ Public Class RasterJobsTests
                 Assert.Equal(1, DS.RasterCount)
                 Assert.Equal(OSGeo.GDAL.DataType.GDT_Byte, DS.GetRasterBand(1).DataType)
             End Using
+            ' In WGS84, cells of 10 m x 20 m give a footprint 60 m wide and 120 m high: at 36 degrees north, 0.62 as wide as high in degrees.
+            Ras.YResolution = 20
+            Map.SaveSurfaceAsGeoTiff(Ras.LayerName, 8, True, 4326, TempFile("wgs84.tif"))
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(TempFile("wgs84.tif"), OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.InRange(GT(1) * DS.RasterXSize / (-GT(5) * DS.RasterYSize), 0.55, 0.7)
+            End Using
         End Using
     End Sub
 
