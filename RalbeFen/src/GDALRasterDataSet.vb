@@ -650,9 +650,9 @@ Public Class GDALRasterDataSet
             Dim bmd_Out = _OutRas.emBitmap.LockBits(New Rectangle(0, 0, X, Y),
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format48bppRgb)
-            ' Band 1's data type is used as the buffer type for all three reads, so GDAL converts
-            ' the other bands to it.
-            Dim BandDataType = RasterBand1.DataType
+            ' Each read is converted by GDAL to 16-bit unsigned values, the size of a 48bpp channel,
+            ' whatever the band types.
+            Dim BandDataType = DataType.GDT_UInt16
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
@@ -781,6 +781,7 @@ Public Class GDALRasterDataSet
         If DataTypeSize > 1 Then
             Dim PixelSpace As Integer = 6
             DataTypeSize = 2
+            DataType = OSGeo.GDAL.DataType.GDT_UInt16
 
             _OutRas.emBitmap = New Bitmap(CurrentDataSet.RasterXSize,
                                           CurrentDataSet.RasterYSize, Imaging.PixelFormat.Format48bppRgb)
@@ -905,7 +906,7 @@ Public Class GDALRasterDataSet
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format48bppRgb)
 
-            Dim BandDataType = RasterBand1.DataType
+            Dim BandDataType = DataType.GDT_UInt16
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
@@ -1007,7 +1008,7 @@ Public Class GDALRasterDataSet
             Dim bmd_Out = _OutRas.emBitmap.LockBits(New Rectangle(0, 0, X, Y),
                                                   Imaging.ImageLockMode.ReadWrite,
                                                   Imaging.PixelFormat.Format48bppRgb)
-            Dim BandDataType = RasterBand1.DataType
+            Dim BandDataType = DataType.GDT_UInt16
             Try
 
                 Dim stride As Integer = bmd_Out.Stride
