@@ -805,8 +805,9 @@ Partial Public Class GK_RasterLayer
                 mBitmap = Nothing
                 Application.DoEvents()
                 newMap.Save(tempFile, System.Drawing.Imaging.ImageFormat.Bmp)
-                mBitmap = CType(Image.FromFile(FileName), Bitmap)
                 If fleInfo.Exists = True Then fleInfo.Delete()
+                File.Move(tempFile, FileName)
+                mBitmap = CType(Image.FromFile(FileName), Bitmap)
 
                 Dim pf As Integer = mBitmap.PixelFormat
 

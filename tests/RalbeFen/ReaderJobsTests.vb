@@ -148,6 +148,15 @@ Public Class ReaderJobsTests
         Assert.Equal(120.0F, ValueAt(BmpFile, 500025, 4000015))
         Assert.Equal(150.0F, ValueAt(BmpFile, 500015, 4000005))
         Assert.Equal(NullCell, ValueAt(BmpFile, 500035, 4000005))
+
+        ' A palette change saved back lands in the file itself.
+        Dim Pal As ColorPalette = Ras.emBitmap.Palette
+        Pal.Entries(10) = Color.Red
+        Ras.emBitmap.Palette = Pal
+        Ras.SaveBitmapChangesToFile(BmpFile, Ras.RasterSource)
+        Using Back As New Bitmap(New MemoryStream(File.ReadAllBytes(BmpFile)))
+            Assert.Equal(Color.Red.ToArgb(), Back.GetPixel(1, 0).ToArgb())
+        End Using
     End Sub
 
     <Fact>
