@@ -79,7 +79,7 @@ Public Class TiffFunctions
                 .LowerRightX = NewRasterLayer.UpperLeftX + (NewRasterLayer.RasterWidth * .XResolution)
             End If
 
-            If TifTags.ContainsKey(37735) Then
+            If TifTags.ContainsKey(34735) Then
                 Dim SB As Object = Convert.ToUInt16(3072)
                 Dim VC As Integer = 0
                 Dim KeyIndx As UInt32
@@ -90,8 +90,11 @@ Public Class TiffFunctions
                     VC = VC + 1
                 Next
                 Dim KeyStr As String = KeyIndx.ToString
-                .PCSType = CType(Convert.ToInt64(KeyStr.Substring(0, 3)) * 100, Int32)
-                .ImgUTMZone = Convert.ToInt32(KeyStr.Substring(3, 2))
+                ' Only a five-digit UTM code splits into a block and a zone, e.g. 32614 into 32600 and 14.
+                If KeyStr.Length = 5 Then
+                    .PCSType = CType(Convert.ToInt64(KeyStr.Substring(0, 3)) * 100, Int32)
+                    .ImgUTMZone = Convert.ToInt32(KeyStr.Substring(3, 2))
+                End If
             End If
 
             If TifTags.IByteOrder = False Then
