@@ -389,7 +389,7 @@ Public Class GDALRasterDataSet
 
         Marshal.Copy(bmd_Out.Scan0, RGB, 0, RGB.Length)
 
-        Dim Raster(X * Y - 1) As Short
+        Dim Raster(X * Y - 1) As Single
         RasterBand1.ReadRaster(0, 0, X, Y, Raster, X, Y, 0, 0)
         Dim Min As Double, Max As Double, Mean As Double, StdDev As Double
         Dim NoDataValue As Double

@@ -204,9 +204,10 @@ Public Class ReadersTests
         Dim ByteTif As String = GdalGrid("byte.tif", {"23 100 200", "0 7 254"}, "-ot Byte -a_nodata none -a_srs EPSG:32614")
         Dim UIntTif As String = GdalGrid("uint.tif", {"2500 1000 2540", "1500 0 2000"}, "-ot UInt16 -a_nodata none -a_srs EPSG:32614")
         Dim FloatTif As String = GdalGrid("float.tif", {"3.5 1 3.54", "1.5 2.5 -9999"}, "-ot Float32 -a_srs EPSG:32614")
+        Dim HighTif As String = GdalGrid("high.tif", {"40000 0"}, "-ot UInt16 -a_nodata none -a_srs EPSG:32614")
         OSGeo.GDAL.Gdal.AllRegister()
         Using Map As New MapDisplayControl
-            For Each TifFile In {ByteTif, UIntTif, FloatTif}
+            For Each TifFile In {ByteTif, UIntTif, FloatTif, HighTif}
                 Map.LoadGeoTIFWithGDAL(TifFile)
             Next
             Assert.Equal(500000, Map.GetAccessToRaster(ByteTif).UpperLeftX, 6)
@@ -216,6 +217,8 @@ Public Class ReadersTests
             Assert.Equal(2500.0F, ValueAt(Map, UIntTif, 500005, 4000015), 1)
             ' Without a no-data value, a 0 cell is a value.
             Assert.Equal(0.0F, ValueAt(Map, UIntTif, 500015, 4000005), 1)
+            ' 16-bit cells above 32767 are values too.
+            Assert.Equal(40000.0F, ValueAt(Map, HighTif, 500005, 4000005), 1)
             Assert.Equal(3.5F, ValueAt(Map, FloatTif, 500005, 4000015), 3)
             Assert.Equal(1.0F, ValueAt(Map, FloatTif, 500015, 4000015), 3)
             Assert.Equal(NullCell, ValueAt(Map, FloatTif, 500025, 4000005))
