@@ -107,7 +107,7 @@ Public Class AGPSFileIO
                         ' the end of each line whatever its width.
                         SplitPts(5) = TextLine.Length
                         TextFields = FixedWidthSplit(TextLine, SplitPts)
-                        If TextFields IsNot Nothing And TextFields.GetUpperBound(0) >= 4 Then
+                        If TextFields IsNot Nothing AndAlso TextFields.GetUpperBound(0) >= 4 Then
                           PointCount = System.Convert.ToInt32(TextFields(0))
                             sngNorthing = System.Convert.ToDouble(TextFields(1))
                             sngEasting = System.Convert.ToDouble(TextFields(2))
@@ -200,9 +200,11 @@ Public Class AGPSFileIO
             Dim i As Integer
             Dim CurrBit As String
 
+            ' A line that ends before the last field starts, such as a blank line, has no
+            ' record and gives Nothing.
+            If strBitLen < SplitPoints(UpperBnd - 1) Then Return Nothing
+
             For i = 0 To UpperBnd - 1
-                ' Requires every line to be at least as long as each split point; a line shorter
-                ' than 52 characters makes Substring throw.
                 CurrBit = Instring.Substring(SplitPoints(i), SplitPoints(i + 1) - SplitPoints(i))
                 NewString(i) = Trim(CurrBit)
 

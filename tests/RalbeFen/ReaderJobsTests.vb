@@ -233,7 +233,8 @@ Public Class ReaderJobsTests
         ' Fixed columns: number 0-7, northing 8-22, easting 23-39, altitude 40-51, attribute from 52.
         Dim NezFile As String = TempFile("survey.txt")
         Dim Line As String = "1".PadRight(8) & "13123333.3333".PadRight(15) & "1640416.6667".PadRight(17) & "328.0833".PadRight(12) & "CORNER"
-        File.WriteAllText(NezFile, Line & vbCrLf)
+        ' A trailing blank line holds no record.
+        File.WriteAllText(NezFile, Line & vbCrLf & vbCrLf)
 
         Call (New AGPSFileIO.AGPS_NEZFile).Import_NEZ({NezFile}, TempFolder, AGPSFileIO.AGPSCoordUnit.USSurvFeet, 14, False)
 
