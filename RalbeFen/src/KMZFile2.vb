@@ -967,7 +967,7 @@ Public Class KMZFile2
         ''' </summary>
         Private minLodPixelsField As Byte
 
-        Private maxLodPixelsField As SByte
+        Private maxLodPixelsField As Integer
 
         Private minFadeExtentField As Byte
 

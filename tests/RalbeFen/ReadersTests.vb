@@ -454,4 +454,12 @@ Public Class ReadersTests
             Assert.Equal(Color.White.ToArgb, Canvas.GetPixel(150, 120).ToArgb)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Kml22RegionLodReadsAPixelLimitAbove127()
+        Dim Xml As String = "<kml xmlns=""http://www.opengis.net/kml/2.2""><Document><Folder><GroundOverlay><Region><Lod>" &
+            "<minLodPixels>128</minLodPixels><maxLodPixels>1024</maxLodPixels></Lod></Region></GroundOverlay></Folder></Document></kml>"
+        Dim Doc As KMZFile2.kml = DirectCast(New Xml.Serialization.XmlSerializer(GetType(KMZFile2.kml)).Deserialize(New StringReader(Xml)), KMZFile2.kml)
+        Assert.Equal(1024, Doc.Document.Folder.GroundOverlay.Region.Lod.maxLodPixels)
+    End Sub
 End Class
