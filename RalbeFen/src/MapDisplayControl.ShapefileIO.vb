@@ -823,7 +823,7 @@ Partial Public Class MapDisplayControl
 
         ' Option Compare Text is on, so these column-name matches ignore case. A column named "x"
         ' matches an XColumn of "X".
-        For I As Integer = 0 To RecFieldCount
+        For I As Integer = 0 To RecFieldCount - 1
             If DestDataTable.Columns.Item(I).ColumnName = XColumn Then XIndex = I
             If DestDataTable.Columns.Item(I).ColumnName = YColumn Then YIndex = I
             If DestDataTable.Columns.Item(I).ColumnName = ZColumn Then ZIndex = I
@@ -832,7 +832,7 @@ Partial Public Class MapDisplayControl
         ' the 3D and 2D paths.
         If XIndex > -1 And YIndex > -1 Then 'makes sure we have X/Y Here
             If ZIndex > -1 Then
-                Dim PointZArray() As PointZ
+                Dim PointZArray(SourceLayerReference.Count) As PointZ
                 nItemsScanned = SourceLayerReference.Count
                 If Not SourceLayerReference Is Nothing Then
                     nItemsScanned = SourceLayerReference.Count
@@ -860,7 +860,7 @@ Partial Public Class MapDisplayControl
                         ' responding during long layers.
                         If ActiveItemIndex Mod 20 = 0 Then
                             System.Windows.Forms.Application.DoEvents()
-                            prgFrm.ProgressBar1.Value = CType(ActiveItemIndex / nItemsScanned * 100, Integer)
+                            If prgFrm IsNot Nothing Then prgFrm.ProgressBar1.Value = CType(ActiveItemIndex / nItemsScanned * 100, Integer)
                         End If
 
 
@@ -876,7 +876,7 @@ Partial Public Class MapDisplayControl
             Else  'we do not have Z information Here
 
                 nItemsScanned = SourceLayerReference.Count
-                Dim Point2DArr() As PointD
+                Dim Point2DArr(nItemsScanned) As PointD
                 If Not SourceLayerReference Is Nothing Then
                     nItemsScanned = SourceLayerReference.Count
                     ' Only polygon objects are taken in this path. Other object types in the layer
@@ -889,9 +889,8 @@ Partial Public Class MapDisplayControl
                             Point2DArr(ActiveItemIndex).Y = MySWATHPolygons.CenterPoint.Y
                             If ActiveItemIndex Mod 20 = 0 Then
                                 System.Windows.Forms.Application.DoEvents()
-                                prgFrm.ProgressBar1.Value = CType(ActiveItemIndex / nItemsScanned * 100, Integer)
+                                If prgFrm IsNot Nothing Then prgFrm.ProgressBar1.Value = CType(ActiveItemIndex / nItemsScanned * 100, Integer)
                             End If
-                            ActiveItemIndex = ActiveItemIndex + 1
                         End If
                     Next
                     SourceLayerReference.IsDirty = True

@@ -564,6 +564,25 @@ Public Class MapObjectJobsTests
     End Sub
 
     <Fact>
+    Public Sub SwathPolygonsConvertToPointsWithAndWithoutAZColumn()
+        Dim Name As String = TempFile("swaths.shp")
+        Map.AddDrawingLayer(Name)
+        Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Name)
+        For Each C As String In {"X", "Y", "Z"}
+            Layer.LayerDataTable.Columns.Add(C, GetType(Double))
+        Next
+        For i As Integer = 0 To 19
+            Map.AddPolygon(Name, Square(500000 + i * 10, 4000000, 10), Color.Black, Color.Green, 1)
+        Next
+
+        Map.ConvertSwathPolygonsToSHPPointLayer(Name, TempFile("points.shp"), "X", "Y", "Z", True, True)
+        Layer.IsDirty = False
+        Map.ConvertSwathPolygonsToSHPPointLayer(Name, TempFile("points.shp"), "X", "Y", "", True, False)
+
+        Assert.True(Layer.IsDirty)
+    End Sub
+
+    <Fact>
     Public Sub TheNewLayerDialogWritesAndLoadsAPolygonShapefileInAFreshSettingsFolder()
         Map.SettingsFolder = TempFile("settings")
         CommonFunctions.mFieldFolder = TempFolder
