@@ -424,6 +424,7 @@ Public Class dataImportText
                     If Hdrs IsNot Nothing Then
                         DataLine = Hdrs.Split(Chr(9))
                         DataLine(0) = DataLine(0).ToUpper
+                        FeetThere = False
                         ' A first field starting with L (case-insensitive) is taken as a
                         ' header line. The column count is then judged from the line after it.
                         If DataLine(0).StartsWith("L") Then
