@@ -570,7 +570,7 @@ Public Class dataImportText
                 Surface = Convert.ToSingle(LineItems(2))
                 Deep = Convert.ToSingle(LineItems(3))
                 'the input file is in feet.... So we need to convert to SI units
-                Alt = Convert.ToSingle(LineItems(4)) * 3.28083989501312
+                Alt = Convert.ToSingle(LineItems(4)) / 3.28083989501312
 
                 ConvertGeotoUTM(X_UTM, Y_UTM, mUTMZone)
 

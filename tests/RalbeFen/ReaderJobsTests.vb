@@ -502,12 +502,15 @@ Public Class ReaderJobsTests
         Dim VerisFile As String = TempFile("ec.txt")
         File.WriteAllLines(VerisFile, {"Long" & vbTab & "Lat" & vbTab & "EC_SH" & vbTab & "EC_DP"}.Concat(
                            Enumerable.Range(0, 5).Select(Function(I) "-97.5" & vbTab & "35.2" & I & vbTab & (10 + I) & vbTab & "20")))
+        ' A second file without a header, whose fifth column is the altitude in feet.
+        File.WriteAllLines(TempFile("ec2.txt"), {"-97.5" & vbTab & "35.25" & vbTab & "15" & vbTab & "20" & vbTab & "328.084"})
 
-        Call (New dataImportText.VerisImport).ReadVerisFileToSHPFile({VerisFile}, TempFile("ec.shp"))
+        Call (New dataImportText.VerisImport).ReadVerisFileToSHPFile({VerisFile, TempFile("ec2.txt")}, TempFile("ec.shp"))
 
         Map.LoadSHP(TempFile("ec.shp"))
         Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(TempFile("ec.shp"))
-        Assert.Equal({10.0, 11.0, 12.0, 13.0, 14.0}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("Surface"))).ToArray)
+        Assert.Equal({10.0, 11.0, 12.0, 13.0, 14.0, 15.0}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("Surface"))).ToArray)
+        Assert.Equal(100.0, CDbl(Layer.LayerDataTable.Rows(5)("Altitude")), 1)
         Assert.Equal(Utm(-97.5, 35.24)(1), Layer(4).Vertices(0).Y, 1)
     End Sub
 
