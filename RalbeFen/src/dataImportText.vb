@@ -201,9 +201,9 @@ Public Class dataImportText
                         Line = SR.ReadLine
 
                         ' Each record is dispatched on its first two characters. Only P, lines
-                        ' produce points, and a line shorter than two characters cannot be
-                        ' dispatched.
-                        Select Case Line.Substring(0, 2)
+                        ' produce points, and a line shorter than two characters, such as a
+                        ' blank line, matches no case and is passed over.
+                        Select Case Left(Line, 2)
 
                             Case "HH"
                                 'First and only time the Header occurs in the beeline file

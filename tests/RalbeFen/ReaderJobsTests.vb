@@ -483,9 +483,9 @@ Public Class ReaderJobsTests
         Dim Last As Double() = Utm(-97.5, 35.2004)
         Assert.Equal(Last(1), Track(3).Vertices(1).Y, 3)
 
-        ' Five BeeLine P records and an AutoFarm log of four points below its header line.
+        ' Five BeeLine P records and a blank line, and an AutoFarm log of four points below its header line.
         Dim BeeFile As String = TempFile("bee.txt"), FarmFile As String = TempFile("farm.txt")
-        File.WriteAllLines(BeeFile, {"HH,Lat,Lon"}.Concat(Enumerable.Range(0, 5).Select(Function(I) "P,35.2" & I & ",-97.5,300,0.1,0.1,0.2,2300,36000,0,10,240,1")))
+        File.WriteAllLines(BeeFile, {"HH,Lat,Lon"}.Concat(Enumerable.Range(0, 5).Select(Function(I) "P,35.2" & I & ",-97.5,300,0.1,0.1,0.2,2300,36000,0,10,240,1")).Concat({""}))
         File.WriteAllLines(FarmFile, {"Lat Lon Alt North East"}.Concat(Enumerable.Range(0, 4).Select(Function(I) "35.2" & I & "  -97.5 300 0 0")))
         Call (New dataImportText.BeeLineImport).ReadBeelineTextToSHP({BeeFile}, TempFolder, True, 1)
         Call (New dataImportText.AutoFarm).Import_DataLogText({FarmFile}, TempFolder)
