@@ -39,7 +39,7 @@ Public Class DialogLayList
         listMBRas.Items.Clear()
         With DestMapControl
             VecList = .GetDrawingLayerList
-            DispRasList = .GetDataRasterList
+            DispRasList = .GetDisplayRasterList
             DataRasList = .GetDataRasterList
         End With
 

@@ -134,6 +134,20 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub LayerList_ShowsImagesAndSurfacesEachInTheirOwnList()
+        Dim Map As New MapDisplayControl
+        Map.AddRasterLayer(MakeSurface("elev.asc", New Single(,) {{1, 2}, {3, 4}}))
+        Dim Photo As GK_RasterLayer = MakeSurface("photo.asc", New Single(,) {{1, 2}, {3, 4}})
+        Photo.CanGetValue = False
+        Map.AddRasterLayer(Photo)
+        Dim Dlg As New DialogLayList
+        Dlg.InitForm(Map)
+
+        Assert.Equal({"photo"}, Find(Of ListBox)(Dlg, "listMBRas").Items.Cast(Of String))
+        Assert.Equal({"elev"}, Find(Of ListBox)(Dlg, "listDataRas").Items.Cast(Of String))
+    End Sub
+
+    <Fact>
     Public Sub CSVSetup_OffersNumericColumnsForXY_AndPicksTheFirstThree()
         Dim Dlg As New DialogCSVSetup
         Dlg.SetupInput(New String() {"Name", "East", "North", "Yield"}, New Type() {GetType(String), GetType(Double), GetType(Double), GetType(Integer)}, New Integer() {0, 2, 2, 0})
