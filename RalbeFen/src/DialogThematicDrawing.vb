@@ -1036,6 +1036,10 @@ Public Class DialogThematicDrawing
     LoadColorBarFromFile(ColorBarFName)
     SrcDrw.ThematicColumn = ThematicColorColumnName
     CalcLayerStats()
+    ' CalcLayerStats overwrites both text boxes with the data minimum and maximum, so the
+    ' stretch bounds are set after it.
+    txtSrcMin.Text = Low98Val
+    txtSrcMax.Text = High98Val
 
     BuildListView()
     Dim ClrBVI() As ColorByValItemWin

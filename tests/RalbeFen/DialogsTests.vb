@@ -147,6 +147,43 @@ Public Class DialogsTests
         Assert.Equal({"elev"}, Find(Of ListBox)(Dlg, "listDataRas").Items.Cast(Of String))
     End Sub
 
+    ' A grey colour table in the palette folder, the default one.
+    Private Sub GreyPalette()
+        Dim Pal As New List(Of Byte)(BitConverter.GetBytes(256))
+        For I As Integer = 0 To 255
+            Pal.AddRange({CByte(I), CByte(I), CByte(I), CByte(0)})
+        Next
+        CommonFunctions.mPalPath = TempFolder & Path.DirectorySeparatorChar
+        CommonFunctions.mDefColorTable = TempFile("grey.COL_TAB")
+        File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ThematicDrawing_98PercentZones_SpanTheStretchNotTheFullRange()
+        ' Points valued 1 to 100: the stretch leaves out the lowest and the highest.
+        Dim Layer As New GK_DrawingLayer(TempFile("yield.shp"))
+        Layer.LayerDataTable = New DataTable
+        Layer.LayerDataTable.Columns.Add("Yield", GetType(Double))
+        For I As Integer = 0 To 99
+            Dim Pt As New GK_Point With {.ObjType = Structures.DrawObjectType.Point, .Index = I}
+            Pt.Vertices = {New Structures.PointZ With {.X = 500000 + I, .Y = 4000000}}
+            Pt.CalcDrawingObjectExtents()
+            Layer.Add(Pt)
+            Layer.LayerDataTable.Rows.Add(I + 1)
+        Next
+        Dim Map As New MapDisplayControl
+        Map.AddDrawingLayer(Layer)
+        Call New DrawingAttributes With {.DrawThematic = True, .ThematicColumn = "Yield"}.WriteToFile(Layer.LayerName)
+        GreyPalette()
+        Dim Dlg As New DialogThematicDrawing
+        Dlg.SetInputLayer(Layer, Map)
+
+        Dlg.Set98PercZones("Yield", 4, "grey.COL_TAB")
+
+        Dim Ranges As Structures.ColorByValItemWin() = New DrawingAttributes().GetFromFile(Layer.LayerName).ThemeRanges
+        Assert.Equal({2.0, 99.0}, {Ranges(0).MinVal, Ranges(3).MaxVal})
+    End Sub
+
     <Fact>
     Public Sub CSVSetup_OffersNumericColumnsForXY_AndPicksTheFirstThree()
         Dim Dlg As New DialogCSVSetup
