@@ -510,10 +510,15 @@ Public Class DialogThematicRasterNew
                         LVSISTOP.Text = Math.Round(ZoneDef.MaxVal, DecPrec + 2).ToString
                         ' Area and CV come from NewTR, the ranges built by the last ApplyPalette.
                         ' They describe the previous zoning until ApplyPalette runs at the end of
-                        ' this method.
+                        ' this method. A shorter NewTR leaves them blank.
                         If Not NewTR Is Nothing Then
-                            LVAreaIS.Text = UOMConvert.ConvertArea(NewTR.Ranges(I).RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit)
-                            LVCV.Text = Math.Round(NewTR.Ranges(I).RangeStats.CoeffiecentOfVariation(), 3)
+                            Try
+                                LVAreaIS.Text = UOMConvert.ConvertArea(NewTR.Ranges(I).RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit)
+                                LVCV.Text = Math.Round(NewTR.Ranges(I).RangeStats.CoeffiecentOfVariation(), 3)
+                            Catch ex As Exception
+                                LVAreaIS.Text = ""
+                                LVCV.Text = ""
+                            End Try
                         End If
 
                         LVSISTART.BackColor = Color.White
@@ -725,8 +730,13 @@ Public Class DialogThematicRasterNew
                                 LVSISTART.Text = Math.Round(ZoneDef.MinVal, DecPrec + 2).ToString
                                 LVSISTOP.Text = Math.Round(ZoneDef.MaxVal, DecPrec + 2).ToString
 
-                                LVAreaIS.Text = UOMConvert.ConvertArea(NewTR.Ranges(I).RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit)
-                                LVCV.Text = Math.Round(NewTR.Ranges(I).RangeStats.CoeffiecentOfVariation(), 3)
+                                Try
+                                    LVAreaIS.Text = UOMConvert.ConvertArea(NewTR.Ranges(I).RangeStats.Area, UOM.AreaMeasureUnit.SquareMeters, mAreaMeasureUnit)
+                                    LVCV.Text = Math.Round(NewTR.Ranges(I).RangeStats.CoeffiecentOfVariation(), 3)
+                                Catch ex As Exception
+                                    LVAreaIS.Text = ""
+                                    LVCV.Text = ""
+                                End Try
 
                                 LVSISTART.BackColor = Color.White
                                 LVSISTOP.BackColor = Color.White

@@ -185,6 +185,23 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub ThematicRaster_RaisingTheRangeCount_RebuildsEveryRange()
+        GreyPalette()
+        Dim Map As New MapDisplayControl
+        Dim Ras As GK_RasterLayer = MakeSurface("zones.asc", Ramp(6, 6))
+        Map.AddRasterLayer(Ras)
+        Using Dlg As New DialogThematicRasterNew
+            Dlg.SetSourceRaster(Ras, Map)
+            Dlg.Show()
+            ' Equal interval, as the dialog opens; each count recolours the raster, and the next rebuild reads its ranges.
+            For Each Count As Integer In {2, 5, 3}
+                Member(Dlg, "IntegerInputRangeCountSelect").Value = Count
+                Assert.Equal(Count, Find(Of ListView)(Dlg, "lstColorEntries").Items.Count)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CSVSetup_OffersNumericColumnsForXY_AndPicksTheFirstThree()
         Dim Dlg As New DialogCSVSetup
         Dlg.SetupInput(New String() {"Name", "East", "North", "Yield"}, New Type() {GetType(String), GetType(Double), GetType(Double), GetType(Integer)}, New Integer() {0, 2, 2, 0})
