@@ -161,8 +161,8 @@ Public Class DialogThematicRasterNew
         ' DVals must be sized to the exact count of non-null cells. Cells holding 1.70141E+38F are
         ' the ones skipped below.
         ReDim DVals(SrcRaster.HistogramData.NonNullValueCount - 1)
-        For J = 0 To SrcRaster.RasterVals.GetUpperBound(1) - 1
-            For I = 0 To SrcRaster.RasterVals.GetUpperBound(0) - 1
+        For J = 0 To SrcRaster.RasterVals.GetUpperBound(1)
+            For I = 0 To SrcRaster.RasterVals.GetUpperBound(0)
                 BinVal = SrcRaster.RasterVals(I, J)
                 If BinVal <> SingleNullVal Then
                     DVals(N) = BinVal
@@ -938,15 +938,19 @@ Public Class DialogThematicRasterNew
         Cursor.Current = Cursors.Default
         If clusters(0).Count > 0 Then
             ' The only caller passes RangeCount - 1, the same cluster count asked for above, so
-            ' there is one slot per cluster. If the first cluster is empty, KMeanZB keeps its
-            ' earlier contents.
+            ' there is one slot per cluster. An empty cluster has no mean and gives no break, so
+            ' repeated values can give fewer breaks. If the first cluster is empty, KMeanZB keeps
+            ' its earlier contents.
             ReDim KMeanZB(Ranges - 1)
 
             For Each aCluster In clusters
 
-                KMeanZB(I) = aCluster.ClusterMean(0)
-                I += 1
+                If aCluster.ClusterMean IsNot Nothing Then
+                    KMeanZB(I) = aCluster.ClusterMean(0)
+                    I += 1
+                End If
             Next
+            ReDim Preserve KMeanZB(I - 1)
             Array.Sort(KMeanZB)
         End If
     End Sub

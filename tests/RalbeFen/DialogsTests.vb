@@ -185,7 +185,7 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
-    Public Sub ThematicRaster_RaisingTheRangeCount_RebuildsEveryRange()
+    Public Sub ThematicRaster_RangesFollowTheCount_AndCoverEveryCell()
         GreyPalette()
         Dim Map As New MapDisplayControl
         Dim Ras As GK_RasterLayer = MakeSurface("zones.asc", Ramp(6, 6))
@@ -193,11 +193,17 @@ Public Class DialogsTests
         Using Dlg As New DialogThematicRasterNew
             Dlg.SetSourceRaster(Ras, Map)
             Dlg.Show()
-            ' Equal interval, as the dialog opens; each count recolours the raster, and the next rebuild reads its ranges.
-            For Each Count As Integer In {2, 5, 3}
+            ' Equal interval, as the dialog opens, then k-means; each count recolours the raster, and the next rebuild
+            ' reads its ranges.
+            For Each Count As Integer In {2, 5, 3, 0, 2, 5}
+                If Count = 0 Then Find(Of RadioButton)(Dlg, "radNaturalBreaks").Checked = True : Continue For
                 Member(Dlg, "IntegerInputRangeCountSelect").Value = Count
                 Assert.Equal(Count, Find(Of ListView)(Dlg, "lstColorEntries").Items.Count)
             Next
+            ' Equal area sorts all 36 values, 0 to 55.
+            Find(Of RadioButton)(Dlg, "RadEqualArea").Checked = True
+            Dim Rows As ListView.ListViewItemCollection = Find(Of ListView)(Dlg, "lstColorEntries").Items
+            Assert.Equal({"0", "55"}, {Rows(0).SubItems(1).Text, Rows(4).SubItems(2).Text})
         End Using
     End Sub
 
