@@ -490,7 +490,7 @@ Public Class frmMapMathSng
         Dim outRas As GK_RasterLayer = CurrMapCtrl.GetAccessToRaster(DestDir & CustOutLayerName & ".grd")
         If Not outRas Is Nothing Then
             outRas.IsDirty = False
-            CurrMapCtrl.RemoveLayer(OutRasName)
+            CurrMapCtrl.RemoveLayer(outRas.LayerName)
             outRas = Nothing
             OutRasName = DestDir & CustOutLayerName & ".grd"
         Else

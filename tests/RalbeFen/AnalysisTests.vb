@@ -220,6 +220,9 @@ Public Class AnalysisTests
         GreyPalette()
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(EastRamp("ramp.grd", 1))
+            ' An output of an earlier session, which the run below replaces.
+            Dim OutPath As String = Path.Combine(TempFolder, "Map Math Output.grd")
+            Map.AddRasterLayer(EastRamp(OutPath, -1))
             Using Frm As New frmMapMathSng
                 Frm.BoundMapControl = Map
                 Frm.MapExtents = New Extents(500000, 4000060, 500060, 4000000)
@@ -235,9 +238,9 @@ Public Class AnalysisTests
                 CType(Member(Frm, "cmbResolution"), ComboBox).Text = "10"
                 CType(Member(Frm, "cmbMasterLayer"), ComboBox).SelectedIndex = 1
                 CType(Member(Frm, "btnRun"), Button).PerformClick()
-                Dim Output As GK_RasterLayer = Map.GetAccessToRaster(Path.Combine(TempFolder, "Map Math Output.grd"))
+                Assert.Single(Map.GetDataRasterList(), OutPath)
                 ' The run samples each cell's upper left corner: column 3 of the ramp holds 3.
-                Assert.Equal(6.0F, Output.RasterVals(3, 2))
+                Assert.Equal(6.0F, Map.GetAccessToRaster(OutPath).RasterVals(3, 2))
             End Using
         End Using
     End Sub
