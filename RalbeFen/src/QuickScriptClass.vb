@@ -288,7 +288,7 @@ Public Class QuickScriptClass
         Dim tRas = CurrMapCtrl.GetAccessToRaster(DestDir & CustOutLayerName & ".grd")
         If tRas IsNot Nothing Then
             tRas.IsDirty = False
-            CurrMapCtrl.RemoveLayer(OutRasName)
+            CurrMapCtrl.RemoveLayer(tRas.LayerName)
             tRas = Nothing
 
             OutRasName = DestDir & CustOutLayerName & ".grd"
@@ -516,7 +516,7 @@ Public Class QuickScriptClass
             Dim tRas = CurrMapCtrl.GetAccessToRaster(IO.Path.Combine(DestDir, OutLayerNames(i) & ".grd"))
             If tRas IsNot Nothing Then
                 tRas.IsDirty = False
-                CurrMapCtrl.RemoveLayer(OutRasName)
+                CurrMapCtrl.RemoveLayer(tRas.LayerName)
                 tRas = Nothing
                 OutRasName = IO.Path.Combine(DestDir, OutLayerNames(i) & ".grd")
             Else

@@ -220,9 +220,10 @@ Public Class AnalysisTests
         GreyPalette()
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(EastRamp("ramp.grd", 1))
-            ' An output of an earlier session, which the run below replaces.
-            Dim OutPath As String = Path.Combine(TempFolder, "Map Math Output.grd")
+            ' Outputs of an earlier session, which the runs below replace.
+            Dim OutPath As String = Path.Combine(TempFolder, "Map Math Output.grd"), QuickPath As String = TempFolder & "\QuickMath Output.grd"
             Map.AddRasterLayer(EastRamp(OutPath, -1))
+            Map.AddRasterLayer(EastRamp(QuickPath, -1))
             Using Frm As New frmMapMathSng
                 Frm.BoundMapControl = Map
                 Frm.MapExtents = New Extents(500000, 4000060, 500060, 4000000)
@@ -241,6 +242,16 @@ Public Class AnalysisTests
                 Assert.Single(Map.GetDataRasterList(), OutPath)
                 ' The run samples each cell's upper left corner: column 3 of the ramp holds 3.
                 Assert.Equal(6.0F, Map.GetAccessToRaster(OutPath).RasterVals(3, 2))
+
+                ' Saved as a quick script, as Save Quick Script does less its file dialog, and run on the field folder, which the map ends with a backslash.
+                GetType(frmMapMathSng).GetMethod("CompileScript", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Frm, {True})
+                Dim Dll As String = Path.Combine(TempFolder, "double.dll")
+                File.Copy(CType(Member(Frm, "mAssembly"), Reflection.Assembly).Location, Dll)
+                Map.FieldFolder = TempFolder
+                Map.RunQuickScript(Dll)
+                Assert.Single(Map.GetDataRasterList(), QuickPath)
+                ' On 3 m cells column 5 starts at 500015, in the ramp's column 1.
+                Assert.Equal(2.0F, Map.GetAccessToRaster(QuickPath).RasterVals(5, 1))
             End Using
         End Using
     End Sub
