@@ -598,9 +598,9 @@ Public Class DialogThematicDrawing
           CalcNaturalBreaks(RangeCount - 1)
 
           If KMeanZB IsNot Nothing Then
-            ' KMeanZB holds RangeCount - 1 sorted cluster means used as breaks, so this loop runs
-            ' RangeCount times. With 5 ranges, means m0 to m3 give Min–m0, m0–m1, m1–m2, m2–m3 and
-            ' m3–Max, where Min and Max are MinDVal and MaxDval.
+            ' KMeanZB holds up to RangeCount - 1 sorted cluster means used as breaks, so this loop
+            ' runs up to RangeCount times. With 5 ranges, means m0 to m3 give Min–m0, m0–m1, m1–m2,
+            ' m2–m3 and m3–Max, where Min and Max are MinDVal and MaxDval.
             For Ind = 0 To KMeanZB.Count
               Dim ClrBVI As ColorByValItemDotNet
               If Ind = 0 Then
@@ -845,13 +845,17 @@ Public Class DialogThematicDrawing
     colcls = Stats.KMeansVB.ClusterDataSet(RangeCount - 1, Data)
     Cursor.Current = Cursors.Default
     ' If the first cluster is empty, KMeanZB is left as it was: Nothing on the first run, or the
-    ' breaks from an earlier run.
+    ' breaks from an earlier run. Another empty cluster has no mean and gives no break, so
+    ' repeated values can give fewer breaks.
     If colcls.Item(0).Count > 0 Then
       ReDim KMeanZB(Ranges - 1)
       For Each clus In colcls
-        KMeanZB(Ind) = CSng(clus.ClusterMean(0))
-        Ind += 1
+        If clus.ClusterMean IsNot Nothing Then
+          KMeanZB(Ind) = CSng(clus.ClusterMean(0))
+          Ind += 1
+        End If
       Next
+      ReDim Preserve KMeanZB(Ind - 1)
       ' Sorting turns the cluster means into ascending break values.
       Array.Sort(KMeanZB)
     End If

@@ -158,23 +158,29 @@ Public Class DialogsTests
         File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
     End Sub
 
-    <Fact>
-    Public Sub ThematicDrawing_98PercentZones_SpanTheStretchNotTheFullRange()
-        ' Points valued 1 to 100: the stretch leaves out the lowest and the highest.
+    ' A point layer on Map holding Values in its Yield column, which it is drawn by.
+    Private Function YieldPoints(ByVal Map As MapDisplayControl, ByVal Values As IEnumerable(Of Integer)) As GK_DrawingLayer
         Dim Layer As New GK_DrawingLayer(TempFile("yield.shp"))
         Layer.LayerDataTable = New DataTable
         Layer.LayerDataTable.Columns.Add("Yield", GetType(Double))
-        For I As Integer = 0 To 99
-            Dim Pt As New GK_Point With {.ObjType = Structures.DrawObjectType.Point, .Index = I}
-            Pt.Vertices = {New Structures.PointZ With {.X = 500000 + I, .Y = 4000000}}
+        For Each V As Integer In Values
+            Dim Pt As New GK_Point With {.ObjType = Structures.DrawObjectType.Point, .Index = Layer.Count}
+            Pt.Vertices = {New Structures.PointZ With {.X = 500000 + Layer.Count, .Y = 4000000}}
             Pt.CalcDrawingObjectExtents()
             Layer.Add(Pt)
-            Layer.LayerDataTable.Rows.Add(I + 1)
+            Layer.LayerDataTable.Rows.Add(V)
         Next
-        Dim Map As New MapDisplayControl
         Map.AddDrawingLayer(Layer)
         Call New DrawingAttributes With {.DrawThematic = True, .ThematicColumn = "Yield"}.WriteToFile(Layer.LayerName)
         GreyPalette()
+        Return Layer
+    End Function
+
+    <Fact>
+    Public Sub ThematicDrawing_98PercentZones_SpanTheStretchNotTheFullRange()
+        Dim Map As New MapDisplayControl
+        ' Points valued 1 to 100: the stretch leaves out the lowest and the highest.
+        Dim Layer As GK_DrawingLayer = YieldPoints(Map, Enumerable.Range(1, 100))
         Dim Dlg As New DialogThematicDrawing
         Dlg.SetInputLayer(Layer, Map)
 
@@ -182,6 +188,18 @@ Public Class DialogsTests
 
         Dim Ranges As Structures.ColorByValItemWin() = New DrawingAttributes().GetFromFile(Layer.LayerName).ThemeRanges
         Assert.Equal({2.0, 99.0}, {Ranges(0).MinVal, Ranges(3).MaxVal})
+    End Sub
+
+    <Fact>
+    Public Sub ThematicDrawing_KMeansOnEqualValues_GivesTheOneBreakItFinds()
+        Dim Map As New MapDisplayControl
+        Using Dlg As New DialogThematicDrawing
+            Dlg.SetInputLayer(YieldPoints(Map, Enumerable.Repeat(5, 30)), Map)
+            Dlg.Show()
+            ' 19 clusters for the 20 ranges, all but one empty: ranges below and above 5.
+            Find(Of RadioButton)(Dlg, "radNaturalBreaks").Checked = True
+            Assert.Equal(2, Find(Of ListView)(Dlg, "lstColorEntries").Items.Count)
+        End Using
     End Sub
 
     <Fact>
