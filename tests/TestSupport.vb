@@ -1,9 +1,10 @@
+Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
 Imports RalbeFen
 
 ''' <summary>
-''' Helpers the test classes share: the GDAL tools, the members of forms and controls, and a small raster.
+''' Helpers the test classes share: the GDAL tools, the members of forms and controls, a grey default palette and a small raster.
 ''' </summary>
 Friend Module TestSupport
 
@@ -60,6 +61,17 @@ Friend Module TestSupport
         Finally
             T.Dispose()
         End Try
+    End Sub
+
+    ' New layers take the default palette, found in the palette folder: a grey one in Folder.
+    Friend Sub GreyPalette(ByVal Folder As String)
+        Dim Pal As New List(Of Byte)(BitConverter.GetBytes(256))
+        For I As Integer = 0 To 255
+            Pal.AddRange({CByte(I), CByte(I), CByte(I), CByte(0)})
+        Next
+        CommonFunctions.mPalPath = Folder & Path.DirectorySeparatorChar
+        CommonFunctions.mDefColorTable = Path.Combine(Folder, "grey.COL_TAB")
+        File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
     End Sub
 
     ' W x H cells holding column + 10 x row.

@@ -151,7 +151,7 @@ Public Class AnalysisTests
         Next
         Dem(3, 3) = 5
         Dem(3, 1) = 20
-        GreyPalette()
+        GreyPalette(TempFolder)
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(GridOf("dem.grd", Dem))
             Map.CreateDepressionLayers("dem.grd", 1, "depless.grd", "dep.grd", "hills.grd", "topo.grd")
@@ -167,17 +167,6 @@ Public Class AnalysisTests
             ' beside it: 6 m high.
             Assert.InRange(Map.GetAccessToRaster("hills.grd").RasterVals(3, 1), 6.0F, 6.01F)
         End Using
-    End Sub
-
-    ' New layers take the default palette, found in the palette folder: a grey one here.
-    Private Sub GreyPalette()
-        Dim Pal As New List(Of Byte)(BitConverter.GetBytes(256))
-        For I As Integer = 0 To 255
-            Pal.AddRange({CByte(I), CByte(I), CByte(I), CByte(0)})
-        Next
-        CommonFunctions.mPalPath = TempFolder & Path.DirectorySeparatorChar
-        CommonFunctions.mDefColorTable = Path.Combine(TempFolder, "grey.COL_TAB")
-        File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
     End Sub
 
     ' A raster whose value rises Sign per 10 m cell to the east.
@@ -217,7 +206,7 @@ Public Class AnalysisTests
 
     <Fact>
     Public Sub MapMathScriptOnOneRasterCompilesAndRuns()
-        GreyPalette()
+        GreyPalette(TempFolder)
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(EastRamp("ramp.grd", 1))
             ' Outputs of an earlier session, which the runs below replace.
@@ -258,7 +247,7 @@ Public Class AnalysisTests
 
     <Fact>
     Public Sub KrigingFormGridsTheChosenFieldIntoTheMap()
-        GreyPalette()
+        GreyPalette(TempFolder)
         OSGeo.GDAL.Gdal.AllRegister()
         Dim Layer As GK_DrawingLayer = PointLayer(FieldSamples())
         Layer.LayerName = Path.Combine(TempFolder, "points.shp")
@@ -299,7 +288,7 @@ Public Class AnalysisTests
         End Using
         Dim Tif As String = Path.Combine(TempFolder, "nrg.tif")
         Call (New WorldFileSubs).CreateWorldFile24(Path.ChangeExtension(Tif, ".tfw"), 4000100, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
-        GreyPalette()
+        GreyPalette(TempFolder)
         Using Map As New MapDisplayControl
             Map.LoadGeoTIF(Tif)
             Dim Zones As GK_RasterLayer = Map.ExtractAutoZoneFromRGBBitmap("zones.grd", Tif, New Extents(500000, 4000100, 500120, 4000000), 10, 5, Structures.VegIndexSelection.NDVIRed)
@@ -313,7 +302,7 @@ Public Class AnalysisTests
         ' 12 x 10 cells holding column + 10 x row, with 5000 in the first.
         Dim Vals As Single(,) = Ramp(12, 10)
         Vals(0, 0) = 5000
-        GreyPalette()
+        GreyPalette(TempFolder)
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(GridOf("yield.grd", Vals))
             CommonFunctions.TrimMinMaxValAt3SD(Map, "yield.grd")

@@ -147,17 +147,6 @@ Public Class DialogsTests
         Assert.Equal({"elev"}, Find(Of ListBox)(Dlg, "listDataRas").Items.Cast(Of String))
     End Sub
 
-    ' A grey colour table in the palette folder, the default one.
-    Private Sub GreyPalette()
-        Dim Pal As New List(Of Byte)(BitConverter.GetBytes(256))
-        For I As Integer = 0 To 255
-            Pal.AddRange({CByte(I), CByte(I), CByte(I), CByte(0)})
-        Next
-        CommonFunctions.mPalPath = TempFolder & Path.DirectorySeparatorChar
-        CommonFunctions.mDefColorTable = TempFile("grey.COL_TAB")
-        File.WriteAllBytes(CommonFunctions.mDefColorTable, Pal.ToArray())
-    End Sub
-
     ' A point layer on Map holding Values in its Yield column, which it is drawn by.
     Private Function YieldPoints(ByVal Map As MapDisplayControl, ByVal Values As IEnumerable(Of Integer)) As GK_DrawingLayer
         Dim Layer As New GK_DrawingLayer(TempFile("yield.shp"))
@@ -172,7 +161,7 @@ Public Class DialogsTests
         Next
         Map.AddDrawingLayer(Layer)
         Call New DrawingAttributes With {.DrawThematic = True, .ThematicColumn = "Yield"}.WriteToFile(Layer.LayerName)
-        GreyPalette()
+        GreyPalette(TempFolder)
         Return Layer
     End Function
 
@@ -204,7 +193,7 @@ Public Class DialogsTests
 
     <Fact>
     Public Sub ThematicRaster_RangesFollowTheCount_AndCoverEveryCell()
-        GreyPalette()
+        GreyPalette(TempFolder)
         Dim Map As New MapDisplayControl
         Dim Ras As GK_RasterLayer = MakeSurface("zones.asc", Ramp(6, 6))
         Map.AddRasterLayer(Ras)
