@@ -445,9 +445,13 @@ Partial Public Class MapDisplayControl
                                 ExtractBandIndex = 2 - NewBandIndex
                                 NewRaster.Units = "BLUE"
                             Case BandID.MID_IR
-                                NewBandIndex = System.Array.IndexOf(ThisSrcRaster.BandData, "MIDIR")
+                                NewBandIndex = System.Array.IndexOf(ThisSrcRaster.BandData, "MID_IR")
                                 ExtractBandIndex = 2 - NewBandIndex
                                 NewRaster.Units = "MID-IR"
+                            Case BandID.FAR_IR
+                                NewBandIndex = System.Array.IndexOf(ThisSrcRaster.BandData, "FAR_IR")
+                                ExtractBandIndex = 2 - NewBandIndex
+                                NewRaster.Units = "FAR-IR"
                         End Select
 
                         If ExtractBandIndex = -1 Or ExtractBandIndex > 2 Then

@@ -649,4 +649,31 @@ Public Class RasterJobsTests
             Assert.Equal(New Integer() {12, 10, 12, 10}, New Integer() {All.RasterWidth, All.RasterHeight, All.RasterVals.GetLength(0), All.RasterVals.GetLength(1)})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ExtractFromImage_ReadsTheBandOfTheGivenName()
+        Using Map As New MapDisplayControl
+            ' 10 x 10 cells of 10 m from (500000, 4000100); red, green and blue hold 200, 100 and 50.
+            Dim Bmp As New Bitmap(10, 10, Imaging.PixelFormat.Format24bppRgb)
+            Using G As Graphics = Graphics.FromImage(Bmp)
+                G.Clear(Color.FromArgb(200, 100, 50))
+            End Using
+            Dim Img As New GK_RasterLayer With {.LayerName = TempFile("img.tif"), .emBitmap = Bmp, .RasterWidth = 10, .RasterHeight = 10, .XResolution = 10, .YResolution = 10,
+                .UpperLeftX = 500000, .UpperLeftY = 4000100, .LowerRightX = 500100, .LowerRightY = 4000000, .BandCount = 3, .BandData = {"FAR_IR", "RED", "MID_IR"}}
+            Map.AddRasterLayer(Img)
+            Map.ImageExtractionResolution = 10
+            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500020, 4000080, 60, 60, 0)}, {1})
+            Map.AddDrawingLayer(Field)
+            Map.SelectedObjectsAddAllFromLayer(Field.LayerName)
+            Map.ImageExtractionType = Structures.ImageExtractionType.SINGLEBAND
+            Dim Band As Func(Of Structures.BandID, Single) = Function(B)
+                                                                  Map.SingleBandToExtract = B
+                                                                  Dim Name As String = Nothing
+                                                                  ClosingShownWindows(Sub() Name = Map.ExtractRasterFromRGBBitmap(TempFile(B.ToString & ".grd"), Img.LayerName, Drawing2D.InterpolationMode.NearestNeighbor))
+                                                                  Return CellAt(Map.GetAccessToRaster(Name), 500050, 4000050)
+                                                              End Function
+
+            Assert.Equal(New Single() {50, 200}, New Single() {Band(Structures.BandID.MID_IR), Band(Structures.BandID.FAR_IR)})
+        End Using
+    End Sub
 End Class
