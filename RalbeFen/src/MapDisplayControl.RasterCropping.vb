@@ -33,17 +33,20 @@ Partial Public Class MapDisplayControl
         ' a new layer and saves that layer as a shapefile. The result is always 0.
         Dim PointLayer As GK_DrawingLayer = GetAccessToDrawing(PointLayerName)
         Dim PointLayerCnt As Integer = PointLayer.Count
-        ' The array is sized to every object in the layer, whether it is a point or not.
+        ' The array is sized to every object in the layer, then cut to the points found in it.
         Dim PointArr(PointLayerCnt - 1) As Structures.PointZ
+        Dim PointCnt As Integer = 0
         Dim DestLayer As New GK_DrawingLayer(NewDrawingLayer)
 
         DestLayer.LayerSource = Structures.LayerSource.SHPFile
         For i As Integer = 0 To PointLayerCnt - 1
             If PointLayer(i).ObjType = Structures.DrawObjectType.Point Or (PointLayer(i).ObjType = Structures.DrawObjectType.PointZ) Then
-                PointArr(i).X = PointLayer(i).Vertices(0).X
-                PointArr(i).Y = PointLayer(i).Vertices(0).Y
+                PointArr(PointCnt).X = PointLayer(i).Vertices(0).X
+                PointArr(PointCnt).Y = PointLayer(i).Vertices(0).Y
+                PointCnt += 1
             End If
         Next
+        ReDim Preserve PointArr(PointCnt - 1)
         Dim NTI As New NetTopologyInterface
         Dim ConvexHullPoints As Structures.PointZ() = NTI.GetConvexHull(PointArr)
         Dim ConvexHullPoly As New GK_Polygon

@@ -676,4 +676,24 @@ Public Class RasterJobsTests
             Assert.Equal(New Single() {50, 200}, New Single() {Band(Structures.BandID.MID_IR), Band(Structures.BandID.FAR_IR)})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ConvexHull_OfAPointLayerHoldingAPolygon_SpansThePointsAlone()
+        Using Map As New MapDisplayControl
+            Dim Objs As New List(Of GK_DrawingObject)
+            For Each P As Double() In {New Double() {500000, 4000000}, New Double() {500100, 4000000}, New Double() {500050, 4000100}}
+                Dim Pt As New GK_PointZ With {.ObjType = Structures.DrawObjectType.PointZ, .Vertices = {New Structures.PointZ With {.X = P(0), .Y = P(1)}}}
+                Pt.CalcDrawingObjectExtents()
+                Objs.Add(Pt)
+            Next
+            Objs.Add(Box(500040, 4000060, 20, 20, 3))
+            Dim Points As GK_DrawingLayer = DrawingOf("pts.shp", Objs.ToArray, {0, 0, 0, 0})
+            Map.AddDrawingLayer(Points)
+
+            Assert.Equal(0, Map.MakeConvexHull(Points.LayerName, TempFile("hull.shp")))
+
+            Dim Hull As GK_DrawingObject = Map.GetAccessToDrawing(TempFile("hull.shp")).Item(0)
+            Assert.Equal(New Double() {500000, 4000100, 500100, 4000000}, New Double() {Hull.UpperLeftX, Hull.UpperLeftY, Hull.LowerRightX, Hull.LowerRightY})
+        End Using
+    End Sub
 End Class
