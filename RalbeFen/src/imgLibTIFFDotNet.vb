@@ -363,12 +363,12 @@ Public Class imgLibTiffDotNet
                 ImageLockMode.ReadWrite, Imaging.PixelFormat.Format48bppRgb)
             ReDim bits(bmData.Stride - 1)
             ReDim rasushort(bmData.Stride / 2 - 1)
-            Dim RedBand As UShort = 65535
 
             For rCount As Integer = 0 To bmp.Width - 1
-                rasushort(rCount * 3) = RedBand
-                rasushort(rCount * 3 + 1) = RedBand
-                rasushort(rCount * 3 + 2) = RedBand
+                ' The row holds R, G, B, A per pixel; the 48bpp row takes B, G, R and no alpha.
+                rasushort(rCount * 3) = BandStack(rCount * 4 + 2)
+                rasushort(rCount * 3 + 1) = BandStack(rCount * 4 + 1)
+                rasushort(rCount * 3 + 2) = BandStack(rCount * 4)
 
             Next
 
