@@ -224,12 +224,14 @@ Public Class GK_MBImage
 
         Dim a As Int32
 
+        ' The three lists are filled afresh with the BandCount entries the header holds.
+        _BandID.Clear()
+        _BandContents.Clear()
+        _BandOffsets.Clear()
         For a = 0 To BandCount - 1
-            ' Values are assigned by index, so the three lists must already hold BandCount
-            ' entries.
-            _BandID(a) = BR.ReadInt32
-            _BandContents(a) = BR.ReadInt32
-            _BandOffsets(a) = BR.ReadInt32
+            _BandID.Add(BR.ReadInt32)
+            _BandContents.Add(BR.ReadInt32)
+            _BandOffsets.Add(BR.ReadInt32)
         Next
 
     End Sub

@@ -159,6 +159,22 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
+    Public Sub MultiBandImageHeaderReadsBackIntoAFreshImage()
+        Dim MbiFile As String = TempFile("two.GKT_MBI")
+        Dim Written As New GK_MBImage
+        Written.AddBand("7", Nothing, New Byte(1, 2) {})
+        Written.AddBand("9", Nothing, New Byte(1, 2) {})
+        Written.WriteToDisk(MbiFile)
+
+        Dim Read As New GK_MBImage With {.FileName = MbiFile}
+        Read.ReadHeaderFromStream()
+        Assert.Equal(2, Read.BandCount)
+        Assert.Equal({7, 9}, {Read.BandID(0), Read.BandID(1)})
+        ' Each band is a 200-byte record and its 6 cells, after the 4096-byte header.
+        Assert.Equal({4096, 4302}, {Read.BandOffset(0), Read.BandOffset(1)})
+    End Sub
+
+    <Fact>
     Public Sub BuiltInTiffReaderLoadsGreyGeoTiffAsValueRaster()
         Dim TifFile As String = MakeGeoTiff("grey", 4, 2, New Byte()() {New Byte() {10, 20, 30, 40, 50, 60, 70, 80}})
         Dim Tiff As New TiffReader.TiffFunctions
