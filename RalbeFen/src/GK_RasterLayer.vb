@@ -2720,7 +2720,7 @@ Partial Public Class GK_RasterLayer
                     ImgData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), _
                         System.Drawing.Imaging.ImageLockMode.ReadOnly, _
                         System.Drawing.Imaging.PixelFormat.Format48bppRgb)
-                    MyPosition = CType((RY * (ImgData.Stride / 2)) + (RX * 6), Integer)
+                    MyPosition = (RY * ImgData.Stride) + (RX * 6)
                     Dim BlueVal As Short = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition)
                     Dim GreenVal As Short = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition + 2)
                     Dim RedVal As Short = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition + 4)
