@@ -2721,9 +2721,9 @@ Partial Public Class GK_RasterLayer
                         System.Drawing.Imaging.ImageLockMode.ReadOnly, _
                         System.Drawing.Imaging.PixelFormat.Format48bppRgb)
                     MyPosition = (RY * ImgData.Stride) + (RX * 6)
-                    Dim BlueVal As Short = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition)
-                    Dim GreenVal As Short = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition + 2)
-                    Dim RedVal As Short = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition + 4)
+                    Dim BlueVal As Integer = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition) And &HFFFF
+                    Dim GreenVal As Integer = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition + 2) And &HFFFF
+                    Dim RedVal As Integer = Runtime.InteropServices.Marshal.ReadInt16(ImgData.Scan0, MyPosition + 4) And &HFFFF
                     mBitmap.UnlockBits(ImgData)
                     ReDim BandVals(2)
                     BandVals(0) = RedVal
