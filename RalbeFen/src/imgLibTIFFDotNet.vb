@@ -305,12 +305,13 @@ Public Class imgLibTiffDotNet
 
 
             For j As Integer = 0 To bmp.Width - 1
-                ' A value that cannot convert to Byte throws. The empty Catch leaves the remaining
+                ' The Shorts hold unsigned samples, so And &HFFFF turns -25536 back into 40000. A
+                ' value that cannot convert to Byte throws; the empty Catch leaves the remaining
                 ' bytes of that pixel at 0, and the row continues.
                 Try
-                    bits(j * 3) = rimage(j * 3 + 2) / 65536 * 255    ' Blue
-                    bits(j * 3 + 1) = rimage(j * 3 + 1) / 65536 * 255 ' Green
-                    bits(j * 3 + 2) = rimage(j * 3) / 65536 * 255    ' Red
+                    bits(j * 3) = (rimage(j * 3 + 2) And &HFFFF) / 65536 * 255    ' Blue
+                    bits(j * 3 + 1) = (rimage(j * 3 + 1) And &HFFFF) / 65536 * 255 ' Green
+                    bits(j * 3 + 2) = (rimage(j * 3) And &HFFFF) / 65536 * 255    ' Red
                 Catch ex As Exception
                 End Try
             Next

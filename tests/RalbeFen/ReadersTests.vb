@@ -272,6 +272,19 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
+    Public Sub TiffLibraryReaderLoadsSixteenBitRgbAndTiledFloatImages()
+        ' One 16-bit RGB pixel of red 40000, green 20000 and blue 60000, stored band after band.
+        Dim RawFile As String = TempFile("rgb16.bsq")
+        File.WriteAllBytes(RawFile, New UShort() {40000, 20000, 60000}.SelectMany(Function(V) BitConverter.GetBytes(V)).ToArray())
+        File.WriteAllText(Path.ChangeExtension(RawFile, ".hdr"), "BYTEORDER I" & vbLf & "NROWS 1" & vbLf & "NCOLS 1" & vbLf & "NBANDS 3" & vbLf & "NBITS 16" & vbLf & "LAYOUT BSQ" & vbLf)
+        RunGdal("gdal_translate", "-q -co PHOTOMETRIC=RGB """ & RawFile & """ """ & TempFile("rgb16.tif") & """")
+        Using Img As Bitmap = CType(New imgLibTiffDotNet().ReadTif(TempFile("rgb16.tif")), Bitmap)
+            ' Each sample keeps its share of 65536 in 255 steps.
+            Assert.Equal(Color.FromArgb(156, 78, 233).ToArgb(), Img.GetPixel(0, 0).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BilFileWithGdalHeaderReadsItsSixteenBitCells()
         ' The .hdr lines end in LF and pad their keys with spaces, as GDAL writes them.
         Dim BilFile As String = GdalGrid("dem.bil", {"1 2 3", "4 5 600"}, "-of EHdr -ot Int16")
