@@ -461,7 +461,7 @@ Public Class imgLibTiffDotNet
                 Dim PixelHeight As Integer
 
                 If CurrentPixelY + TileColNum > bmp.Height Then
-                    PixelHeight = bmp.Height - CurrentPixelY - 1
+                    PixelHeight = bmp.Height - CurrentPixelY
                     rect = New Rectangle(0, CurrentPixelY, width, PixelHeight)
                 Else
                     rect = New Rectangle(0, CurrentPixelY, width, TileColNum)
@@ -487,7 +487,7 @@ Public Class imgLibTiffDotNet
 
                     Dim BytePosX As Integer = TileRowNum * b
                     For j As Integer = 0 To TileColNum - 1
-                        If (i * TileColNum) + j < bmp.Height - 1 Then
+                        If (i * TileColNum) + j < bmp.Height Then
                             For k As Integer = 0 To TileRowNum - 1
 
                                 ' Pixel k of tile row j starts at (j*TileRowNum + k)*4 in the tile

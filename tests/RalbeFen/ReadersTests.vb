@@ -282,6 +282,16 @@ Public Class ReadersTests
             ' Each sample keeps its share of 65536 in 255 steps.
             Assert.Equal(Color.FromArgb(156, 78, 233).ToArgb(), Img.GetPixel(0, 0).ToArgb())
         End Using
+
+        ' A tiled Float32 image of 10 to 80, its range in the statistics gdalinfo leaves beside it.
+        Dim FloatTif As String = GdalGrid("tiled.tif", {"10 20 30 40", "50 60 70 80"}, "-ot Float32 -co TILED=YES -co BLOCKXSIZE=16 -co BLOCKYSIZE=16")
+        RunGdal("gdalinfo", "-stats """ & FloatTif & """")
+        Using Img As Bitmap = CType(New imgLibTiffDotNet().ReadTif(FloatTif), Bitmap)
+            Assert.Equal(36, Img.GetPixel(1, 0).R)
+            ' The last row is read too.
+            Assert.Equal(146, Img.GetPixel(0, 1).R)
+            Assert.Equal(219, Img.GetPixel(2, 1).R)
+        End Using
     End Sub
 
     <Fact>
