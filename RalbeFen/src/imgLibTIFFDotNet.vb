@@ -620,13 +620,13 @@ Public Class imgLibTiffDotNet
             Dim TotalTileColumns As Integer = Math.Ceiling(width / TileRowNum)
             Dim TotalTileRows As Integer = Math.Ceiling(height / TileColNum)
 
-            For i As Integer = 0 To TotalTileRows - 105
+            For i As Integer = 0 To TotalTileRows - 1
                 Dim CurrentPixelY As Integer = i * TileColNum
                 Dim rect As Rectangle
                 Dim PixelHeight As Integer
 
                 If CurrentPixelY + TileColNum > bmp.Height Then
-                    PixelHeight = bmp.Height - CurrentPixelY - 1
+                    PixelHeight = bmp.Height - CurrentPixelY
                     rect = New Rectangle(0, CurrentPixelY, width, PixelHeight)
                 Else
                     rect = New Rectangle(0, CurrentPixelY, width, TileColNum)
@@ -649,7 +649,7 @@ Public Class imgLibTiffDotNet
 
                     Dim BytePosX As Integer = TileRowNum * b
                     For j As Integer = 0 To TileColNum - 1
-                        If (i * TileColNum) + j < bmp.Height - 1 Then
+                        If (i * TileColNum) + j < bmp.Height Then
                             For k As Integer = 0 To TileRowNum - 1
 
                                 Dim CurrentPixelValue As Single = BitConverter.ToSingle(RasterBuffer, (j * TileRowNum * 4) + k * 4)
