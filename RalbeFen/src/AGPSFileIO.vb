@@ -101,7 +101,7 @@ Public Class AGPSFileIO
                     SplitPts(4) = 52  ' Attrib Start
                     ' point Split out to the String Length
 
-                    Do
+                    Do Until NEZSR.EndOfStream
                         TextLine = NEZSR.ReadLine()
                         ' The last split point is the line length, so the attribute field runs to
                         ' the end of each line whatever its width.
@@ -170,7 +170,7 @@ Public Class AGPSFileIO
                         ' Example: 5000 of 20000 bytes read gives 25.
                         frmProg.ProgressBar1.Value = (BytesRead / FileSize) * 100
                    
-                    Loop Until NEZSR.EndOfStream
+                    Loop
                     NEZSR.Close()
                     theSHPFile.CloseSHPFiles()
 

@@ -236,7 +236,11 @@ Public Class ReaderJobsTests
         ' A trailing blank line holds no record.
         File.WriteAllText(NezFile, Line & vbCrLf & vbCrLf)
 
-        Call (New AGPSFileIO.AGPS_NEZFile).Import_NEZ({NezFile}, TempFolder, AGPSFileIO.AGPSCoordUnit.USSurvFeet, 14, False)
+        ' An empty file before it gives an empty layer and the import goes on.
+        Dim EmptyFile As String = TempFile("empty.txt")
+        File.WriteAllText(EmptyFile, "")
+
+        Call (New AGPSFileIO.AGPS_NEZFile).Import_NEZ({EmptyFile, NezFile}, TempFolder, AGPSFileIO.AGPSCoordUnit.USSurvFeet, 14, False)
 
         ' The map keeps its zone for the imports that follow.
         Assert.Equal(14, Map.UTMZone)
