@@ -1081,7 +1081,7 @@ Public Class KMZFile2
         End Property
     End Class
 
-    <System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://earth.google.com/kml/2.1")> _
+    <System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.opengis.net/kml/2.2")> _
     Public Class kmlDocumentPlacemark
 
         Private nameField As String
@@ -1107,7 +1107,7 @@ Public Class KMZFile2
         End Property
     End Class
 
-    <System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://earth.google.com/kml/2.1")> _
+    <System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.opengis.net/kml/2.2")> _
     Public Class kmlDocumentPlacemarkLineString
 
         ''' <summary>

@@ -497,8 +497,15 @@ Public Class ReadersTests
     <Fact>
     Public Sub Kml22RegionLodReadsAPixelLimitAbove127()
         Dim Xml As String = "<kml xmlns=""http://www.opengis.net/kml/2.2""><Document><Folder><GroundOverlay><Region><Lod>" &
-            "<minLodPixels>128</minLodPixels><maxLodPixels>1024</maxLodPixels></Lod></Region></GroundOverlay></Folder></Document></kml>"
-        Dim Doc As KMZFile2.kml = DirectCast(New Xml.Serialization.XmlSerializer(GetType(KMZFile2.kml)).Deserialize(New StringReader(Xml)), KMZFile2.kml)
+            "<minLodPixels>128</minLodPixels><maxLodPixels>1024</maxLodPixels></Lod></Region></GroundOverlay></Folder>" &
+            "<Placemark><name>Row 1</name><LineString><coordinates>-97.5,35.2,0 -97.4,35.2,0</coordinates></LineString></Placemark></Document></kml>"
+        Dim Ser As New Xml.Serialization.XmlSerializer(GetType(KMZFile2.kml))
+        Dim Doc As KMZFile2.kml = DirectCast(Ser.Deserialize(New StringReader(Xml)), KMZFile2.kml)
         Assert.Equal(1024, Doc.Document.Folder.GroundOverlay.Region.Lod.maxLodPixels)
+        Assert.Equal("-97.5,35.2,0 -97.4,35.2,0", Doc.Document.Placemark.LineString.coordinates)
+        ' The placemark is written back in the 2.2 namespace too, so it reads again.
+        Dim Written As New StringWriter
+        Ser.Serialize(Written, Doc)
+        Assert.Equal("Row 1", DirectCast(Ser.Deserialize(New StringReader(Written.ToString())), KMZFile2.kml).Document.Placemark.name)
     End Sub
 End Class
