@@ -566,12 +566,15 @@ Public Class ReaderJobsTests
         Assert.Equal(Enumerable.Range(10 + Delay, 4 - Delay).Select(Function(F) CStr(F)), Lines.Select(Function(L) L.Split(","c)(2)))
         Assert.Equal({"-97.5", "35.2", CStr(10 + Delay), "1700000000"}, Lines(0).Split(","c).Take(4))
         Assert.All(Lines, Sub(L) Assert.Equal("""F1:north20""", L.Split(","c)(11)))
-        ' The plain text export (a header, then a line a pair) and the point layer pair the same records.
-        Call (New LorleVelObjects.GKLegacyYieldReader With {.LorleVelFileName = YldFile, .OutputFileName = TempFile("plain.txt"), .StartOfPassDelay = Delay}).ExportGKTYLDFIletoTxt()
+        ' The plain text export (a header, then a line a pair) and the point layer pair the same records, also from the
+        ' same reader again.
+        Reader.OutputFileName = TempFile("plain.txt")
+        Reader.ExportGKTYLDFIletoTxt()
         Dim Plain As String() = File.ReadAllLines(TempFile("plain.txt"))
         Assert.Equal(5 - Delay, Plain.Length)
         Assert.Equal("""north20""", Plain(1).Split(","c)(12))
         Assert.Equal(4 - Delay, (New LorleVelObjects.GKLegacyYieldReader With {.StartOfPassDelay = Delay}).GetPointLayer(YldFile).Count)
+        Assert.Equal(4 - Delay, Reader.GetPointLayer(YldFile).Count)
     End Sub
 
 End Class

@@ -82,6 +82,7 @@ Partial Public Class GKLegacyYieldReader
         ' The window holds twice the delay. With Delay = 3 it is YldLines(0..5): slots 0 to 2 give
         ' position, and slots 3 to 5 give the matching sensor values.
         ReDim YldLines(Delay * 2 - 1)
+        EndOfFile = False
 
         InitArray(PointReader)
 
@@ -484,6 +485,7 @@ Partial Public Class GKLegacyYieldReader
         Dim YLDPoint As New YLDRec
 
         ReDim YldLines(Delay * 2 - 1)
+        EndOfFile = False
 
         Dim strFieldName As String
         ' The field name is the file name up to its first underscore.
@@ -557,6 +559,7 @@ Partial Public Class GKLegacyYieldReader
         Dim LineCount As Integer, LastPass As Integer
         Dim YLDPoint As New YLDRec
         ReDim YldLines(Delay * 2 - 1)
+        EndOfFile = False
         Dim DateTimeFixRef As DateTime
         Dim strFieldName As String
         strFieldName = Path.GetFileName(InputFile)
