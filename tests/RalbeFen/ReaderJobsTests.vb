@@ -558,6 +558,8 @@ Public Class ReaderJobsTests
                 BW.Write(500.0F) : BW.Write(1200) : BW.Write(1) : BW.Write("L1") : BW.Write(150.0F) : BW.Write(CSng(10 + I)) : BW.Write(70.0F) : BW.Write(CShort(360)) : BW.Write(0.0F)
             Next
         End Using
+        ' Each export replaces a longer earlier file whole.
+        For Each Name As String In {"north.txt", "plain.txt"} : File.WriteAllLines(TempFile(Name), Enumerable.Repeat(New String("0"c, 99), 9)) : Next
         Dim Reader As New LorleVelObjects.GKLegacyYieldReader With {.LorleVelFileName = YldFile, .OutputFileName = TempFile("north.txt"), .StartOfPassDelay = Delay}
 
         Reader.ExportGKTYLDFIletoALAdvancedTxt()

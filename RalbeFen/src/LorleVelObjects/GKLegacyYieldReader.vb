@@ -477,7 +477,7 @@ Partial Public Class GKLegacyYieldReader
         Dim fsIn As New FileStream(InputFile, FileMode.Open)
 
         Dim brIn As New BinaryReader(fsIn)
-        Dim fsout As New FileStream(OutPutFile, FileMode.OpenOrCreate)
+        Dim fsout As New FileStream(OutPutFile, FileMode.Create)
         Dim swOUT As New StreamWriter(fsout)
         Dim i As Integer
         Dim strOut As String
@@ -552,7 +552,7 @@ Partial Public Class GKLegacyYieldReader
         Dim fsIn As New FileStream(InputFile, FileMode.Open)
 
         Dim brIn As New BinaryReader(fsIn)
-        Dim fsout As New FileStream(OutPutFile, FileMode.OpenOrCreate)
+        Dim fsout As New FileStream(OutPutFile, FileMode.Create)
         Dim swOUT As New StreamWriter(fsout)
         Dim i As Integer
         Dim strOut As String
