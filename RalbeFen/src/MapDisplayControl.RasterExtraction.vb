@@ -421,13 +421,13 @@ Partial Public Class MapDisplayControl
 
         Select Case _ImageExtractionType
             Case Structures.ImageExtractionType.NDVIR
-                ' The position of a band name in BandData is used directly as the byte (or word)
-                ' offset inside each pixel. BandData must therefore list bands in the bitmap's
-                ' memory order. Array.IndexOf compares case-sensitively even under Option Compare
-                ' Text, and a Nothing BandData throws ArgumentNullException.
-                NIRIdx = Array.IndexOf(tmpRasterOb.BandData, "NIR")
-                ColorIdx = Array.IndexOf(tmpRasterOb.BandData, "RED")
-                If NIRIdx = -1 Or ColorIdx = -1 Then
+                ' BandData names the red, green and blue channels in that order, while each pixel
+                ' holds them as blue, green, red bytes (or words), so position p is offset 2 - p
+                ' and a missing name gives 3. Array.IndexOf compares case-sensitively even under
+                ' Option Compare Text, and a Nothing BandData throws ArgumentNullException.
+                NIRIdx = 2 - Array.IndexOf(tmpRasterOb.BandData, "NIR")
+                ColorIdx = 2 - Array.IndexOf(tmpRasterOb.BandData, "RED")
+                If NIRIdx > 2 Or ColorIdx > 2 Then
                     ' On failure the message is returned in the same string that otherwise carries
                     ' the new layer name.
                     ExtractRasterFromRGBBitmap = "Extract Failed Improper Channel Selection For NDVI RED"
@@ -461,9 +461,9 @@ Partial Public Class MapDisplayControl
                 End If
             Case Structures.ImageExtractionType.NDVIG
                 'Calc Vegetation Index
-                NIRIdx = Array.IndexOf(tmpRasterOb.BandData, "NIR")
-                ColorIdx = Array.IndexOf(tmpRasterOb.BandData, "GREEN")
-                If NIRIdx = -1 Or ColorIdx = -1 Then
+                NIRIdx = 2 - Array.IndexOf(tmpRasterOb.BandData, "NIR")
+                ColorIdx = 2 - Array.IndexOf(tmpRasterOb.BandData, "GREEN")
+                If NIRIdx > 2 Or ColorIdx > 2 Then
                     ExtractRasterFromRGBBitmap = "Extract Failed Improper Channel Selection For NDVI Green"
                     TmpBmp.Dispose()
                 Else

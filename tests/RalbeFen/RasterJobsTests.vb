@@ -651,7 +651,7 @@ Public Class RasterJobsTests
     End Sub
 
     <Fact>
-    Public Sub ExtractFromImage_ReadsTheBandOfTheGivenName()
+    Public Sub ExtractFromImage_ReadsTheBandsOfTheGivenNames()
         Using Map As New MapDisplayControl
             ' 10 x 10 cells of 10 m from (500000, 4000100); red, green and blue hold 200, 100 and 50.
             Dim Bmp As New Bitmap(10, 10, Imaging.PixelFormat.Format24bppRgb)
@@ -674,6 +674,11 @@ Public Class RasterJobsTests
                                                               End Function
 
             Assert.Equal(New Single() {50, 200}, New Single() {Band(Structures.BandID.MID_IR), Band(Structures.BandID.FAR_IR)})
+            ' The red NDVI of a rectangle, with red holding the near infrared: 100 x (200 - 100) / (200 + 100).
+            Img.BandData = {"NIR", "RED", "GREEN"}
+            Map.ImageExtractionType = Structures.ImageExtractionType.NDVIR
+            Dim Ndvi As String = Map.ExtractRasterFromRGBBitmap(TempFile("ndvi.grd"), Img.LayerName, 500020, 4000080, 500080, 4000020, Drawing2D.InterpolationMode.NearestNeighbor)
+            Assert.Equal(100 / 3, CellAt(Map.GetAccessToRaster(Ndvi), 500050, 4000050), 3)
         End Using
     End Sub
 
