@@ -144,6 +144,7 @@ Public Class ReaderJobsTests
         Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(BmpFile)
         Assert.Equal(Structures.LayerSource.BMPFile, Ras.RasterSource)
         Assert.Equal({500000.0, 4000020.0, 500040.0, 4000000.0}, {Ras.UpperLeftX, Ras.UpperLeftY, Ras.LowerRightX, Ras.LowerRightY})
+        Assert.Equal({500020.0, 4000010.0}, {Ras.CenterX, Ras.CenterY})
         Assert.Equal("ppm", Ras.Units)
         Assert.Equal(120.0F, ValueAt(BmpFile, 500025, 4000015))
         Assert.Equal(150.0F, ValueAt(BmpFile, 500015, 4000005))
