@@ -128,8 +128,8 @@ Partial Public Class MapDisplayControl
                     Dim FL As Integer = DC.MaxLength
 
                     ' DataColumn reports -1 for no length limit; the output column gets a length
-                    ' of 1 instead.
-                    If FL < 0 Then FL = 1
+                    ' of 254 instead, the widest text field the saved shapefile's table holds.
+                    If FL < 0 Then FL = 254
 
                     NewSHP.LayerDataTable.Columns(DC.ColumnName.ToUpper).MaxLength = FL
 
@@ -151,7 +151,7 @@ Partial Public Class MapDisplayControl
                     If DC.DataType Is System.Type.GetType("System.String") Then
                         Dim FL As Integer = DC.MaxLength
 
-                        If FL < 0 Then FL = 1
+                        If FL < 0 Then FL = 254
 
                         NewSHP.LayerDataTable.Columns(DC.ColumnName.ToUpper).MaxLength = FL
 

@@ -564,6 +564,20 @@ Public Class MapObjectJobsTests
     End Sub
 
     <Fact>
+    Public Sub MergingPointsIntoAPointZLayerCopiesTheirTextColumns()
+        Dim Source As GK_DrawingLayer = AddPointLayer("levels", {{500000, 4000000, 7}, {500100, 4000000, 8}})
+        Source.LayerDataTable.Columns.Add("Site", GetType(String))
+        Source.LayerDataTable.Rows(1)("Site") = "North bank"
+        Dim Out As String = TempFile("merged.shp")
+
+        Map.MergePointSHPFilesToPointZSHP(Out, "levels", "X", "Y", "Elev", 0, True, False, False, "", "", "", "", 0, False, False, False, 1)
+
+        Dim Rows As DataRowCollection = Map.GetAccessToDrawing(Out).LayerDataTable.Rows
+        Assert.Equal({7.0, 8.0}, Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("Elev"))).ToArray)
+        Assert.Equal("North bank", Rows(1)("SITE"))
+    End Sub
+
+    <Fact>
     Public Sub SwathPolygonsConvertToPointsWithAndWithoutAZColumn()
         Dim Name As String = TempFile("swaths.shp")
         Map.AddDrawingLayer(Name)
