@@ -405,7 +405,7 @@ Partial Public Class MapDisplayControl
         Dim OL As GK_DrawingLayer
         Dim DColNames() As String = Nothing
         Dim PropertiesAssigned As Boolean
-        Dim i As Integer = 1
+        Dim i As Integer = 0
         Dim s As String
         Dim DC As DataColumn
         Dim C As Integer

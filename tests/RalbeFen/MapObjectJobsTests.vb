@@ -561,6 +561,11 @@ Public Class MapObjectJobsTests
 
         Assert.Equal({Names(2), Out}, Map.GetDrawingLayerList.ToArray)
         Assert.Equal(4, Map.GetAccessToDrawing(Out).Count)
+        ' The first layer of the list alone visible.
+        Map.GetAccessToDrawing(Names(2)).Visible = True
+        Map.GetAccessToDrawing(Out).Visible = False
+        Map.MergeAllVisibleIdenticalSHPS(TempFile("merged2.shp"))
+        Assert.Equal({Out, TempFile("merged2.shp")}, Map.GetDrawingLayerList.ToArray)
     End Sub
 
     <Fact>
