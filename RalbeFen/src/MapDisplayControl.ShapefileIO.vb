@@ -458,9 +458,9 @@ Partial Public Class MapDisplayControl
             SHPReader = New SHPFileOps
 
             Try
-                ' The file is opened for read and write, so a read-only or locked file ends up in
-                ' the fallback below.
-                SHPStream = New System.IO.FileStream(SHPFile, FileMode.Open, FileAccess.ReadWrite)
+                ' The file is opened for reading only, so a read-only file or one another reader
+                ' holds open is read too. A locked file ends up in the fallback below.
+                SHPStream = New System.IO.FileStream(SHPFile, FileMode.Open, FileAccess.Read)
                 SHPBinReader = New BinaryReader(SHPStream)
             Catch ex As Exception
 

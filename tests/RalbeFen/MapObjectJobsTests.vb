@@ -617,6 +617,10 @@ Public Class MapObjectJobsTests
         Dim Layer As GK_DrawingLayer = Map.GetAccessToDrawing(Map.GetDrawingLayerList.Single)
         Assert.True(File.Exists(TempFile("zones.SHP")))
         Assert.Equal(Structures.DrawObjectType.Polygon, Map.GetSHPType(TempFile("zones.SHP")))
+        ' Also while another reader holds the file open for reading only.
+        Using Other As New FileStream(TempFile("zones.SHP"), FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Equal(Structures.DrawObjectType.Polygon, Map.GetSHPType(TempFile("zones.SHP")))
+        End Using
         Assert.True(Layer.LayerDataTable.Columns.Contains("Yield"))
     End Sub
 
