@@ -1308,18 +1308,21 @@ Public Module CommonFunctions
             bd1 = .LockBits(New Rectangle(0, 0, .Width, .Height), System.Drawing.Imaging.ImageLockMode.ReadOnly, .PixelFormat)
             BD2 = bmpOut.LockBits(New Rectangle(0, 0, bmpOut.Width, bmpOut.Height), Imaging.ImageLockMode.ReadWrite, bmpOut.PixelFormat)
 
-            ' Only 24-bit RGB and 8-bit indexed are sized here. Both bitmaps share width and
-            ' format, so their strides match and one block copy moves every row.
+            ' Every format is sized the same way. Both bitmaps share width and format, so their
+            ' strides match and one block copy moves every row.
             Select Case bd1.PixelFormat
                 Case Imaging.PixelFormat.Format24bppRgb
                     BSize = bd1.Stride * bd1.Height
                     ReDim BuffArray(BSize)
-                Case Imaging.PixelFormat.Format8bppIndexed
+                Case Imaging.PixelFormat.Format8bppIndexed, Imaging.PixelFormat.Format4bppIndexed, Imaging.PixelFormat.Format1bppIndexed
                     BSize = bd1.Stride * bd1.Height
                     ReDim BuffArray(BSize)
                     ' A new indexed bitmap gets its own default palette, so the source palette is
                     ' copied to keep the colors.
                     bmpOut.Palette = BitmapIn.Palette
+                Case Else
+                    BSize = bd1.Stride * bd1.Height
+                    ReDim BuffArray(BSize)
             End Select
 
             Marshal.Copy(bd1.Scan0, BuffArray, 0, BSize)

@@ -313,6 +313,24 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub CloneBitmapCopiesA32BitArgbBitmapAndUnlocksBoth()
+        Using Src As New Bitmap(3, 2, Imaging.PixelFormat.Format32bppArgb)
+            Src.SetPixel(2, 1, Color.FromArgb(128, 10, 20, 30))
+            Using Copy As Bitmap = CommonFunctions.CloneBitmap(Src)
+                Assert.Equal(Color.FromArgb(128, 10, 20, 30), Copy.GetPixel(2, 1))
+                Src.SetPixel(0, 0, Color.Red)
+            End Using
+        End Using
+        ' A 4-bit indexed copy keeps the palette of its source.
+        Using Src As New Bitmap(2, 1, Imaging.PixelFormat.Format4bppIndexed)
+            Dim Pal As Imaging.ColorPalette = Src.Palette
+            Pal.Entries(0) = Color.FromArgb(255, 1, 2, 3)
+            Src.Palette = Pal
+            Assert.Equal(Pal.Entries(0), CommonFunctions.CloneBitmap(Src).Palette.Entries(0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TinGridFromALayerNotInTheMapSaysSo()
         Dim Messages As New List(Of String)
         Dim Closer As EventHandler = Sub(s, e)
