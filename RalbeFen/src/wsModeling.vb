@@ -658,6 +658,8 @@ Partial Public Class wsModeling
         OutputPolyLines.LayerSource = Structures.LayerSource.SHPFile
 
         TotalPoints = StoredExitPoints.Length
+        ' TracePath marks the cells it has traced as NoData, in a copy, so the caller's grid is kept.
+        FlowAccums = CType(FlowAccums.Clone(), Single(,))
 
         ' Each stored exit point starts its own trace into the same output layer.
         For Each pt As Point In StoredExitPoints
@@ -677,8 +679,9 @@ Partial Public Class wsModeling
     ''' <summary>
     ''' Ptlist(0) is a slot that is never a candidate, so its upper bound equals the number of
     ''' candidate neighbours. With 0 candidates the trace ends. With 1 it extends the current
-    ''' polyline. With more than 1 it closes the polyline and recurses once per candidate, so
-    ''' recursion depth grows with the number of branch points.
+    ''' polyline. With more than 1 it closes the polyline, recurses once per candidate and ends, so
+    ''' recursion depth grows with the number of branch points. Each traced cell is set to NoData
+    ''' in FlowAccums, so no trace comes back to it.
     ''' </summary>
     Private Sub TracePath(ByVal StartPoint As Point, ByVal FlowAccums(,) As Single, ByVal DestDrawLayer As GK_DrawingLayer)
         'Creates polyline objects from the StartPoint by going in both directions
@@ -710,6 +713,7 @@ Partial Public Class wsModeling
 
         While HitEnd = False
             ReDim Ptlist(0)
+            FlowAccums(X, Y) = SingleNullVal
 
             'Check surroundings for surrounding lowest
             For YV = Y - 1 To Y + 1
@@ -757,6 +761,7 @@ Partial Public Class wsModeling
                     For t As Integer = 1 To Ptlist.GetUpperBound(0)
                         TracePath(Ptlist(t), FlowAccums, DestDrawLayer)
                     Next
+                    HitEnd = True
             End Select
         End While
 
