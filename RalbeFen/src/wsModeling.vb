@@ -721,7 +721,7 @@ Partial Public Class wsModeling
                     ' The bounds test comes first through AndAlso, so FlowAccums is only indexed
                     ' inside the raster.
                     If XV >= 0 And XV <= MaxX AndAlso YV >= 0 And YV <= MaxY Then  'within layer
-                        If FlowAccums(XV, YV) <> SingleNullVal And XV <> LastXV And YV <> LastYV Then  'not a NoData point and not just checked
+                        If FlowAccums(XV, YV) <> SingleNullVal And (XV <> LastXV Or YV <> LastYV) Then  'not a NoData point and not just checked
                             ReDim Preserve Ptlist(Ptlist.GetUpperBound(0) + 1)
                             Ptlist(Ptlist.GetUpperBound(0)).X = XV
                             Ptlist(Ptlist.GetUpperBound(0)).Y = YV
