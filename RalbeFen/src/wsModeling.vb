@@ -678,10 +678,10 @@ Partial Public Class wsModeling
 
     ''' <summary>
     ''' Ptlist(0) is a slot that is never a candidate, so its upper bound equals the number of
-    ''' candidate neighbours. With 0 candidates the trace ends. With 1 it extends the current
-    ''' polyline. With more than 1 it closes the polyline, recurses once per candidate and ends, so
-    ''' recursion depth grows with the number of branch points. Each traced cell is set to NoData
-    ''' in FlowAccums, so no trace comes back to it.
+    ''' candidate neighbours. With 0 candidates the trace ends, keeping a polyline of more than one
+    ''' vertex. With 1 it extends the current polyline. With more than 1 it closes the polyline,
+    ''' recurses once per candidate and ends, so recursion depth grows with the number of branch
+    ''' points. Each traced cell is set to NoData in FlowAccums, so no trace comes back to it.
     ''' </summary>
     Private Sub TracePath(ByVal StartPoint As Point, ByVal FlowAccums(,) As Single, ByVal DestDrawLayer As GK_DrawingLayer)
         'Creates polyline objects from the StartPoint by going in both directions
@@ -733,6 +733,7 @@ Partial Public Class wsModeling
             Select Case Ptlist.GetUpperBound(0)
                 Case Is = 0
                     HitEnd = True
+                    If PL.Vertices.Length > 1 Then DestDrawLayer.Add(PL)
                 Case Is = 1
                     'Only one start point, so just move to the next one
                     With PL
