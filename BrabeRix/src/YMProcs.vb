@@ -478,14 +478,15 @@ Public Class YMProcs : Implements IDisposable
                 m_HarvestStatus = True
         End Select
 
-        ' Each slot's weight is summed before the slot is overwritten by its newer neighbour.
+        ' Each reading is summed as it moves down a slot, so the oldest one drops out and the total
+        ' holds the new reading and the RawFilterPeriod - 1 before it.
         ' RawLbsTot is an Integer and CInt rounds halves to even, so fractions are rounded away at
         ' every step.
         For i = RawFilterPeriod - 1 To 1 Step -1
             TimI = YMArray(i - 1).Time
             TimIMinus2 = YMArray(i).Time
             TimeTot = TimI - TimIMinus2 + TimeTot
-            RawLbsTot = CInt(RawLbsTot + YMArray(i).IndLbs)
+            RawLbsTot = CInt(RawLbsTot + YMArray(i - 1).IndLbs)
             YMArray(i) = YMArray(i - 1)
         Next
 

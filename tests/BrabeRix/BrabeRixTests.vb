@@ -338,6 +338,10 @@ Public Class BrabeRixTests
         Pump(300)
         Assert.Equal("0", frm.lblRawVal.Text)
         Assert.Equal("0", frm.lblCalVal.Text)
+        ' A second zero: the raw average of the last 6 readings is (0 + 0 + 4 * 50) / 6.
+        Feed(scale(1), "0000,0000,1" & vbCrLf & BrabeRix.ControlChars.Stx)
+        Pump(300)
+        Assert.Equal(33, DirectCast(Member(frm, "YieldMon"), YMProcs).RawWeight)
         ' A GGA whose differential age doesn't parse still gives a position, flagged.
         Feed(gps(1), NMEA(100, "zz") & NMEA(101, "zz"))
         Pump(400)
