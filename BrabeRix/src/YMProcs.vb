@@ -175,9 +175,9 @@ Public Class YMProcs : Implements IDisposable
         End Get
         Set(ByVal value As Integer)
             ' ReDim without Preserve clears the history, so the filter restarts from all false.
-            ' The value must be at least 1 and set before CalcTimeBasedData runs, since slot 0 is
-            ' written on every call.
-            ReDim HeaderSwitchReads(value - 1) 'Resizes the Header Status Flag Array to fill the delay time
+            ' A delay of 0 keeps one slot, so the header status is taken as read. The value must be
+            ' set before CalcTimeBasedData runs, since slot 0 is written on every call.
+            ReDim HeaderSwitchReads(Math.Max(value, 1) - 1) 'Resizes the Header Status Flag Array to fill the delay time
             m_FlowDelayTime = value 'uses yield mon readings to measure "flow time" for header position
         End Set
     End Property

@@ -342,6 +342,9 @@ Public Class BrabeRixTests
         Feed(scale(1), "0000,0000,1" & vbCrLf & BrabeRix.ControlChars.Stx)
         Pump(300)
         Assert.Equal(33, DirectCast(Member(frm, "YieldMon"), YMProcs).RawWeight)
+        ' A delay of 0 GPS fixes (the GPS reader's "no delay") leaves the header filter one slot.
+        Dim NoDelay As New YMProcs With {.FlowDelayTime = 0}
+        NoDelay.CalcTimeBasedData(Nothing)
         ' A GGA whose differential age doesn't parse still gives a position, flagged.
         Feed(gps(1), NMEA(100, "zz") & NMEA(101, "zz"))
         Pump(400)
