@@ -928,6 +928,7 @@ Public Class YMProcs : Implements IDisposable
             m_Pass = m_Pass + 1 ' increments the pass counter when a load is completed
             m_LoadWeight = 0
             m_LoadArea = 0
+            m_LoadAvgYld = 0
             m_TruckWeight = 0
             ' Reset with the truck so the next load's first increment is measured from an empty
             ' truck.

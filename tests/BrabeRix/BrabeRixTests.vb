@@ -358,6 +358,12 @@ Public Class BrabeRixTests
         frm.btnStopGPS.PerformClick()
         Assert.True(frm.btnStartGPS.Enabled)
         Assert.Equal({1, 2}, Query("SELECT LoadID FROM Loads ORDER BY ID").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))).ToArray())
+        ' A truck loaded with no area credited, kept by WriteLoadWithZeroArea, has average yield 0, not load 2's.
+        YMSet.WriteLoadWithZeroArea = True
+        Dim ym As YMProcs = DirectCast(Member(frm, "YieldMon"), YMProcs)
+        ym.YMDataArrived(50, 60, 1, 200, 300, 1)
+        ym.NextTruck()
+        Assert.Equal(0.0, CDbl(Query("SELECT LoadAverageYld FROM Loads WHERE LoadID = 3").Rows(0)(0)))
         ' Exit saves the last choices.
         frm.ToolStripButtonExit.PerformClick()
         Assert.Contains("<LastVarietyUsed>Var1</LastVarietyUsed>", File.ReadAllText(XMLPath))
