@@ -91,7 +91,7 @@ Partial Public Class wsModeling
         Application.DoEvents()
 
         ' Slope and aspect read the raw raster values, not the threshold layer used for flow.
-        CalculateSlopeAndAspect(InputTopoLayer.RasterVals, ZMultiplier, InputTopoLayer.XResolution, InputTopoLayer.XResolution, MinZ - 1, SlopeLayer, Aspect)
+        CalculateSlopeAndAspect(InputTopoLayer.RasterVals, ZMultiplier, InputTopoLayer.XResolution, InputTopoLayer.YResolution, MinZ - 1, SlopeLayer, Aspect)
 
         'Calculate Flow Accumulations
         TotalProg = 60

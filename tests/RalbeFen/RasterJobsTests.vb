@@ -378,6 +378,8 @@ Public Class RasterJobsTests
         Next
         Using Map As New MapDisplayControl
             Map.AddRasterLayer(GridOf(TempFile("dem.grd"), Dem))
+            ' Cells twice as long north to south halve the slope down the valleys.
+            Map.GetAccessToRaster(TempFile("dem.grd")).YResolution = 20
 
             Map.CreateWatershedsLayers(TempFile("dem.grd"), Structures.TopoZUnit.Feet, TempFolder, 1)
 
@@ -388,6 +390,7 @@ Public Class RasterJobsTests
             Assert.Equal(1, Row.Skip(5).Distinct().Count())
             Assert.NotEqual(Row(0), Row(8))
             Assert.True(File.Exists(TempFolder & "\FlowAccumulation.grd"))
+            Assert.Equal(Math.Atan(0.3048 / 20) * 180 / Math.PI, Map.GetAccessToRaster(TempFolder & "\Slope.grd").RasterVals(2, 4), 3)
         End Using
     End Sub
 
