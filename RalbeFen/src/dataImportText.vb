@@ -941,7 +941,7 @@ Public Class dataImportText
 
                         'skip the first line of data
                         SR.ReadLine()
-                        Do
+                        Do Until SR.EndOfStream = True
                             Dim LineIn As String = SR.ReadLine
                             Dim SPFileRecord() As String
                             ' Tab-separated lines are split on tabs. Otherwise runs of spaces
@@ -986,7 +986,7 @@ Public Class dataImportText
 
                             CurrPos = SR.BaseStream.Position
                             prgFrm.ProgressBar1.Value = CType(CurrPos / ReqLength * 100, Integer)
-                        Loop Until SR.EndOfStream = True
+                        Loop
                         SHP.CloseSHPFiles()
                     End If
                 End If

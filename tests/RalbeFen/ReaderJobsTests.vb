@@ -493,7 +493,9 @@ Public Class ReaderJobsTests
         File.WriteAllLines(BeeFile, {"HH,Lat,Lon"}.Concat(Enumerable.Range(0, 5).Select(Function(I) "P,35.2" & I & ",-97.5,300,0.1,0.1,0.2,2300,36000,0,10,240,1")).Concat({""}))
         File.WriteAllLines(FarmFile, {"Lat Lon Alt North East"}.Concat(Enumerable.Range(0, 4).Select(Function(I) "35.2" & I & "  -97.5 300 0 0")))
         Call (New dataImportText.BeeLineImport).ReadBeelineTextToSHP({BeeFile}, TempFolder, True, 1)
-        Call (New dataImportText.AutoFarm).Import_DataLogText({FarmFile}, TempFolder)
+        ' A log of its header line alone comes first and gives an empty layer.
+        File.WriteAllLines(TempFile("farm0.txt"), {"Lat Lon Alt North East"})
+        Call (New dataImportText.AutoFarm).Import_DataLogText({TempFile("farm0.txt"), FarmFile}, TempFolder)
 
         Map.LoadSHP(TempFile("bee.shp"))
         Map.LoadSHP(TempFile("farm.shp"))
