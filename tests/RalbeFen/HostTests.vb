@@ -264,6 +264,22 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheWebMapExtractButtonsDoNothingWhileNoRasterIsTheBasemap()
+        Map.LoadGeoTIFWithGDAL(TifFile)
+        Dim Extract As ToolStripDropDownButton = CType(Part(Of ToolStrip)(LayerBar, "tsWMS").Items("ToolStripMBImageAndVegIndex"), ToolStripDropDownButton)
+
+        For Each Button As ToolStripItem In Extract.DropDownItems
+            Button.PerformClick()
+        Next
+        ' The data tree's menu entries for the same extracts.
+        For Each Name As String In {"RGBTifWithVISVI", "RGBTifWithRedBand", "NRGTifWithNIRBand", "NRGTif", "NRGTifWithNDVIR", "NRGTifWithGreenNDVI"}
+            CType(Member(Tree, Name & "ToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Next
+
+        Assert.Equal({TifFile}, Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+    End Sub
+
+    <Fact>
     Public Sub TheLayerToolBarShowsTheActiveLayersTable()
         Map.LoadSHP(ShpFile)
         Map.ActiveLayer = ShpFile
