@@ -318,6 +318,8 @@ Partial Public Class ucLayerToolBar
             mDestMapControl.ImageExtractionType = Structures.ImageExtractionType.VISVI
             mDestMapControl.ExtractRasterFromRGBBitmap(NewFileName, mActiveLayer, mDestMapControl.RasterInterpolationMode(mActiveLayer))
             Dim sg As GK_RasterLayer = mDestMapControl.GetAccessToRaster(NewFileName)
+            ' The extraction leaves no grid when the selection holds no polygon.
+            If sg Is Nothing Then Exit Sub
 
             ' The visible index is smoothed twice before trimming, so the trim sees smoothed
             ' values, unlike the red NDVI path.

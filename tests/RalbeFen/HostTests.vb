@@ -501,6 +501,24 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub TheLayerToolBarsVisibleIndexOfAnImageMakesNoGridWhenNoPolygonIsSelected()
+        ' A three-band image of the grid, its bands named in its world file, and a point selected.
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "photo.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        Map.LoadGeoTIFWithGDAL(DataFolder & "\photo.tif")
+        Map.AddDrawingLayer("post.shp")
+        Map.AddPoint("post.shp", 500200, 4000200, Color.Black, Color.Black, 3)
+        Map.UpdateSelectedObjects("post.shp", 0, 0)
+        Map.FieldFolder = DataFolder
+        Map.ActiveLayer = DataFolder & "\photo.tif"
+
+        Dim Messages As List(Of String) = Answered(Sub() CType(Part(Of ToolStrip)(LayerBar, "tsRGBImage").Items("tbbExtractRedNDVI"), ToolStripDropDownButton).DropDownItems("VisibleVIToolStripMenuItem").PerformClick())
+
+        Assert.Equal({"No Polygons Selected"}, Messages)
+        Assert.Equal({DataFolder & "\photo.tif"}, Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+    End Sub
+
+    <Fact>
     Public Sub TheFieldOptionButtonsKeepTheBoundaryBackgroundAndDefaultViewOfTheField()
         Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
         Directory.CreateDirectory(FieldFolder)
