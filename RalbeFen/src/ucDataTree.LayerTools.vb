@@ -621,12 +621,14 @@ Partial Public Class ucDataTree
             TrimMinMaxValAt3SD(NewFile)
             Dim img As GK_RasterLayer = DestMapControl.GetAccessToRaster(NewFile)
             ' The RGB index grid is smoothed twice, unlike the single-band and NDVI grids, which
-            ' are smoothed once.
-            img.LowPass5x5()
-            img.LowPass5x5()
-            DestMapControl.SaveSurfaceAsSurferGrid(NewFile, NewFile)
-            DestMapControl.SetActiveLayer(NewFile, Structures.LayerSource.Surfer6Grid)
-            DestMapControl.ExtCallToRaiseLayerAddedEvent(NewFile)
+            ' are smoothed once. The extraction leaves no grid when the selection holds no polygon.
+            If Not img Is Nothing Then
+                img.LowPass5x5()
+                img.LowPass5x5()
+                DestMapControl.SaveSurfaceAsSurferGrid(NewFile, NewFile)
+                DestMapControl.SetActiveLayer(NewFile, Structures.LayerSource.Surfer6Grid)
+                DestMapControl.ExtCallToRaiseLayerAddedEvent(NewFile)
+            End If
             DestMapControl.DrawMap()
         Else
             MessageBox.Show("No Boundary Selected")

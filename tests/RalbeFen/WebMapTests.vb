@@ -319,6 +319,27 @@ Public Class WebMapTests
         Using B As New Bitmap(Path.Combine(TempFolder, "Images", "Webmaps", "fields.tif"))
             AssertColour(WmsColour, B.GetPixel(100, 100))
         End Using
+
+        ' The data tree's entry for an RGB image with its visible index saves the loaded basemap as
+        ' well; with only a point selected it says so and makes no grid.
+        Dim Plugin As New WebMapPlugin(Map, New ComboBox, TempFolder)
+        Plugin.LoadWMSLayer(Map, WmsFile)
+        WaitFor(Function() Map.GetTagRasterList.Contains("BasemapLayer"))
+        Map.UpdateSelectedObjects("field.shp", 0, 0)
+        Dim Shown As New List(Of String)
+        Dim CloseBox As EventHandler = Sub(s, e)
+                                           For Each F As Form In Application.OpenForms.Cast(Of Form)().Where(Function(d) d.Visible AndAlso d.GetType.Name = "MessageBoxForm").ToList()
+                                               Shown.Add(CStr(Member(F, "msgbox_text")))
+                                               F.Close()
+                                           Next
+                                       End Sub
+        AddHandler Application.Idle, Answer
+        AddHandler Application.Idle, CloseBox
+        CType(Member(New ucDataTree With {.DestMapControl = Map}, "RGBTifWithVISVIToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        RemoveHandler Application.Idle, Answer
+        RemoveHandler Application.Idle, CloseBox
+        Assert.Equal({"No Polygons Selected"}, Shown)
+        Assert.False(File.Exists(Path.Combine(TempFolder, "Images", "fields_RGB_VI.grd")))
     End Sub
 
 End Class
