@@ -2825,8 +2825,10 @@ Partial Public Class GK_RasterLayer
             .InterpolationMode = mInterp
 
             .IsDirty = True
-            ReDim .ImageValues(mImageValues.GetUpperBound(0))
-            Array.Copy(mImageValues, .ImageValues, mImageValues.Length)
+            If mImageValues Is Nothing = False Then
+                ReDim .ImageValues(mImageValues.GetUpperBound(0))
+                Array.Copy(mImageValues, .ImageValues, mImageValues.Length)
+            End If
             If mRasterVals Is Nothing = False Then
                 ReDim .RasterVals(mRasterVals.GetUpperBound(0), mRasterVals.GetUpperBound(1))
                 Array.Copy(mRasterVals, 0, .RasterVals, 0, mRasterVals.Length)

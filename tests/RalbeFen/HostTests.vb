@@ -519,6 +519,16 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub ReprojectingAThreeBandImageAddsItUnderTheMapZone()
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "rgb.tif") & """")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "rgb.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        Map.LoadGeoTIFWithGDAL(DataFolder & "\rgb.tif")
+        ' The tree's Re-Project entry hands on a clone of the loaded image.
+        Answered(Sub() Tree.ReprojectRaster(13, CType(Map.GetAccessToRaster(DataFolder & "\rgb.tif").Clone, GK_RasterLayer)))
+        Assert.Equal({DataFolder & "\rgb_Z14-123.TIF"}, Map.GetDataRasterList().Concat(Map.GetDisplayRasterList()))
+    End Sub
+
+    <Fact>
     Public Sub TheFieldOptionButtonsKeepTheBoundaryBackgroundAndDefaultViewOfTheField()
         Dim FieldFolder As String = Path.Combine(TempFolder, "base", "Client1", "Farm1", "Field1")
         Directory.CreateDirectory(FieldFolder)
