@@ -31,6 +31,23 @@ Friend Module TestSupport
         Return Owner.GetType().GetField(Name, Flags).GetValue(Owner)
     End Function
 
+    ' Runs Act and closes each message box it shows, as a user would (Mono keeps the text in
+    ' msgbox_text); returns their texts.
+    Friend Function Answered(ByVal Act As Action) As List(Of String)
+        Dim Messages As New List(Of String)
+        Dim Closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Visible AndAlso m.GetType.Name = "MessageBoxForm").ToArray
+                                             Messages.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, Closer
+        Act()
+        Application.DoEvents()
+        RemoveHandler Application.Idle, Closer
+        Return Messages
+    End Function
+
     ' Runs Answer on the first shown form of type T, once, from the message loop of its ShowDialog.
     Friend Sub WhenShown(Of T As Form)(ByVal Answer As Action(Of T))
         IdleHandler = Sub(s, e)

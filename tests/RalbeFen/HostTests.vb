@@ -88,22 +88,11 @@ Public Class HostTests
         Return Part(Of StatusStrip)(StatusBar, "StatusStrip1").Items(Name).Text
     End Function
 
-    ' Runs Act and closes each message box it shows, as a user would (Mono keeps the text in
-    ' msgbox_text); returns their texts.
-    Private Shared Function Answered(ByVal Act As Action) As List(Of String)
-        Dim Messages As New List(Of String)
-        Dim Closer As EventHandler = Sub(s, e)
-                                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Visible AndAlso m.GetType.Name = "MessageBoxForm").ToArray
-                                             Messages.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                             f.Close()
-                                         Next
-                                     End Sub
-        AddHandler Application.Idle, Closer
-        Act()
-        Application.DoEvents()
-        RemoveHandler Application.Idle, Closer
-        Return Messages
-    End Function
+    ' A three-band image of the grid, its bands (near infrared, red, green) named in its world file.
+    Private Sub WritePhoto(ByVal Name As String)
+        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, Name & ".tif") & """")
+        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, Name & ".tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+    End Sub
 
     Private Sub Mouse(ByVal Handler As String, ByVal X As Integer, ByVal Y As Integer)
         Dim Picture As Control = Part(Of Control)(Map, "MapPicture")
@@ -502,9 +491,8 @@ Public Class HostTests
 
     <Fact>
     Public Sub TheLayerToolBarsVisibleIndexOfAnImageMakesNoGridWhenNoPolygonIsSelected()
-        ' A three-band image of the grid, its bands named in its world file, and a point selected.
-        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "photo.tif") & """")
-        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "photo.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        ' A three-band image of the grid and a point selected.
+        WritePhoto("photo")
         Map.LoadGeoTIFWithGDAL(DataFolder & "\photo.tif")
         Map.AddDrawingLayer("post.shp")
         Map.AddPoint("post.shp", 500200, 4000200, Color.Black, Color.Black, 3)
@@ -520,8 +508,7 @@ Public Class HostTests
 
     <Fact>
     Public Sub ReprojectingAThreeBandImageAddsItUnderTheMapZone()
-        RunGdal("gdal_translate", "-q -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & Path.Combine(DataFolder, "elevation.tif") & """ """ & Path.Combine(DataFolder, "rgb.tif") & """")
-        Call (New WorldFileSubs).CreateWorldFile24(Path.Combine(DataFolder, "rgb.tfw"), 4000400, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"})
+        WritePhoto("rgb")
         Map.LoadGeoTIFWithGDAL(DataFolder & "\rgb.tif")
         ' The tree's Re-Project entry hands on a clone of the loaded image.
         Answered(Sub() Tree.ReprojectRaster(13, CType(Map.GetAccessToRaster(DataFolder & "\rgb.tif").Clone, GK_RasterLayer)))

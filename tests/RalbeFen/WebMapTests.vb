@@ -326,18 +326,9 @@ Public Class WebMapTests
         Plugin.LoadWMSLayer(Map, WmsFile)
         WaitFor(Function() Map.GetTagRasterList.Contains("BasemapLayer"))
         Map.UpdateSelectedObjects("field.shp", 0, 0)
-        Dim Shown As New List(Of String)
-        Dim CloseBox As EventHandler = Sub(s, e)
-                                           For Each F As Form In Application.OpenForms.Cast(Of Form)().Where(Function(d) d.Visible AndAlso d.GetType.Name = "MessageBoxForm").ToList()
-                                               Shown.Add(CStr(Member(F, "msgbox_text")))
-                                               F.Close()
-                                           Next
-                                       End Sub
         AddHandler Application.Idle, Answer
-        AddHandler Application.Idle, CloseBox
-        CType(Member(New ucDataTree With {.DestMapControl = Map}, "RGBTifWithVISVIToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Dim Shown As List(Of String) = Answered(Sub() CType(Member(New ucDataTree With {.DestMapControl = Map}, "RGBTifWithVISVIToolStripMenuItem"), ToolStripMenuItem).PerformClick())
         RemoveHandler Application.Idle, Answer
-        RemoveHandler Application.Idle, CloseBox
         Assert.Equal({"No Polygons Selected"}, Shown)
         Assert.False(File.Exists(Path.Combine(TempFolder, "Images", "fields_RGB_VI.grd")))
     End Sub
