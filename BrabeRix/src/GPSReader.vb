@@ -424,6 +424,7 @@ Public Class GPSReader
 
             Catch ex As Exception
                 Windows.Forms.MessageBox.Show(ex.Message, Com.PortName.ToString & " Failed to Open")
+                Exit Sub
             End Try
 
             System.Windows.Forms.Application.DoEvents()

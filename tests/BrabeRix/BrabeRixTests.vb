@@ -267,6 +267,27 @@ Public Class BrabeRixTests
     End Sub
 
     ''' <summary>
+    ''' A GPS port that fails to open: after its message the reader is not running and its timer reads nothing, so no
+    ''' error follows while the scale runs; Stop then restores the buttons.
+    ''' </summary>
+    <Fact>
+    Public Sub GPSPortThatFailsToOpenStartsNoReading()
+        Assert.True(If(Environment.GetEnvironmentVariable("LD_PRELOAD"), "").Contains("ptyioctl"), "LD_PRELOAD must name ptyioctl.so, built from stubs/SerialPty/ptyioctl.c")
+        PrepareDatabase()
+        Dim scale() As String = PtyPair("scale")
+        WriteSettings(Path.Combine(TempFolder, "nogps"), scale(0))
+        Dim frm As frmMain = StartMain()
+        ClosedDialogs = 0
+        frm.btnStartGPS.PerformClick()
+        Pump(1500)
+        ' Only the port's own message was shown.
+        Assert.Equal(1, ClosedDialogs)
+        Assert.False(GPS1.IsRunning)
+        frm.btnStopGPS.PerformClick()
+        Assert.True(frm.btnStartGPS.Enabled)
+    End Sub
+
+    ''' <summary>
     ''' End to end: with field, crop and truck chosen, Start opens the GPS and scale ports (socat
     ''' pseudo-terminals named by their /dev/pts paths in the settings). GGA/RMC fixes at 5 Hz and STX-separated
     ''' "Raw,Cal,Header" frames every 200 ms fill the readouts, add the calibrated weight to the truck, log a row per
