@@ -73,7 +73,8 @@ Public Class YMSettings
         _WriteLoadWithZeroArea = False
         'Location of LorleVel Yield Monitor Database
         _MDBFile = System.IO.Path.Combine(YDataDIR, "LorleVel.mdb")  '7/16/2018
-        ' A new file starts with True. A file lacking this element deserializes it as False.
+        ' A new file starts with True. A file lacking this element deserializes it as False, unless
+        ' CreateFromFile sets defaults.
         _UpgradeSettingsNoticeDisplayed = True
     End Sub
     ''' <summary>
@@ -129,16 +130,28 @@ Public Class YMSettings
         If FileInfoObj.Exists Then
             'Deserialize the Class object from XMLFile.
             Dim XDeserializer As New System.Xml.Serialization.XmlSerializer(GetType(YMSettings))
-            ' Malformed XML makes Deserialize throw InvalidOperationException.
+            ' Malformed XML makes Load throw XmlException.
             Dim XFS As New System.IO.FileStream(FileInfoObj.FullName, System.IO.FileMode.Open)
-            ' SetDefaults does not run on this path. Elements missing from an older file stay at
-            ' the type default, so settings added after that file was written come back as 0,
-            ' Nothing or False.
+            Dim XDoc As New System.Xml.XmlDocument
             Try
-                NewSettingsClass = CType(XDeserializer.Deserialize(XFS), YMSettings)
+                XDoc.Load(XFS)
             Finally
                 XFS.Close()
             End Try
+            ' With SetDefaultsBeforeSave, elements missing from an older file (settings added after
+            ' it was written) are taken from the defaults. Without it they stay at the type default,
+            ' 0, Nothing or False.
+            If SetDefaultsBeforeSave Then
+                NewSettingsClass.SetDefaults()
+                Dim DefaultsDoc As New System.Xml.XmlDocument
+                Using XW As System.Xml.XmlWriter = DefaultsDoc.CreateNavigator.AppendChild
+                    XDeserializer.Serialize(XW, NewSettingsClass)
+                End Using
+                For Each DefaultElement As System.Xml.XmlNode In DefaultsDoc.DocumentElement.ChildNodes
+                    If XDoc.DocumentElement(DefaultElement.Name) Is Nothing Then XDoc.DocumentElement.AppendChild(XDoc.ImportNode(DefaultElement, True))
+                Next
+            End If
+            NewSettingsClass = CType(XDeserializer.Deserialize(New System.Xml.XmlNodeReader(XDoc)), YMSettings)
             Return NewSettingsClass
         Else
             ' Without SetDefaultsBeforeSave the new file holds whatever Me already has. For a

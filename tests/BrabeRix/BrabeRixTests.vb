@@ -185,6 +185,27 @@ Public Class BrabeRixTests
     End Sub
 
     ''' <summary>
+    ''' A settings file from an older version, without the settings added since: CreateFromFile with defaults keeps
+    ''' what the file holds (a delay of 0 too) and gives the missing settings their defaults.
+    ''' </summary>
+    <Fact>
+    Public Sub OlderSettingsFileTakesDefaultsForMissingSettings()
+        YDataDIR = TempFolder
+        Dim OldFile As String = Path.Combine(TempFolder, "Old", "TCYMConfig.xml")
+        Directory.CreateDirectory(Path.GetDirectoryName(OldFile))
+        File.WriteAllText(OldFile, "<?xml version=""1.0"" encoding=""utf-8""?><YMSettings><MapPath>" & TempFolder & "</MapPath><GPSPort>COM3</GPSPort><UTMZone>15</UTMZone><YMDelayTime>0</YMDelayTime></YMSettings>")
+        Dim s As YMSettings = New YMSettings With {.XMLFileName = OldFile}.CreateFromFile(True)
+        Assert.Equal(TempFolder, s.MapPath)
+        Assert.Equal("COM3", s.GPSPort)
+        Assert.Equal(15, s.UTMZone)
+        Assert.Equal(0, s.YMDelayTime)
+        Assert.Equal("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=C:\LorleVel\LorleVel.mdb", s.YieldMonConnectionString)
+        Assert.Equal(4800, s.BaudRate)
+        Assert.Equal(8, s.RowCount)
+        Assert.True(s.UpgradeSettingsNoticeDisplayed)
+    End Sub
+
+    ''' <summary>
     ''' The setup form adds a field, a truck and a variety to the database and saves a changed setting to the
     ''' settings file; the main window's lists have them after it closes.
     ''' </summary>
