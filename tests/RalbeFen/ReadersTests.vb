@@ -179,6 +179,9 @@ Public Class ReadersTests
         Dim TifFile As String = MakeGeoTiff("grey", 4, 2, New Byte()() {New Byte() {10, 20, 30, 40, 50, 60, 70, 80}})
         Dim Tiff As New TiffReader.TiffFunctions
         Assert.Equal(1, Tiff.GetTifInfo(TifFile).BandCount)
+        ' Once its tags are read, the file is free for others.
+        Using Exclusive As New FileStream(TifFile, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
         ' EPSG:32614 in the geokey directory gives the WGS 84 UTM block and zone 14; a geographic file gives neither.
         Assert.Equal({32600, 14}, {Tiff.GetTifInfo(TifFile).PCSType, Tiff.GetTifInfo(TifFile).UTMZone})
         Assert.Equal(0, (New TiffReader.TiffFunctions).GetTifInfo(GdalGrid("geo.tif", {"1 2"}, "-ot Byte -a_srs EPSG:4326 -a_ullr -99 35 -98 34")).UTMZone)

@@ -55,6 +55,7 @@ Public Class TiffFunctions
 
         'Read the Image File Directories
         TifTags.ReadIMGFileDirs(TIFR, IFH.OffsetToFirstIFD)
+        TIFR.Close() ' The tags are read; this closes the file too
 
         Dim WorldFileName As String = IO.Path.ChangeExtension(TifFileName, ".tfw")
 
