@@ -351,6 +351,19 @@ Public Class ReadersTests
                 DS.GetGeoTransform(GT)
                 Assert.Equal({500000.0, 10.0, 4000020.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
             End Using
+
+            ' Saved as Surfer 7, its tagged sections read back in GDAL and in the map.
+            Dim Saved7 As String = TempFile("saved7.grd")
+            Assert.True((New SurferOperations.SurferLib).SaveSurfer7Grid(Map.GetAccessToRaster(Grids(1)), Map.GetAccessToRaster(Grids(1)).RasterVals, Saved7))
+            Using DS As OSGeo.GDAL.Dataset = OSGeo.GDAL.Gdal.Open(Saved7, OSGeo.GDAL.Access.GA_ReadOnly)
+                Dim GT(5) As Double
+                DS.GetGeoTransform(GT)
+                Assert.Equal({500000.0, 10.0, 4000020.0, -10.0}, {GT(0), GT(1), GT(3), GT(5)})
+            End Using
+            Assert.True(Map.LoadSurferGrid(Saved7))
+            Dim Ras7 As GK_RasterLayer = Map.GetAccessToRaster(Saved7)
+            Assert.Equal({500000.0, 4000020.0, 500030.0, 4000000.0}, {Ras7.UpperLeftX, Ras7.UpperLeftY, Ras7.LowerRightX, Ras7.LowerRightY})
+            Assert.Equal({1.0F, 3.0F, 5.0F, NullCell}, {Ras7.RasterVals(0, 0), Ras7.RasterVals(2, 0), Ras7.RasterVals(1, 1), Ras7.RasterVals(2, 1)})
         End Using
     End Sub
 

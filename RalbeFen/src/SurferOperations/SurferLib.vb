@@ -752,23 +752,32 @@ Namespace SurferOperations
             With SrcRaster
 
 
+                ' Header, grid and data sections, each behind its tag and size
                 SW.Write(tHeadID)
-                SW.Write(Convert.ToInt16(.RasterWidth))
-                SW.Write(Convert.ToInt16(.RasterHeight))
-                SW.Write(.UpperLeftX + .XResolution / 2) ' The first and last nodes (cell centres)
-                SW.Write(.LowerRightX - .XResolution / 2)
+                SW.Write(4)
+                SW.Write(1) ' Version
+                SW.Write(S7GridTag)
+                SW.Write(72)
+                SW.Write(.RasterHeight)
+                SW.Write(.RasterWidth)
+                SW.Write(.UpperLeftX + .XResolution / 2) ' The lower left node (cell centre)
                 SW.Write(.LowerRightY + .YResolution / 2)
-                SW.Write(.UpperLeftY - .YResolution / 2)
+                SW.Write(.XResolution)
+                SW.Write(.YResolution)
 
                 SW.Write(.MinValue)
                 SW.Write(.MaxValue)
+                SW.Write(0.0) ' Rotation
+                SW.Write(CDbl(SingleNullVal)) ' Blank value
+                SW.Write(S7DataTag)
+                SW.Write(.RasterWidth * .RasterHeight * 8)
                 Dim iXSpan As Integer = CInt(.LowerRightX - .UpperLeftX)
                 Dim iYSpan As Integer = CInt(.UpperLeftY - .LowerRightY)
                 .IsDirty = False
                 For cellrow As Integer = .RasterHeight - 1 To 0 Step -1
                     For cellcol As Integer = 0 To .RasterWidth - 1
                         Dim tSinVal As Single = SingleArray(cellcol, cellrow)
-                        SW.Write(tSinVal)
+                        SW.Write(CDbl(tSinVal))
                     Next cellcol
                     prgFrm.ProgressBar1.Value = Convert.ToInt32((.RasterHeight - cellrow) / .RasterHeight * 100)
 
