@@ -517,7 +517,7 @@ Public Class dataImportText
 
             ' This second pass runs after every input file is written, because the mean and
             ' StdDev must cover all points before any point can be normalised.
-            For r = 0 To Db.RecordCount
+            For r = 0 To Db.RecordCount - 1
                 DbSurf = CType(Db.Fields("Surface").Value, Single)
                 DbDeep = CType(Db.Fields("Deep").Value, Single)
                 If DbSurf < LowerSrfBound Then DbSurf = LowerSrfBound

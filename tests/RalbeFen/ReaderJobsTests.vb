@@ -519,6 +519,15 @@ Public Class ReaderJobsTests
         Assert.Equal({10.0, 11.0, 12.0, 13.0, 14.0, 15.0}, Layer.LayerDataTable.Rows.Cast(Of DataRow).Select(Function(R) CDbl(R("Surface"))).ToArray)
         Assert.Equal(100.0, CDbl(Layer.LayerDataTable.Rows(5)("Altitude")), 1)
         Assert.Equal(Utm(-97.5, 35.24)(1), Layer(4).Vertices(0).Y, 1)
+
+        ' An empty file gives an empty table whose field list stays whole.
+        File.WriteAllText(TempFile("none.txt"), "")
+        Call (New dataImportText.VerisImport).ReadVerisFileToSHPFile({TempFile("none.txt")}, TempFile("none.shp"))
+        Dim Db As New dBaseIV
+        Assert.Equal(0, Db.OpenDatabase(TempFile("none.dbf")))
+        Assert.Equal(0, Db.RecordCount)
+        Assert.Equal(7, Db.Fields.Count)
+        Db.CloseDatabase()
     End Sub
 
     <Fact>
