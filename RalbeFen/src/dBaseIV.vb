@@ -1027,9 +1027,10 @@ Public Class dBaseIV
         ' Loc is one-based and starts after the deletion flag. With widths 10 and 8, the
         ' fields begin at string indexes 1 and 11.
         Dim Loc As Short = 2
-        ' A leading space marks a live record. Any other flag skips forward through MoveNext
+        ' A leading space marks a live record and "*" a deleted one. Both are loaded, so each
+        ' walk meets every record in its place. Any other flag skips forward through MoveNext
         ' instead of loading values.
-        If strBytes.StartsWith(Chr(32)) Then
+        If strBytes.StartsWith(Chr(32)) OrElse strBytes.StartsWith("*") Then
             For Each fNameandDef As KeyValuePair(Of String, dBaseField) In Fields
                 Dim vs As String = strBytes.Substring(Loc - 1, fNameandDef.Value.FieldWidth)
 
@@ -1092,7 +1093,7 @@ Public Class dBaseIV
                 Loc += fNameandDef.Value.FieldWidth
             Next
 
-        Else ' record has a flag of starting with '*' = deleted or some other char = error.. for now just skip this bad record
+        Else ' record has a flag of some other char = error.. for now just skip this bad record
             MoveNext()
         End If
 

@@ -159,6 +159,27 @@ Public Class ReadersTests
     End Sub
 
     <Fact>
+    Public Sub DBaseIVRecordMarkedDeletedKeepsItsPlaceInTheTable()
+        Dim DbfFile As String = TempFile("marked.dbf")
+        Dim Source As New DataTable("marked")
+        Source.Columns.Add(New DataColumn("NAME", GetType(String)) With {.MaxLength = 8})
+        For Each Name As String In {"North", "Middle", "South"}
+            Source.Rows.Add(Name)
+        Next
+        Assert.True((New dBaseIV).SaveDataTableToDBaseIV(DbfFile, Source, True))
+        ' The second record's flag, after the header (length at byte 8) and one record (length at byte 10), becomes "*".
+        Dim Bytes As Byte() = File.ReadAllBytes(DbfFile)
+        Bytes(BitConverter.ToInt16(Bytes, 8) + BitConverter.ToInt16(Bytes, 10)) = Asc("*")
+        File.WriteAllBytes(DbfFile, Bytes)
+
+        Dim Db As New dBaseIV
+        Assert.Equal(0, Db.OpenDatabase(DbfFile))
+        Dim Table As DataTable = Db.GetDataTable(False)
+        Assert.Equal({"North", "Middle", "South"}, Table.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("NAME")).Trim))
+        Assert.Equal({1, 2, 3}, Table.Rows.Cast(Of DataRow).Select(Function(R) CInt(R("GKT_IDX"))))
+    End Sub
+
+    <Fact>
     Public Sub MultiBandImageHeaderReadsBackIntoAFreshImage()
         Dim MbiFile As String = TempFile("two.GKT_MBI")
         Dim Written As New GK_MBImage
