@@ -350,10 +350,11 @@ Partial Public Class MapDisplayControl
                         TmpDrawObj = DrawingCollection(item.Value.LayerName)(item.Value.DrawingIndex)
                         If TmpDrawObj.ObjType = Structures.DrawObjectType.Polygon Or TmpDrawObj.ObjType = Structures.DrawObjectType.PolyPolygon Then
                             ClipPolygons(SelVectorIndex) = TmpDrawObj
+                            SelVectorIndex += 1
                         End If
-                        SelVectorIndex += 1
 
                     Next
+                    ReDim Preserve ClipPolygons(SelVectorIndex - 1)
                 End If
 
                 '*****************************************************************************************************************

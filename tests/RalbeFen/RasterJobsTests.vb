@@ -317,7 +317,10 @@ Public Class RasterJobsTests
         Using Map As New MapDisplayControl
             Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Vals)
             Map.AddRasterLayer(Ras)
-            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500020, 4000100, 80, 80, 0)}, {1})
+            ' The field is selected with a point inside it, which the buffer passes over.
+            Dim Post As New GK_PointZ With {.ObjType = Structures.DrawObjectType.PointZ, .Vertices = {New Structures.PointZ With {.X = 500060, .Y = 4000060}}}
+            Post.CalcDrawingObjectExtents()
+            Dim Field As GK_DrawingLayer = DrawingOf("field.shp", {Box(500020, 4000100, 80, 80, 0), Post}, {1, 2})
             Map.AddDrawingLayer(Field)
             Map.SelectedObjectsAddAllFromLayer(Field.LayerName)
             Map.BoundaryBufferDistance = 20
