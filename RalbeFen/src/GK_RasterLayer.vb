@@ -2301,8 +2301,8 @@ Partial Public Class GK_RasterLayer
         End If
 
         mul1 = (SubGridSize - SubGridXPix) * (SubGridSize - SubGridYPix) * vals(0)
-        mul2 = (SubGridXPix) * (SubGridSize - SubGridYPix) * vals(1)
-        mul3 = (SubGridYPix) * (SubGridSize - SubGridXPix) * vals(2)
+        mul2 = (SubGridXPix) * (SubGridSize - SubGridYPix) * vals(2)
+        mul3 = (SubGridYPix) * (SubGridSize - SubGridXPix) * vals(1)
         mul4 = SubGridXPix * SubGridYPix * vals(3)
         Dim Tot As Single = mul1 + mul2 + mul3 + mul4
         Return 1 / SubGridSize ^ 2 * Tot

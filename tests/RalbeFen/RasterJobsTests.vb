@@ -707,4 +707,12 @@ Public Class RasterJobsTests
             Assert.Equal(New Double() {500000, 4000100, 500100, 4000000}, New Double() {Hull.UpperLeftX, Hull.UpperLeftY, Hull.LowerRightX, Hull.LowerRightY})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AreaMappedValue_WeighsTheNextColumnByTheEastFractionAndTheNextRowByTheSouthFraction()
+        ' Column + 10 x row on 2 x 2 cells, read 0.3 of a cell east and 0.6 south of the first cell's corner.
+        Dim Ras As GK_RasterLayer = GridOf(TempFile("ramp.grd"), Ramp(2, 2))
+        Dim Value As Object = GetType(GK_RasterLayer).GetMethod("AreaMappedDataValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ras, New Object() {500003.0, 4000014.0, 10})
+        Assert.Equal(0.3 + 6, CSng(Value), 3)
+    End Sub
 End Class
