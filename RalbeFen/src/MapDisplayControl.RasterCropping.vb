@@ -30,8 +30,10 @@ Partial Public Class MapDisplayControl
     ''' <remarks></remarks>
     Public Function MakeConvexHull(ByVal PointLayerName As String, ByVal NewDrawingLayer As String) As Integer
         ' Builds one hull polygon from the first vertex of each Point or PointZ object, puts it in
-        ' a new layer and saves that layer as a shapefile. The result is always 0.
+        ' a new layer and saves that layer as a shapefile. The result is 0, or -1 when the point
+        ' layer is not loaded.
         Dim PointLayer As GK_DrawingLayer = GetAccessToDrawing(PointLayerName)
+        If PointLayer Is Nothing Then Return -1
         Dim PointLayerCnt As Integer = PointLayer.Count
         ' The array is sized to every object in the layer, then cut to the points found in it.
         Dim PointArr(PointLayerCnt - 1) As Structures.PointZ

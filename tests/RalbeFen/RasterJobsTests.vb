@@ -705,6 +705,8 @@ Public Class RasterJobsTests
 
             Dim Hull As GK_DrawingObject = Map.GetAccessToDrawing(TempFile("hull.shp")).Item(0)
             Assert.Equal(New Double() {500000, 4000100, 500100, 4000000}, New Double() {Hull.UpperLeftX, Hull.UpperLeftY, Hull.LowerRightX, Hull.LowerRightY})
+            ' A point layer that is not loaded gives the error code.
+            Assert.Equal(-1, Map.MakeConvexHull(TempFile("none.shp"), TempFile("hull2.shp")))
         End Using
     End Sub
 
