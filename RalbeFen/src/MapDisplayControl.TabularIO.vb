@@ -870,6 +870,7 @@ Partial Public Class MapDisplayControl
             _MaskedRaster.emBitmap.UnlockBits(MaskedBitData)
 
             _MaskRaster.DrawRaster(DrawParam)
+            _MaskedRaster.DrawRaster(DrawParam)
 
             Return True
         Else

@@ -272,7 +272,11 @@ Public Class RasterJobsTests
             Assert.Equal({12, 10}, {W, H})
             Assert.Equal(New Single() {NullCell, 0, 0}, New Single() {Map.MaskRaster.RasterVals(0, 3), Map.MaskRaster.RasterVals(1, 3), Map.MaskRaster.RasterVals(11, 9)})
             ' Both clauses must hold; the saved mask grid gives the passing cells the value asked for.
+            ' The view is drawn with the masked raster over the mask: cell (5, 4), value 45, shows its own grey.
+            Dim Shown As Bitmap = CType(Member(Map, "OSB"), Bitmap)
+            Map.ScreenExtents.CalcDrawParameters(Shown.Width, Shown.Height, 500000, 4000100, 120, 100)
             Assert.True(Map.CreateMaskRasterFromRasQuery(Ras.LayerName, 30.5, ">", 59.5, "<"))
+            Assert.InRange(Shown.GetPixel(CInt(Shown.Width * 55 / 120), CInt(Shown.Height * 45 / 100)).R, 1, 254)
             Assert.Equal({12, 10}, {Map.MaskRaster.RasterVals.GetLength(0), Map.MaskRaster.RasterVals.GetLength(1)})
             Map.SaveMaskRaster(1, TempFile("mask.grd"), False)
             Dim Saved As GK_RasterLayer = (New SurferOperations.SurferLib).LoadSurferGrid(TempFile("mask.grd"))
