@@ -525,14 +525,14 @@ Partial Public Class MapDisplayControl
                     Dim equalize As Boolean
                     Dim Interpolation As Drawing2D.InterpolationMode
                     Dim brightness As Single
+                    wFileSub.ReadWorldFile24(WorldFilename, 0, 0, 0, 0, Nothing, Nothing, False, 0, brightness)
                     ' equalize and Interpolation go into the dialog with their default values
                     ' (False and InterpolationMode.Default).
                     bandsel.InitBandSel(LayerName, rl.BandCount, rl.BandOrder, rl.BandData, equalize, Interpolation)
                     bandsel.ShowDialog()
                     equalize = bandsel.mEqualize
-                    ' brightness is never assigned in this method, so 0 is written to the world
-                    ' file. The file is written before the layer is removed and reloaded from the
-                    ' same path.
+                    ' brightness keeps the value read from the world file above. The file is
+                    ' written before the layer is removed and reloaded from the same path.
                     wFileSub.CreateWorldFile24(WorldFilename, rl.UpperLeftY, rl.UpperLeftX, rl.XResolution, rl.YResolution, rl.BandOrder, rl.BandData, equalize, Interpolation, brightness)
                     Me.RemoveLayer(LayerName)
                     'delete Image Statistics file
@@ -549,6 +549,7 @@ Partial Public Class MapDisplayControl
                     Dim equalize As Boolean
                     Dim Interpolation As Drawing2D.InterpolationMode
                     Dim brightness As Single
+                    wFileSub.ReadWorldFile24(WorldFilename, 0, 0, 0, 0, Nothing, Nothing, False, 0, brightness)
                     bandsel.InitBandSel(LayerName, rl.BandCount, rl.BandOrder, rl.BandData, equalize, Interpolation)
                     bandsel.ShowDialog()
                     equalize = bandsel.mEqualize
@@ -562,6 +563,7 @@ Partial Public Class MapDisplayControl
                     Dim equalize As Boolean
                     Dim Interpolation As Drawing2D.InterpolationMode
                     Dim brightness As Single
+                    wFileSub.ReadWorldFile24(WorldFilename, 0, 0, 0, 0, Nothing, Nothing, False, 0, brightness)
                     bandsel.InitBandSel(LayerName, rl.BandCount, rl.BandOrder, rl.BandData, equalize, Interpolation)
                     bandsel.ShowDialog()
                     equalize = bandsel.mEqualize

@@ -721,4 +721,21 @@ Public Class RasterJobsTests
         Dim Value As Object = GetType(GK_RasterLayer).GetMethod("AreaMappedDataValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ras, New Object() {500003.0, 4000014.0, 10})
         Assert.Equal(0.3 + 6, CSng(Value), 3)
     End Sub
+
+    <Fact>
+    Public Sub ChangingTheBandOrder_KeepsTheBrightnessOfTheWorldFile()
+        ' A three-band image of 10 m cells, its bands named in its world file with a brightness of 15.
+        File.WriteAllText(TempFile("img.asc"), "ncols 4" & vbLf & "nrows 4" & vbLf & "xllcorner 500000" & vbLf & "yllcorner 4000000" & vbLf & "cellsize 10" & vbLf & String.Join(vbLf, Enumerable.Repeat("10 20 30 40", 4)) & vbLf)
+        RunGdal("gdal_translate", "-q -ot Byte -b 1 -b 1 -b 1 -co PHOTOMETRIC=RGB """ & TempFile("img.asc") & """ """ & TempFile("img.tif") & """")
+        Call (New WorldFileSubs).CreateWorldFile24(TempFile("img.tfw"), 4000040, 500000, 10, 10, {1, 2, 3}, {"NIR", "RED", "GREEN"}, False, 0, 15)
+        OSGeo.GDAL.Gdal.AllRegister()
+        Using Map As New MapDisplayControl
+            Map.LoadGeoTIFWithGDAL(TempFile("img.tif"))
+            WhenShown(Of DialogBandSel)(Sub(D) D.Close())
+            Answered(Sub() Map.ChangeBandOrder(TempFile("img.tif")))
+            Dim Brightness As Single
+            Call (New WorldFileSubs).ReadWorldFile24(TempFile("img.tfw"), 0, 0, 0, 0, Nothing, Nothing, False, 0, Brightness)
+            Assert.Equal(15.0F, Brightness)
+        End Using
+    End Sub
 End Class
