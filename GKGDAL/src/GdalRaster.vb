@@ -405,25 +405,26 @@ Public Class GdalRaster
 
         Dim newraster(newxSizeOrig * newySizeOrig - 1) As Single
 
-        ' Implicit Double-to-Integer conversions round to nearest with halves to even. Indexes are
-        ' clamped at 0 only on the low side, so padding past the right or bottom edge is not
-        ' limited.
-        Dim xminIdx As Integer = If(((minX - geoTransform(0)) / xResolution) < 0, 0, ((minX - geoTransform(0)) / xResolution))
+        ' Implicit Double-to-Integer conversions round to nearest with halves to even. The left and
+        ' top indexes go below 0 when the padding reaches past the source's edge, so the output
+        ' keeps its size and padded origin.
+        Dim xminIdx As Integer = (minX - geoTransform(0)) / xResolution
 
         Dim yminIdx As Integer = If(((geoTransform(3) - minY) / yResolution) * (-1) < 0, 0, ((geoTransform(3) - minY) / yResolution) * (-1))
 
         Dim xmaxIdx As Integer = If(((maxX - geoTransform(0)) / xResolution) < 0, 0, ((maxX - geoTransform(0)) / xResolution))
 
-        Dim ymaxIdx As Integer = If(((geoTransform(3) - maxY) / yResolution) * (-1) < 0, 0, ((geoTransform(3) - maxY) / yResolution) * (-1))
+        Dim ymaxIdx As Integer = ((geoTransform(3) - maxY) / yResolution) * (-1)
 
 
         counter = 0
         ' Rows run from the top index to the bottom one because row numbers grow southwards.
+        ' Padding cells outside the source raster get the zero that counts as no data here.
         For j As Integer = ymaxIdx To yminIdx - 1
 
             For i As Integer = xminIdx To xmaxIdx - 1
 
-                newraster(counter) = rows(j)(i)
+                newraster(counter) = If(j < 0 OrElse i < 0 OrElse j >= ySizeOrig OrElse i >= xSizeOrig, fltBoilNoData, rows(j)(i))
                 counter += 1
 
             Next i

@@ -206,6 +206,20 @@ Public Class GKGDALTests
         Dim Cropped As Single() = ReadBand(Grid, 1)
         Assert.Equal(808.0F, Cropped(4 * 11 + 4))
         Assert.Equal(0.0F, Cropped(0))
+
+        ' Data one cell from the top left and on the bottom right corner of a 6 x 6 grid: the padding
+        ' past the edges is zero and the cells keep their places.
+        Dim Edge(5, 5) As Single
+        Edge(1, 1) = 11 : Edge(5, 5) = 55
+        Grid = MakeRaster("edge.grd", Edge, 32614, 0, 6, 1)
+        GdalRaster.CropNullValuesAGIMultiBand(Grid)
+        GT = Describe(Grid, XSize, YSize, EPSG)
+        Assert.Equal({12, 12}, {XSize, YSize})
+        Assert.Equal({-3.0, 9.0}, {GT(0), GT(3)})
+        Cropped = ReadBand(Grid, 1)
+        Assert.Equal(11.0F, Cropped(4 * 12 + 4))
+        Assert.Equal(55.0F, Cropped(8 * 12 + 8))
+        Assert.Equal(2, Cropped.Count(Function(V) V <> 0))
     End Sub
 
     <Fact>
