@@ -770,7 +770,7 @@ Public Module CommonFunctions
         Dim GraphicsTop As Double = DrawParams.grScaleTop
         Dim MetersPerGraphicsPixX As Double = DrawParams.MetersPerGraphicsPixX
         Dim MetersPerGraphicsPixY As Double = DrawParams.MetersPerGraphicsPixY
-        ReDim PointsX(0 To 360), PointsY(0 To 360), ScreenPoints(0 To 360), ScreenPointsF(0 To 360)
+        ReDim PointsX(0 To 180), PointsY(0 To 180), ScreenPoints(0 To 180), ScreenPointsF(0 To 180)
         For I = 0 To 360
             J = Convert.ToInt32(I / 2)
             fVal = I / 180 * PI

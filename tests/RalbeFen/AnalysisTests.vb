@@ -331,6 +331,20 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub CalcPointsInCircleWithPointFScreenPointsPutsEveryPointOnTheCircle()
+        Dim View As New drawParameters
+        View.CalcDrawParameters(200, 200, 0, 200, 200, 200)
+        Dim Xs() As Double = Nothing, Ys() As Double = Nothing
+        Dim Scr() As PointF = Nothing, ScrF() As PointF = Nothing
+        CommonFunctions.CalcPointsInCircle(100, 100, 50, Xs, Ys, Scr, ScrF, View)
+        Assert.Equal(181, Xs.Length)
+        For i As Integer = 0 To Xs.GetUpperBound(0)
+            Assert.Equal(50, Math.Sqrt((Xs(i) - 100) ^ 2 + (Ys(i) - 100) ^ 2), 6)
+            Assert.Equal(50, Math.Sqrt((ScrF(i).X - 100) ^ 2 + (ScrF(i).Y - 100) ^ 2), 3)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub TinGridFromALayerNotInTheMapSaysSo()
         Dim Messages As New List(Of String)
         Dim Closer As EventHandler = Sub(s, e)
