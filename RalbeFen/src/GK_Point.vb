@@ -253,8 +253,7 @@ Public Class GK_Point
 
     ''' <summary>
     ''' Array.Clone copies the vertex array shallowly. Label is a class instance, so the clone
-    ''' shares the same label object. PointStyle and PointSize are not copied, so the clone keeps
-    ''' the constructor defaults of Circle and 10.
+    ''' shares the same label object. PointStyle and PointSize are copied with the colours.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim NewPt As New GK_Point()
@@ -274,6 +273,8 @@ Public Class GK_Point
         NewPt.Value = Me.Value
         NewPt.FillPolys = Me.FillPolys
         NewPt.PenWidth = Me.PenWidth
+        NewPt.PointStyle = Me.PointStyle
+        NewPt.PointSize = Me.PointSize
         NewPt.Label = Me.Label
         Return NewPt
     End Function

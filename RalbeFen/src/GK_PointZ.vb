@@ -273,6 +273,8 @@
         objTGt.Vertices = Me.Vertices.Clone
         objTGt.FillPolys = Me.FillPolys
         objTGt.PenWidth = Me.PenWidth
+        objTGt.PointStyle = Me.PointStyle
+        objTGt.PointSize = Me.PointSize
         objTGt.Label = Me.Label
         Return objTGt
 

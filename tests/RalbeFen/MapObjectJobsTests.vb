@@ -260,6 +260,20 @@ Public Class MapObjectJobsTests
         ' Inside the first square the background shows through.
         Assert.Equal(Color.White.ToArgb, PixelAt(500150, 4000150).ToArgb)
     End Sub
+
+    <Fact>
+    Public Sub AClonedPointKeepsItsStyleAndSize()
+        Dim Pt As New GK_Point With {.PointStyle = Structures.PointStyleEnum.Triangle, .PointSize = 4}
+        Pt.Vertices = {New Structures.PointZ With {.X = 500000, .Y = 4000000}}
+        Dim Copy As GK_Point = DirectCast(Pt.Clone, GK_Point)
+        Assert.Equal(Structures.PointStyleEnum.Triangle, Copy.PointStyle)
+        Assert.Equal(4.0F, Copy.PointSize)
+        Dim PtZ As New GK_PointZ With {.PointStyle = Structures.PointStyleEnum.CrossHair, .PointSize = 6}
+        PtZ.Vertices = {New Structures.PointZ With {.X = 500000, .Y = 4000000}}
+        Dim CopyZ As GK_PointZ = DirectCast(PtZ.Clone, GK_PointZ)
+        Assert.Equal(Structures.PointStyleEnum.CrossHair, CopyZ.PointStyle)
+        Assert.Equal(6.0F, CopyZ.PointSize)
+    End Sub
 #End Region
 
 #Region "Raster display"
