@@ -214,6 +214,17 @@ Public Class MapObjectJobsTests
         Assert.True(Field.IsDirty)
         Assert.Equal(500400, Map.GetAccessToDrawing("other")(0).Vertices(0).X)
     End Sub
+
+    <Fact>
+    Public Sub AnObjectSelectedAfterARemovalIsKept()
+        Dim Sel As New SelectedDrawingsCollection
+        For Each ObjName As String In {"a", "b", "c"}
+            Sel.Add(New SelectedDrawingObject With {.LayerName = "field", .ObjectName = ObjName}, "field", ObjName)
+        Next
+        Sel.Remove("field", "a")
+        Sel.Add(New SelectedDrawingObject With {.LayerName = "field", .ObjectName = "d"}, "field", "d")
+        Assert.Equal({"b", "c", "d"}, Sel.Values.Select(Function(O) O.ObjectName).OrderBy(Function(N) N).ToArray)
+    End Sub
 #End Region
 
 #Region "Labels and styles"
