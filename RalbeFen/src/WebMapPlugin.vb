@@ -565,7 +565,7 @@ Public Class WebMapPlugin
                             basemapgeoinfo(2) = 0
                             basemapgeoinfo(3) = tiles.TopLeftTile.UpperLeftY
                             basemapgeoinfo(4) = 0
-                            basemapgeoinfo(5) = -(tiles.BottomRightTile.LowerRightX - tiles.TopLeftTile.UpperLeftX) / stitchedBasemap.Width
+                            basemapgeoinfo(5) = -(tiles.TopLeftTile.UpperLeftY - tiles.BottomRightTile.LowerRightY) / stitchedBasemap.Height
 
                         End If
 

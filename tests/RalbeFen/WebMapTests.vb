@@ -51,8 +51,8 @@ Public Class WebMapTests
 
     ''' <summary>
     ''' Serves /tiles/{z}/{x}/{y}.png and /wms (GetCapabilities: the Capabilities text; GetMap: an image of the
-    ''' asked WIDTH and HEIGHT, or status 500 while FailMaps is set), each in its solid colour, and keeps every
-    ''' request's path and query.
+    ''' asked WIDTH and HEIGHT, or of MapHeight rows when that is set, or status 500 while FailMaps is set), each
+    ''' in its solid colour, and keeps every request's path and query.
     ''' </summary>
     Private Class LocalServer
         Implements IDisposable
@@ -61,6 +61,7 @@ Public Class WebMapTests
         Public ReadOnly Requests As New List(Of Uri)
         Public Capabilities As String
         Public FailMaps As Boolean
+        Public MapHeight As Integer
         Private ReadOnly Listener As New HttpListener
 
         Public Sub New()
@@ -101,7 +102,7 @@ Public Class WebMapTests
                 Context.Response.StatusCode = 500
                 Body = {}
             Else
-                Body = Png(CInt(Req.QueryString("WIDTH")), CInt(Req.QueryString("HEIGHT")), WmsColour)
+                Body = Png(CInt(Req.QueryString("WIDTH")), If(MapHeight > 0, MapHeight, CInt(Req.QueryString("HEIGHT"))), WmsColour)
             End If
             Context.Response.OutputStream.Write(Body, 0, Body.Length)
             Context.Response.Close()
@@ -254,6 +255,25 @@ Public Class WebMapTests
         Assert.Equal(Res, Basemap.XResolution, 6)
         Map.DrawMap()
         AssertColour(WmsColour, PixelAt(500200, 4000150))
+    End Sub
+
+    <Fact>
+    Public Sub AWmsLayerWhoseImagesComeBackHalfAsHighSpansItsTilesNorthToSouth()
+        Dim WmsFile As String = WriteWmsFile()
+        Server.MapHeight = 128
+        AddPoints("field.shp", {{500000, 4000000}, {500400, 4000300}})
+        Map.ScaleToExtents()
+        Dim Plugin As New WebMapPlugin(Map, New ComboBox, TempFolder)
+        Plugin.LoadWMSLayer(Map, WmsFile)
+        WaitFor(Function() Map.GetTagRasterList.Contains("BasemapLayer"))
+
+        ' Each pixel spans twice the view's resolution north to south, and the layer ends where the last row of
+        ' GetMap tiles ends.
+        Dim Res As Double = Map.ScreenExtents.grScaleWidth / Map.Bounds.Width
+        Dim MinY As Double = Server.RequestsOf("GetMap").Min(Function(u) Double.Parse(QueryOf(u)("BBOX").Split(","c)(1), Globalization.CultureInfo.InvariantCulture))
+        Dim Basemap As GK_RasterLayer = Map.GetAccessToRasterByTag("BasemapLayer")
+        Assert.Equal(2 * Res, Basemap.YResolution, 6)
+        Assert.Equal(MinY, Basemap.LowerRightY, 3)
     End Sub
 
     <Fact>
