@@ -739,6 +739,8 @@ Public Class frmMapMathSng
         'Compile the source code
         Dim res As CodeDom.Compiler.CompilerResults
 
+        'A failed compile leaves no script to run or save
+        mAssembly = Nothing
         Try
             res = (New Microsoft.VisualBasic.VBCodeProvider).CompileAssemblyFromSource(cpa, New String() {(strScript)})
         Catch ex As Exception

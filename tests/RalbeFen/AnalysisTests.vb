@@ -241,6 +241,13 @@ Public Class AnalysisTests
                 Assert.Single(Map.GetDataRasterList(), QuickPath)
                 ' On 3 m cells column 5 starts at 500015, in the ramp's column 1.
                 Assert.Equal(2.0F, Map.GetAccessToRaster(QuickPath).RasterVals(5, 1))
+
+                ' Edited into an error and checked again, the script is no longer there to run or save.
+                Editor.Text = CStr(Editor.Text).Replace("Return Rasters(""ramp"").Value * 2", "Return Rasters(""ramp"").Value *")
+                CType(Member(Frm, "btnCompile"), Button).PerformClick()
+                Assert.Null(Member(Frm, "mAssembly"))
+                CType(Member(Frm, "cmbMasterLayer"), ComboBox).SelectedIndex = 1
+                Assert.Equal({"Script Needs to Be Checked before Running"}, Answered(Sub() CType(Member(Frm, "btnRun"), Button).PerformClick()))
             End Using
         End Using
     End Sub
