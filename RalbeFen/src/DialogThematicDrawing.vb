@@ -325,7 +325,8 @@ Public Class DialogThematicDrawing
     'Load the ranges into the theme range array
     For Ind = 0 To lstColorEntries.Items.Count - 1
       ' Ranges come from ZoneDefs, not from the list text, matched by index. List rows and
-      ' ZoneDefs must stay one to one, and BuildListView adds to both for every range.
+      ' ZoneDefs must stay one to one: BuildListView adds to both for every range, and a chip
+      ' edit refills ZoneDefs from the list.
       ClrBVI(Ind).eColor = ColorToInteger(ZoneDefs(Ind).eColor)
       ClrBVI(Ind).MinVal = ZoneDefs(Ind).MinVal
       ClrBVI(Ind).MaxVal = ZoneDefs(Ind).MaxVal
@@ -924,6 +925,11 @@ Public Class DialogThematicDrawing
       ChipEditor.InitDialog(SelLVItem)
       ChipEditor.ShowDialog()
       UpdateListNums(SelLVItem.Index)
+      ' Apply and Preview save ZoneDefs, so it takes the ranges as the edited list shows them.
+      ZoneDefs = New List(Of ColorByValItemDotNet)
+      For Each Itm As ListViewItem In lstColorEntries.Items
+        ZoneDefs.Add(New ColorByValItemDotNet With {.eColor = Itm.BackColor, .MinVal = CDbl(Itm.SubItems(1).Text), .MaxVal = CDbl(Itm.SubItems(2).Text)})
+      Next
     End If
   End Sub
 

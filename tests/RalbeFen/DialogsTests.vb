@@ -192,6 +192,31 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub ThematicDrawing_AChipEditedByDoubleClick_IsWhatApplySaves()
+        Dim Map As New MapDisplayControl
+        Using Dlg As New DialogThematicDrawing
+            Dim Layer As GK_DrawingLayer = YieldPoints(Map, Enumerable.Range(1, 100))
+            Dlg.SetInputLayer(Layer, Map)
+            Dlg.Show()
+            ' Row 1 of 4 equal ranges, 25.75 to 50.5, turns red and ends at 40.
+            Find(Of NumericUpDown)(Dlg, "nupdnRangeCountSelect").Value = 4
+            Dim List As ListView = Find(Of ListView)(Dlg, "lstColorEntries")
+            List.Items(1).Selected = True
+            WhenShown(Of DialogSelColorEntry)(Sub(d)
+                                                  Find(Of Label)(d, "lblColor").BackColor = Color.Red
+                                                  Find(Of TextBox)(d, "txtMaxRangeVal").Text = "40"
+                                                  Find(Of Button)(d, "btnApply").PerformClick()
+                                              End Sub)
+            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(List, {EventArgs.Empty})
+            Find(Of Button)(Dlg, "btnApply").PerformClick()
+
+            Dim Ranges As Structures.ColorByValItemWin() = New DrawingAttributes().GetFromFile(Layer.LayerName).ThemeRanges
+            Assert.Equal(Color.Red.ToArgb(), WinAPI.IntegerToColor(Ranges(1).eColor).ToArgb())
+            Assert.Equal({40.0, 40.0}, {Ranges(1).MaxVal, Ranges(2).MinVal})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ThematicRaster_RangesFollowTheCount_AndCoverEveryCell()
         GreyPalette(TempFolder)
         Dim Map As New MapDisplayControl
