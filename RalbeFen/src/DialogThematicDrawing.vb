@@ -211,10 +211,14 @@ Public Class DialogThematicDrawing
     lstColorEntries.BeginUpdate()
     With DrawProps
       If .ThemeRanges IsNot Nothing AndAlso .ThemeRanges.Length <> 0 Then
-        ' Saved ranges are shown with 0 in the Area and Var columns. ZoneDefs is not filled from
-        ' them here.
+        ' Saved ranges are shown with 0 in the Area and Var columns, and ZoneDefs holds them for
+        ' Apply and Preview. IsLoading keeps the spinner from building other ranges into the list.
+        IsLoading = True
         nupdnRangeCountSelect.Value = .ThemeRanges.Length
+        IsLoading = False
+        ZoneDefs = New List(Of ColorByValItemDotNet)
         For Ind = 0 To .ThemeRanges.Length - 1
+          ZoneDefs.Add(New ColorByValItemDotNet With {.eColor = IntegerToColor(DrawProps.ThemeRanges(Ind).eColor), .MinVal = DrawProps.ThemeRanges(Ind).MinVal, .MaxVal = DrawProps.ThemeRanges(Ind).MaxVal})
           itmProtoType.UseItemStyleForSubItems = False
           itmProtoType.BackColor = IntegerToColor(.ThemeRanges(Ind).eColor)
           sitmA.Text = CStr(.ThemeRanges(Ind).MinVal)

@@ -217,6 +217,27 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub ThematicDrawing_SavedRangesReopened_AreWhatApplySaves()
+        Dim Map As New MapDisplayControl
+        Dim Layer As GK_DrawingLayer = YieldPoints(Map, Enumerable.Range(1, 100))
+        ' Three ranges saved by an earlier Apply.
+        Dim Saved As DrawingAttributes = New DrawingAttributes().GetFromFile(Layer.LayerName)
+        Saved.ThemeRanges = {New Structures.ColorByValItemWin With {.eColor = 255, .MinVal = 1, .MaxVal = 30.5},
+                             New Structures.ColorByValItemWin With {.eColor = 65280, .MinVal = 30.5, .MaxVal = 60},
+                             New Structures.ColorByValItemWin With {.eColor = 16711680, .MinVal = 60, .MaxVal = 100}}
+        Saved.WriteToFile(Layer.LayerName)
+        Using Dlg As New DialogThematicDrawing
+            Dlg.SetInputLayer(Layer, Map)
+            Dlg.Show()
+            Assert.Equal(3, Find(Of ListView)(Dlg, "lstColorEntries").Items.Count)
+            Find(Of Button)(Dlg, "btnApply").PerformClick()
+        End Using
+
+        Dim Ranges As Structures.ColorByValItemWin() = New DrawingAttributes().GetFromFile(Layer.LayerName).ThemeRanges
+        Assert.Equal(Saved.ThemeRanges, Ranges)
+    End Sub
+
+    <Fact>
     Public Sub ThematicRaster_RangesFollowTheCount_AndCoverEveryCell()
         GreyPalette(TempFolder)
         Dim Map As New MapDisplayControl
