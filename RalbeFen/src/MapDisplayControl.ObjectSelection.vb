@@ -876,6 +876,8 @@ lExit:
                     k = k + 1
                 End If
             Next
+            ' Other object types give no sample, so the array is cut to the samples found.
+            ReDim Preserve pt(k - 1)
 
             If Me.SelectedDrawingObjects.Count > 0 Then
                 dLayerExtents = Me.GetExtentsOfSelectedObjects

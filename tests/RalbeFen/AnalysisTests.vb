@@ -374,6 +374,23 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub TinGridFromAPointLayerLeavesOutItsPolyline()
+        GreyPalette(TempFolder)
+        Dim Layer As GK_DrawingLayer = PointLayer({{500000, 4000000, 0}, {500100, 4000000, 100}, {500000, 4000100, 200}, {500100, 4000100, 300}})
+        Layer.LayerName = Path.Combine(TempFolder, "points.shp")
+        Using Map As New MapDisplayControl
+            Map.AddDrawingLayer(Layer)
+            Map.AddPolyLine(Layer.LayerName, {New Structures.PointZ With {.X = 500020, .Y = 4000050}, New Structures.PointZ With {.X = 500080, .Y = 4000050}}, Color.Black, Color.Black, 1)
+            Map.CreateGridFromTriangluation(Layer.LayerName, Path.Combine(TempFolder, "tin.grd"), 10, 0, 2, "ft", "grey")
+            Dim Ras As GK_RasterLayer = Map.GetAccessToRaster(Map.GetDataRasterList()(0))
+            ' The grid starts 50 m west and north of the samples: cell (7, 9) has its centre at (500025, 4000055).
+            Assert.Equal(135.0F, Ras.RasterVals(7, 9), 3)
+            ' Row 19 lies south of the samples.
+            Assert.Equal(NullCell, Ras.RasterVals(5, 19))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ConcaveHullFollowsTheNotchOfAnLShapedField()
         ' Points every 10 m over 100 x 100 m, less the 50 x 50 m north-east corner.
         Dim Samples As New List(Of Double())
